@@ -1,0 +1,59 @@
+Partial Class frmExternalDataSettings
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lstCOM1 As System.Windows.Forms.ListBox
+    Friend WithEvents gbox_StatCrew1 As myGroupbox
+    Friend WithEvents lblSCRefsh_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents txtStaCrewRefresh1 As System.Windows.Forms.TextBox
+    Friend WithEvents chkEnableRTD1 As System.Windows.Forms.CheckBox
+    Friend WithEvents txt_XPathDef1 As System.Windows.Forms.TextBox
+    Friend WithEvents btnXPathBrowse1 As System.Windows.Forms.Button
+    Friend WithEvents lblXMLDelay_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents lblXpathDef_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents rbtn_MapSource1 As System.Windows.Forms.RadioButton
+    Friend WithEvents gbox_FTP_Info1 As myGroupbox
+    Friend WithEvents rbtn_FTPSource1 As System.Windows.Forms.RadioButton
+    Friend WithEvents gbox_Map_Info1 As myGroupbox
+    Friend WithEvents lblXML_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents btnXMLBrowse1 As System.Windows.Forms.Button
+    Friend WithEvents txt_XMLMapPath1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblHost_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents txtFTP_HostName1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtFTP_Password1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblFTP_UnPs1 As System.Windows.Forms.Label
+    Friend WithEvents txtFTP_Username1 As System.Windows.Forms.TextBox
+    Friend WithEvents btnXPathCLR1 As System.Windows.Forms.Button
+    Friend WithEvents btnXMLClr1 As System.Windows.Forms.Button
+    Friend WithEvents btnExit As System.Windows.Forms.Button
+    Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents lstFTPTestResults1 As System.Windows.Forms.ListBox
+    Friend WithEvents btnFTP_Test1 As System.Windows.Forms.Button
+    Friend WithEvents btnClrFTP1 As System.Windows.Forms.Button
+    Friend WithEvents btnLoadRTDLL1 As System.Windows.Forms.Button
+    Friend WithEvents lblCurrRTDDesc1 As System.Windows.Forms.Label
+    Friend WithEvents lblConnection1Desc As System.Windows.Forms.Label
+    Friend WithEvents lblConnection1 As System.Windows.Forms.Label
+    Friend WithEvents txtRTD1Connection As System.Windows.Forms.TextBox
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents gbox_extdata2 As myGroupbox
+    Friend WithEvents gboxConn2Settings As myGroupbox
+    Friend WithEvents lstCOM2 As System.Windows.Forms.ListBox
+    Friend WithEvents txtRTD2Connection As System.Windows.Forms.TextBox
+    Friend WithEvents lblConnection2Desc As System.Windows.Forms.Label
+    Friend WithEvents lblConnection2 As System.Windows.Forms.Label
+    Friend WithEvents lblCurrRTDDesc2 As System.Windows.Forms.Label
+    Friend WithEvents btnLoadRTDLL2 As System.Windows.Forms.Button
+    Friend WithEvents chkEnableRTD2 As System.Windows.Forms.CheckBox
+    Friend WithEvents rbtn_URLSource1 As System.Windows.Forms.RadioButton
+    Friend WithEvents gbox_URL_Info1 As myGroupbox
+    Friend WithEvents txt_XMLURLPath1 As System.Windows.Forms.TextBox
+    Friend WithEvents btnXMLClr_URL1 As System.Windows.Forms.Button
+    Friend WithEvents lblURL_Desc1 As System.Windows.Forms.Label
+    Friend WithEvents rbtn_NOSource1 As System.Windows.Forms.RadioButton
+    Friend WithEvents gbox_StatCrew2 As myGroupbox
+    Friend WithEvents rbtn_NOSource2 As System.Windows.Forms.RadioButton
+    Friend WithEvents gbox_URL_Info2 As IxmeVik.myGroupbox
+    Friend WithEvents txt_XMLURLPath2 As System.Windows.Forms.TextBox
+    Friend WithEvents btnXMLClr_URL2 As System.Windows.Forms.Button
+
+End Class

@@ -1,0 +1,52 @@
+Partial Class frmTemplate
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cbox_TextAlign As System.Windows.Forms.ComboBox
+    Friend WithEvents pnl_Child As IxmeVik.clsDblBuffPanel
+    Friend WithEvents cbox_Aspect As System.Windows.Forms.ComboBox
+    Friend WithEvents btnZoomIn As System.Windows.Forms.Button
+    Friend WithEvents btnZoomOut As System.Windows.Forms.Button
+    Friend WithEvents chkDropShadow As System.Windows.Forms.CheckBox
+    Friend WithEvents chkWordWrap As System.Windows.Forms.CheckBox
+    Friend WithEvents MoveToTopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chkShowAlignGrid As System.Windows.Forms.CheckBox
+    Friend WithEvents lblPositionDesc As System.Windows.Forms.Label
+    Friend WithEvents lblAddNew As System.Windows.Forms.Label
+    Friend WithEvents lblAddPlayerPic As System.Windows.Forms.Label
+    Friend WithEvents btnAddStatCrewPlayerHeadshot_GUEST As System.Windows.Forms.Button
+    Friend WithEvents btnAddStatCrewPlayerHeadshot_HOME As System.Windows.Forms.Button
+    Friend WithEvents chkUpdateAll As System.Windows.Forms.CheckBox
+    Friend WithEvents tab_DateTime As System.Windows.Forms.TabPage
+    Friend WithEvents btnAddDateTime As System.Windows.Forms.Button
+    Friend WithEvents cbox_DateTime As System.Windows.Forms.ComboBox
+    Friend WithEvents tab_RTD2 As System.Windows.Forms.TabPage
+    Friend WithEvents btnAddDynamicText2 As System.Windows.Forms.Button
+    Friend WithEvents chkForceUpper As System.Windows.Forms.CheckBox
+    Friend WithEvents EditRulesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents gbox_WallPaper As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSetWallPaper As System.Windows.Forms.Button
+    Friend WithEvents lblWallpaperPathDesc As System.Windows.Forms.Label
+    Friend WithEvents AnimatedPNGOptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents gbox_IntroVid As System.Windows.Forms.GroupBox
+    Friend WithEvents btnAddIntroVid As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents tab_StatCrew2 As System.Windows.Forms.TabPage
+    Friend WithEvents btnAddStatCrewObj2 As System.Windows.Forms.Button
+    Friend WithEvents cbox_SCFields2 As System.Windows.Forms.ComboBox
+    Friend WithEvents gbox_TextColor As System.Windows.Forms.GroupBox
+    Friend WithEvents picTextColor2 As System.Windows.Forms.PictureBox
+    Friend WithEvents lblIntroVideoPathDesc As System.Windows.Forms.Label
+    Friend WithEvents AlignLeftEdgesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AlignTopEdgesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResizeFullScreenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents vsb_Pan As System.Windows.Forms.VScrollBar
+    Friend WithEvents pnlToolBox As System.Windows.Forms.Panel
+    Friend WithEvents chkApplyRulesInEditor As System.Windows.Forms.CheckBox
+    Friend WithEvents gbxScalerPreset As System.Windows.Forms.GroupBox
+    Friend WithEvents txtScalerPreset As System.Windows.Forms.TextBox
+    Friend WithEvents lblDateHelp As System.Windows.Forms.Label
+    Friend WithEvents btnData As System.Windows.Forms.Button
+    Friend WithEvents gbx_Thumb As System.Windows.Forms.GroupBox
+    Friend WithEvents pbxThumbNail As System.Windows.Forms.PictureBox
+    Friend WithEvents btnCaptureThumbnail As System.Windows.Forms.Button
+End Class

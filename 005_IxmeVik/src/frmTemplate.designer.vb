@@ -1,0 +1,56 @@
+Partial Class frmTemplate
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents gbox_parent As GroupBox
+    Friend WithEvents btnAddTxt As Button
+    Friend WithEvents gbox_properties As GroupBox
+    Friend WithEvents lblObjName As Label
+    Friend WithEvents txtObjName As TextBox
+    Friend WithEvents myFontDialog As FontDialog
+    Friend WithEvents dgvGfxObjs As DataGridView
+    Friend WithEvents colObjectName As DataGridViewTextBoxColumn
+    Friend WithEvents colVisible As DataGridViewImageColumn
+    Friend WithEvents colRule As DataGridViewImageColumn
+    Friend WithEvents btnUpdateGfxObj As Button
+    Friend WithEvents btnAddPic As Button
+    Friend WithEvents myOpenFileDialog As OpenFileDialog
+    Friend WithEvents btnSave As Button
+    Friend WithEvents btnExit As Button
+    Friend WithEvents myColorDialog As ColorDialog
+    Friend WithEvents gbox_textProp As GroupBox
+    Friend WithEvents picTextColor As PictureBox
+    Friend WithEvents gbox_ImgProp As GroupBox
+    Friend WithEvents txtImgHeight As TextBox
+    Friend WithEvents lblImgWidth As Label
+    Friend WithEvents txtImgWidth As TextBox
+    Friend WithEvents btnShowFontDia As Button
+    Friend WithEvents txtFont As TextBox
+    Friend WithEvents lblTextValue As Label
+    Friend WithEvents txtTextValue As TextBox
+    Friend WithEvents picTextStrokeColor As PictureBox
+    Friend WithEvents myContextMenuStrip As ContextMenuStrip
+    Friend WithEvents DeleteToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents MoveUpToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents MoveDownToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents hsb_Pan As HScrollBar
+    Friend WithEvents mySaveFileDialog As SaveFileDialog
+    Friend WithEvents hscrlImgSize As HScrollBar
+    Friend WithEvents picTextFillColor As PictureBox
+    Friend WithEvents tab_Data As TabControl
+    Friend WithEvents tab_RTD1 As TabPage
+    Friend WithEvents tab_StatCrew As TabPage
+    Friend WithEvents btnAddDynamicText1 As Button
+    Friend WithEvents btnAddStatCrewObj As Button
+    Friend WithEvents cbox_SCFields As ComboBox
+    Friend WithEvents tp_UsrVBLs As TabPage
+    Friend WithEvents btnAddUsrVBL As Button
+    Friend WithEvents cbox_UsrVbls As ComboBox
+    Friend WithEvents gbox_trans As GroupBox
+    Friend WithEvents lblShow As Label
+    Friend WithEvents cbox_Remove As ComboBox
+    Friend WithEvents cbox_Show As ComboBox
+    Friend WithEvents lblRemove As Label
+    Friend WithEvents gbox_Zoom As GroupBox
+    Friend WithEvents cbox_ZoomLevels As ComboBox
+    Friend WithEvents lblAlign As Label
+End Class

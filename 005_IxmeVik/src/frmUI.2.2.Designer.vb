@@ -1,0 +1,4 @@
+Partial Class frmUI
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,49 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ucRegKeyWatcher
+    Inherits System.Windows.Forms.UserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.tmrReadKeys = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrSystemDateTime = New System.Windows.Forms.Timer(Me.components)
+        Me.SuspendLayout()
+        '
+        'tmrReadKeys
+        '
+        Me.tmrReadKeys.Interval = 2000
+        '
+        'tmrSystemDateTime
+        '
+        '
+        'ucRegKeyWatcher
+        '
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.Name = "ucRegKeyWatcher"
+        Me.Size = New System.Drawing.Size(48, 10)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Friend WithEvents tmrReadKeys As Timer
+    Friend WithEvents tmrSystemDateTime As Timer
+End Class

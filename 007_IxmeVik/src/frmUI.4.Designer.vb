@@ -1,0 +1,49 @@
+Partial Class frmUI
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tsApplyDaytimeProfile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsApplyNighttimeProfile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsExistingExtrnalCmd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmOpenWebInterface As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmPublish As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsSetToBlack As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsEditLinkProp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsEditExternalCMD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsAddSubscription As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents UcStatCrew2 As ucStatCrew
+    Friend WithEvents AdminLoginToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsEditDescription As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsEditRemoteBtn As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateNewContentFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlInput1_Preview As System.Windows.Forms.Panel
+    Friend WithEvents gbxInput1 As IxmeVik.myGroupbox
+    Friend WithEvents InputPreviewSidePanel As IxmeVik.clsMySidePanel
+    Friend WithEvents gbxInput4 As IxmeVik.myGroupbox
+    Friend WithEvents pnlInput4_Preview As System.Windows.Forms.Panel
+    Friend WithEvents gbxInput3 As IxmeVik.myGroupbox
+    Friend WithEvents pnlInput3_Preview As System.Windows.Forms.Panel
+    Friend WithEvents gbxInput2 As IxmeVik.myGroupbox
+    Friend WithEvents pnlInput2_Preview As System.Windows.Forms.Panel
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents tmrGetPreviewVideoFormat As System.Windows.Forms.Timer
+    Friend WithEvents gbxInputMisc As IxmeVik.myGroupbox
+    Friend WithEvents picInput_Misc_CLR As System.Windows.Forms.PictureBox
+    Friend WithEvents picInput_Misc_BLK As System.Windows.Forms.PictureBox
+    Friend WithEvents UcExternalCntrl_TCP2 As IxmeVik.ucExternalCntrl_TCP
+    Friend WithEvents pnlSwitcherTransitions As System.Windows.Forms.Panel
+    Friend WithEvents rbTrans_Cut As System.Windows.Forms.RadioButton
+    Friend WithEvents pnlSwitcherPreviews As System.Windows.Forms.Panel
+    Friend WithEvents pnlSwitcher_Trans_Swap As System.Windows.Forms.Panel
+    Friend WithEvents rbShowTransitions As System.Windows.Forms.RadioButton
+    Friend WithEvents rbShowSwitcher As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTrans_Fade As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTrans_WipeLeft As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTrans_WipeDown As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTrans_WipeRight As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTrans_WipeUp As System.Windows.Forms.RadioButton
+    Friend WithEvents UcPerformance1 As IxmeVik.ucPerformance
+    Friend WithEvents mvp As Axmvplay25Lib.Axmvplay25
+    Friend WithEvents EndUserLicenseAgreementToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class
