@@ -223,7 +223,7 @@ Partial Public Class frmUI
                     ' A link button is never handed on from here, and neither is an unset button,
                     ' so one press never fires another link. A GUID with no match leaves
                     ' iMatchIndex at -1 and is skipped.
-                    If mBtn IsNot Nothing AndAlso iMatchIndex >= 0 AndAlso Not mBtn.SRC_Type = clsMediaButton.SRCTypes.Linked AndAlso Not mBtn.SRC_Type = clsMediaButton.SRCTypes.Unset Then
+                    If mBtn IsNot Nothing AndAlso iMatchIndex >= 0 AndAlso Not mBtn.SRC_Type = clsMediaButton.SRCTypes.Linked AndAlso Not mBtn.SRC_Type = clsMediaButton.SRCTypes.None Then
                         mbList.Add(mBtn)
                         iSignInterface.Add(iMatchIndex)
                     End If
@@ -274,7 +274,7 @@ Partial Public Class frmUI
         For Each mbCurrent In lstBTNs
             If mbCurrent IsNot Nothing Then
                 Select Case mbCurrent.SRC_Type
-                    Case clsMediaButton.SRCTypes.Clip, clsMediaButton.SRCTypes.Live
+                    Case clsMediaButton.SRCTypes.Video, clsMediaButton.SRCTypes.Image
                         'here we need to find all the clips that are linked and load them into the next stream
                         'get their stream and load it up
 
@@ -320,7 +320,7 @@ Partial Public Class frmUI
         For Each mbCurrent In lstBTNs
             If mbCurrent IsNot Nothing AndAlso Not mbCurrent.SRC_Type = clsMediaButton.SRCTypes.Linked Then
                 Select Case mbCurrent.SRC_Type
-                    Case clsMediaButton.SRCTypes.Clip, clsMediaButton.SRCTypes.Live
+                    Case clsMediaButton.SRCTypes.Video, clsMediaButton.SRCTypes.Image
                         'here we need to find all the clips that are linked and load them into the next stream
                         'get their stream and load it up
 
@@ -430,7 +430,6 @@ Partial Public Class frmUI
 
 #Region "BACKGROUND TCP WORKER"
 
-    Private WithEvents bgNetSend As System.ComponentModel.BackgroundWorker
 
     ' Thread-safe queue for pending commands
 

@@ -555,7 +555,6 @@ Partial Public Class frmUI
             Return glob_GetDisplayIndexFromName(DisplayName)
         End If
     End Function
-    Delegate Sub PassExtCMD_Delegate(ByVal cls As ucExternalCntrl_TCP.clsRemoteClipOption)
     ''' <summary>
     ''' Runs twice for a command that arrives off the UI thread. The first pass only checks the
     ''' target and queues this same sub with BeginInvoke. The second pass, on the UI thread,

@@ -603,7 +603,7 @@ Partial Public Class frmUI
    Private Sub UpdateButtonSchedule()
 
    End Sub
-   Private Sub tsDownloadLormeTix_Click(sender As System.Object, e As System.EventArgs) Handles tsDownloadLormeTix.Click
+   Private Sub tsDownloadLormeTix_Click(sender As System.Object, e As System.EventArgs) Handles tsDownloadSceneDeck.Click
       System.Diagnostics.Process.Start("http://www.product-downloads.example")
    End Sub
    Private Sub frmUI_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove

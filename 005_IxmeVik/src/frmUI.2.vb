@@ -42,8 +42,8 @@ Partial Public Class frmUI
     Private iSelectedButtonTagNumber As Integer = -1
     Private WithEvents tmrLicenseCheck As New Windows.Forms.Timer
     Private myMonitors As New Display_Settings.Display_Settings
-    Private bConfirmFormClose As Boolean = True
-    Private bRestartNeeded As Boolean = False
+    Public bConfirmFormClose As Boolean = True
+    Public bRestartNeeded As Boolean = False
 
     Public Sub New()
         InitializeComponent()
@@ -124,7 +124,7 @@ Partial Public Class frmUI
 
     Private Function INIT_setupVideoInputDevices() As Boolean
         ' False is returned only when there are no displays, before any device is opened.
-        If Displays() Is Nothing Then
+        If Displays Is Nothing Then
             LOG.AddMSG("Displays() is NOTHING", True)
             Return False
         End If
@@ -848,10 +848,10 @@ Partial Public Class frmUI
     Private _splashIsShowing As Boolean = False
     Private _uiShuttingDown As Boolean = False
 
-    Private myClsUnlock As New clsUnlock
+    Private WithEvents myClsUnlock As New clsUnlock
     Private _PreloadTimeOutValMs As Int32 = 5000
 
-    Private bgNetSend As BackgroundWorker = New System.ComponentModel.BackgroundWorker
+    Private WithEvents bgNetSend As BackgroundWorker = New System.ComponentModel.BackgroundWorker
     ''' <summary>
     ''' Queue(Of T) is not thread-safe on its own.
     ''' </summary>

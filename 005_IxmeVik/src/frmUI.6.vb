@@ -58,11 +58,11 @@ Partial Public Class frmUI
             For i = 0 To MinID
                 Try
                     If ucPlayCntrl(i) IsNot Nothing Then
-                        ucPlayCntrl(i).StopPlayList(List_OutputMode.BGVideo)
-                        ucPlayCntrl(i).StopPlayList(List_OutputMode.FGVideo)
+                        ucPlayCntrl(i).StopPlayList(_3DLayers.BG_ClipLayer)
+                        ucPlayCntrl(i).StopPlayList(_3DLayers.FG_ClipLayer)
 
-                        ucPlayCntrl(i).StopPlayList(List_OutputMode.BGBug)
-                        ucPlayCntrl(i).StopPlayList(List_OutputMode.FGBug)
+                        ucPlayCntrl(i).StopPlayList(_3DLayers.BG_Bug)
+                        ucPlayCntrl(i).StopPlayList(_3DLayers.FG_Bug)
 
                         ucPlayCntrl(i).StopBGV(True)
                         ucPlayCntrl(i).StopFGV(True)
@@ -787,7 +787,6 @@ Partial Public Class frmUI
 
     End Function
 
-    Private WithEvents myClsUnlock As clsUnlock
     Private Sub myClsUnlock_LicenseGenerationError(ByVal msg As String) Handles myClsUnlock.LicenseGenerationError
         LOG.AddMSG(msg, True)
     End Sub

@@ -411,7 +411,7 @@ Partial Public Class frmUI
     End Function
 
     ''' <summary>
-    ''' Counts buttons that hold media, meaning any type other than NoMedia. Nothing entries are not
+    ''' Counts buttons that hold media, meaning any type other than None. Nothing entries are not
     ''' counted, and a missing or empty page gives 0.
     ''' </summary>
     Private Function CountUsedButtonsInsideButtonPage() As Integer
@@ -432,7 +432,7 @@ Partial Public Class frmUI
 
         For Each tmpBtn In glob_ButtonPage.MediaButtons
             If Not tmpBtn Is Nothing Then
-                If tmpBtn.SRC_Type <> clsMediaButton.SRCTypes.NoMedia Then
+                If tmpBtn.SRC_Type <> clsMediaButton.SRCTypes.None Then
                     iResult += 1
                 End If
             End If
@@ -576,7 +576,7 @@ Partial Public Class frmUI
                         For Each tmpBtn In glob_ButtonPage.MediaButtons
                             ' Nothing entries are dropped without counting towards the limit.
                             If Not tmpBtn Is Nothing Then
-                                If tmpBtn.SRC_Type = clsMediaButton.SRCTypes.NoMedia Then
+                                If tmpBtn.SRC_Type = clsMediaButton.SRCTypes.None Then
                                     If iTotalEmptyRemoved <= iCount Then
                                         'Leave this totally empty button out of the result button page
                                         iTotalEmptyRemoved += 1

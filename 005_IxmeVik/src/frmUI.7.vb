@@ -462,7 +462,7 @@ Partial Public Class frmUI
             Dim iConnectionIndex As Integer = 0
             For iConnectionIndex = 0 To 3
                 Dim uc As ucExternalData = aUCExternalData(iConnectionIndex)
-                If glob_RTDSettings.RTD_Active(iConnectionIndex + 1) Then
+                If glob_RTDSettings.RTD_Enabled(iConnectionIndex + 1) Then
                     LOG.AddMSG("Configuring RTD #" & (iConnectionIndex + 1), False)
                     Dim sSerialPort As String = glob_RTDSettings.RTD_Connection(iConnectionIndex + 1)
                     Dim sDLLPath As String = glob_RTDSettings.RTD_DLLPath(iConnectionIndex + 1)
@@ -509,7 +509,7 @@ Partial Public Class frmUI
         ' The control is made visible whether or not a source is configured.
         UcStatCrew1.Visible = True
 
-        If glob_RTDSettings.StatCrewXMLSrcType <> ucStatCrew.XMLSrcType.NotSet Then
+        If glob_RTDSettings.StatCrewXMLSrcType <> ucStatCrew.XMLSrcType.NotSelected Then
 
             LOG.AddMSG("Loading XML Parser #1", False)
             UcStatCrew1.StopTimer()
@@ -554,7 +554,7 @@ Partial Public Class frmUI
 
         UcStatCrew2.Visible = True
 
-        If glob_RTDSettings.StatCrew2XMLSrcType <> ucStatCrew.XMLSrcType.NotSet Then
+        If glob_RTDSettings.StatCrew2XMLSrcType <> ucStatCrew.XMLSrcType.NotSelected Then
             LOG.AddMSG("Loading XML Parser #2", False)
             UcStatCrew2.StopTimer()
             With UcStatCrew2
