@@ -76,7 +76,10 @@ Public Class clsUnlock
             bErrFound = True
         End Try
         If bErrFound = True Then
-            Return bReturn
+            ' Without WMI (as under Mono) the adapters' addresses come from the network interfaces.
+            returnMACs = (From nic In NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
+                          Where nic.GetPhysicalAddress().ToString <> "" Select nic.GetPhysicalAddress().ToString).ToArray
+            Return returnMACs.Length > 0
         End If
 
         ' Loop through the collection.
