@@ -11,7 +11,7 @@ namespace mvplay25Lib
     [System.Runtime.InteropServices.GuidAttribute("4937F212-5257-4A16-8853-2649D47FA888")]
     [System.Runtime.InteropServices.InterfaceTypeAttribute(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIDispatch)]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FDispatchable)]
-    public interface _Dmvplay2
+    public partial interface _Dmvplay2
     {
         
         /// <summary>
@@ -221,7 +221,7 @@ namespace mvplay25Lib
         [System.Runtime.InteropServices.DispIdAttribute(31)]
         [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.PreserveSig)]
-        string gatNextClipFileName([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.I2)] short signIndex, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.I2)] short layerIndex);
+        string getNextClipFileName([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.I2)] short signIndex, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.I2)] short layerIndex);
         
         /// <summary>
         /// The colour components are bytes, 0 to 255 each. Alpha is passed separately from red,

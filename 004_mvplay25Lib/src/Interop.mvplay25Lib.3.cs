@@ -14,7 +14,7 @@ namespace mvplay25Lib
     [System.Runtime.InteropServices.ClassInterfaceAttribute(((short)(0)))]
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("mvplay25Lib._Dmvplay2Events\0\0")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(34)))]
-    public class mvplay25Class : _Dmvplay2, mvplay25, _Dmvplay2Events_Event
+    public partial class mvplay25Class : _Dmvplay2, mvplay25, _Dmvplay2Events_Event
     {
         
         /// <summary>
@@ -147,7 +147,7 @@ namespace mvplay25Lib
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(31)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)]
-        public virtual extern string gatNextClipFileName(short signIndex, short layerIndex);
+        public virtual extern string getNextClipFileName(short signIndex, short layerIndex);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(32)]
