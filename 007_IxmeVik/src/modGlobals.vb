@@ -1936,17 +1936,17 @@ Module modGlobals
         Next
     End Sub
     ''' <summary>
-    ''' Values run 0 to 7 in declaration order, so inserting a member shifts every later value.
+    ''' Values are the video control's layer numbers, Axmvplay25.E3DLayers (0 to 7).
     ''' </summary>
     Public Enum _3DLayers As Short
-        CanvasWallpaper = 0
-        LIVE
-        BG_ClipLayer
-        BG_BugIntro
-        BG_Bug
-        FG_BugIntro
-        FG_Bug
-        FG_ClipLayer
+        CanvasWallpaper = Axmvplay25Lib.Axmvplay25.E3DLayers.CanvasWallpaper
+        LIVE = Axmvplay25Lib.Axmvplay25.E3DLayers.LIVE
+        BG_ClipLayer = Axmvplay25Lib.Axmvplay25.E3DLayers.BG_ClipLayer
+        BG_BugIntro = Axmvplay25Lib.Axmvplay25.E3DLayers.BG_BugIntro
+        BG_Bug = Axmvplay25Lib.Axmvplay25.E3DLayers.BG_Bug
+        FG_BugIntro = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_BugIntro
+        FG_Bug = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_Bug
+        FG_ClipLayer = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_ClipLayer
     End Enum
     Public Enum _ResizeOptions As Integer
         _Stretch = 0
