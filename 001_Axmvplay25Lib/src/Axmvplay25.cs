@@ -104,7 +104,7 @@ namespace Axmvplay25Lib
 		public virtual double getClipPosition(short signIndex, short layerIndex, bool program) { lock (ocx) return ocx.getClipPosition(signIndex, layerIndex, program); }
 		public virtual bool setClipPosition(short signIndex, short layerIndex, double position, bool program) { lock (ocx) return ocx.setClipPosition(signIndex, layerIndex, position, program); }
 		public virtual void setClipOptions(short signIndex, short layerIndex, bool audio_enabled, int loops, bool autostart, bool autoclose, bool rewind) { lock (ocx) ocx.setClipOptions(signIndex, layerIndex, audio_enabled, loops, autostart, autoclose, rewind); }
-		public virtual void setNextClipOptions(short signIndex, short layerIndex, bool audio_enabled, int loops, bool autostart, bool autoclose, bool rewind) { lock (ocx) ocx.setNextClipOptions(signIndex, layerIndex, audio_enabled, loops, autostart, autoclose, rewind); }
+		public virtual bool setNextClipOptions(short signIndex, short layerIndex, bool audio_enabled, int loops, bool autostart, bool autoclose, bool rewind) { lock (ocx) return ocx.setNextClipOptions(signIndex, layerIndex, audio_enabled, loops, autostart, autoclose, rewind); }
 		public virtual double getClipDuration(short signIndex, short layerIndex, bool program) { lock (ocx) return ocx.getClipDuration(signIndex, layerIndex, program); }
 		public virtual bool setBitmap(short signIndex, short layerIndex, long hBitmap) { lock (ocx) return ocx.setBitmap(signIndex, layerIndex, hBitmap); }
 		public virtual string getClipFileName(short signIndex, short layerIndex) { lock (ocx) return ocx.getClipFileName(signIndex, layerIndex); }

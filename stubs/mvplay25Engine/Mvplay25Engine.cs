@@ -446,10 +446,12 @@ namespace mvplay25Engine
             if (c != null) SetOptions(c, audio_enabled, loops, autostart, autoclose, rewind);
         }
 
-        public void setNextClipOptions(short signIndex, short layerIndex, bool audio_enabled, int loops, bool autostart, bool autoclose, bool rewind)
+        public bool setNextClipOptions(short signIndex, short layerIndex, bool audio_enabled, int loops, bool autostart, bool autoclose, bool rewind)
         {
             var l = L(signIndex, layerIndex);
-            if (l != null) SetOptions(l.NextOptions, audio_enabled, loops, autostart, autoclose, rewind);
+            if (l == null) return false;
+            SetOptions(l.NextOptions, audio_enabled, loops, autostart, autoclose, rewind);
+            return true;
         }
 
         public int getClipNumLoops(short signIndex, short layerIndex) => L(signIndex, layerIndex)?.Current?.Loops ?? -1;
