@@ -38,6 +38,10 @@ Public Sub Main()
 
             CLI_LogOut()
         End If
+    ElseIf ArgValues.pset <> "" Then
+        ' The main program's scaler call names a preset (clsScalerInfo) and no window place: the scaler loads it.
+        sURL = "http://" & ArgValues.IP & "/api/LoadPreset"
+        POST_LoadPreset(New List(Of String) From {JsonConvert.SerializeObject(ArgValues)})
     Else
         Dim sMsg As String = "Missing or improperly formatted arguments"
         Console.WriteLine(sMsg)
@@ -669,7 +673,7 @@ Private Function POST_LoadPreset(ByRef JSON_CMDs As List(Of String)) As Boolean
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
 
         Dim sendBytes As Byte()
-        sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+        sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
         Dim request As System.Net.HttpWebRequest = DirectCast(WebRequest.Create(sURL), HttpWebRequest)
         request.Headers.Add("Authorization", "Basic " & GetEncodeHeader())
@@ -682,7 +686,7 @@ Private Function POST_LoadPreset(ByRef JSON_CMDs As List(Of String)) As Boolean
         Try
             Dim SendStream As IO.Stream = request.GetRequestStream
             Console.WriteLine("Send: " & JSON_CMDs(0))
-            sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+            sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
             SendStream.Write(sendBytes, 0, sendBytes.Length)
             SendStream.Flush()
             Dim ssName As String = ""

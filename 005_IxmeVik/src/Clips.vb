@@ -163,8 +163,8 @@ Public Class clsScalerInfo
     ''' </summary>
     Public pset As String = "1"
     Public screen As String = "1"
-    Public usr As String = ""
-    Public pswd As String = ""
+    <Newtonsoft.Json.JsonProperty("sUsername")> Public usr As String = ""
+    <Newtonsoft.Json.JsonProperty("sPassword")> Public pswd As String = ""
     Public manu As String = ""
     Public model As String = ""
 
