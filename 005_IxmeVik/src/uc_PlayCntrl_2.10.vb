@@ -119,6 +119,7 @@ Partial Public Class uc_PlayCntrl_2
                 ' The updated settings go to ScalerControl.exe as a single JSON argument. The
                 ' window is shown only under a debugger.
                 If glob_JSON_SerializeObject(poop, sNewStartObj, False) Then
+                    sNewStartObj = """" & sNewStartObj.Replace("""", "\""") & """"   ' one command-line argument, its quotes kept
                     If System.Diagnostics.Debugger.IsAttached Then
                         glob_StartExternalProcess(sExecPath, sNewStartObj, ProcessWindowStyle.Normal)
                     Else
@@ -172,6 +173,7 @@ Partial Public Class uc_PlayCntrl_2
             poop.pset = tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim
             Dim sNewStartObj As String = ""
             If glob_JSON_SerializeObject(poop, sNewStartObj, False) Then
+                sNewStartObj = """" & sNewStartObj.Replace("""", "\""") & """"   ' one command-line argument, its quotes kept
                 If System.Diagnostics.Debugger.IsAttached Then
                     glob_StartExternalProcess(sExecPath, sNewStartObj, ProcessWindowStyle.Normal)
                 Else

@@ -24,6 +24,7 @@ Public Class CorioScaler
         myUser = sUser
         myPassword = sPassword
         myListener = New TcpListener(IPAddress.Loopback, iPort)
+        myListener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         myHttp.Prefixes.Add("http://127.0.0.1:" & iHttpPort & "/")
     End Sub
 
