@@ -80,16 +80,17 @@ namespace DxPlay
 
         public void Start()
         {
+            int run;
             lock (m_lock)
             {
                 if (m_state == GraphState.Running) return;
                 m_clock.Restart();
-                m_run++;
+                run = ++m_run;
             }
             setState(GraphState.Running);
             Thread t = new Thread(playLoop);
             t.IsBackground = true;
-            t.Start(m_run);
+            t.Start(run);
         }
 
         /// <summary>
@@ -115,7 +116,11 @@ namespace DxPlay
                         StopPlay(this);
                     return;
                 }
-                try { showFrame(grabFrame(pos)); }
+                try
+                {
+                    if (m_showVideo) showFrame(grabFrame(pos));
+                    else Thread.Sleep(40);
+                }
                 catch (Exception) { Thread.Sleep(40); }
             }
         }
