@@ -136,7 +136,8 @@ namespace mvplay25Engine
             l.Current = l.Next;
             l.Next = null;
             l.Current.State = ClipState.Running;
-            l.Current.since = Clock();
+            var now = Clock();
+            l.Current.since = l.Current.StartAt < now ? l.Current.StartAt.Value : now;
         }
 
         static double Position(Clip c) => c.Duration <= 0 ? 0 : c.Loops > 0 && c.played >= c.Duration * c.Loops ? c.Duration : c.played % c.Duration;
