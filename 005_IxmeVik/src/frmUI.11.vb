@@ -622,8 +622,7 @@ Partial Public Class frmUI
     End Sub
 
 
-    Private Sub PlayPreloadedMedia_Sub(cls As ucExternalCntrl_TCP.clsRemoteClipOption) Handles UcExternalCntrl_TCP1.PlayPreLoadedVideoCommand,
-                                                                                             UcExternalCntrl_TCP2.PlayPreLoadedVideoCommand
+    Private Sub PlayPreloadedMedia_Sub(cls As ucExternalCntrl_TCP.clsRemoteClipOption)
         Dim RemoteDisplayName As String = cls.sTargetSurfaceName
         Dim iDisplayIndex As Integer = LegacyRemoteDisplayIndexOrDisplayName(RemoteDisplayName)
         If iDisplayIndex >= 0 Then

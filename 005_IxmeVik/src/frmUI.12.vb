@@ -203,7 +203,7 @@ Partial Public Class frmUI
         If cls Is Nothing Then Exit Sub
         StopBug_Sub(cls)
     End Sub
-    Private Sub StopAudio_Sub() Handles UcExternalCntrl_TCP1.StopAudioCommand, UcExternalCntrl_TCP2.StopAudioCommand
+    Private Sub StopAudio_Sub()
         If Uc_Audio1.InvokeRequired Then
             Dim Update_Dele As New StopAudio_Delegate(AddressOf StopAudio_Sub)
             BeginInvoke(Update_Dele)
