@@ -14,7 +14,6 @@ Partial Public Class uc_PlayCntrl
             my3DIndex = value
         End Set
     End Property
-    Private WithEvents LEDLive As LedBulb
 
     Public Property SwitcherModeSupported As Boolean
         Get

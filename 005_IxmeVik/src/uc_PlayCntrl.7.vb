@@ -715,7 +715,7 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
 #Region " :: Internal Variables "
-    Private LEDLive As New LedBulb
+    Private WithEvents LEDLive As New LedBulb
     Private myType As _ControlTypes
     Private CurrentMediaType As MediaType = MediaType.None
     Private QueuedSrcPath As String = String.Empty
@@ -761,10 +761,10 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
 #Region ":: Public Variables"
-    Public BGVPlaylist As New clsPlaylist
+    Private BGVPlaylist As New clsPlaylist
     Public BGV_AccululatedCounter As Integer = 0
 
-    Public FGVPlaylist As New clsPlaylist
+    Private FGVPlaylist As New clsPlaylist
     Public FGV_AccululatedCounter As Integer = 0
 
     Public FGVTransitionName As String = "Crossfade"
@@ -774,7 +774,7 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
 #Region "BGBugPlaylist"
-    Public BG_BugPlaylist As New clsPlaylist
+    Private BG_BugPlaylist As New clsPlaylist
     Public BG_BUG_AccululatedCounter As Integer = 0
     Public BG_BugTransitionName As String = "Crossfade"
     Public BG_BugTransitionCurve As String = "InCubic"
@@ -782,7 +782,7 @@ Partial Public Class uc_PlayCntrl
 
 
 #Region "FG Bug Playlist"
-    Public FG_BugPlaylist As New clsPlaylist
+    Private FG_BugPlaylist As New clsPlaylist
     Public FG_BUG_AccululatedCounter As Integer = 0
     Public FG_BugTransitionName As String = "Crossfade"
     Public FG_BugTransitionCurve As String = "InCubic"

@@ -8,7 +8,6 @@ Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.ComponentModel
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class uc_PlayCntrl
     Inherits System.Windows.Forms.UserControl
 
@@ -73,20 +72,4 @@ Partial Public Class uc_PlayCntrl
     Private _cachedFGBitmap As System.Drawing.Bitmap
     Private _cachedBGBitmap As System.Drawing.Bitmap
 
-    <DllImportAttribute("gdi32.dll", EntryPoint:="DeleteObject", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-    Public Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
-        ' PER UC_PLAYCNTRL object
-    End Function
-
-    'UserControl overrides dispose to clean up the component list.
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
-            End If
-        Finally
-            MyBase.Dispose(disposing)
-        End Try
-    End Sub
 End Class

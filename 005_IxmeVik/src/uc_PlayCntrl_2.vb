@@ -126,12 +126,12 @@ Partial Class uc_PlayCntrl_2
     ''' Assigning a new countdown timer here rewires its Handles-clause handlers in the same way.
     ''' Any timer instance still running after it is replaced no longer reaches this control.
     ''' </summary>
-    Dim WithEvents _PlayListCountdown_BGVideo As clsCountdownTimer
+    Friend WithEvents _PlayListCountdown_BGVideo As clsCountdownTimer
 
 
-    Dim WithEvents _PlayListCountdown_BGBug As clsCountdownTimer
-    Dim WithEvents _PlayListCountdown_FGBug As clsCountdownTimer
-    Dim WithEvents _PlayListCountdown_FGVideo As clsCountdownTimer
+    Friend WithEvents _PlayListCountdown_BGBug As clsCountdownTimer
+    Friend WithEvents _PlayListCountdown_FGBug As clsCountdownTimer
+    Friend WithEvents _PlayListCountdown_FGVideo As clsCountdownTimer
     Dim WithEvents _PlayListCountdown_Audio As clsCountdownTimer 'Similar treatment to BG
 
     'Need a new timer for imposing a pause in the Video Overlay play looop.
