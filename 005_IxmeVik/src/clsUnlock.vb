@@ -78,7 +78,7 @@ Public Class clsUnlock
         If bErrFound = True Then
             ' Without WMI (as under Mono) the adapters' addresses come from the network interfaces.
             returnMACs = (From nic In NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
-                          Where nic.GetPhysicalAddress().ToString <> "" Select nic.GetPhysicalAddress().ToString).ToArray
+                          Let sAddr As String = nic.GetPhysicalAddress().ToString Where sAddr <> "" Select sAddr).ToArray
             Return returnMACs.Length > 0
         End If
 
