@@ -236,6 +236,7 @@ Partial Public Class frmUI
 
             fsplash.Show()
             fsplash.RefreshMe()
+            refreshMe()
             Thread.Sleep(3000)
             log_dspl("Checking System Name")
             hide_splash()
