@@ -24,7 +24,7 @@ Public Class WinAPI
 	''' Passed as modeNum to read the active mode or the registry-stored mode instead of an
 	''' indexed one.
 	''' </summary>
-	Public Enum DEVMODE_SETTINGS As Integer
+	Public Enum Enum_DisplaySettings_Mode As Integer
 		ENUM_CURRENT_SETTINGS = -1
 		ENUM_REGISTRY_SETTINGS = -2
 	End Enum
