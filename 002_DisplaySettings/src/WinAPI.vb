@@ -72,7 +72,7 @@ Public Class WinAPI
 	''' it.
 	''' </summary>
 	Public Declare Ansi Function EnumDisplayDevices Lib "user32.dll" Alias "EnumDisplayDevicesA" (
-		ByRef lpDevice As String,
+		<MarshalAs(UnmanagedType.LPStr)> ByVal lpDevice As String,
 		ByVal iDevNum As Integer,
 		ByRef lpDisplayDevice As DISPLAY_DEVICE,
 		ByVal dwFlags As Integer) As DisplaySetting_Results
@@ -90,14 +90,14 @@ Public Class WinAPI
 	End Function
 
 	Public Declare Ansi Function ChangeDisplaySettingsEx Lib "user32.dll" Alias "ChangeDisplaySettingsExA" (
-		ByRef lpszDeviceName As String,
+		<MarshalAs(UnmanagedType.LPStr)> ByVal lpszDeviceName As String,
 		ByRef lpDevMode As DEVMODE,
 		ByVal hwnd As Integer,
 		ByVal dwflags As DeviceFlags,
 		ByVal lParam As Integer) As Integer
 
 	Public Declare Ansi Sub OutputDebugString Lib "kernel32.dll" Alias "OutputDebugStringA" (
-		<MarshalAs(UnmanagedType.AnsiBStr)> ByRef lpOutputString As String)
+		<MarshalAs(UnmanagedType.LPStr)> ByVal lpOutputString As String)
 
 	''' <summary>
 	''' Appends a line break so each message shows on its own line in a debug viewer.
