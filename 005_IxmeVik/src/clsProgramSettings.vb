@@ -235,7 +235,7 @@ Imports Newtonsoft.Json
             Return _URL_License
         End Get
         Set(value As String)
-            'Removed becasue of exposure to grave security concerns
+            _URL_License = value
         End Set
     End Property
 
