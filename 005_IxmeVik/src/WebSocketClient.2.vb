@@ -33,6 +33,8 @@ ByVal IsError As Boolean)
 #Region "Event defs"
     Public Event StatusMessage As StatusMessageEventHandler
     Public Event DataReceived As DataReceivedEventHandler
+    Public Event Opened()
+    Public Event Closed()
 #End Region
 
 #Region "public functions"
@@ -74,7 +76,7 @@ ByVal IsError As Boolean)
         AddHandler socket.OnOpen, Sub() OnOpen()
         AddHandler socket.OnClose, AddressOf OnClose
         System.Net.ServicePointManager.Expect100Continue = True
-        System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
         socket.Connect()
         RaiseEvent StatusMessage("Connected to WebSocket", False)
         Try
@@ -139,6 +141,7 @@ ByVal IsError As Boolean)
         If bERr Then
             RaiseEvent StatusMessage(sErr, True)
         End If
+        RaiseEvent Opened()
 
     End Sub
 
@@ -166,6 +169,7 @@ ByVal IsError As Boolean)
     End Sub
 
     Private Sub OnClose(ByVal sender As Object, ByVal e As CloseEventArgs)
+        RaiseEvent Closed()
     End Sub
 #End Region
 

@@ -242,22 +242,6 @@ Public Class clsDblBuffPanel
         End Try
     End Function
 
-    ''' <summary>
-    ''' Image.FromStream needs its stream to stay open for the image's lifetime, so the image is
-    ''' copied into a new Bitmap. The file can then be closed and is not kept locked. Any error
-    ''' returns Nothing.
-    ''' </summary>
-    Private Function SafeImageFromFile(filePath As String) As Image
-        Try
-            Using stream As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
-                Using loaded As Image = Image.FromStream(stream)
-                    Return New Bitmap(loaded)
-                End Using
-            End Using
-        Catch
-            Return Nothing
-        End Try
-    End Function
 
     Private Sub CreateGridPattern()
         If _gridSize < MIN_GRID_SIZE OrElse Not _showGrid Then Return

@@ -17,4 +17,5 @@ Public Class clsGFXTemplate
     'Overlays on top of the Canvas for effect
     Public GfxElements() As clsGFXElement
     Public ScalerPreset As String = ""
+    Public TemplateName As String
 End Class

@@ -23,6 +23,7 @@ Imports Newtonsoft.Json
     ''' </summary>
     Public Enum LaunchPad_Models
         NotSet = 0
+        <Xml.Serialization.XmlIgnore> NOT_SET = NotSet
         CG = 1
         MINI = 2
         PRO_3G = 3

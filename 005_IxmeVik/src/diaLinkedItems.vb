@@ -137,28 +137,5 @@ Public Class diaLinkedItems
     End Sub
 
 
-    ''' <summary>
-    ''' These are the shared style objects that the grid is given on Load.
-    ''' </summary>
-    Public Sub glob_SetupDatagridStyle()
-        With glob_DataGridViewColumnStyle
-            .Alignment = DataGridViewContentAlignment.MiddleLeft
-            .BackColor = _ObraVia_Black
-            .Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point, 0)
-            .ForeColor = _ObraVia_White
-            .SelectionBackColor = _ObraVia_Black
-            .SelectionForeColor = _ObraVia_LightGrey
-            .WrapMode = DataGridViewTriState.True
-        End With
-        With glob_DataGridViewCellStyle
-            .Alignment = DataGridViewContentAlignment.MiddleLeft
-            .BackColor = _ObraVia_Black
-            .Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point, 0)
-            .ForeColor = _ObraVia_White
-            .SelectionBackColor = _ObraVia_Blue
-            .SelectionForeColor = _ObraVia_Orange
-            .WrapMode = DataGridViewTriState.False
-        End With
-    End Sub
 
 End Class

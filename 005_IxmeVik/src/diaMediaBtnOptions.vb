@@ -60,11 +60,11 @@ Public Class diaMediaBtnOptions
         End If
         If gbox_ResizeOptions.Visible Then
             If rbtn_stretch.Checked Then
-                DefaultClipBehaviour.ResizeMethod = clsMediaButton.ResizeOptions.Stretch
+                DefaultClipBehaviour.ResizeMethod = _ResizeOptions._Stretch
             ElseIf rbtn_ZoomCrop.Checked Then
-                DefaultClipBehaviour.ResizeMethod = clsMediaButton.ResizeOptions.RatioZoomCrop
+                DefaultClipBehaviour.ResizeMethod = _ResizeOptions._ZoomAndCrop
             ElseIf rbtn_AutoZoom.Checked Then
-                DefaultClipBehaviour.ResizeMethod = clsMediaButton.ResizeOptions.AutoZoom
+                DefaultClipBehaviour.ResizeMethod = _ResizeOptions._AutoZoom
             End If
         End If
         If gbox_Loop.Visible Then
@@ -355,15 +355,15 @@ Public Class diaMediaBtnOptions
 
 
             Select Case pMda.ResizeMethod
-                Case clsMediaButton.ResizeOptions.Stretch
+                Case _ResizeOptions._Stretch
                     rbtn_stretch.Checked = True
                     rbtn_AutoZoom.Checked = False
                     rbtn_ZoomCrop.Checked = False
-                Case clsMediaButton.ResizeOptions.AutoZoom
+                Case _ResizeOptions._AutoZoom
                     rbtn_stretch.Checked = False
                     rbtn_AutoZoom.Checked = True
                     rbtn_ZoomCrop.Checked = False
-                Case clsMediaButton.ResizeOptions.RatioZoomCrop
+                Case _ResizeOptions._ZoomAndCrop
                     rbtn_stretch.Checked = False
                     rbtn_AutoZoom.Checked = False
                     rbtn_ZoomCrop.Checked = True
@@ -571,11 +571,11 @@ Public Class diaMediaBtnOptions
 
                 ' If none of the three buttons is checked, ResizeMethod is left as it was.
                 If rbtn_stretch.Checked Then
-                    .ResizeMethod = clsMediaButton.ResizeOptions.Stretch
+                    .ResizeMethod = _ResizeOptions._Stretch
                 ElseIf rbtn_ZoomCrop.Checked Then
-                    .ResizeMethod = clsMediaButton.ResizeOptions.RatioZoomCrop
+                    .ResizeMethod = _ResizeOptions._ZoomAndCrop
                 ElseIf rbtn_AutoZoom.Checked Then
-                    .ResizeMethod = clsMediaButton.ResizeOptions.AutoZoom
+                    .ResizeMethod = _ResizeOptions._AutoZoom
                 End If
 
 

@@ -101,7 +101,7 @@ Public Class diaRTDSubscribe
                                          ByVal comboBox As ComboBox, ByVal removeButton As Button)
         Select Case connectionMethod
             ' Hidden lists keep their items and selection, and OK still writes their values.
-            Case ucExternalData.ConnectionMethod.ConMethods.DISABLED
+            Case ucExternalData.ConnectionMethod.disabled
                 comboBox.Visible = False
                 removeButton.Visible = False
             Case Else

@@ -162,15 +162,15 @@ Public Class diaRemoteBuilder
                 Me.rbtn_LoopFalse.Checked = True
             End If
             '
-            If btn.ResizeMethod = Media.VideoMixer.ResizeMethods.Normal Then
+            If btn.ResizeMethod = _ResizeOptions._Stretch Then
                 Me.rb_resize_Stretch.Checked = True
                 Me.rb_resize_Zoom.Checked = False
                 Me.rb_resize_ZoomCrop.Checked = False
-            ElseIf btn.ResizeMethod = Media.VideoMixer.ResizeMethods.Zoom Then
+            ElseIf btn.ResizeMethod = _ResizeOptions._AutoZoom Then
                 Me.rb_resize_Stretch.Checked = False
                 Me.rb_resize_Zoom.Checked = True
                 Me.rb_resize_ZoomCrop.Checked = False
-            ElseIf btn.ResizeMethod = Media.VideoMixer.ResizeMethods.ZoomCrop Then
+            ElseIf btn.ResizeMethod = _ResizeOptions._ZoomAndCrop Then
                 Me.rb_resize_Stretch.Checked = False
                 Me.rb_resize_Zoom.Checked = False
                 Me.rb_resize_ZoomCrop.Checked = True
@@ -366,11 +366,11 @@ Public Class diaRemoteBuilder
         End If
         '
         If Me.rb_resize_Stretch.Checked Then
-            rco.ResizeOption = Media.VideoMixer.ResizeMethods.Normal
+            rco.ResizeOption = _ResizeOptions._Stretch
         ElseIf Me.rb_resize_Zoom.Checked Then
-            rco.ResizeOption = Media.VideoMixer.ResizeMethods.Zoom
+            rco.ResizeOption = _ResizeOptions._AutoZoom
         ElseIf Me.rb_resize_ZoomCrop.Checked Then
-            rco.ResizeOption = Media.VideoMixer.ResizeMethods.ZoomCrop
+            rco.ResizeOption = _ResizeOptions._ZoomAndCrop
         End If
         '
         rco.AutoStart = True

@@ -65,7 +65,7 @@ Public Class diaSearchMediaButtons
 
         For i As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
             ' Skipped entries leave gaps, so buttons 0 and 2 show as rows 0 and 1 with # 0 and 2.
-            If glob_ButtonPage.MediaButtons(i) Is Nothing OrElse glob_ButtonPage.MediaButtons(i).SRC_Type = ButtonMedia.MediaType.None Then
+            If glob_ButtonPage.MediaButtons(i) Is Nothing OrElse glob_ButtonPage.MediaButtons(i).SRC_Type = clsMediaButton.SRCTypes.None Then
                 Continue For
             End If
 

@@ -43,6 +43,7 @@ Public Class ucExternalData
             UDP 'Raw
             [WebSocket]
         End Enum
+        Public Const disabled As ConMethods = ConMethods.NotSelected
         Private _ConMethod As ConMethods = ConMethods.NotSelected
         Private _ComPortName As String = ""
         Private _IP As String = ""

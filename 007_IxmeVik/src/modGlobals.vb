@@ -9,6 +9,15 @@ Module modGlobals
                                                      Color.FromArgb(255, 230, 132, 21),
                                                      Color.FromArgb(255, 123, 45, 215),
                                                      Color.FromArgb(255, 0, 0, 0)}               '5 channel + 1 audio color
+    Public ReadOnly _ChannelColor_Audio As Color = _ChannelColors(5)
+    '*********************  Named colours of the dark grids, taken from the program's palette (the designers'
+    '*********************  form background and the channel colours)
+    Public ReadOnly _ObraVia_Black As Color = Color.FromArgb(255, 64, 64, 64)
+    Public ReadOnly _ObraVia_DarkGrey As Color = Color.FromArgb(255, 100, 100, 100)
+    Public ReadOnly _ObraVia_LightGrey As Color = Color.FromArgb(255, 222, 222, 222)
+    Public ReadOnly _ObraVia_White As Color = Color.White
+    Public ReadOnly _ObraVia_Blue As Color = _ChannelColors(2)
+    Public ReadOnly _ObraVia_Orange As Color = _ChannelColors(3)
     Public glob_ButtonPage As New clsButtonPage
     ''' <summary>
     ''' glob_ButtonAvailable uses this folder as the root when it looks again for media whose stored
@@ -19,6 +28,15 @@ Module modGlobals
     Public glob_RTDSettings As New clsRTDSettings
     Public glob_BlackmagicSetings As New clsBlackmagicSettings
     Public glob_BrightnessColorsettings As New clsBrightnessColorSettings
+    Public glob_OutputSettings As New clsOutputs
+    ''' <summary>
+    ''' One persistent client per remote server of the settings; master playlist syncs are queued to
+    ''' each.
+    ''' </summary>
+    Public glob_lstRemoteServerTCPClients As New List(Of clsPersistantTCPClient)
+    Public glob_lstLocalIPAddresses As New List(Of String)
+    Public glob_DataGridViewColumnStyle As New DataGridViewCellStyle
+    Public glob_DataGridViewCellStyle As New DataGridViewCellStyle
     Public myWebVBL As New clsWebVBLs.classVBL
     Public LOG As New clsLog
     Public Displays As clsDisplaySurface()                                              '<--This is the current display surface - used throughout the program
@@ -46,6 +64,35 @@ Module modGlobals
         Running = 5
         ClipError = 6
 
+    End Enum
+    ''' <summary>
+    ''' The kind of output a play control drives.
+    ''' </summary>
+    Public Enum _ControlTypes As Short
+        VideoOutput = 0
+        AudioOutput = 1
+    End Enum
+    ''' <summary>
+    ''' The template layers of a play control, by their _3DLayers number.
+    ''' </summary>
+    Public Enum enumButtonLayer As Short
+        BG = _3DLayers.BG_Bug
+        FG = _3DLayers.FG_Bug
+    End Enum
+    ''' <summary>
+    ''' The resize choices of the external-control protocol ("S", "Z", "C"), by the values the
+    ''' server gives them in _ResizeOptions.
+    ''' </summary>
+    Public Enum ResizeToSurface As Integer
+        Stretch_To_Surface = _ResizeOptions._Stretch
+        Zoom_To_Surface = _ResizeOptions._AutoZoom
+        Crop_To_Surface = _ResizeOptions._ZoomAndCrop
+    End Enum
+    ''' <summary>
+    ''' AUTO is an SDI output without a fixed mode, the value of clsOutputs.SDIOutput.SDI_Modes.None.
+    ''' </summary>
+    Public Enum eResolution_Idx As Integer
+        AUTO = clsOutputs.SDIOutput.SDI_Modes.None
     End Enum
     Public glob_MaxNumberTabs As Integer = 9
     Public glob_NumberOfButtonPage_Rows = 9
@@ -171,6 +218,45 @@ Module modGlobals
             End If
         End If
         Return bReturnTrue
+    End Function
+    ''' <summary>
+    ''' Reads back what SerializeXmlData wrote. The type read is the declared type of the caller's
+    ''' variable, so cls may still be Nothing. False, with cls left as it was, when the file cannot
+    ''' be read or does not hold that type.
+    ''' </summary>
+    Public Function DeSerializeXmlData(Of T)(xmlPath As String, ByRef cls As T) As Boolean
+        Try
+            Dim x As New XmlSerializer(GetType(T))
+            Using oReader As New StreamReader(xmlPath)
+                cls = CType(x.Deserialize(oReader), T)
+            End Using
+            Return True
+        Catch ex As Exception
+            LOG.AddMSG("DeSerializeXmlData [" & xmlPath & "] " & ex.Message, True)
+            Return False
+        End Try
+    End Function
+    ''' <summary>
+    ''' JSON text of cls in sJSON, indented when bIndented (kept on one line for command-line
+    ''' arguments). False when cls cannot be written.
+    ''' </summary>
+    Public Function glob_JSON_SerializeObject(cls As Object, ByRef sJSON As String, Optional bIndented As Boolean = False) As Boolean
+        Try
+            sJSON = Newtonsoft.Json.JsonConvert.SerializeObject(cls, If(bIndented, Newtonsoft.Json.Formatting.Indented, Newtonsoft.Json.Formatting.None))
+            Return True
+        Catch ex As Exception
+            LOG.AddMSG("glob_JSON_SerializeObject " & ex.Message, True)
+            Return False
+        End Try
+    End Function
+    Public Function glob_JSON_DeserializeObject(Of T)(sJSON As String, ByRef cls As T) As Boolean
+        Try
+            cls = Newtonsoft.Json.JsonConvert.DeserializeObject(Of T)(sJSON)
+            Return cls IsNot Nothing
+        Catch ex As Exception
+            LOG.AddMSG("glob_JSON_DeserializeObject " & ex.Message, True)
+            Return False
+        End Try
     End Function
     ''' <summary>
     ''' Program settings are kept per user under LocalApplicationData rather than under
@@ -492,6 +578,45 @@ Module modGlobals
         End If
         myXml = Nothing
         cls = Nothing
+        Return True
+    End Function
+    ''' <summary>
+    ''' The outputs (SDI ports, NDI formats) share the DisplayLayouts folder under ClipDirectory,
+    ''' as OutputSettings.set; diaNDIOutputSettings writes the same file.
+    ''' </summary>
+    Public Sub SaveGlobOutputSettingsFile()
+        Dim sFolderPath As String = glob_ProgramSettings.ClipDirectory
+        If sFolderPath.EndsWith("\") Then
+            sFolderPath = sFolderPath & "DisplayLayouts"
+        Else
+            sFolderPath = sFolderPath & "\DisplayLayouts"
+        End If
+        'Make sure that the directory exists
+        If Not Directory.Exists(sFolderPath) Then
+            Directory.CreateDirectory(sFolderPath)
+        End If
+        sFolderPath = sFolderPath & "\OutputSettings.set"
+        Dim bTmp As Boolean = False
+        bTmp = SerializeXmlData(sFolderPath, glob_OutputSettings)
+    End Sub
+    ''' <summary>
+    ''' A missing file gives the default outputs, which frmUI's Load then saves. False comes only
+    ''' from a read or deserialization error.
+    ''' </summary>
+    Public Function Read_OutputSettings() As Boolean
+        Dim sFolderPath As String = glob_ProgramSettings.ClipDirectory
+        If sFolderPath.EndsWith("\") Then
+            sFolderPath = sFolderPath & "DisplayLayouts"
+        Else
+            sFolderPath = sFolderPath & "\DisplayLayouts"
+        End If
+        sFolderPath = sFolderPath & "\OutputSettings.set"
+        If System.IO.File.Exists(sFolderPath) Then
+            Return DeSerializeXmlData(sFolderPath, glob_OutputSettings)
+        Else
+            LOG.AddMSG("OutputSettings file is missing from [" & sFolderPath & "]", False)
+            glob_OutputSettings = New clsOutputs
+        End If
         Return True
     End Function
     ''' <summary>
@@ -1740,6 +1865,155 @@ Module modGlobals
         Return bFound
     End Function
     ''' <summary>
+    ''' Nothing or an empty path gives False.
+    ''' </summary>
+    Public Function glob_FileExists(ByVal sPath As String) As Boolean
+        Return File.Exists(sPath)
+    End Function
+    ''' <summary>
+    ''' Index in Displays (and in the play controls, which follow the same order) of the display
+    ''' named sDisplayName, ignoring case and surrounding spaces; -1 when there is none.
+    ''' </summary>
+    Public Function glob_GetDisplayIndexFromName(ByVal sDisplayName As String) As Integer
+        If Displays Is Nothing OrElse sDisplayName Is Nothing Then Return -1
+        For i As Integer = 0 To Displays.Length - 1
+            If Displays(i) IsNot Nothing AndAlso Displays(i).DisplayName.Trim.ToLower = sDisplayName.Trim.ToLower Then Return i
+        Next
+        Return -1
+    End Function
+    ''' <summary>
+    ''' The thumbnail that frmImport made for a media file is MediaDir &amp; "Thumbs\" &amp; its name
+    ''' without extension &amp; ".jpg". sPath may be the media file or an old thumbnail path. "" when
+    ''' that thumbnail does not exist.
+    ''' </summary>
+    Public Function glob_FindThumbnailPath(ByVal sPath As String) As String
+        If String.IsNullOrWhiteSpace(sPath) Then Return String.Empty
+        Dim sThumb As String = MediaDir & "Thumbs\" & Path.GetFileNameWithoutExtension(sPath.Trim.Replace("\", "/")) & ".jpg"
+        If glob_FileExists(sThumb) Then Return sThumb
+        Return String.Empty
+    End Function
+    ''' <summary>
+    ''' Image.FromStream needs its stream to stay open for the image's lifetime, so the image is
+    ''' copied into a new Bitmap. The file can then be closed and is not kept locked. Any error
+    ''' returns Nothing.
+    ''' </summary>
+    Public Function SafeImageFromFile(filePath As String) As Image
+        Try
+            Using stream As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Using loaded As Image = Image.FromStream(stream)
+                    Return New Bitmap(loaded)
+                End Using
+            End Using
+        Catch
+            Return Nothing
+        End Try
+    End Function
+    ''' <summary>
+    ''' Windows keeps the device names CON, PRN, AUX, NUL, COM1-COM9 and LPT1-LPT9 from being file
+    ''' names, with or without an extension. Such a name gives "", any other text comes back as it
+    ''' was.
+    ''' </summary>
+    Public Function CleanStrings4ReservedNames(ByVal Text2Clean As String) As String
+        Dim sBase As String = Text2Clean.Trim.Split("."c)(0).Trim.ToUpper
+        If sBase = "CON" Or sBase = "PRN" Or sBase = "AUX" Or sBase = "NUL" Then Return String.Empty
+        If sBase.Length = 4 AndAlso (sBase.StartsWith("COM") Or sBase.StartsWith("LPT")) AndAlso sBase(3) >= "1"c AndAlso sBase(3) <= "9"c Then Return String.Empty
+        Return Text2Clean
+    End Function
+    ''' <summary>
+    ''' The button control's type for a button's source type. The values agree up to BugPlaylist;
+    ''' every remote kind is Remote.
+    ''' </summary>
+    Public Function glob_ControlMediaType(ByVal eSRCType As clsMediaButton.SRCTypes) As ucMediaBtn.SRCTypes
+        Select Case eSRCType
+            Case clsMediaButton.SRCTypes.RemoteClip, clsMediaButton.SRCTypes.RemoteBug, clsMediaButton.SRCTypes.RemoteAudio,
+                 clsMediaButton.SRCTypes.RemoteVideoPlaylist, clsMediaButton.SRCTypes.RemoteBugPlaylist,
+                 clsMediaButton.SRCTypes.RemoteAudioPlaylist, clsMediaButton.SRCTypes.RemoteLinkItem
+                Return ucMediaBtn.SRCTypes.Remote
+            Case clsMediaButton.SRCTypes.ExternalTcpCmd
+                Return ucMediaBtn.SRCTypes.ExternalCMD
+            Case clsMediaButton.SRCTypes.StartProcess
+                Return ucMediaBtn.SRCTypes.StartProcess
+            Case Else
+                Return CType(eSRCType, ucMediaBtn.SRCTypes)
+        End Select
+    End Function
+    ''' <summary>
+    ''' Gives btn the behaviour that diaMediaBtnOptions keeps as the default in
+    ''' glob_ProgramSettings.Clip_Behaviour. The button's identity, source and remote target stay
+    ''' its own.
+    ''' </summary>
+    Public Sub glob_MediaButton_ApplyDefaultProperties(ByVal btn As clsMediaButton)
+        Dim def As clsMediaButton = glob_ProgramSettings.Clip_Behaviour
+        btn.UserSelectedColorSwatch = def.UserSelectedColorSwatch
+        btn.TransitionName = def.TransitionName
+        btn.TransitionCurve = def.TransitionCurve
+        btn.TransitionDuration = def.TransitionDuration
+        btn.ResizeMethod = def.ResizeMethod
+        btn.LoopMedia = def.LoopMedia
+        btn.ShowOnBackgroundLayer = def.ShowOnBackgroundLayer
+        btn.RenderAudio = def.RenderAudio
+        btn.AutoCloseAtEnd = def.AutoCloseAtEnd
+        btn.HotKeyChar = def.HotKeyChar
+        btn.ClipStopMethod = def.ClipStopMethod
+        btn.AutoStart = def.AutoStart
+    End Sub
+    ''' <summary>
+    ''' Starts sExePath with sArguments in the given window style; a failure is only logged.
+    ''' </summary>
+    Public Sub glob_StartExternalProcess(ByVal sExePath As String, ByVal sArguments As String, ByVal eWindowStyle As ProcessWindowStyle)
+        Try
+            Dim psi As New ProcessStartInfo(sExePath, sArguments)
+            psi.WindowStyle = eWindowStyle
+            Process.Start(psi)
+            LOG.AddMSG("Started process [" & sExePath & "] [" & sArguments & "]", False)
+        Catch ex As Exception
+            LOG.AddMSG("glob_StartExternalProcess [" & sExePath & "] " & ex.Message, True)
+        End Try
+    End Sub
+    Public Function glob_IsAppRunningAsAdmin() As Boolean
+        Dim myPrincipal As New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())
+        Return myPrincipal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
+    End Function
+    ''' <summary>
+    ''' The operating system's full name, e.g. "Microsoft Windows 10 Pro".
+    ''' </summary>
+    Public Function glob_GetWindowsVersion() As String
+        Return My.Computer.Info.OSFullName
+    End Function
+    ''' <summary>
+    ''' The inputs that the SDI ports were given (AssignDecklinkInputDevices), in port order.
+    ''' </summary>
+    Public Sub CreateListOfAvailableInputDevices()
+        glob_OutputSettings.lstAvailableInputDeviceNames.Clear()
+        For Each sdi As clsOutputs.SDIOutput In {glob_OutputSettings.SDI_1, glob_OutputSettings.SDI_2, glob_OutputSettings.SDI_3, glob_OutputSettings.SDI_4}
+            If Not String.IsNullOrEmpty(sdi.Input_DeviceName) Then glob_OutputSettings.lstAvailableInputDeviceNames.Add(sdi.Input_DeviceName)
+        Next
+        LOG.AddMSG("Available input devices: " & String.Join(", ", glob_OutputSettings.lstAvailableInputDeviceNames), False)
+    End Sub
+    ''' <summary>
+    ''' These are the shared style objects that the grid is given on Load.
+    ''' </summary>
+    Public Sub glob_SetupDatagridStyle()
+        With glob_DataGridViewColumnStyle
+            .Alignment = DataGridViewContentAlignment.MiddleLeft
+            .BackColor = _ObraVia_Black
+            .Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point, 0)
+            .ForeColor = _ObraVia_White
+            .SelectionBackColor = _ObraVia_Black
+            .SelectionForeColor = _ObraVia_LightGrey
+            .WrapMode = DataGridViewTriState.True
+        End With
+        With glob_DataGridViewCellStyle
+            .Alignment = DataGridViewContentAlignment.MiddleLeft
+            .BackColor = _ObraVia_Black
+            .Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point, 0)
+            .ForeColor = _ObraVia_White
+            .SelectionBackColor = _ObraVia_Blue
+            .SelectionForeColor = _ObraVia_Orange
+            .WrapMode = DataGridViewTriState.False
+        End With
+    End Sub
+    ''' <summary>
     ''' Turns "LASTNAME, FIRSTNAME" or "LASTNAME,FIRSTNAME" into "Firstname Lastname" and returns
     ''' the parts through sLastName and sFirstName. Without a comma, the first space splits the
     ''' first name from the last. A name with neither is only title-cased, and the two ByRef parts
@@ -1957,6 +2231,7 @@ Module modGlobals
         _ZoomToHeight = 5  '0x05     'The video/image is resized to fit the screen height, preserving the aspect
         _ZoomAndCrop = 6  '0x06     'The video/image is resized to fit the entire screen, cropping is used to preserve the aspect
         _AutoZoom = 7
+        <Xml.Serialization.XmlIgnore> _AutoFit = _AutoZoom  'Templates fit the surface, keeping their aspect
 
     End Enum
 End Module
