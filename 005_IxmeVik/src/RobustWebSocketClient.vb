@@ -25,12 +25,6 @@ Public Class RobustWebSocketClient
         myTimeoutMS = iTimeoutMS
     End Sub
 
-    Public ReadOnly Property IsConnected As Boolean
-        Get
-            Return bOpen
-        End Get
-    End Property
-
     Public Async Function ConnectAsync() As Task
         Dim tConnect As Task = Task.Run(Sub() myClient.ConnectClient())
         If Await Task.WhenAny(tConnect, Task.Delay(myTimeoutMS)) IsNot tConnect Then

@@ -46,7 +46,7 @@ Public Class clsExternalControlClient
 
     Public Sub CloseConnection()
         If myTCP IsNot Nothing Then
-            myTCP.DisconnectFromServer(True, ReplyTimeoutMS)
+            myTCP.DisconnectFromServer(False)
             myTCP = Nothing
         End If
         bConnected = False

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml.Serialization
-Module modGlobals
+Public Module modGlobals
 
 
     Public _ChannelColors As Color() = New Color() {Color.FromArgb(255, 220, 55, 69),
