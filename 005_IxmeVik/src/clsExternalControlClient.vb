@@ -13,11 +13,10 @@ Public Class clsExternalControlClient
     Public PrimaryRemoteIPAddress As String = ""
     Public BackupRemoteIPAddress As String = ""
     Public RemotePort As Integer = 1001
-    Public useTCP As Boolean = True
     ''' <summary>
     ''' How long a command waits for the server's reply line.
     ''' </summary>
-    Public ReplyTimeoutMS As Integer = 3000
+    Private Const ReplyTimeoutMS As Integer = 3000
 
     Private WithEvents myTCP As clsPersistantTCPClient
     Private ReadOnly myCmd As New clsExternalControlProtocolCommandBuilder
