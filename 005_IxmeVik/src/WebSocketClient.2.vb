@@ -33,8 +33,6 @@ ByVal IsError As Boolean)
 #Region "Event defs"
     Public Event StatusMessage As StatusMessageEventHandler
     Public Event DataReceived As DataReceivedEventHandler
-    Public Event Opened()
-    Public Event Closed()
 #End Region
 
 #Region "public functions"
@@ -76,7 +74,7 @@ ByVal IsError As Boolean)
         AddHandler socket.OnOpen, Sub() OnOpen()
         AddHandler socket.OnClose, AddressOf OnClose
         System.Net.ServicePointManager.Expect100Continue = True
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
+        System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
         socket.Connect()
         RaiseEvent StatusMessage("Connected to WebSocket", False)
         Try
@@ -141,7 +139,6 @@ ByVal IsError As Boolean)
         If bERr Then
             RaiseEvent StatusMessage(sErr, True)
         End If
-        RaiseEvent Opened()
 
     End Sub
 
@@ -169,7 +166,6 @@ ByVal IsError As Boolean)
     End Sub
 
     Private Sub OnClose(ByVal sender As Object, ByVal e As CloseEventArgs)
-        RaiseEvent Closed()
     End Sub
 #End Region
 

@@ -12,6 +12,8 @@ Public Class WebSocketClient
     Dim WithEvents tmrConnectionCheck As Timers.Timer
     Public Event StatusMessage(ByVal sMessage As String, ByVal IsError As Boolean)
     Public Event DataReceived(ByVal bMessage() As Byte)
+    Public Event Opened()
+    Public Event Closed()
     ''' <summary>
     ''' Nothing here means DateTime.MinValue, so the first check after opening pings at once.
     ''' </summary>
@@ -162,6 +164,7 @@ Public Class WebSocketClient
             RaiseEvent StatusMessage(ErrMsg, True)
             Exit Sub
         End If
+        RaiseEvent Opened()
 
     End Sub
 
@@ -188,7 +191,7 @@ Public Class WebSocketClient
     End Sub
 
     Private Sub OnClose(ByVal sender As Object, ByVal e As CloseEventArgs)
-
+        RaiseEvent Closed()
     End Sub
 
     Private Sub OnError(ByVal sender As Object, ByVal e As ErrorEventArgs)
