@@ -2221,6 +2221,9 @@ Public Module modGlobals
         FG_BugIntro = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_BugIntro
         FG_Bug = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_Bug
         FG_ClipLayer = Axmvplay25Lib.Axmvplay25.E3DLayers.FG_ClipLayer
+        ' Names the older play control (uc_PlayCntrl) uses for the intro-video and live-window layers.
+        FX_IntroVideo = FG_BugIntro
+        LiveWindow = LIVE
     End Enum
     Public Enum _ResizeOptions As Integer
         _Stretch = 0
