@@ -540,7 +540,7 @@ Partial Public Class frmTemplate
                     ' after rounding plus one.
                     Using tmpBMP As New Bitmap(1, 1)
                         Using tmpGFX As Graphics = Graphics.FromImage(tmpBMP)
-                            Using tmpFT As New Font(nuFont.FontFamilyName, nuFont.FontSize, nuFont.FontStyle)
+                            Using tmpFT As New Font(nuFont.FontFamilyName, nuFont.FontSize, CType(nuFont.FontStyle, FontStyle))
                                 Dim mSize As SizeF = tmpGFX.MeasureString(newObjText, tmpFT)
                                 Dim newW As Integer = CInt(mSize.Width) + 1
                                 Dim newH As Integer = CInt(mSize.Height) + 1
