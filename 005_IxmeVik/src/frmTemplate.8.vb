@@ -189,6 +189,50 @@ SaveTheButtonObject:
     End Function
 
     ''' <summary>
+    ''' Turns the folder in myXML2Save into the full template path, asking to overwrite or rename
+    ''' when the file exists. Sets it to "" when the user declines both.
+    ''' </summary>
+    Private Sub DetermineFilePath2Save(ByRef myXML2Save As String, ByRef bOverwritingExistingFile As Boolean)
+        ' The existence check uses myTemplateName before any ".tmp" is appended. "Score" is
+        ' checked as Templates\Score but saved as Templates\Score.tmp.
+        If File.Exists(myXML2Save & "\" & myTemplateName) = True Then
+            'Check for overWrite
+            Dim Result As MsgBoxResult = MsgBox("File Exisits. Overwrite File?", MsgBoxStyle.YesNo, "File Exists")
+            If Result = MsgBoxResult.No Then
+                Result = MsgBox("Would you like to Create a NEW name?", MsgBoxStyle.YesNo, "Rename?")
+                If Result = MsgBoxResult.Ok Or Result = MsgBoxResult.Yes Then
+                    Dim xPos As Integer = Me.Location.X + (Me.Width / 2)
+                    Dim yPos As Integer = Me.Height / 2
+                    Dim myPoint As New Point(xPos, yPos)
+                    Dim myTemplateName1 As String = InputBox("Enter a new name for this Template", "New File Name", "", myPoint.X, myPoint.Y)
+                    If myTemplateName1 <> "" Then
+                        myTemplateName = CleanString4Paths(myTemplateName1)
+                        myXML2Save = myXML2Save & "\" & myTemplateName
+                        bOverwritingExistingFile = True
+                    Else
+                        myXML2Save = ""
+                        Exit Sub
+                    End If
+                Else
+                    myXML2Save = ""
+                    Exit Sub
+                End If
+            Else
+                myXML2Save = myXML2Save & "\" & myTemplateName
+            End If
+        Else
+            myXML2Save = myXML2Save & "\" & myTemplateName
+        End If
+        Dim myFileInfo2 As New FileInfo(myXML2Save)
+        ' .tmp is added only when the name has no extension. "Game.v2" keeps ".v2" as its
+        ' extension and is saved as is.
+        If myFileInfo2.Extension = "" Then
+            myXML2Save = myXML2Save & ".tmp"
+            Dim myFileInfo3 As New FileInfo(myXML2Save)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Only text-bearing types are touched: RTD types, both StatCrew types, TextObj and
     ''' WebVariable. Null and Empty_NotSet entries and elements with empty text are left as they
     ''' are.
@@ -502,6 +546,18 @@ SanitizeText:
             Case 3
 
         End Select
+    End Sub
+
+    Private Sub btnAddDynamicText_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddDynamicText1.Click
+        If cbox_Data1.SelectedIndex <> -1 Then
+
+        End If
+    End Sub
+
+    Private Sub btnAddDynamicText_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddDynamicText2.Click
+        If cbox_Data2.SelectedIndex <> -1 Then
+
+        End If
     End Sub
 
     Private Sub btnAddUsrVBL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddUsrVBL.Click

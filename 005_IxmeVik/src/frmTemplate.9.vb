@@ -27,7 +27,7 @@ Partial Public Class frmTemplate
             Case "LOCK TO 4:3"
                 txtImgHeight.Enabled = True
                 txtImgWidth.Enabled = False
-            Case "LOCK TT 16:9"
+            Case "LOCK TO 16:9"
                 txtImgHeight.Enabled = True
                 txtImgWidth.Enabled = False
             ' The box enabled states are left as they were; only the values are filled from the
@@ -80,6 +80,22 @@ Partial Public Class frmTemplate
         If e.KeyCode = Keys.Enter Then
             Select Case cbox_SCFields2.SelectedIndex
             End Select
+        End If
+    End Sub
+
+    Private Sub cbox_Data1_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbox_Data1.KeyUp
+        If e.KeyCode = Keys.Enter Then
+            If cbox_Data1.SelectedIndex <> -1 Then
+
+            End If
+        End If
+    End Sub
+
+    Private Sub cbox_Data2_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbox_Data2.KeyUp
+        If e.KeyCode = Keys.Enter Then
+            If cbox_Data2.SelectedIndex <> -1 Then
+
+            End If
         End If
     End Sub
 

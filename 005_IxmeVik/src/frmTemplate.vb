@@ -38,6 +38,8 @@ Partial Public Class frmTemplate
     Public myTemplateNameWithExtention As String
     Public myTemplateNameNoExtention As String
     Public iButtonTag As Integer
+    'user passed template that contains everything we need to know about the template to render it and save it for later.
+    Public myTemplateName As String
     Private _lstGfxObjsWrapper As ListBoxCompatibilityWrapper
     ''' <summary>
     ''' Point and Size are value types, so these start at (0,0) rather than Nothing until the code
