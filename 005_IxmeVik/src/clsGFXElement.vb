@@ -30,6 +30,7 @@ Public Class clsGFXElement
     ''' XmlSerializer writes enum members by name, so renaming a member breaks saved layouts.
     ''' </summary>
     Public Enum ObjTypes
+        Empty_NotSet = 0
         TextObj = 1
         ImageObj = 2
         MovieObj = 3

@@ -93,7 +93,7 @@ UpdateUIButton:
                 AndAlso glob_ButtonPage.MediaButtons IsNot Nothing _
                 AndAlso glob_ButtonPage.MediaButtons.Length > Me.iButtonTag _
                 AndAlso glob_ButtonPage.MediaButtons(Me.iButtonTag) IsNot Nothing _
-                AndAlso glob_ButtonPage.MediaButtons(Me.iButtonTag).SRC_Type <> clsMediaButton.SRCTypes.Empty_NotSet Then
+                AndAlso glob_ButtonPage.MediaButtons(Me.iButtonTag).SRC_Type <> clsMediaButton.SRCTypes.None Then
                 NewMediaBtn.RTD1_Subscription = glob_ButtonPage.MediaButtons(Me.iButtonTag).RTD1_Subscription
                 NewMediaBtn.RTD2_Subscription = glob_ButtonPage.MediaButtons(Me.iButtonTag).RTD2_Subscription
                 NewMediaBtn.RTD3_Subscription = glob_ButtonPage.MediaButtons(Me.iButtonTag).RTD3_Subscription
