@@ -146,7 +146,7 @@ Partial Class frmTemplate
         'pnl_Child
         '
         Me.pnl_Child.BackColor = System.Drawing.Color.Black
-        Me.pnl_Child.Location = New System.Drawing.Point(49, 239)
+        Me.pnl_Child.Location = New System.Drawing.Point(41, 239)
         Me.pnl_Child.Size = New System.Drawing.Size(640, 360)
         Me.pnl_Child.Name = "pnl_Child"
         '
@@ -211,6 +211,8 @@ Partial Class frmTemplate
         '
         'cbox_Data1
         '
+        Me.cbox_Data1.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_Data1.ForeColor = System.Drawing.Color.White
         Me.cbox_Data1.FormattingEnabled = True
         Me.cbox_Data1.Location = New System.Drawing.Point(3, 6)
         Me.cbox_Data1.Size = New System.Drawing.Size(196, 21)
@@ -239,6 +241,8 @@ Partial Class frmTemplate
         '
         'cbox_Data2
         '
+        Me.cbox_Data2.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_Data2.ForeColor = System.Drawing.Color.White
         Me.cbox_Data2.FormattingEnabled = True
         Me.cbox_Data2.Location = New System.Drawing.Point(3, 6)
         Me.cbox_Data2.Size = New System.Drawing.Size(196, 21)
@@ -270,6 +274,8 @@ Partial Class frmTemplate
         '
         'cbox_SCFields
         '
+        Me.cbox_SCFields.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_SCFields.ForeColor = System.Drawing.Color.White
         Me.cbox_SCFields.FormattingEnabled = True
         Me.cbox_SCFields.Location = New System.Drawing.Point(3, 6)
         Me.cbox_SCFields.Size = New System.Drawing.Size(196, 21)
@@ -323,6 +329,8 @@ Partial Class frmTemplate
         '
         'cbox_SCFields2
         '
+        Me.cbox_SCFields2.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_SCFields2.ForeColor = System.Drawing.Color.White
         Me.cbox_SCFields2.FormattingEnabled = True
         Me.cbox_SCFields2.Location = New System.Drawing.Point(3, 6)
         Me.cbox_SCFields2.Size = New System.Drawing.Size(196, 21)
@@ -351,6 +359,8 @@ Partial Class frmTemplate
         '
         'cbox_UsrVbls
         '
+        Me.cbox_UsrVbls.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_UsrVbls.ForeColor = System.Drawing.Color.White
         Me.cbox_UsrVbls.FormattingEnabled = True
         Me.cbox_UsrVbls.Location = New System.Drawing.Point(3, 6)
         Me.cbox_UsrVbls.Size = New System.Drawing.Size(196, 21)
@@ -380,6 +390,8 @@ Partial Class frmTemplate
         '
         'cbox_DateTime
         '
+        Me.cbox_DateTime.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_DateTime.ForeColor = System.Drawing.Color.White
         Me.cbox_DateTime.FormattingEnabled = True
         Me.cbox_DateTime.Location = New System.Drawing.Point(3, 6)
         Me.cbox_DateTime.Size = New System.Drawing.Size(196, 21)
@@ -463,6 +475,8 @@ Partial Class frmTemplate
         '
         'cbox_ZoomLevels
         '
+        Me.cbox_ZoomLevels.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_ZoomLevels.ForeColor = System.Drawing.Color.White
         Me.cbox_ZoomLevels.FormattingEnabled = True
         Me.cbox_ZoomLevels.Location = New System.Drawing.Point(38, 20)
         Me.cbox_ZoomLevels.Size = New System.Drawing.Size(60, 21)
@@ -567,6 +581,8 @@ Partial Class frmTemplate
         '
         'txtObjName
         '
+        Me.txtObjName.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtObjName.ForeColor = System.Drawing.Color.White
         Me.txtObjName.Location = New System.Drawing.Point(50, 18)
         Me.txtObjName.Size = New System.Drawing.Size(198, 20)
         Me.txtObjName.ReadOnly = True
@@ -625,12 +641,16 @@ Partial Class frmTemplate
         '
         'txtTextValue
         '
+        Me.txtTextValue.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtTextValue.ForeColor = System.Drawing.Color.White
         Me.txtTextValue.Location = New System.Drawing.Point(44, 18)
         Me.txtTextValue.Size = New System.Drawing.Size(194, 20)
         Me.txtTextValue.Name = "txtTextValue"
         '
         'txtFont
         '
+        Me.txtFont.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtFont.ForeColor = System.Drawing.Color.White
         Me.txtFont.Location = New System.Drawing.Point(6, 44)
         Me.txtFont.Size = New System.Drawing.Size(150, 20)
         Me.txtFont.Name = "txtFont"
@@ -653,6 +673,8 @@ Partial Class frmTemplate
         '
         'cbox_TextAlign
         '
+        Me.cbox_TextAlign.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_TextAlign.ForeColor = System.Drawing.Color.White
         Me.cbox_TextAlign.FormattingEnabled = True
         Me.cbox_TextAlign.Location = New System.Drawing.Point(50, 70)
         Me.cbox_TextAlign.Size = New System.Drawing.Size(110, 21)
@@ -749,18 +771,24 @@ Partial Class frmTemplate
         '
         'txtImgWidth
         '
+        Me.txtImgWidth.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtImgWidth.ForeColor = System.Drawing.Color.White
         Me.txtImgWidth.Location = New System.Drawing.Point(54, 19)
         Me.txtImgWidth.Size = New System.Drawing.Size(60, 20)
         Me.txtImgWidth.Name = "txtImgWidth"
         '
         'txtImgHeight
         '
+        Me.txtImgHeight.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtImgHeight.ForeColor = System.Drawing.Color.White
         Me.txtImgHeight.Location = New System.Drawing.Point(120, 19)
         Me.txtImgHeight.Size = New System.Drawing.Size(60, 20)
         Me.txtImgHeight.Name = "txtImgHeight"
         '
         'cbox_Aspect
         '
+        Me.cbox_Aspect.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_Aspect.ForeColor = System.Drawing.Color.White
         Me.cbox_Aspect.FormattingEnabled = True
         Me.cbox_Aspect.Location = New System.Drawing.Point(6, 46)
         Me.cbox_Aspect.Size = New System.Drawing.Size(174, 21)
@@ -799,6 +827,8 @@ Partial Class frmTemplate
         '
         'cbox_Show
         '
+        Me.cbox_Show.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_Show.ForeColor = System.Drawing.Color.White
         Me.cbox_Show.FormattingEnabled = True
         Me.cbox_Show.Location = New System.Drawing.Point(44, 10)
         Me.cbox_Show.Size = New System.Drawing.Size(72, 21)
@@ -814,6 +844,8 @@ Partial Class frmTemplate
         '
         'cbox_Remove
         '
+        Me.cbox_Remove.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.cbox_Remove.ForeColor = System.Drawing.Color.White
         Me.cbox_Remove.FormattingEnabled = True
         Me.cbox_Remove.Location = New System.Drawing.Point(174, 10)
         Me.cbox_Remove.Size = New System.Drawing.Size(64, 21)
@@ -917,6 +949,8 @@ Partial Class frmTemplate
         '
         'txtScalerPreset
         '
+        Me.txtScalerPreset.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.txtScalerPreset.ForeColor = System.Drawing.Color.White
         Me.txtScalerPreset.Location = New System.Drawing.Point(58, 19)
         Me.txtScalerPreset.Size = New System.Drawing.Size(190, 20)
         Me.txtScalerPreset.Name = "txtScalerPreset"
@@ -956,7 +990,7 @@ Partial Class frmTemplate
         Me.gbox_parent.Controls.Add(Me.pnl_Child)
         Me.gbox_parent.ForeColor = System.Drawing.Color.White
         Me.gbox_parent.Location = New System.Drawing.Point(0, 0)
-        Me.gbox_parent.Size = New System.Drawing.Size(738, 838)
+        Me.gbox_parent.Size = New System.Drawing.Size(722, 838)
         Me.gbox_parent.TabStop = False
         Me.gbox_parent.Text = ""
         Me.gbox_parent.BackColor = System.Drawing.Color.FromArgb(CType(CType(50, Byte), Integer), CType(CType(50, Byte), Integer), CType(CType(50, Byte), Integer))
@@ -965,12 +999,12 @@ Partial Class frmTemplate
         'hsb_Pan
         '
         Me.hsb_Pan.Location = New System.Drawing.Point(0, 838)
-        Me.hsb_Pan.Size = New System.Drawing.Size(738, 17)
+        Me.hsb_Pan.Size = New System.Drawing.Size(722, 17)
         Me.hsb_Pan.Name = "hsb_Pan"
         '
         'vsb_Pan
         '
-        Me.vsb_Pan.Location = New System.Drawing.Point(743, 0)
+        Me.vsb_Pan.Location = New System.Drawing.Point(727, 0)
         Me.vsb_Pan.Size = New System.Drawing.Size(17, 838)
         Me.vsb_Pan.Name = "vsb_Pan"
         '
@@ -995,7 +1029,7 @@ Partial Class frmTemplate
         Me.pnlToolBox.AutoScroll = True
         Me.pnlToolBox.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
         Me.pnlToolBox.Dock = System.Windows.Forms.DockStyle.Right
-        Me.pnlToolBox.Location = New System.Drawing.Point(760, 0)
+        Me.pnlToolBox.Location = New System.Drawing.Point(744, 0)
         Me.pnlToolBox.Size = New System.Drawing.Size(520, 860)
         Me.pnlToolBox.Name = "pnlToolBox"
         '
@@ -1080,7 +1114,7 @@ Partial Class frmTemplate
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
-        Me.ClientSize = New System.Drawing.Size(1280, 860)
+        Me.ClientSize = New System.Drawing.Size(1264, 860)
         Me.Controls.Add(Me.gbox_parent)
         Me.Controls.Add(Me.hsb_Pan)
         Me.Controls.Add(Me.vsb_Pan)
