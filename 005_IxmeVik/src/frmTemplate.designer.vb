@@ -479,14 +479,14 @@ Partial Class frmTemplate
         Me.cbox_ZoomLevels.ForeColor = System.Drawing.Color.White
         Me.cbox_ZoomLevels.FormattingEnabled = True
         Me.cbox_ZoomLevels.Location = New System.Drawing.Point(38, 20)
-        Me.cbox_ZoomLevels.Size = New System.Drawing.Size(60, 21)
+        Me.cbox_ZoomLevels.Size = New System.Drawing.Size(72, 21)
         Me.cbox_ZoomLevels.Name = "cbox_ZoomLevels"
         Me.cbox_ZoomLevels.Items.AddRange(New Object() {"25", "50", "75", "100", "150", "200", "300", "400"})
         '
         'btnZoomIn
         '
         Me.btnZoomIn.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.btnZoomIn.Location = New System.Drawing.Point(102, 18)
+        Me.btnZoomIn.Location = New System.Drawing.Point(114, 18)
         Me.btnZoomIn.Size = New System.Drawing.Size(28, 24)
         Me.btnZoomIn.Text = "+"
         Me.btnZoomIn.UseVisualStyleBackColor = False
@@ -495,7 +495,7 @@ Partial Class frmTemplate
         'chkShowAlignGrid
         '
         Me.chkShowAlignGrid.AutoSize = True
-        Me.chkShowAlignGrid.Location = New System.Drawing.Point(140, 22)
+        Me.chkShowAlignGrid.Location = New System.Drawing.Point(150, 22)
         Me.chkShowAlignGrid.Text = "Align Grid"
         Me.chkShowAlignGrid.UseVisualStyleBackColor = True
         Me.chkShowAlignGrid.Name = "chkShowAlignGrid"
