@@ -1,0 +1,147 @@
+Imports System.Collections.Generic
+Imports System.Drawing
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports IxmeVik
+
+' The main window is frmUI's default instance, as the program runs it. Its Load (splash, settings,
+' admin and licence checks) is not run here: the tests begin behind the licence check and call the
+' steps Load runs after it.
+Public Class MainWindowTests
+
+    Private Shared Function MainWindow() As frmUI
+        Dim tMy As Type = GetType(frmUI).Assembly.GetType("IxmeVik.My.MyProject")
+        Dim oForms As Object = tMy.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        Return CType(oForms.GetType().GetProperty("frmUI").GetValue(oForms), frmUI)
+    End Function
+
+    Private Shared ReadOnly tGlob As Type = GetType(frmUI).Assembly.GetType("IxmeVik.modGlobals")
+
+    Private Shared Function Glob(ByVal sName As String, ParamArray args() As Object) As Object
+        Dim fi As FieldInfo = tGlob.GetField(sName, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+        If fi IsNot Nothing Then Return fi.GetValue(Nothing)
+        Return tGlob.InvokeMember(sName, BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, Nothing, args)
+    End Function
+
+    Private Shared Function Run(ByVal ui As frmUI, ByVal sName As String, ParamArray args() As Object) As Object
+        Return GetType(frmUI).InvokeMember(sName, BindingFlags.InvokeMethod Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, ui, args)
+    End Function
+
+    ' Closes every dialog but the main window while the code under test waits on one.
+    Private Shared Function CloseDialogs(ByVal seen As List(Of String)) As Timer
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                     If Not TypeOf f Is frmUI Then
+                                         seen.Add(f.GetType.Name)
+                                         f.Close()
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Return tmr
+    End Function
+
+    ' A content folder of its own, the program's ClipDirectory.
+    Private Shared Function NewContentDir() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "ixmevik_" & Guid.NewGuid.ToString("N")) & "/"
+        Directory.CreateDirectory(Path.Combine(sDir, "DisplayLayouts"))
+        Glob("glob_ProgramSettings").ClipDirectory = sDir
+        Return sDir
+    End Function
+
+    <Fact>
+    Public Sub BehindLicenceCheck_MainWindowComesUpWithPlayControlsAndMediaButtons()
+        Dim sDir As String = NewContentDir()
+        Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
+        Dim con As New cls3DLayoutContainer
+        con.Layouts = {lay}
+        Assert.True(CBool(Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)))
+
+        Dim ui As frmUI = MainWindow()
+        Run(ui, "setMediaDir")
+        Run(ui, "BuildSubFolders", Glob("MediaDir"))
+        Glob("Read_OutputSettings")
+        Assert.True(CBool(Run(ui, "ReadLayoutToLayoutContainer", "")))
+        Run(ui, "SetupOutputForEachLayout")
+        Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+        Run(ui, "setup_UI")
+        Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+        Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+        Run(ui, "InstanceCLSButtons")
+
+        Assert.Single(ui.ucPlayCntrl)
+        Assert.Equal("Main", ui.ucPlayCntrl(0).DisplayName)
+        Assert.Contains(ui.ucPlayCntrl(0), ui.Controls.Find("flpUcPlayControls", True)(0).Controls.Cast(Of Control))
+        Assert.NotEmpty(ui.Controls.Find("Panel1", True)(0).Controls.OfType(Of ucMediaBtn))
+        Assert.NotEmpty(Glob("glob_ButtonPage").MediaButtons)
+    End Sub
+
+    <Fact>
+    Public Sub LicenceCheck_WithRefusingServer_IsNotPassed()
+        Dim srv As New LicenseServer.LicenseServer("http://127.0.0.1:18531/")
+        srv.Start()
+        Glob("glob_ProgramSettings").URL_License = "http://127.0.0.1:18531/lic"
+        Dim seen As New List(Of String)
+        Dim tmr As Timer = CloseDialogs(seen)
+        Try
+            Assert.False(CBool(Run(MainWindow(), "LicenseEULACheck")))
+        Finally
+            tmr.Stop()
+            srv.Stop()
+        End Try
+        ' The program asked for a key (nothing typed) and then told of the invalid licence.
+        Assert.True(seen.Count >= 2)
+        Assert.False(File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ObraVia", "Launchpad", "lpcfg32.dll")))
+    End Sub
+
+    <Fact>
+    Public Sub ApplyDaytimeProfile_SetsEachSignsBrightnessAndMaskFromTheDayProfile()
+        NewContentDir()
+        Dim ui As frmUI = MainWindow()
+        Dim mvp As Axmvplay25Lib.Axmvplay25 = CType(ui.Controls.Find("mvp", True)(0), Axmvplay25Lib.Axmvplay25)
+        Dim engine As mvplay25Engine.Mvplay25Engine = CType(mvp.GetOcx(), mvplay25Engine.Mvplay25Engine)
+        While engine.Signs.Count < 2
+            mvp.AddSign(1920, 1080)
+        End While
+        Glob("glob_BrightnessColorsettings").clsBC = {
+            New clsBrightessColor With {.sDayBrightnessPercentage = 75, .clrDayColorCorrection_ARGB = Color.Orange.ToArgb, .sNightBrightnessPercentage = 10},
+            New clsBrightessColor With {.sDayBrightnessPercentage = 30, .clrDayColorCorrection_ARGB = Color.White.ToArgb, .sNightBrightnessPercentage = 10}}
+        Glob("glob_BrightnessColorsettings").DaytimeModeLastUsed = False
+
+        Run(ui, "tsApplyDaytimeProfile_Click", Nothing, EventArgs.Empty)
+
+        Assert.Equal(0.75F, engine.Signs(0).Brightness, 3)
+        Assert.Equal(0.3F, engine.Signs(1).Brightness, 3)
+        Assert.Equal(New Byte() {255, 165, 0, 255}, engine.Signs(0).ColorMask)
+        Assert.True(Glob("glob_BrightnessColorsettings").DaytimeModeLastUsed)
+    End Sub
+
+    <Fact>
+    Public Sub HotKeysViewer_OpensFrmHotKeys()
+        Dim seen As New List(Of String)
+        Dim tmr As Timer = CloseDialogs(seen)
+        Try
+            Run(MainWindow(), "tsHotKeysViewer_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Assert.Contains("frmHotKeys", seen)
+    End Sub
+
+    <Fact>
+    Public Sub ShowHideClipPropertyIcons_FlipsTheSettingOnEveryMediaButton()
+        Dim ui As frmUI = MainWindow()
+        Dim pnl As Control = ui.Controls.Find("Panel1", True)(0)
+        If Not pnl.Controls.OfType(Of ucMediaBtn).Any Then Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+        Dim bBefore As Boolean = Glob("glob_ProgramSettings").ShowClipPropertyIcons
+
+        Run(ui, "ShowHideClipPropertyIconsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+
+        Assert.Equal(Not bBefore, Glob("glob_ProgramSettings").ShowClipPropertyIcons)
+        Assert.All(pnl.Controls.OfType(Of ucMediaBtn), Sub(b) Assert.Equal(Not bBefore, b.ShowPropertyIcons))
+    End Sub
+
+End Class
