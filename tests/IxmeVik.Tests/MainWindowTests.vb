@@ -11,47 +11,6 @@ Imports IxmeVik
 ' steps Load runs after it.
 Public Class MainWindowTests
 
-    Private Shared Function MainWindow() As frmUI
-        Dim tMy As Type = GetType(frmUI).Assembly.GetType("IxmeVik.My.MyProject")
-        Dim oForms As Object = tMy.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
-        Return CType(oForms.GetType().GetProperty("frmUI").GetValue(oForms), frmUI)
-    End Function
-
-    Private Shared ReadOnly tGlob As Type = GetType(frmUI).Assembly.GetType("IxmeVik.modGlobals")
-
-    Private Shared Function Glob(ByVal sName As String, ParamArray args() As Object) As Object
-        Dim fi As FieldInfo = tGlob.GetField(sName, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
-        If fi IsNot Nothing Then Return fi.GetValue(Nothing)
-        Return tGlob.InvokeMember(sName, BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, Nothing, args)
-    End Function
-
-    Private Shared Function Run(ByVal ui As frmUI, ByVal sName As String, ParamArray args() As Object) As Object
-        Return GetType(frmUI).InvokeMember(sName, BindingFlags.InvokeMethod Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, ui, args)
-    End Function
-
-    ' Closes every dialog but the main window while the code under test waits on one.
-    Private Shared Function CloseDialogs(ByVal seen As List(Of String)) As Timer
-        Dim tmr As New Timer With {.Interval = 200}
-        AddHandler tmr.Tick, Sub()
-                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                     If Not TypeOf f Is frmUI Then
-                                         seen.Add(f.GetType.Name)
-                                         f.Close()
-                                     End If
-                                 Next
-                             End Sub
-        tmr.Start()
-        Return tmr
-    End Function
-
-    ' A content folder of its own, the program's ClipDirectory.
-    Private Shared Function NewContentDir() As String
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), "ixmevik_" & Guid.NewGuid.ToString("N")) & "/"
-        Directory.CreateDirectory(Path.Combine(sDir, "DisplayLayouts"))
-        Glob("glob_ProgramSettings").ClipDirectory = sDir
-        Return sDir
-    End Function
-
     <Fact>
     Public Sub BehindLicenceCheck_MainWindowComesUpWithPlayControlsAndMediaButtons()
         Dim sDir As String = NewContentDir()
@@ -85,7 +44,7 @@ Public Class MainWindowTests
         srv.Start()
         Glob("glob_ProgramSettings").URL_License = "http://127.0.0.1:18531/lic"
         Dim seen As New List(Of String)
-        Dim tmr As Timer = CloseDialogs(seen)
+        Dim tmr As Timer = AnswerDialogs(Nothing, seen)
         Try
             Assert.False(CBool(Run(MainWindow(), "LicenseEULACheck")))
         Finally
@@ -122,7 +81,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub HotKeysViewer_OpensFrmHotKeys()
         Dim seen As New List(Of String)
-        Dim tmr As Timer = CloseDialogs(seen)
+        Dim tmr As Timer = AnswerDialogs(Nothing, seen)
         Try
             Run(MainWindow(), "tsHotKeysViewer_Click", Nothing, EventArgs.Empty)
         Finally
