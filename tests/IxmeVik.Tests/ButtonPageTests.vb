@@ -99,4 +99,118 @@ Public Class ButtonPageTests
         Assert.Equal(sName, ui.Text)
     End Sub
 
+    Friend Shared Function PagesDir() As String
+        Return Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "ButtonPages")
+    End Function
+
+    ' Saves the page under a new name through Save As; returns the file.
+    Friend Shared Function SavedAs(ByVal ui As frmUI) As String
+        Dim sName As String = "pg" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Answered(Sub() Run(ui, "SaveButtonPageAsToolStripMenuItem_Click", Nothing, EventArgs.Empty), Sub(f) TypeAndOK(f, sName))
+        Return Path.Combine(PagesDir(), sName & ".btn")
+    End Function
+
+    ' Picks the named page in the page picker and presses OK.
+    Friend Shared Sub PickPage(ByVal f As Form, ByVal sFile As String)
+        Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+        dgv.CurrentCell = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ColFile").Value) = Path.GetFileName(sFile)).Cells(0)
+        CType(Member(f, "OK_Button"), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub Save_UnderCurrentName_KeepsTheOldFileAsABackupCopy()
+        Dim ui As frmUI = UpWindow()
+        Dim sFile As String = SavedAs(ui)
+        Dim sOld As String = File.ReadAllText(sFile)
+        Page().MediaButtons(1).ButtonDescription = "changed"
+
+        Dim seen As List(Of String) = Answered(Sub() Run(ui, "SaveButtonsToolStripMenuItem_Click", Nothing, EventArgs.Empty), Nothing)
+
+        Assert.Empty(seen)
+        Assert.Contains("changed", File.ReadAllText(sFile))
+        Dim backups As String() = Directory.GetFiles(PagesDir(), Path.GetFileNameWithoutExtension(sFile) & ".*").Where(Function(x) Not x.EndsWith(".btn")).ToArray
+        Assert.Single(backups)
+        Assert.Equal(sOld, File.ReadAllText(backups(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Open_CorruptPageFile_KeepsThePageShown()
+        Dim ui As frmUI = UpWindow()
+        Page().MediaButtons(2).ButtonDescription = "kept"
+        Dim sGood As String = SavedAs(ui)
+        Dim sBad As String = Path.Combine(PagesDir(), "broken" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".btn")
+        File.WriteAllText(sBad, "<clsButtonPage><MediaButtons><clsMedia")
+        Dim before As Object = Page()
+
+        Answered(Sub() Run(ui, "OpenButtonPageToolStripMenuItem_Click", Nothing, EventArgs.Empty), Sub(f) PickPage(f, sBad))
+
+        Assert.Same(before, Page())
+        Assert.Equal("kept", Page().MediaButtons(2).ButtonDescription)
+        Assert.Equal(sGood, CStr(Glob("glob_ProgramSettings").LastUsedBtnPage).Replace("\", "/"))
+    End Sub
+
+    <Fact>
+    Public Sub NewPage_AfterConfirming_ClearsButtonsAndTabsAndSavesUnderANewName()
+        Dim ui As frmUI = UpWindow()
+        Page().MediaButtons(4).ButtonDescription = "old"
+        CType(ui.Controls.Find("rbtnTab3", True)(0), RadioButton).Text = "Old"
+        Dim sName As String = "new" & Guid.NewGuid.ToString("N").Substring(0, 6)
+
+        Dim seen As List(Of String) = Answered(Sub() Run(ui, "NewButtonPageToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is diaMsgBox Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                Else
+                    TypeAndOK(f, sName)
+                End If
+            End Sub)
+
+        Assert.Equal("diaMsgBox", seen(0))
+        Assert.Equal("", Page().MediaButtons(4).ButtonDescription)
+        Assert.Equal("Page3", CType(ui.Controls.Find("rbtnTab3", True)(0), RadioButton).Text)
+        Assert.True(File.Exists(Path.Combine(PagesDir(), sName & ".btn")))
+    End Sub
+
+    <Fact>
+    Public Sub RenameTab_FromItsContextMenu_SetsTheTabAndSavesItInThePage()
+        Dim ui As frmUI = UpWindow()
+        Dim sFile As String = SavedAs(ui)
+        Dim tab As RadioButton = CType(ui.Controls.Find("rbtnTab4", True)(0), RadioButton)
+        Dim item As ToolStripMenuItem = CType(Member(ui, "RenameToolStripMenuItem"), ToolStripMenuItem)
+        Dim cms As ContextMenuStrip = CType(item.Owner, ContextMenuStrip)
+        ' The right click on the tab (its context-menu message) opens the menu over it.
+        Dim msg As Message = Message.Create(tab.Handle, &H7B, tab.Handle, New IntPtr(-1))
+        tab.GetType().GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tab, New Object() {msg})
+        Assert.Same(tab, cms.SourceControl)
+
+        Answered(Sub() Run(ui, "RenameToolStripMenuItem_Click", item, EventArgs.Empty), Sub(f) TypeAndOK(f, "Goals"))
+        cms.Close()
+
+        Assert.Equal("Goals", tab.Text)
+        Assert.Contains("<string>Goals</string>", File.ReadAllText(sFile))
+    End Sub
+
+    <Fact>
+    Public Sub Search_PickedResult_HighlightsThatButtonAndShowsItsTab()
+        Dim ui As frmUI = UpWindow()
+        Dim sPic As String = BlankImage("findme.png")
+        Dim iIndex As Integer = 30
+        Page().MediaButtons(iIndex).SRC_Type = clsMediaButton.SRCTypes.Image
+        Page().MediaButtons(iIndex).SRC_Path = sPic
+
+        Answered(Sub() Run(ui, "SearchToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                CType(Member(f, "txtSearch"), TextBox).Text = "FINDME"
+                Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+                dgv.CurrentCell = dgv.Rows(0).Cells(0)
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+
+        Dim btn As ucMediaBtn = AllControls(ui).OfType(Of ucMediaBtn).First(Function(b) CInt(b.Tag) = iIndex)
+        Assert.True(CBool(Member(Member(btn, "Gbox"), "Highlighted_SearchResult")))
+        Dim sPanel As String = btn.Parent.Name
+        Assert.True(CType(ui.Controls.Find("rbtnTab" & sPanel.Substring(5), True)(0), RadioButton).Checked)
+    End Sub
+
 End Class
