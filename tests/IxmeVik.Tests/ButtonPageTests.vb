@@ -52,7 +52,7 @@ Public Class ButtonPageTests
 
     ' A small image in the content folder.
     Friend Shared Function BlankImage(ByVal sName As String) As String
-        Dim sPath As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), sName)
+        Dim sPath As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/").TrimEnd("/"c), sName)
         Using bmp As New Bitmap(64, 36)
             bmp.Save(sPath, Imaging.ImageFormat.Png)
         End Using

@@ -1,0 +1,68 @@
+Imports IxmeVik
+
+' Media buttons from the main window's own context-menu handlers, behind the licence check.
+Public Class MediaButtonTests
+
+    Private Shared Sub SelectButton(ByVal ui As frmUI, ByVal i As Integer)
+        GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, i)
+    End Sub
+
+    ' An image button on the main surface, put on the page as the program does.
+    Private Shared Function ImageButton(ByVal i As Integer) As clsMediaButton
+        Dim sPic As String = ButtonPageTests.BlankImage("img" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
+        Dim b As New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN", .ButtonDescription = "pic" & i}
+        Glob("glob_ButtonAvailable", b, False)
+        Return b
+    End Function
+
+    Private Shared Function Page() As Object
+        Return Glob("glob_ButtonPage")
+    End Function
+
+    Private Shared Sub OK(ByVal f As Form)
+        f.DialogResult = DialogResult.OK
+        f.Close()
+    End Sub
+
+    ' Copy and paste go through the system clipboard, which under Mono (X11) carries no
+    ' program object: paste finds no button there. Cut is tested up to the clipboard.
+    <Fact>
+    Public Sub Cut_EmptiesTheButtonAndSavesThePage()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        Dim sFile As String = ButtonPageTests.SavedAs(ui)
+        ImageButton(6)
+        SelectButton(ui, 6)
+        Run(ui, "CutToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+
+        Assert.Equal(clsMediaButton.SRCTypes.None, Page().MediaButtons(6).SRC_Type)
+        Assert.True(CType(Member(ui, "tsEditPaste"), ToolStripMenuItem).Enabled)
+        Assert.DoesNotContain("img6_", File.ReadAllText(sFile))
+    End Sub
+
+    <Fact>
+    Public Sub Clear_AfterOK_EmptiesTheButtonKeepsItsMediaAndSavesThePage()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        Dim sFile As String = ButtonPageTests.SavedAs(ui)
+        Dim src As clsMediaButton = ImageButton(7)
+        SelectButton(ui, 7)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "ClearButtonToolStripMenuItem_Click", Nothing, EventArgs.Empty), AddressOf OK)
+
+        Assert.Equal({"diaDeleteClearButton"}, seen.ToArray)
+        Assert.Equal(clsMediaButton.SRCTypes.None, Page().MediaButtons(7).SRC_Type)
+        Assert.Equal("", CType(ui.Controls.Find("Button7", True)(0), ucMediaBtn).ThumbNailLabel)
+        Assert.True(File.Exists(src.SRC_Path))
+        Assert.DoesNotContain(Path.GetFileName(src.SRC_Path), File.ReadAllText(sFile))
+    End Sub
+
+    <Fact>
+    Public Sub Description_TypedInTheNameBox_LabelsTheButton()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ImageButton(8)
+        SelectButton(ui, 8)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsEditDescription_Click", Nothing, EventArgs.Empty), Sub(f) ButtonPageTests.TypeAndOK(f, "Kick off"))
+
+        Assert.Equal("Kick off", Page().MediaButtons(8).ButtonDescription)
+        Assert.Equal("Kick off", CType(ui.Controls.Find("Button8", True)(0), ucMediaBtn).ThumbNailLabel)
+    End Sub
+
+End Class
