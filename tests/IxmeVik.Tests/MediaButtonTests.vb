@@ -65,4 +65,68 @@ Public Class MediaButtonTests
         Assert.Equal("Kick off", CType(ui.Controls.Find("Button8", True)(0), ucMediaBtn).ThumbNailLabel)
     End Sub
 
+    <Fact>
+    Public Sub Properties_SetInTheDialog_AreKeptOnTheButton()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ImageButton(12)
+        Page().MediaButtons(12).HotKeyChar = "NONE"
+        SelectButton(ui, 12)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsProperties_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                CType(Member(f, "rbtn_BackgroundTrue"), RadioButton).Checked = True
+                Dim cbx As ComboBox = CType(Member(f, "cbox_HotKeyValue"), ComboBox)
+                cbx.SelectedIndex = cbx.FindStringExact("Q")
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"diaMediaBtnOptions"}, seen.ToArray)
+        Assert.True(Page().MediaButtons(12).ShowOnBackgroundLayer)
+        Assert.Equal("Q", Page().MediaButtons(12).HotKeyChar)
+    End Sub
+
+    <Fact>
+    Public Sub Schedule_ConfirmedInTheDialog_IsStoredOnTheButtonAndSaved()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        Dim sFile As String = ButtonPageTests.SavedAs(ui)
+        ImageButton(13)
+        SelectButton(ui, 13)
+        Dim bSet As Boolean = False
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "ScheduleButtonToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is diaMsgBox Then
+                    OK(f)
+                ElseIf Not bSet Then
+                    bSet = True
+                    CType(Member(f, "chkItemIsScheduled"), CheckBox).Checked = True
+                    CType(Member(f, "dtPicker_Time"), DateTimePicker).Value = New DateTime(2026, 1, 1, 14, 30, 0)
+                    CType(Member(f, "chkMonday"), CheckBox).Checked = True
+                    CType(Member(f, "chkFriday"), CheckBox).Checked = True
+                    ' Clicked after this answer returns: OK asks for a confirmation of its own.
+                    f.BeginInvoke(New Action(AddressOf CType(Member(f, "OK_Button"), Button).PerformClick))
+                End If
+            End Sub)
+
+        Assert.Equal({"diaMediaButtonSchedule", "diaMsgBox"}, seen.Distinct.ToArray)
+        Dim sch As Object = Page().MediaButtons(13).ButtonSchedule
+        Assert.True(sch.IsScheduled)
+        Assert.Equal(2 + 32, CInt(sch.RecurPattern))
+        Assert.Equal(New TimeSpan(14, 30, 0), CType(sch.ExecueTime, DateTime).TimeOfDay)
+        Assert.Contains("<IsScheduled>true</IsScheduled>", File.ReadAllText(sFile))
+    End Sub
+
+    <Fact>
+    Public Sub MoveToAnotherSurface_SetsTheSurfaceAndClearsTheHotKey()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ImageButton(14)
+        Page().MediaButtons(14).VideoDestination = "OLD"
+        Page().MediaButtons(14).HotKeyChar = "K"
+        SelectButton(ui, 14)
+        ' With one surface the choice makes itself (the list's only entry, as OK).
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsAssignToAnotherSurface_Click", Nothing, EventArgs.Empty), AddressOf OK)
+
+        Assert.Equal({"diaMsgBox"}, seen.ToArray)
+        Assert.Equal("MAIN", Page().MediaButtons(14).VideoDestination)
+        Assert.Equal("NONE", Page().MediaButtons(14).HotKeyChar)
+    End Sub
+
 End Class
