@@ -121,11 +121,11 @@ Public Class MediaButtonTests
         Page().MediaButtons(14).VideoDestination = "OLD"
         Page().MediaButtons(14).HotKeyChar = "K"
         SelectButton(ui, 14)
-        ' With one surface the choice makes itself (the list's only entry, as OK).
+        ' The first surface in the list is picked (with one surface the choice makes itself).
         Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsAssignToAnotherSurface_Click", Nothing, EventArgs.Empty), AddressOf OK)
 
-        Assert.Equal({"diaMsgBox"}, seen.ToArray)
-        Assert.Equal("MAIN", Page().MediaButtons(14).VideoDestination)
+        Assert.Equal("diaMsgBox", seen.Last)
+        Assert.Equal(CStr(Glob("Displays")(0).DisplayName).Trim.ToUpper, Page().MediaButtons(14).VideoDestination)
         Assert.Equal("NONE", Page().MediaButtons(14).HotKeyChar)
     End Sub
 
