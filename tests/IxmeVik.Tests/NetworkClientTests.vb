@@ -12,7 +12,8 @@ Public Class NetworkClientTests
 
     ' Waits as a form's thread does: the replies and the server's events come through its messages.
     Private Shared Sub Pump(tk As Task)
-        While Not tk.IsCompleted
+        Dim t0 As Date = Now
+        While Not tk.IsCompleted AndAlso (Now - t0).TotalSeconds < 10
             Application.DoEvents()
             Thread.Sleep(10)
         End While
