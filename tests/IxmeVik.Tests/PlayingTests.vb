@@ -1,0 +1,173 @@
+Imports IxmeVik
+
+' Playing a button's media from the main window's own handlers (click, double click, hot key,
+' schedule tick, live-control keys, Stop All panel) through uc_PlayCntrl_2 and uc_Audio to the
+' engine stand-in and the audio stand-ins.
+Public Class PlayingTests
+
+    Private Const FG As Short = 7 ' _3DLayers.FG_ClipLayer
+
+    ' The main window behind the licence check with one surface "Main" on NDI 1, brought up as
+    ' MainWindowTests does, and a new clip file (the engine stand-in only checks that it is there).
+    Private Function UpWithClip(ByRef sClip As String, Optional ByVal sExt As String = ".mp4") As frmUI
+        Dim ui As frmUI = MainWindow()
+        If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 OrElse Engine().Signs.Count = 0 Then
+            Dim sDir As String = NewContentDir()
+            Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
+            Dim con As New cls3DLayoutContainer
+            con.Layouts = {lay}
+            Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)
+            Run(ui, "setMediaDir")
+            Run(ui, "BuildSubFolders", Glob("MediaDir"))
+            Glob("Read_OutputSettings")
+            Glob("glob_OutputSettings").NDI_1_Enabled = True
+            Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+            Run(ui, "ReadLayoutToLayoutContainer", "")
+            Run(ui, "SetupOutputForEachLayout")
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+            Run(ui, "setup_UI")
+            Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+            Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+            Run(ui, "InstanceCLSButtons")
+        End If
+        sClip = Path.Combine(Path.GetTempPath(), "ixmevik_" & Guid.NewGuid.ToString("N") & sExt)
+        File.WriteAllBytes(sClip, New Byte(15) {})
+        Return ui
+    End Function
+
+    Private Function SetButton(ByVal iBtn As Integer, ByVal sSrc As String, Optional ByVal eType As clsMediaButton.SRCTypes = clsMediaButton.SRCTypes.Video) As clsMediaButton
+        Dim btn As New clsMediaButton With {.ButtonItemNumber = iBtn, .SRC_Type = eType, .SRC_Path = sSrc, .ThumbnailPath = "", .VideoDestination = "Main", .ShowOnBackgroundLayer = False, .ButtonGUID = Guid.NewGuid.ToString}
+        Glob("glob_ButtonPage").MediaButtons(iBtn) = btn
+        Return btn
+    End Function
+
+    ' What frmUI's button handlers get as sender: the button's picture box, its Tag the number.
+    Private Function Pic(ByVal iBtn As Integer) As PictureBox
+        Return New PictureBox With {.Tag = iBtn.ToString}
+    End Function
+
+    Private Function FGClip() As mvplay25Engine.Clip
+        Return Engine().Signs(0).Layers(FG).Current
+    End Function
+
+    <Fact>
+    Public Sub Click_PlaysTheClipOnItsSurface_StatusComesBack_F5TakesItOff()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        Dim btn As clsMediaButton = SetButton(0, sClip)
+        btn.LoopMedia = False
+        btn.TransitionName = "Cut"
+        btn.TransitionDuration = 2
+
+        Run(ui, "myMouseUp", Pic(0), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+
+        Dim o As mvplay25Engine.Opening = Engine().Opened.Last
+        Assert.Equal(sClip, o.FileName)
+        Assert.Equal(0S, o.Sign)
+        Assert.Equal(FG, o.Layer)
+        Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+        Assert.Equal(1, FGClip().Loops)
+        Assert.Equal("Cut", FGClip().Transition)
+        Assert.Equal(2.0, FGClip().TransitionDuration)
+        Run(ui.ucPlayCntrl(0), "tmr_FG_ClipProperties_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal(sClip, Member(ui.ucPlayCntrl(0), "_ForegroundRunningName"))
+
+        Glob("glob_ProgramSettings").HotkeysRequireCNTRL = False
+        Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.F5))
+
+        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClick_OnAnEmptyButton_OpensItsMenu_OnAFilledOneOnlySelects()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        Glob("glob_ButtonPage").MediaButtons(3) = New clsMediaButton With {.ButtonItemNumber = 3}
+        SetButton(4, sClip)
+        Dim menu As ContextMenuStrip = CType(Member(ui, "ContextMenuStrip1"), ContextMenuStrip)
+        Dim n As Integer = Engine().Opened.Count
+
+        Run(ui, "myMouseDblClick", Pic(3), New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.True(menu.Visible)
+        Assert.True(CType(Member(ui, "txtImport"), ToolStripItem).Available)
+        menu.Close()
+
+        Run(ui, "myMouseDblClick", Pic(4), New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.Equal(4, Member(ui, "iSelectedButtonTagNumber"))
+        Assert.Equal(n, Engine().Opened.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CtrlHotKey_PlaysEveryButtonWithThatKey()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        SetButton(5, sClip).HotKeyChar = "k"
+
+        Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.K Or Keys.Control))
+
+        Assert.Equal(sClip, Engine().Opened.Last.FileName)
+        Assert.Equal(sClip, FGClip().FileName)
+    End Sub
+
+    <Fact>
+    Public Sub ScheduledButton_FiresAtItsMinuteOnce_NotAtAnother()
+        Dim sClip As String = Nothing, sOther As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        UpWithClip(sOther)
+        Dim dtNow As DateTime = Now
+        Dim due As clsMediaButton = SetButton(6, sClip)
+        due.ButtonSchedule = New clsMediaButton.clsSchedule With {.IsScheduled = True, .StartDate = Today, .EndDate = Today.AddDays(1), .ExecueTime = dtNow}
+        Dim later As clsMediaButton = SetButton(7, sOther)
+        later.ButtonSchedule = New clsMediaButton.clsSchedule With {.IsScheduled = True, .StartDate = Today, .EndDate = Today.AddDays(1), .ExecueTime = dtNow.AddMinutes(-30)}
+        Dim sched As ucButtonScheduler = CType(Member(ui, "UcButtonScheduler1"), ucButtonScheduler)
+        CType(Member(sched, "chkEnabled"), CheckBox).Checked = True
+        Dim n As Integer = Engine().Opened.Count
+
+        Run(sched, "Timer1_Tick", Nothing, EventArgs.Empty)
+        Run(sched, "Timer1_Tick", Nothing, EventArgs.Empty)
+
+        If Now.Minute = dtNow.Minute Then
+            Assert.Equal({sClip}, Engine().Opened.Skip(n).Select(Function(o) o.FileName).ToArray)
+            Assert.Equal(Today.Day, due.ButtonSchedule.DayOfLastExecution)
+        End If
+        Assert.True(later.ButtonSchedule.IsScheduled)
+    End Sub
+
+    <Fact>
+    Public Sub StopAllPanel_LiveKeyAndEscape_TakeLayersOff()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        SetButton(8, sClip)
+        Run(ui, "myMouseUp", Pic(8), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+
+        Run(Member(ui, "UcStopAll1"), "btnHideAll_FG_Clips_Click", Nothing, EventArgs.Empty)
+        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+
+        Run(ui, "myMouseUp", Pic(8), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+        Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.Escape))
+        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+    End Sub
+
+    <Fact>
+    Public Sub AudioButton_PlaysThroughUcAudio_AtTheSlidersVolume()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip, ".mp3")
+        SetButton(9, sClip, clsMediaButton.SRCTypes.Audio)
+        Dim aud As Object = Member(ui, "Uc_Audio1")
+        Dim slider As ucVolumeSlider = CType(Member(aud, "UcVolumeSlider"), ucVolumeSlider)
+
+        Run(ui, "myMouseUp", Pic(9), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+
+        Dim player As System.Windows.Media.MediaPlayer = CType(Member(aud, "_mediaPlayer"), System.Windows.Media.MediaPlayer)
+        Assert.Equal(sClip, player.Source.LocalPath)
+        Assert.Equal(slider.MediaVolumeLevel, player.Volume)
+
+        Run(slider, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, slider.Height \ 2, 0))
+        Run(slider, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, slider.Height \ 2, 0))
+        Assert.Equal(0.5, player.Volume, 1)
+        Assert.Equal(slider.MediaVolumeLevel, player.Volume)
+    End Sub
+
+End Class
