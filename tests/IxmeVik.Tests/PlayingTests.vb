@@ -170,4 +170,58 @@ Public Class PlayingTests
         Assert.Equal(slider.MediaVolumeLevel, player.Volume)
     End Sub
 
+    ' A video playlist button over clips A and B, 5 s each; returns the FG playlist countdown.
+    Private Function PlayPlaylist(ByVal ui As frmUI, ByVal iBtn As Integer, ByVal bLoop As Boolean, ByRef sA As String, ByRef sB As String) As clsCountdownTimer
+        UpWithClip(sA)
+        UpWithClip(sB)
+        Dim pl As New clsPlayFile2XML
+        pl.arPlayListItems = {New clsPlayFile2XML.PlayListItem With {.SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Video, .SrcPath = sA, .DelayInSeconds = 5},
+                              New clsPlayFile2XML.PlayListItem With {.SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Video, .SrcPath = sB, .DelayInSeconds = 5}}
+        Dim sPlv As String = Path.ChangeExtension(sA, ".plv")
+        Assert.True(CBool(Glob("SerializeXmlData", sPlv, pl)))
+        SetButton(iBtn, sPlv, clsMediaButton.SRCTypes.VideoPlaylist).LoopMedia = bLoop
+
+        Run(ui, "myMouseUp", Pic(iBtn), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+
+        Dim cd As clsCountdownTimer = CType(Member(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo"), clsCountdownTimer)
+        Assert.Equal(sA, FGClip().FileName)
+        Assert.True(cd.IsRunning)
+        Assert.Equal(5000.0, cd.StartTime)
+        Return cd
+    End Function
+
+    <Fact>
+    Public Sub LoopedPlaylist_AdvancesAtEachCountdownAndStartsOver()
+        Dim sA As String = Nothing, sB As String = Nothing
+        Dim ui As frmUI = MainWindow()
+        Dim cd As clsCountdownTimer = PlayPlaylist(ui, 10, True, sA, sB)
+        Try
+            Run(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo_TimeElapsed", cd, EventArgs.Empty)
+            Assert.Equal(sB, Engine().Opened.Last.FileName)
+            Assert.Equal(sB, FGClip().FileName)
+            Run(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo_TimeElapsed", cd, EventArgs.Empty)
+            Assert.Equal(sA, Engine().Opened.Last.FileName)
+            Assert.Equal(sA, FGClip().FileName)
+        Finally
+            cd.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UnloopedPlaylist_StopsAfterItsLastItem()
+        Dim sA As String = Nothing, sB As String = Nothing
+        Dim ui As frmUI = MainWindow()
+        Dim cd As clsCountdownTimer = PlayPlaylist(ui, 11, False, sA, sB)
+        Try
+            Run(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo_TimeElapsed", cd, EventArgs.Empty)
+            Assert.Equal(sB, FGClip().FileName)
+            Dim n As Integer = Engine().Opened.Count
+            Run(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo_TimeElapsed", cd, EventArgs.Empty)
+            Assert.Equal(n, Engine().Opened.Count)
+            Assert.False(cd.IsRunning)
+        Finally
+            cd.Stop()
+        End Try
+    End Sub
+
 End Class
