@@ -134,20 +134,21 @@ Public Class PlayingTests
     End Sub
 
     <Fact>
-    Public Sub StopAllPanel_LiveKeyAndEscape_TakeLayersOff()
+    Public Sub StopAllPanel_AndEscape_TakeTheBackgroundLayerOff()
         Dim sClip As String = Nothing
         Dim ui As frmUI = UpWithClip(sClip)
-        SetButton(8, sClip)
+        SetButton(8, sClip).ShowOnBackgroundLayer = True
+        Dim bg As Func(Of mvplay25Engine.Clip) = Function() Engine().Signs(0).Layers(2).Current ' _3DLayers.BG_ClipLayer
         Run(ui, "myMouseUp", Pic(8), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
-        Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+        Assert.Equal(sClip, bg().FileName)
 
-        Run(Member(ui, "UcStopAll1"), "btnHideAll_FG_Clips_Click", Nothing, EventArgs.Empty)
-        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+        Run(Member(ui, "UcStopAll1"), "btnHideAll_BG_Clips_Click", Nothing, EventArgs.Empty)
+        Assert.True(bg() Is Nothing OrElse bg().State <> mvplay25Engine.ClipState.Running)
 
         Run(ui, "myMouseUp", Pic(8), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
-        Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+        Assert.Equal(mvplay25Engine.ClipState.Running, bg().State)
         Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.Escape))
-        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+        Assert.True(bg() Is Nothing OrElse bg().State <> mvplay25Engine.ClipState.Running)
     End Sub
 
     <Fact>
@@ -221,6 +222,48 @@ Public Class PlayingTests
             Assert.False(cd.IsRunning)
         Finally
             cd.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProgramPreviewPanel_ShowsThePlayingClipsThumbnail_AndClearsWhenItStops()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        SetButton(12, sClip)
+        Dim sThumb As String = CStr(Glob("MediaDir")) & "Thumbs\" & Path.GetFileNameWithoutExtension(sClip) & ".jpg"
+        Directory.CreateDirectory(Path.GetDirectoryName(sThumb.Replace("\", "/")))
+        Using bmp As New Bitmap(16, 9)
+            bmp.Save(sThumb.Replace("\", "/"), Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim pnl As clsPreviewPNL = CType(Member(ui.ucPlayCntrl(0), "pnl_NBVprogram"), clsPreviewPNL)
+
+        Run(ui, "myMouseUp", Pic(12), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Run(ui.ucPlayCntrl(0), "tmr_FG_ClipProperties_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal(sClip, pnl.BackgroundImageSRC)
+        Assert.Equal(New Size(16, 9), pnl.BackgroundImage.Size)
+
+        Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.Escape))
+        Run(ui.ucPlayCntrl(0), "tmr_FG_ClipProperties_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal("", pnl.BackgroundImageSRC)
+    End Sub
+
+    ' (Ctrl+F5 itself cannot be shown here: Mono's KeyEventArgs.KeyValue keeps the modifier bits,
+    ' so Process_Function_Keys' Select on KeyValue matches no F-key while Ctrl is down.)
+    <Fact>
+    Public Sub LiveKeys_WhenSetToNeedCtrl_DoNothingAlone_StopAllPanelStillActs()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        SetButton(13, sClip)
+        Run(ui, "myMouseUp", Pic(13), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Glob("glob_ProgramSettings").HotkeysRequireCNTRL = True
+        Try
+            Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.F5))
+            Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
+
+            Run(Member(ui, "UcStopAll1"), "btnHideAll_FG_Clips_Click", Nothing, EventArgs.Empty)
+            Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+        Finally
+            Glob("glob_ProgramSettings").HotkeysRequireCNTRL = False
         End Try
     End Sub
 
