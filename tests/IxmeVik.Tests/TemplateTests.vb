@@ -12,7 +12,7 @@ Public Class TemplateTests
     ' The main window behind the licence check with one channel, "Main", as MainWindowTests brings it up.
     Private Shared Function UpWithOneChannel() As frmUI
         Dim ui As frmUI = MainWindow()
-        If ui.ucPlayCntrl IsNot Nothing AndAlso ui.ucPlayCntrl.Length > 0 Then Return ui
+        If ui.ucPlayCntrl IsNot Nothing AndAlso ui.ucPlayCntrl.Length > 0 AndAlso Engine().Signs.Count > 0 Then Return ui
         Dim sDir As String = NewContentDir()
         Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
         Dim con As New cls3DLayoutContainer
@@ -21,6 +21,8 @@ Public Class TemplateTests
         Run(ui, "setMediaDir")
         Run(ui, "BuildSubFolders", Glob("MediaDir"))
         Glob("Read_OutputSettings")
+        Glob("glob_OutputSettings").NDI_1_Enabled = True
+        Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
         Run(ui, "ReadLayoutToLayoutContainer", "")
         Run(ui, "SetupOutputForEachLayout")
         Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
@@ -42,6 +44,11 @@ Public Class TemplateTests
     Private Shared Sub SetField(ByVal obj As Object, ByVal sName As String, ByVal value As Object)
         obj.GetType().InvokeMember(sName, Reflection.BindingFlags.SetField Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, obj, {value})
     End Sub
+
+    ' The template's elements with the properties the editor sets, one line each.
+    Private Shared Function Describe(ByVal tpl As clsGFXTemplate) As String
+        Return String.Join(vbLf, tpl.GfxElements.Select(Function(g) String.Join("|", g.GraphicObjType, g.GraphicObjName, g.GraphicObjText, g.GraphicObjLocation, g.GraphicObjRectangle, g.GraphicObjTextColor, g.ShowDropShadow, g.TextAlignment, g.GraphicObjFont.FontFamilyName, g.GraphicObjFont.FontSize, g.Visible)))
+    End Function
 
     Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
@@ -103,11 +110,40 @@ Public Class TemplateTests
             tpl = Member(ed, "myGfxTemplate")
             Assert.Equal(nWithExtra - 1, tpl.GfxElements.Length)
 
+            ' Set its text and properties.
+            lst.SelectedIndex = iText
+            CType(Member(ed, "txtTextValue"), TextBox).Text = "Score 1-0"
+            CType(Member(ed, "picTextColor"), PictureBox).BackColor = Color.Red
+            CType(Member(ed, "chkDropShadow"), CheckBox).Checked = True
+            Run(ed, "btnUpdateGfxObj_Click", Nothing, EventArgs.Empty)
+            Dim saved As String = Describe(tpl)
+
             Run(ed, "btnSave_Click", Nothing, EventArgs.Empty)
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+            Dim btn As clsMediaButton = Glob("glob_ButtonPage").MediaButtons(0)
+            Assert.Equal(clsMediaButton.SRCTypes.Template, btn.SRC_Type)
+            Assert.True(File.Exists(btn.SRC_Path))
+
+            ' Reopen it from the main window: the same elements and properties.
+            Run(ui, "EditTemplateToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            ed = CType(Member(ui, "myTemplateEditor"), frmTemplate)
+            Assert.True(ed.Visible)
+            Assert.Equal(saved, Describe(Member(ed, "myGfxTemplate")))
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+
+            ' Play it on the channel: the channel draws it and hands the picture to the engine's bug layer.
+            Dim bug As mvplay25Engine.Layer = Engine().Signs(0).Layers(6)
+            bug.Current = Nothing
+            Run(ui, "PassButtonClick2Preview", 0, 0L)
+            Dim t0 As Date = Now
+            While bug.Current Is Nothing AndAlso Now < t0.AddSeconds(5)
+                Application.DoEvents()
+            End While
+            Assert.Equal("__BITMAP__", bug.Current?.FileName)
+            Assert.Equal(sName, CType(Member(ui.ucPlayCntrl(0), "_ForegroundGfxTemplate"), clsGFXTemplate).TemplateName)
         Finally
             tmr.Stop()
         End Try
-        Assert.True(File.Exists(Glob("MediaDir") & "Templates/" & sName & ".tmp"))
     End Sub
 
 End Class
