@@ -12,7 +12,8 @@ Public Class TemplateTests
     ' The main window behind the licence check with one channel, "Main", as MainWindowTests brings it up.
     Private Shared Function UpWithOneChannel() As frmUI
         Dim ui As frmUI = MainWindow()
-        If ui.ucPlayCntrl IsNot Nothing AndAlso ui.ucPlayCntrl.Length > 0 AndAlso Engine().Signs.Count > 0 Then Return ui
+        If ui.ucPlayCntrl IsNot Nothing AndAlso ui.ucPlayCntrl.Length > 0 AndAlso Engine().Signs.Count > 0 AndAlso Engine().Signs(0).Layers.Count > 6 Then Return ui
+        Engine().Signs.Clear() ' (signs other tests added by hand, without the layout's layers)
         Dim sDir As String = NewContentDir()
         Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
         Dim con As New cls3DLayoutContainer
