@@ -51,6 +51,34 @@ Public Class TemplateTests
         Return String.Join(vbLf, tpl.GfxElements.Select(Function(g) String.Join("|", g.GraphicObjType, g.GraphicObjName, g.GraphicObjText, g.GraphicObjLocation, g.GraphicObjRectangle, g.GraphicObjTextColor, g.ShowDropShadow, g.TextAlignment, g.GraphicObjFont.FontFamilyName, g.GraphicObjFont.FontSize, g.Visible)))
     End Function
 
+    ' Live data source 1 with the console plug-in loaded; Feed passes a frame of fields to it byte by byte.
+    Private Shared Function DataSource1() As ucExternalData
+        Dim ui As frmUI = MainWindow()
+        If Member(ui, "UcExternalData1").Supported_Data_Fields Is Nothing Then
+            Run(Member(ui, "UcExternalData1"), "InitializeTranslator", "", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll"), False, False)
+        End If
+        Return Member(ui, "UcExternalData1")
+    End Function
+
+    Private Shared Sub Feed(ByVal sFields As String)
+        Dim rtd As clsDynRTD = Member(DataSource1(), "myclsRTD")
+        For Each b As Byte In {CByte(2)}.Concat(System.Text.Encoding.ASCII.GetBytes(sFields)).Concat({CByte(3)})
+            rtd.PassByte(b)
+        Next
+    End Sub
+
+    ' A new template open in the editor, as the main window's "create template" makes it.
+    Private Shared Function NewTemplateInEditor(ByVal ui As frmUI) As frmTemplate
+        SetField(ui, "iSelectedButtonTagNumber", 1)
+        Dim tmr As Timer = AnswerDialogs(Sub(f) Answer(f, "tpl" & Guid.NewGuid.ToString("N").Substring(0, 6)))
+        Try
+            Run(ui, "CreateTemplateToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Return CType(Member(ui, "myTemplateEditor"), frmTemplate)
+    End Function
+
     Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
@@ -145,6 +173,95 @@ Public Class TemplateTests
         Finally
             tmr.Stop()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataBoundText_ShowsTheLiveField_AndItsRuleHidesItWhenTheConditionFails()
+        Dim ui As frmUI = UpWithOneChannel()
+        DataSource1()
+        Feed("12:00,1,3,2")
+        Dim ed As frmTemplate = NewTemplateInEditor(ui)
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaTemplateRTD Then
+                    Dim d As diaTemplateRTD = f
+                    Member(d, "cbox_Data1").SelectedIndex = 2 ' Home Score
+                    Run(d, "btnAddDynamicText", Member(d, "btnAddDynamicText1"), EventArgs.Empty)
+                    f.Close()
+                ElseIf TypeOf f Is diaGfxRuleEditor Then
+                    Dim d As diaGfxRuleEditor = f
+                    Member(d, "tab_DataParamA").SelectedTab = Member(d, "tab_RTD1_A")
+                    Member(d, "cbox_Data1_A").SelectedIndex = 2
+                    Member(d, "rbtn_User").Checked = True
+                    Member(d, "txtUserValue").Text = "2"
+                    Member(d, "lstOperators").SelectedItem = "GREATERTHAN"
+                    Member(d, "lstTHEN").SelectedItem = "SHOW"
+                    Member(d, "lstELSE").SelectedItem = "HIDE"
+                    Member(d, "lstError").SelectedItem = "HIDE"
+                    Run(d, "btnOK_Click", Nothing, EventArgs.Empty)
+                Else
+                    Answer(f, "")
+                End If
+            End Sub)
+        Try
+            Run(ed, "btnData_Click", Nothing, EventArgs.Empty)
+            Dim tpl As clsGFXTemplate = Member(ed, "myGfxTemplate")
+            Dim el As clsGFXElement = tpl.GfxElements.Last
+            Assert.Equal(clsGFXElement.ObjTypes.RTD1, el.GraphicObjType)
+            Assert.Equal("3", el.GetResolvedText())
+
+            Member(ed, "lstGfxObjs").SelectedIndex = tpl.GfxElements.Length - 1
+            Run(ed, "EditRulesToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.Equal("GREATERTHAN", el.Rule.Param_Operator)
+            Assert.True(el.CheckRulesVisible(True))      ' 3 > 2: shown
+            Feed("11:59,1,1,2")
+            Assert.Equal("1", el.GetResolvedText())
+            Assert.False(el.CheckRulesVisible(True))     ' 1 > 2 fails: hidden
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Rules_EachOperatorGivesThenOnAMatchAndElseOtherwise()
+        DataSource1()
+        Feed("12:00,1,3,2") ' field 2 (Home Score) is 3
+        Dim cases As New List(Of Tuple(Of String, String, String)) From {
+            Tuple.Create("LESSTHAN", "5", "2"), Tuple.Create("LESSTHAN_EQUALTO", "3", "2"),
+            Tuple.Create("GREATERTHAN", "2", "3"), Tuple.Create("GREATERTHAN_EQUALTO", "3", "4"),
+            Tuple.Create("EQUALTO", "3", "4"), Tuple.Create("NOT_EQUALTO", "4", "3"),
+            Tuple.Create("STARTS_WITH", "3", "9"), Tuple.Create("ENDS_WITH", "3", "9"),
+            Tuple.Create("NUMBER_SPAN", "1>5", "5>9"), Tuple.Create("SHOW_FRAME_NUMBER", "0", "")}
+        For Each c In cases
+            For Each sB As String In {c.Item2, c.Item3}
+                If sB = "" Then Continue For
+                Dim r As New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.RTD1, .ParamA_Index = 2,
+                    .ParamB_SRC = clsGfxRules.ParamBTypes.UserDefined, .ParamB_UserString = sB, .Param_Operator = c.Item1,
+                    .ThenResult = clsGfxRules.ResultActions.SHOW, .ElseResult = clsGfxRules.ResultActions.HIDE}
+                Dim ra As clsGfxRules.ResultActions = clsGfxRules.ResultActions.NONE
+                r.GetRuleResult(ra)
+                Assert.True(If(sB Is c.Item2, clsGfxRules.ResultActions.SHOW, clsGfxRules.ResultActions.HIDE) = ra, c.Item1 & " " & sB & " gave " & ra.ToString)
+            Next
+        Next
+
+        ' The CALC_ operators write their result as text.
+        For Each c In {Tuple.Create("CALC_SUM", "4", "7"), Tuple.Create("CALC_DIFFERENCE", "1", "2"), Tuple.Create("CALC_PERCENTAGE", "6", "50%"), Tuple.Create("CALC_SUBSTRING", "1", "3")}
+            Dim r As New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.RTD1, .ParamA_Index = 2,
+                .ParamB_SRC = clsGfxRules.ParamBTypes.UserDefined, .ParamB_UserString = c.Item2, .Param_Operator = c.Item1}
+            r.GetRuleResult(clsGfxRules.ResultActions.NONE)
+            Assert.True(c.Item3 = r.ReturnTextValue, c.Item1 & " gave " & r.ReturnTextValue)
+        Next
+
+        ' No operator, an unknown one, or a field the source lacks: the error result.
+        For Each r In {New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.RTD1, .ParamA_Index = 2, .ParamB_SRC = clsGfxRules.ParamBTypes.UserDefined, .ParamB_UserString = "3"},
+                       New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.RTD1, .ParamA_Index = 2, .ParamB_SRC = clsGfxRules.ParamBTypes.UserDefined, .ParamB_UserString = "3", .Param_Operator = "BIGGER"},
+                       New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.RTD1, .ParamA_Index = 40, .ParamB_SRC = clsGfxRules.ParamBTypes.UserDefined, .ParamB_UserString = "3", .Param_Operator = "EQUALTO"}}
+            r.ThenResult = clsGfxRules.ResultActions.SHOW : r.ElseResult = clsGfxRules.ResultActions.SHOW : r.ErrorResult = clsGfxRules.ResultActions.HIDE
+            Dim ra As clsGfxRules.ResultActions = clsGfxRules.ResultActions.NONE
+            r.GetRuleResult(ra)
+            Assert.Equal(clsGfxRules.ResultActions.HIDE, ra)
+        Next
     End Sub
 
 End Class
