@@ -264,4 +264,114 @@ Public Class TemplateTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub WebVariableText_FollowsTheVariableSetThroughTheRegistryWatcher()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim watcher As Object = Member(ui, "UcRegKeyWatcher1")
+        watcher.SetVariable("5", "Hello", "Greeting")
+        Dim ed As frmTemplate = NewTemplateInEditor(ui)
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaTemplateRTD Then
+                    Member(f, "cbox_UsrVbls").SelectedIndex = 5
+                    Run(f, "btnAddUsrVBL_Click", Nothing, EventArgs.Empty)
+                    f.Close()
+                Else
+                    Answer(f, "")
+                End If
+            End Sub)
+        Try
+            Run(ed, "btnData_Click", Nothing, EventArgs.Empty)
+            Dim el As clsGFXElement = CType(Member(ed, "myGfxTemplate"), clsGFXTemplate).GfxElements.Last
+            Assert.Equal(clsGFXElement.ObjTypes.WebVariable, el.GraphicObjType)
+            Assert.Equal("Hello", el.GetResolvedText().Trim)
+            watcher.SetVariable("5", "Goodbye", "Greeting")
+            Assert.Equal("Goodbye", el.GetResolvedText().Trim)
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Countdown_ReachesZero_AndTheSoccerClockHoldsThere()
+        Dim cd As New clsCountdownTimer With {.StartTime = 150, .AutoReset = False}
+        Dim fired As New Threading.ManualResetEventSlim
+        AddHandler cd.TimeElapsed, Sub() fired.Set()
+        Assert.Equal(150.0, cd.RemainingTime)
+        cd.Start()
+        Assert.True(fired.Wait(3000))
+        Assert.Equal(0.0, cd.RemainingTime)
+        cd.Dispose()
+
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer")
+        key.SetValue("H_Score", "2") : key.SetValue("G_Score", "1")
+        key.SetValue("ClockRunning", "TRUE") : key.SetValue("ClockIncrease", "FALSE") : key.SetValue("ClockValue", "00:01")
+        Dim board As New clsVirScrBrd_Soccer
+        Dim fields As String() = Nothing
+        AddHandler board.DataReady, Sub(f As String()) fields = f
+        board._Tick()
+        Assert.Equal({"2", "1", "00:00"}, {fields(0), fields(5), fields(11)})
+        board._Tick()
+        Assert.Equal("00:00", fields(11))
+    End Sub
+
+    <Fact>
+    Public Sub PieChart_DrawsEachSliceItsShareOfTheCircle_AndTheRestBlack()
+        Dim chart As New clsPieChart.PieChart With {.ChartSize = New Rectangle(0, 0, 100, 100)}
+        Dim slices As clsPieChart.Slice() = {New clsPieChart.Slice With {.SliceValuePercentage = 25, .SliceColor = Color.Red},
+                                             New clsPieChart.Slice With {.SliceValuePercentage = 50, .SliceColor = Color.Blue}}
+        Using bmp As Bitmap = New clsPieChart().GenerateChart(slices, chart)
+            ' Angles sweep clockwise from 3 o'clock: lower right red, the left half blue, upper right black.
+            Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(75, 75).ToArgb)
+            Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(25, 50).ToArgb)
+            Assert.Equal(Color.Black.ToArgb, bmp.GetPixel(75, 25).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnimatedPngOptions_FromTheEditor_AreKeptOnTheAnimation()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim sDir As String = Glob("MediaDir").ToString.Replace("\", "/") & "Templates/"
+        Directory.CreateDirectory(sDir)
+        Dim sPng As String = sDir & "anim.png"
+        Using bmp As New Bitmap(40, 20)
+            bmp.Save(sPng, Imaging.ImageFormat.Png)
+        End Using
+        ' A saved template holding an animation, on button 2.
+        Dim tpl As New clsGFXTemplate
+        tpl.GfxElements = {New clsGFXElement With {.GraphicObjName = "anim", .GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF, .GraphicObjMediaPath = sPng,
+                                                   .GraphicObjRectangle = New Rectangle(10, 10, 40, 20), .GraphicObjLocation = New Point(10, 10)}}
+        Dim sTpl As String = sDir & "anim.tmp"
+        Assert.True(CBool(Glob("SerializeXmlData", sTpl, tpl)))
+        Dim btn As clsMediaButton = Glob("glob_ButtonPage").MediaButtons(2)
+        btn.SRC_Type = clsMediaButton.SRCTypes.Template : btn.SRC_Path = sTpl : btn.VideoDestination = "MAIN"
+        SetField(ui, "iSelectedButtonTagNumber", 2)
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaAPNG_Options Then
+                    Member(f, "chkLoop").Checked = True
+                    Member(f, "chkKeepOpen").Checked = True
+                    Run(f, "OK_Button_Click_1", Nothing, EventArgs.Empty)
+                Else
+                    Answer(f, "")
+                End If
+            End Sub)
+        Dim ed As frmTemplate = Nothing
+        Try
+            Run(ui, "EditTemplateToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            ed = CType(Member(ui, "myTemplateEditor"), frmTemplate)
+            Dim els As clsGFXElement() = CType(Member(ed, "myGfxTemplate"), clsGFXTemplate).GfxElements
+            Dim i As Integer = Array.FindIndex(els, Function(x) x.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF)
+            Member(ed, "lstGfxObjs").SelectedIndex = i
+            Run(ed, "AnimatedPNGOptionsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.True(els(i).Gif_Animatior.LoopGif)
+            Assert.True(els(i).Gif_Animatior.KeepOpenAtEnd)
+            Assert.True(els(i).Gif_Animatior.AutoStart)
+        Finally
+            tmr.Stop()
+            If ed IsNot Nothing Then Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
 End Class
