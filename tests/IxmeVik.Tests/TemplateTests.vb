@@ -36,6 +36,13 @@ Public Class TemplateTests
 
     ' Types the text into an input box (or any dialog with one text box) and presses its OK.
     Private Shared Sub Answer(ByVal f As Form, ByVal sText As String)
+        If f.GetType.Name = "DialogForm" Then ' a file dialog: the path as the file name, then Open
+            For Each cb As ComboBox In AllControls(f).OfType(Of ComboBox).Where(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                cb.Text = sText
+            Next
+            AllControls(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+            Return
+        End If
         Dim tb As TextBox = AllControls(f).OfType(Of TextBox).FirstOrDefault
         If tb IsNot Nothing Then tb.Text = sText
         f.DialogResult = DialogResult.OK
@@ -372,6 +379,47 @@ Public Class TemplateTests
             tmr.Stop()
             If ed IsNot Nothing Then Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub HomeHeadshots_EditedFromTheMainWindow_LinkAPictureToThePlayerAndAreSaved()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim stats As ucStatCrew = Member(ui, "UcStatCrew1")
+        Dim roster As List(Of String) = Member(stats, "HomeRoster")
+        roster.Clear()
+        roster.AddRange({"Adams", "Jones"})
+        Dim sPic As String = Path.Combine(Path.GetTempPath(), "jones_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".png")
+        Using bmp As New Bitmap(30, 40)
+            bmp.Save(sPic, Imaging.ImageFormat.Png)
+        End Using
+        Dim bEditing As Boolean = False
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaHeadshotEditor Then
+                    If bEditing Then Return
+                    bEditing = True
+                    ' (run from the editor's own loop, so the file dialog it opens is answered too)
+                    f.BeginInvoke(New MethodInvoker(
+                        Sub()
+                            Member(f, "lstRoster").SelectedItem = "Jones"
+                            Run(f, "btnChangeHeadshotImage_Click", Nothing, EventArgs.Empty)
+                            Run(f, "OK_Button_Click_1", Nothing, EventArgs.Empty)
+                        End Sub))
+                Else
+                    Answer(f, sPic)
+                End If
+            End Sub)
+        Try
+            Run(ui, "EditHomeHeadshotsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Dim heads As clsStatCrewRoster = Member(stats, "clsHomeHeads")
+        Dim jones As clsStatCrewRoster.Players = heads._players.Single(Function(x) x.PlayerName = "Jones")
+        Assert.EndsWith(Path.GetFileName(sPic), jones.HeadshotImagePath)
+        Assert.True(File.Exists(jones.HeadshotImagePath))
+        Dim sSaved As String = File.ReadAllText(Glob("MediaDir").ToString.Replace("\", "/") & "headshots/hometeamheads.hds")
+        Assert.Contains(jones.HeadshotImagePath, sSaved)
     End Sub
 
 End Class
