@@ -422,4 +422,30 @@ Public Class TemplateTests
         Assert.Contains(jones.HeadshotImagePath, sSaved)
     End Sub
 
+    <Fact>
+    Public Sub DaytimeBrightnessAndColour_EditedFromTheMainWindow_ReachTheOutput()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaBrightnessColor Then
+                    Member(f, "lstCanvases").SelectedIndex = 0
+                    Member(f, "cboxBright").SelectedItem = "50"
+                    Member(f, "txtRed").Text = "200"
+                    Run(f, "OK_Button_Click_1", Nothing, EventArgs.Empty)
+                Else
+                    Answer(f, "")
+                End If
+            End Sub)
+        Try
+            Run(ui, "tsEditDaytimeProfile_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Dim bc As clsBrightessColor = Glob("glob_BrightnessColorsettings").clsBC(0)
+        Assert.Equal(50.0F, bc.sDayBrightnessPercentage)
+        Assert.Equal(200, Color.FromArgb(bc.clrDayColorCorrection_ARGB).R)
+        Assert.Equal(0.5F, Engine().Signs(0).Brightness, 3)
+        Assert.Equal(CByte(200), Engine().Signs(0).ColorMask(0))
+    End Sub
+
 End Class
