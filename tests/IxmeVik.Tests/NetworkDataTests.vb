@@ -1,0 +1,110 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports IxmeVik
+
+' External control, remote buttons, live and stats data, registry variables, media-button network
+' commands, processes and logs, each through the program's own code, with peers on 127.0.0.1.
+Public Class NetworkDataTests
+
+    ' The main window behind the licence check with one surface "Main" (the steps Load runs).
+    Private Shared Function MainWindowWithSurface() As frmUI
+        Dim sDir As String = NewContentDir()
+        Dim con As New cls3DLayoutContainer
+        con.Layouts = {New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}}
+        Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)
+        Dim ui As frmUI = MainWindowWithHandle()
+        Run(ui, "setMediaDir")
+        Glob("Read_OutputSettings")
+        Glob("glob_OutputSettings").NDI_1_Enabled = True
+        Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+        Run(ui, "ReadLayoutToLayoutContainer", "")
+        ' The engine's sign, layers and sections for the layout (as its output set-up does).
+        Run(ui, "INIT_AddSigns_Layers_Sections_FromLayout", con.Layouts(0), CShort(-1), CShort(-1))
+        Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+        Run(ui, "setup_UI")
+        Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+        Using bmp As New Bitmap(2, 2)
+            bmp.Save(Path.Combine(CStr(Glob("MediaDir")).TrimEnd("\"c), "clip.png"), Imaging.ImageFormat.Png)
+        End Using
+        Return ui
+    End Function
+
+    ' The main window with its window handle, as when shown: the servers raise their events through it.
+    Private Shared Function MainWindowWithHandle() As frmUI
+        Dim ui As frmUI = MainWindow()
+        Dim hWnd As IntPtr = ui.Handle
+        ' Mono marshals to the UI thread only from a control whose own handle exists.
+        hWnd = CType(Member(ui, "UcExternalCntrl_TCP1"), Control).Handle
+        hWnd = CType(Member(ui, "UcExternalCntrl_TCP2"), Control).Handle
+        Return ui
+    End Function
+
+    ' Sends one message and returns the reply up to its LF.
+    Private Shared Function Ask(ByVal iPort As Integer, ByVal sMsg As String) As String
+        Using c As New TcpClient("127.0.0.1", iPort)
+            c.ReceiveTimeout = 5000
+            Dim ns As NetworkStream = c.GetStream()
+            Dim b() As Byte = Text.Encoding.ASCII.GetBytes(sMsg)
+            ns.Write(b, 0, b.Length)
+            Dim sb As New Text.StringBuilder
+            Do
+                Dim i As Integer = ns.ReadByte()
+                If i < 0 Then Exit Do
+                sb.Append(ChrW(i))
+                If i = 10 Then Exit Do
+            Loop
+            Return sb.ToString
+        End Using
+    End Function
+
+    Private Shared Sub WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal iSeconds As Integer = 5)
+        Dim t0 As Date = Now
+        While Not cond() AndAlso (Now - t0).TotalSeconds < iSeconds
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub ExternalControlServer_FromTheRemoteTCPPortSetting_AnswersAndPlaysOnThePlayControl()
+        Dim ui As frmUI = MainWindowWithSurface()
+        Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19401"
+        Run(ui, "IntExternalControl")
+        Try
+            Assert.Contains("Main", Ask(19401, "[A]"))
+            Assert.Contains("clip.png", Ask(19401, "[B]"))
+            Assert.Equal("HB-OK" & vbLf, Ask(19401, "heartbeat"))
+            Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+            Dim sPlay As String = New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)
+            Ask(19401, sPlay)
+            WaitFor(Function() Engine().Opened.Any(Function(o) o.FileName.EndsWith("clip.png")))
+            Assert.Contains(Engine().Opened, Function(o) o.FileName.EndsWith("clip.png"))
+        Finally
+            CType(Member(ui, "UcExternalCntrl_TCP1"), ucExternalCntrl_TCP).ServerListening = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExternalControlServer_MalformedFrameAndBareGPIGetAnEmptyReply_SecondServerOnItsFixedPort()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim srv2 As ucExternalCntrl_TCP = CType(Member(ui, "UcExternalCntrl_TCP2"), ucExternalCntrl_TCP)
+        Dim hot As New List(Of String)
+        Dim h As ucExternalCntrl_TCP.SetHotkeyCommandEventHandler = Sub(c) hot.Add(c.Hotkey)
+        AddHandler srv2.SetHotkeyCommand, h
+        Run(ui, "IntExternalControl2")
+        Try
+            ' A frame without its closing bracket, and a GPI line outside a frame, are dropped:
+            ' only the framed commands reach the command table.
+            Assert.Equal(vbLf, Ask(12321, "[0clip.png*Main"))
+            Assert.Equal(vbLf, Ask(12321, "GPI 3"))
+            Assert.Equal("OK" & vbLf, Ask(12321, "[S3]"))
+            WaitFor(Function() hot.Count > 0)
+            Assert.Equal({"3"}, hot)
+        Finally
+            RemoveHandler srv2.SetHotkeyCommand, h
+            srv2.ServerListening = False
+        End Try
+    End Sub
+
+End Class
