@@ -107,4 +107,58 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    ' A media button's network command file, as frmCreateExternalCMD saves it.
+    Private Shared Function CommandFile(ByVal proto As clsExternalTcpCmd.ConnectionMethods, ByVal iPort As Integer, ByVal b() As Byte) As String
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".tcp")
+        Glob("SerializeXmlData", sFile, New clsExternalTcpCmd With {.Protocol = proto, .IPAddress = "127.0.0.1", .IPPort = iPort, .Cmd1Bytes = b, .msPauseBetweenCMDs = 10})
+        Return sFile
+    End Function
+
+    <Fact>
+    Public Sub MediaButtonNetworkCommands_TcpUdpAndHttpReachALocalListener()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim tcp As New TcpListener(IPAddress.Loopback, 19410)
+        tcp.Start()
+        Using udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 19411))
+            Dim http As New HttpListener
+            http.Prefixes.Add("http://127.0.0.1:19412/")
+            http.Start()
+            Try
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.TCP, 19410, {1, 2, 255}))
+                Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
+                WaitFor(Function() acc.IsCompleted)
+                Dim buf(15) As Byte
+                Dim rd As Task(Of Integer) = acc.Result.GetStream().ReadAsync(buf, 0, 16)
+                WaitFor(Function() rd.IsCompleted)
+                Assert.Equal(New Byte() {1, 2, 255}, buf.Take(rd.Result).ToArray)
+
+                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.UDP, 19411, Text.Encoding.ASCII.GetBytes("GO")))
+                Dim ur As Task(Of UdpReceiveResult) = udp.ReceiveAsync()
+                WaitFor(Function() ur.IsCompleted)
+                Assert.Equal("GO", Text.Encoding.ASCII.GetString(ur.Result.Buffer))
+
+                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.HTTP_GET, 0, Text.Encoding.ASCII.GetBytes("http://127.0.0.1:19412/cue?n=7")))
+                Dim ctx As Task(Of HttpListenerContext) = http.GetContextAsync()
+                WaitFor(Function() ctx.IsCompleted)
+                Assert.Equal("/cue?n=7", ctx.Result.Request.RawUrl)
+                ctx.Result.Response.Close()
+            Finally
+                http.Stop()
+                tcp.Stop()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartProcessFile_StartsTheProcess()
+        Dim sMark As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Dim sFile As String = sMark & ".prc"
+        Glob("SerializeXmlData", sFile, New clsStartProcess With {.FilePath = "/bin/touch", .Arguments = sMark})
+        Run(MainWindow(), "StartExternalProcess", sFile)
+        WaitFor(Function() File.Exists(sMark))
+        Assert.True(File.Exists(sMark))
+    End Sub
+
 End Class
