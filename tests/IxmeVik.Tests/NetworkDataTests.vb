@@ -161,4 +161,31 @@ Public Class NetworkDataTests
         Assert.True(File.Exists(sMark))
     End Sub
 
+    <Fact>
+    Public Sub LiveDataUdpSource_FeedsTheConsolePlugInsDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim uc As ucExternalData = CType(Member(ui, "UcExternalData1"), ucExternalData)
+        Dim hWnd As IntPtr = uc.Handle
+        Dim rtd As Object = Glob("glob_RTDSettings")
+        rtd.RTD_Enabled(1) = True
+        rtd.RTD_Connection(1) = "UDP[19420]"
+        rtd.RTD_DLLPath(1) = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll")
+        Run(ui, "InitExternalData")
+        Try
+            ' The plug-in wants its payload wrapped in STX/ETX: the program wraps each datagram.
+            Dim b() As Byte = Text.Encoding.ASCII.GetBytes("12:00,1,3,2")
+            Using udp As New UdpClient()
+                WaitFor(Function()
+                            udp.Send(b, b.Length, "127.0.0.1", 19420)
+                            Thread.Sleep(100)
+                            Return uc.ConsoleDataFields IsNot Nothing AndAlso uc.ConsoleDataFields.Contains("12:00")
+                        End Function)
+            End Using
+            Assert.Equal({"12:00", "1", "3", "2"}, uc.ConsoleDataFields)
+        Finally
+            rtd.RTD_Enabled(1) = False
+            uc.CloseTranslator()
+        End Try
+    End Sub
+
 End Class
