@@ -188,4 +188,26 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RegistryVariable_WrittenUnderItsKey_ReachesTheProgram()
+        Dim w As New ucRegKeyWatcher
+        Dim iReady As Integer = 0
+        AddHandler w.Registry_Data_Ready, Sub() iReady += 1
+        Run(w, "ReadKeysAndPublish")
+        Dim sValue As String = "v" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        ' Another program writes the variable (Mono keeps HKCU in a file store).
+        Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\ObraVia\Launchpad\Variable63")
+            k.SetValue("VBLValue", sValue)
+            k.SetValue("VBLDesc", "Score")
+        End Using
+        Run(w, "ReadKeysAndPublish")
+        Assert.Equal(2, iReady)
+        Assert.Equal(sValue, New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
+
+        ' The external control's set-variable command writes it through the watcher.
+        w.SetVariable("63", "Home 3", "Score")
+        Assert.Equal(3, iReady)
+        Assert.Equal("Home 3", New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
+    End Sub
+
 End Class
