@@ -210,4 +210,67 @@ Public Class NetworkDataTests
         Assert.Equal("Home 3", New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
     End Sub
 
+    ' Starts stats parser #1 from the settings, as the main window does, on a definition that reads the home score.
+    Private Shared Function StartStats(ByVal ui As frmUI, ByVal srcType As ucStatCrew.XMLSrcType, ByVal sSource As String) As ucStatCrew
+        Dim sDef As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".def")
+        Dim def As New clsXPathDataSRC
+        def.XPathVBL = {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Home Score", .VBLXPathSRC = "/game/team[@side='home']", .VBLXPathAttribute = "score"}}
+        Glob("SerializeXmlData", sDef, def)
+        Dim rtd As Object = Glob("glob_RTDSettings")
+        rtd.StatCrewXMLSrcType = srcType
+        rtd.StatCrewXMLPath = sSource
+        rtd.StatCrewXPathDef = sDef
+        rtd.StatCrewRefreshTimeInSeconds = "1"
+        Run(ui, "InitStatCrew")
+        Return CType(Member(ui, "UcStatCrew1"), ucStatCrew)
+    End Function
+
+    Private Shared Function Game(ByVal iScore As Integer) As String
+        Return "<game><team side='home' score='" & iScore.ToString & "'/></game>"
+    End Function
+
+    <Fact>
+    Public Sub StatsFile_ThatChangesOnDisk_ReachesTheDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(sXml, Game(14))
+        Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.MappedDrive, sXml)
+        Try
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("14"))
+            Assert.Equal({"14"}, sc.SnapshotDataFieldValues())
+            File.WriteAllText(sXml, Game(21))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("21"))
+            Assert.Equal({"21"}, sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatsFile_ServedOverHttp_ReachesTheDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim http As New HttpListener
+        http.Prefixes.Add("http://127.0.0.1:19430/")
+        http.Start()
+        Dim served As Task = Task.Run(Sub()
+                                          While http.IsListening
+                                              Try
+                                                  Dim ctx As HttpListenerContext = http.GetContext()
+                                                  Dim b() As Byte = Text.Encoding.UTF8.GetBytes(Game(7))
+                                                  ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                                  ctx.Response.Close()
+                                              Catch ex As Exception
+                                              End Try
+                                          End While
+                                      End Sub)
+        Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.URL, "http://127.0.0.1:19430/stats.xml")
+        Try
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("7"))
+            Assert.Equal({"7"}, sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+            http.Stop()
+        End Try
+    End Sub
+
 End Class
