@@ -273,4 +273,36 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ProgramLog_WritesMarkedLinesToItsFile()
+        Dim sMark As String = Guid.NewGuid.ToString("N")
+        Glob("LOG").AddMSG("fault " & sMark & vbCrLf, True)
+        Glob("LOG").AddMSG("note " & sMark, False)
+        Dim sLog As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ObraVia", "Launchpad", "Log.txt")
+        Dim sText As String = ""
+        WaitFor(Function()
+                    Using fs As New FileStream(sLog, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete)
+                        sText = New StreamReader(fs).ReadToEnd
+                    End Using
+                    Return sText.Contains("note " & sMark)
+                End Function)
+        Assert.Matches("\[ERROR\] .* -> fault " & sMark & "\r\n", sText)
+        Assert.Matches("\[INFO\] .* -> note " & sMark, sText)
+    End Sub
+
+    <Fact>
+    Public Sub EventLogWriter_WritesAnEntryUnderItsSource()
+        Dim sMark As String = Guid.NewGuid.ToString("N")
+        ' Mono keeps no event log unless it is given a local store.
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & Path.Combine(Path.GetTempPath(), "eventlog_" & sMark))
+        Dim entries As List(Of Diagnostics.EventLogEntry)
+        Try
+            GetType(frmUI).Assembly.GetType("IxmeVik.modEventLogWriter").GetMethod("glob_WriteSystemLog").Invoke(Nothing, {"event " & sMark, True})
+            entries = New Diagnostics.EventLog("Application").Entries.Cast(Of Diagnostics.EventLogEntry)().ToList
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
+        End Try
+        Assert.Contains(entries, Function(en) en.Message = "event " & sMark AndAlso en.Source = "ObraVia LaunchPad" AndAlso en.EntryType = Diagnostics.EventLogEntryType.Error)
+    End Sub
+
 End Class
