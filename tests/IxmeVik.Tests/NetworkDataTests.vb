@@ -305,4 +305,51 @@ Public Class NetworkDataTests
         Assert.Contains(entries, Function(en) en.Message = "event " & sMark AndAlso en.Source = "ObraVia LaunchPad" AndAlso en.EntryType = Diagnostics.EventLogEntryType.Error)
     End Sub
 
+    <Fact>
+    Public Sub RemoteButton_PlaysOnAnotherInstanceListeningOnThisMachine()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim sPeerMedia As String = Path.Combine(Path.GetTempPath(), "peer_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sPeerMedia)
+        File.WriteAllBytes(Path.Combine(sPeerMedia, "clip.png"), {0})
+        Dim played As ucExternalCntrl_TCP.clsRemoteClipOption = Nothing
+        Using peer As New ucExternalCntrl_TCP
+            Dim hWnd As IntPtr = peer.Handle
+            AddHandler peer.PlayVideoCommand, Sub(c) played = c
+            peer.MediaDir = sPeerMedia
+            peer.TCPPort = 19402
+            peer.ServerListening = True
+            Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19402"
+            Glob("glob_RemoteServersCollection").Servers = {New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Peer", .ServerIPAddress = "127.0.0.1"}}
+            Dim clients As List(Of clsPersistantTCPClient) = CType(Glob("glob_lstRemoteServerTCPClients"), List(Of clsPersistantTCPClient))
+            clients.Clear()
+            Try
+                Run(ui, "TCPClientList_Create")
+                Run(ui, "TCPClientList_Connect")
+                Dim btn As New clsMediaButton With {.SRC_Type = clsMediaButton.SRCTypes.RemoteClip, .Remote_Command = "PLAY", .Remote_PrimaryIP = "127.0.0.1", .Remote_BackupIP = "",
+                                                   .Remote_SurfaceName = "Zone", .SRC_Path = "clip.png", .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+                Run(ui, "ProcessRemote", btn, False, 0L)
+                WaitFor(Function() played IsNot Nothing)
+            Finally
+                For Each c As clsPersistantTCPClient In clients
+                    c.DisconnectFromServer(False, 2000)
+                Next
+                clients.Clear()
+                peer.ServerListening = False
+            End Try
+        End Using
+        Assert.NotNull(played)
+        Assert.EndsWith("clip.png", played.FilePath)
+        Assert.Equal("Zone", played.sTargetSurfaceName)
+    End Sub
+
+    <Fact>
+    Public Sub RemoteServerThatIsNotThere_ReportsAConnectError()
+        Dim errors As New List(Of String)
+        Dim c As New clsPersistantTCPClient With {.Server_IPAddress = "127.0.0.1", .Server_Port = 19403}
+        AddHandler c.ConnectError, Sub(m) errors.Add(m)
+        c.ConnectToServer(1000)
+        c.DisconnectFromServer(False, 1000)
+        Assert.Single(errors)
+    End Sub
+
 End Class
