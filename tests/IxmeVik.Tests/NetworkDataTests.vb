@@ -1,0 +1,355 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports IxmeVik
+
+' External control, remote buttons, live and stats data, registry variables, media-button network
+' commands, processes and logs, each through the program's own code, with peers on 127.0.0.1.
+Public Class NetworkDataTests
+
+    ' The main window behind the licence check with one surface "Main" (the steps Load runs).
+    Private Shared Function MainWindowWithSurface() As frmUI
+        Dim sDir As String = NewContentDir()
+        Dim con As New cls3DLayoutContainer
+        con.Layouts = {New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}}
+        Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)
+        Dim ui As frmUI = MainWindowWithHandle()
+        Run(ui, "setMediaDir")
+        Glob("Read_OutputSettings")
+        Glob("glob_OutputSettings").NDI_1_Enabled = True
+        Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+        Run(ui, "ReadLayoutToLayoutContainer", "")
+        ' The engine's sign, layers and sections for the layout (as its output set-up does).
+        Run(ui, "INIT_AddSigns_Layers_Sections_FromLayout", con.Layouts(0), CShort(-1), CShort(-1))
+        Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+        Run(ui, "setup_UI")
+        Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+        Using bmp As New Bitmap(2, 2)
+            bmp.Save(Path.Combine(CStr(Glob("MediaDir")).TrimEnd("\"c), "clip.png"), Imaging.ImageFormat.Png)
+        End Using
+        Return ui
+    End Function
+
+    ' The main window with its window handle, as when shown: the servers raise their events through it.
+    Private Shared Function MainWindowWithHandle() As frmUI
+        Dim ui As frmUI = MainWindow()
+        Dim hWnd As IntPtr = ui.Handle
+        ' Mono marshals to the UI thread only from a control whose own handle exists.
+        hWnd = CType(Member(ui, "UcExternalCntrl_TCP1"), Control).Handle
+        hWnd = CType(Member(ui, "UcExternalCntrl_TCP2"), Control).Handle
+        Return ui
+    End Function
+
+    ' Sends one message and returns the reply up to its LF.
+    Private Shared Function Ask(ByVal iPort As Integer, ByVal sMsg As String) As String
+        Using c As New TcpClient("127.0.0.1", iPort)
+            c.ReceiveTimeout = 5000
+            Dim ns As NetworkStream = c.GetStream()
+            Dim b() As Byte = Text.Encoding.ASCII.GetBytes(sMsg)
+            ns.Write(b, 0, b.Length)
+            Dim sb As New Text.StringBuilder
+            Do
+                Dim i As Integer = ns.ReadByte()
+                If i < 0 Then Exit Do
+                sb.Append(ChrW(i))
+                If i = 10 Then Exit Do
+            Loop
+            Return sb.ToString
+        End Using
+    End Function
+
+    Private Shared Sub WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal iSeconds As Integer = 5)
+        Dim t0 As Date = Now
+        While Not cond() AndAlso (Now - t0).TotalSeconds < iSeconds
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub ExternalControlServer_FromTheRemoteTCPPortSetting_AnswersAndPlaysOnThePlayControl()
+        Dim ui As frmUI = MainWindowWithSurface()
+        Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19401"
+        Run(ui, "IntExternalControl")
+        Try
+            Assert.Contains("Main", Ask(19401, "[A]"))
+            Assert.Contains("clip.png", Ask(19401, "[B]"))
+            Assert.Equal("HB-OK" & vbLf, Ask(19401, "heartbeat"))
+            Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+            Dim sPlay As String = New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)
+            Ask(19401, sPlay)
+            WaitFor(Function() Engine().Opened.Any(Function(o) o.FileName.EndsWith("clip.png")))
+            Assert.Contains(Engine().Opened, Function(o) o.FileName.EndsWith("clip.png"))
+        Finally
+            CType(Member(ui, "UcExternalCntrl_TCP1"), ucExternalCntrl_TCP).ServerListening = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExternalControlServer_MalformedFrameAndBareGPIGetAnEmptyReply_SecondServerOnItsFixedPort()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim srv2 As ucExternalCntrl_TCP = CType(Member(ui, "UcExternalCntrl_TCP2"), ucExternalCntrl_TCP)
+        Dim hot As New List(Of String)
+        Dim h As ucExternalCntrl_TCP.SetHotkeyCommandEventHandler = Sub(c) hot.Add(c.Hotkey)
+        AddHandler srv2.SetHotkeyCommand, h
+        Run(ui, "IntExternalControl2")
+        Try
+            ' A frame without its closing bracket, and a GPI line outside a frame, are dropped:
+            ' only the framed commands reach the command table.
+            Assert.Equal(vbLf, Ask(12321, "[0clip.png*Main"))
+            Assert.Equal(vbLf, Ask(12321, "GPI 3"))
+            Assert.Equal("OK" & vbLf, Ask(12321, "[S3]"))
+            WaitFor(Function() hot.Count > 0)
+            Assert.Equal({"3"}, hot)
+        Finally
+            RemoveHandler srv2.SetHotkeyCommand, h
+            srv2.ServerListening = False
+        End Try
+    End Sub
+
+    ' A media button's network command file, as frmCreateExternalCMD saves it.
+    Private Shared Function CommandFile(ByVal proto As clsExternalTcpCmd.ConnectionMethods, ByVal iPort As Integer, ByVal b() As Byte) As String
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".tcp")
+        Glob("SerializeXmlData", sFile, New clsExternalTcpCmd With {.Protocol = proto, .IPAddress = "127.0.0.1", .IPPort = iPort, .Cmd1Bytes = b, .msPauseBetweenCMDs = 10})
+        Return sFile
+    End Function
+
+    <Fact>
+    Public Sub MediaButtonNetworkCommands_TcpUdpAndHttpReachALocalListener()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim tcp As New TcpListener(IPAddress.Loopback, 19410)
+        tcp.Start()
+        Using udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 19411))
+            Dim http As New HttpListener
+            http.Prefixes.Add("http://127.0.0.1:19412/")
+            http.Start()
+            Try
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.TCP, 19410, {1, 2, 255}))
+                Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
+                WaitFor(Function() acc.IsCompleted)
+                Dim buf(15) As Byte
+                Dim rd As Task(Of Integer) = acc.Result.GetStream().ReadAsync(buf, 0, 16)
+                WaitFor(Function() rd.IsCompleted)
+                Assert.Equal(New Byte() {1, 2, 255}, buf.Take(rd.Result).ToArray)
+
+                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.UDP, 19411, Text.Encoding.ASCII.GetBytes("GO")))
+                Dim ur As Task(Of UdpReceiveResult) = udp.ReceiveAsync()
+                WaitFor(Function() ur.IsCompleted)
+                Assert.Equal("GO", Text.Encoding.ASCII.GetString(ur.Result.Buffer))
+
+                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
+                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.HTTP_GET, 0, Text.Encoding.ASCII.GetBytes("http://127.0.0.1:19412/cue?n=7")))
+                Dim ctx As Task(Of HttpListenerContext) = http.GetContextAsync()
+                WaitFor(Function() ctx.IsCompleted)
+                Assert.Equal("/cue?n=7", ctx.Result.Request.RawUrl)
+                ctx.Result.Response.Close()
+            Finally
+                http.Stop()
+                tcp.Stop()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartProcessFile_StartsTheProcess()
+        Dim sMark As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Dim sFile As String = sMark & ".prc"
+        Glob("SerializeXmlData", sFile, New clsStartProcess With {.FilePath = "/bin/touch", .Arguments = sMark})
+        Run(MainWindow(), "StartExternalProcess", sFile)
+        WaitFor(Function() File.Exists(sMark))
+        Assert.True(File.Exists(sMark))
+    End Sub
+
+    <Fact>
+    Public Sub LiveDataUdpSource_FeedsTheConsolePlugInsDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim uc As ucExternalData = CType(Member(ui, "UcExternalData1"), ucExternalData)
+        Dim hWnd As IntPtr = uc.Handle
+        Dim rtd As Object = Glob("glob_RTDSettings")
+        rtd.RTD_Enabled(1) = True
+        rtd.RTD_Connection(1) = "UDP[19420]"
+        rtd.RTD_DLLPath(1) = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll")
+        Run(ui, "InitExternalData")
+        Try
+            ' The plug-in wants its payload wrapped in STX/ETX: the program wraps each datagram.
+            Dim b() As Byte = Text.Encoding.ASCII.GetBytes("12:00,1,3,2")
+            Using udp As New UdpClient()
+                WaitFor(Function()
+                            udp.Send(b, b.Length, "127.0.0.1", 19420)
+                            Thread.Sleep(100)
+                            Return uc.ConsoleDataFields IsNot Nothing AndAlso uc.ConsoleDataFields.Contains("12:00")
+                        End Function)
+            End Using
+            Assert.Equal({"12:00", "1", "3", "2"}, uc.ConsoleDataFields)
+        Finally
+            rtd.RTD_Enabled(1) = False
+            uc.CloseTranslator()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistryVariable_WrittenUnderItsKey_ReachesTheProgram()
+        Dim w As New ucRegKeyWatcher
+        Dim iReady As Integer = 0
+        AddHandler w.Registry_Data_Ready, Sub() iReady += 1
+        Run(w, "ReadKeysAndPublish")
+        Dim sValue As String = "v" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        ' Another program writes the variable (Mono keeps HKCU in a file store).
+        Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\ObraVia\Launchpad\Variable63")
+            k.SetValue("VBLValue", sValue)
+            k.SetValue("VBLDesc", "Score")
+        End Using
+        Run(w, "ReadKeysAndPublish")
+        Assert.Equal(2, iReady)
+        Assert.Equal(sValue, New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
+
+        ' The external control's set-variable command writes it through the watcher.
+        w.SetVariable("63", "Home 3", "Score")
+        Assert.Equal(3, iReady)
+        Assert.Equal("Home 3", New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
+    End Sub
+
+    ' Starts stats parser #1 from the settings, as the main window does, on a definition that reads the home score.
+    Private Shared Function StartStats(ByVal ui As frmUI, ByVal srcType As ucStatCrew.XMLSrcType, ByVal sSource As String) As ucStatCrew
+        Dim sDef As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".def")
+        Dim def As New clsXPathDataSRC
+        def.XPathVBL = {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Home Score", .VBLXPathSRC = "/game/team[@side='home']", .VBLXPathAttribute = "score"}}
+        Glob("SerializeXmlData", sDef, def)
+        Dim rtd As Object = Glob("glob_RTDSettings")
+        rtd.StatCrewXMLSrcType = srcType
+        rtd.StatCrewXMLPath = sSource
+        rtd.StatCrewXPathDef = sDef
+        rtd.StatCrewRefreshTimeInSeconds = "1"
+        Run(ui, "InitStatCrew")
+        Return CType(Member(ui, "UcStatCrew1"), ucStatCrew)
+    End Function
+
+    Private Shared Function Game(ByVal iScore As Integer) As String
+        Return "<game><team side='home' score='" & iScore.ToString & "'/></game>"
+    End Function
+
+    <Fact>
+    Public Sub StatsFile_ThatChangesOnDisk_ReachesTheDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(sXml, Game(14))
+        Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.MappedDrive, sXml)
+        Try
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("14"))
+            Assert.Equal({"14"}, sc.SnapshotDataFieldValues())
+            File.WriteAllText(sXml, Game(21))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("21"))
+            Assert.Equal({"21"}, sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatsFile_ServedOverHttp_ReachesTheDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim http As New HttpListener
+        http.Prefixes.Add("http://127.0.0.1:19430/")
+        http.Start()
+        Dim served As Task = Task.Run(Sub()
+                                          While http.IsListening
+                                              Try
+                                                  Dim ctx As HttpListenerContext = http.GetContext()
+                                                  Dim b() As Byte = Text.Encoding.UTF8.GetBytes(Game(7))
+                                                  ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                                  ctx.Response.Close()
+                                              Catch ex As Exception
+                                              End Try
+                                          End While
+                                      End Sub)
+        Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.URL, "http://127.0.0.1:19430/stats.xml")
+        Try
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("7"))
+            Assert.Equal({"7"}, sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+            http.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProgramLog_WritesMarkedLinesToItsFile()
+        Dim sMark As String = Guid.NewGuid.ToString("N")
+        Glob("LOG").AddMSG("fault " & sMark & vbCrLf, True)
+        Glob("LOG").AddMSG("note " & sMark, False)
+        Dim sLog As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ObraVia", "Launchpad", "Log.txt")
+        Dim sText As String = ""
+        WaitFor(Function()
+                    Using fs As New FileStream(sLog, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete)
+                        sText = New StreamReader(fs).ReadToEnd
+                    End Using
+                    Return sText.Contains("note " & sMark)
+                End Function)
+        Assert.Matches("\[ERROR\] .* -> fault " & sMark & "\r\n", sText)
+        Assert.Matches("\[INFO\] .* -> note " & sMark, sText)
+    End Sub
+
+    <Fact>
+    Public Sub EventLogWriter_WritesAnEntryUnderItsSource()
+        Dim sMark As String = Guid.NewGuid.ToString("N")
+        ' Mono keeps no event log unless it is given a local store.
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & Path.Combine(Path.GetTempPath(), "eventlog_" & sMark))
+        Dim entries As List(Of Diagnostics.EventLogEntry)
+        Try
+            GetType(frmUI).Assembly.GetType("IxmeVik.modEventLogWriter").GetMethod("glob_WriteSystemLog").Invoke(Nothing, {"event " & sMark, True})
+            entries = New Diagnostics.EventLog("Application").Entries.Cast(Of Diagnostics.EventLogEntry)().ToList
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
+        End Try
+        Assert.Contains(entries, Function(en) en.Message = "event " & sMark AndAlso en.Source = "ObraVia LaunchPad" AndAlso en.EntryType = Diagnostics.EventLogEntryType.Error)
+    End Sub
+
+    <Fact>
+    Public Sub RemoteButton_PlaysOnAnotherInstanceListeningOnThisMachine()
+        Dim ui As frmUI = MainWindowWithHandle()
+        Dim sPeerMedia As String = Path.Combine(Path.GetTempPath(), "peer_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sPeerMedia)
+        File.WriteAllBytes(Path.Combine(sPeerMedia, "clip.png"), {0})
+        Dim played As ucExternalCntrl_TCP.clsRemoteClipOption = Nothing
+        Using peer As New ucExternalCntrl_TCP
+            Dim hWnd As IntPtr = peer.Handle
+            AddHandler peer.PlayVideoCommand, Sub(c) played = c
+            peer.MediaDir = sPeerMedia
+            peer.TCPPort = 19402
+            peer.ServerListening = True
+            Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19402"
+            Glob("glob_RemoteServersCollection").Servers = {New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Peer", .ServerIPAddress = "127.0.0.1"}}
+            Dim clients As List(Of clsPersistantTCPClient) = CType(Glob("glob_lstRemoteServerTCPClients"), List(Of clsPersistantTCPClient))
+            clients.Clear()
+            Try
+                Run(ui, "TCPClientList_Create")
+                Run(ui, "TCPClientList_Connect")
+                Dim btn As New clsMediaButton With {.SRC_Type = clsMediaButton.SRCTypes.RemoteClip, .Remote_Command = "PLAY", .Remote_PrimaryIP = "127.0.0.1", .Remote_BackupIP = "",
+                                                   .Remote_SurfaceName = "Zone", .SRC_Path = "clip.png", .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+                Run(ui, "ProcessRemote", btn, False, 0L)
+                WaitFor(Function() played IsNot Nothing)
+            Finally
+                For Each c As clsPersistantTCPClient In clients
+                    c.DisconnectFromServer(False, 2000)
+                Next
+                clients.Clear()
+                peer.ServerListening = False
+            End Try
+        End Using
+        Assert.NotNull(played)
+        Assert.EndsWith("clip.png", played.FilePath)
+        Assert.Equal("Zone", played.sTargetSurfaceName)
+    End Sub
+
+    <Fact>
+    Public Sub RemoteServerThatIsNotThere_ReportsAConnectError()
+        Dim errors As New List(Of String)
+        Dim c As New clsPersistantTCPClient With {.Server_IPAddress = "127.0.0.1", .Server_Port = 19403}
+        AddHandler c.ConnectError, Sub(m) errors.Add(m)
+        c.ConnectToServer(1000)
+        c.DisconnectFromServer(False, 1000)
+        Assert.Single(errors)
+    End Sub
+
+End Class
