@@ -20,6 +20,7 @@ Public Class NetworkClientTests
     End Sub
     Private Shared Function Pumped(Of T)(tk As Task(Of T)) As T
         Pump(tk)
+        Assert.True(tk.IsCompleted)
         Return tk.Result
     End Function
 
@@ -36,6 +37,8 @@ Public Class NetworkClientTests
 
         Dim played As ucExternalCntrl_TCP.clsRemoteClipOption = Nothing
         Dim stopped As ucExternalCntrl_TCP.clsRemoteClipOption = Nothing
+        ' Replies come back through this thread's messages, as on the program's one UI thread.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Using server As New ucExternalCntrl_TCP
             Dim h As IntPtr = server.Handle
             AddHandler server.PlayVideoCommand, Sub(c) played = c
