@@ -932,9 +932,9 @@ noaddthis:
 
         For Each p In PlayItems
             If p Is Nothing Then Exit Sub
-            ' Only paths containing ":\" count as absolute. Others are resolved under MediaDir by
+            ' Only rooted paths count as absolute. Others are resolved under MediaDir by
             ' playlist type, so "intro.wav" in an audio playlist becomes MediaDir\Audio\intro.wav.
-            If Not p.SrcPath.Contains(":\") Then
+            If Not IO.Path.IsPathRooted(p.SrcPath) Then
                 ' no drive letter So assume it is in the media dir
                 ' But must look at type
                 Dim strTemp As String = p.SrcPath.Trim

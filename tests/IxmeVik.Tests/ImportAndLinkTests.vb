@@ -1,0 +1,74 @@
+Imports IxmeVik
+
+' Importing media onto buttons, buttons from existing media and linked buttons, from the main
+' window's own handlers behind the licence check.
+Public Class ImportAndLinkTests
+
+    ' The main window behind the licence check with one surface "Main" on NDI 1 (a sign in the
+    ' engine stand-in), brought up as PlayingTests does.
+    Private Shared Function Up() As frmUI
+        Dim ui As frmUI = MainWindow()
+        If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 OrElse Engine().Signs.Count = 0 Then
+            Dim sDir As String = NewContentDir()
+            Dim con As New cls3DLayoutContainer
+            con.Layouts = {New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}}
+            Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)
+            Run(ui, "setMediaDir")
+            Run(ui, "BuildSubFolders", Glob("MediaDir"))
+            Glob("Read_OutputSettings")
+            Glob("glob_OutputSettings").NDI_1_Enabled = True
+            Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+            Run(ui, "ReadLayoutToLayoutContainer", "")
+            Run(ui, "SetupOutputForEachLayout")
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+            Run(ui, "setup_UI")
+            Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+            Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+        End If
+        Run(ui, "InstanceCLSButtons")
+        Return ui
+    End Function
+
+    Private Shared Sub SelectButton(ByVal ui As frmUI, ByVal i As Integer)
+        GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, i)
+    End Sub
+
+    ' Two image buttons on the surface, gathered into a new video playlist through the editor:
+    ' the playlist file keeps both full paths and the button now holds the playlist.
+    <Fact>
+    Public Sub VideoPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sPics As New List(Of String)
+        For Each i As Integer In {21, 22}
+            Dim sPic As String = ButtonPageTests.BlankImage("pl" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
+            sPics.Add(sPic)
+        Next
+        SelectButton(ui, 23)
+        Dim sName As String = "pl" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsCreateVidImgPlaylist_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmPlayListEdit Then
+                    Dim dgv As DataGridView = CType(Member(f, "dgv_Avail"), DataGridView)
+                    dgv.SelectAll()
+                    CType(Member(f, "btnAdd"), Button).PerformClick()
+                    CType(Member(f, "btnSave"), Button).PerformClick()
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                Else
+                    ButtonPageTests.TypeAndOK(f, sName)
+                End If
+            End Sub)
+
+        Assert.Contains("frmPlayListEdit", seen)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(23)
+        Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, b.SRC_Type)
+        Dim args As Object() = {b.SRC_Path, New clsPlayFile2XML}
+        Assert.True(CBool(tGlob.GetMethod("DeSerializeXmlData").MakeGenericMethod(GetType(clsPlayFile2XML)).Invoke(Nothing, args)))
+        Dim items As clsPlayFile2XML.PlayListItem() = CType(args(1), clsPlayFile2XML).arPlayListItems
+        Assert.Equal(sPics.OrderBy(Function(x) x).ToArray, items.Select(Function(x) x.SrcPath).OrderBy(Function(x) x).ToArray)
+        Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
+    End Sub
+
+End Class
