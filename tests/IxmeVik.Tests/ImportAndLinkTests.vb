@@ -71,4 +71,61 @@ Public Class ImportAndLinkTests
         Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
     End Sub
 
+    ' An image already in the content folder (with its thumbnail) picked in the existing-media
+    ' browser lands on the first free button from the selected one.
+    <Fact>
+    Public Sub ExistingImage_PickedAndDone_IsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "ex" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim sPic As String = ButtonPageTests.BlankImage(sName & ".png")
+        ' Its thumbnail, where the browser looks for it.
+        ButtonPageTests.BlankImage("Thumbs/" & sName & ".jpg")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 24}, False)
+        SelectButton(ui, 24)
+        Dim bPicked As Boolean = False
+        ButtonPageTests.Answered(Sub() Run(ui, "tsExistImage_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmExistingItems AndAlso Not bPicked Then
+                    bPicked = True
+                    Dim pb As clsExtItmPicBox = ButtonPageTests.AllControls(f).OfType(Of clsExtItmPicBox).First(Function(x) x._SRCFileName = sName)
+                    Run(f, "IMG_Click", pb, EventArgs.Empty)
+                    ' Clicked after this answer returns: Done asks for the surface (with one surface the
+                    ' choice makes itself).
+                    f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnDone"), Button).PerformClick))
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                ElseIf ButtonPageTests.Page().MediaButtons(24).SRC_Type <> clsMediaButton.SRCTypes.None Then
+                    f.Close()
+                End If
+            End Sub)
+
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(24)
+        Assert.Equal(clsMediaButton.SRCTypes.Image, b.SRC_Type)
+        Assert.Equal(sPic, Path.Combine(Path.GetDirectoryName(sPic), Path.GetFileName(b.SRC_Path.Replace("\", "/"))))
+        Assert.Equal("MAIN", b.VideoDestination)
+    End Sub
+
+    ' An audio clip in the content folder's Audio folder, picked in the audio list.
+    <Fact>
+    Public Sub ExistingAudio_PickedInTheList_IsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "au" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".wav"
+        Dim sWav As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Audio", sName)
+        File.WriteAllBytes(sWav, New Byte(63) {})
+        SelectButton(ui, 25)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsExistAudio_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+                dgv.CurrentCell = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ColFile").Value) = sName).Cells(0)
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"diaExistTmpAudio"}, seen.ToArray)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(25)
+        Assert.Equal(clsMediaButton.SRCTypes.Audio, b.SRC_Type)
+        Assert.Equal(sWav, b.SRC_Path.Replace("\", "/"))
+        Assert.Equal("AUDIO", b.VideoDestination)
+    End Sub
+
 End Class
