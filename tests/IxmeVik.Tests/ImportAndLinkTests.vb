@@ -128,4 +128,40 @@ Public Class ImportAndLinkTests
         Assert.Equal("AUDIO", b.VideoDestination)
     End Sub
 
+    ' A linked button made from its menu item, an image button added to it through the link
+    ' list, then the link's properties: the image is listed and the hot key set is kept.
+    <Fact>
+    Public Sub LinkedButton_ItemAddedThroughTheList_IsListedInItsProperties()
+        Dim ui As frmUI = Up()
+        Dim sLink As String = "ln" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        SelectButton(ui, 26)
+        ButtonPageTests.Answered(Sub() Run(ui, "CreateLinkedItemsToolStripMenuItem_Click", Nothing, EventArgs.Empty), Sub(f) ButtonPageTests.TypeAndOK(f, sLink))
+        Assert.Equal(clsMediaButton.SRCTypes.Linked, ButtonPageTests.Page().MediaButtons(26).SRC_Type)
+
+        Dim sPic As String = ButtonPageTests.BlankImage(sLink & ".png")
+        Dim img As New clsMediaButton With {.ButtonItemNumber = 27, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN", .ButtonGUID = Guid.NewGuid.ToString}
+        Glob("glob_ButtonAvailable", img, False)
+        SelectButton(ui, 27)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "AddToLinkButtonToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+                dgv.CurrentCell = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = sLink & ".lnk").Cells(0)
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({"diaLinkedItems"}, seen.ToArray)
+        Assert.Equal({img.ButtonGUID}, ButtonPageTests.Page().MediaButtons(26).LinkedGUIDList.ToArray)
+
+        SelectButton(ui, 26)
+        Dim listed As New List(Of String)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsEditLinkProp_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                listed.AddRange(CType(Member(f, "lvLinkedItems"), ListView).Items.Cast(Of ListViewItem).Select(Function(x) x.SubItems(4).Text))
+                Dim cbx As ComboBox = CType(Member(f, "cbox_HotKeyValue"), ComboBox)
+                cbx.SelectedIndex = cbx.FindStringExact("W")
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({img.ButtonGUID}, listed.ToArray)
+        Assert.Equal("W", ButtonPageTests.Page().MediaButtons(26).HotKeyChar)
+    End Sub
+
 End Class
