@@ -1,0 +1,167 @@
+Imports IxmeVik
+
+' Importing media onto buttons, buttons from existing media and linked buttons, from the main
+' window's own handlers behind the licence check.
+Public Class ImportAndLinkTests
+
+    ' The main window behind the licence check with one surface "Main" on NDI 1 (a sign in the
+    ' engine stand-in), brought up as PlayingTests does.
+    Private Shared Function Up() As frmUI
+        Dim ui As frmUI = MainWindow()
+        If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 OrElse Engine().Signs.Count = 0 Then
+            Dim sDir As String = NewContentDir()
+            Dim con As New cls3DLayoutContainer
+            con.Layouts = {New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}}
+            Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)
+            Run(ui, "setMediaDir")
+            Run(ui, "BuildSubFolders", Glob("MediaDir"))
+            Glob("Read_OutputSettings")
+            Glob("glob_OutputSettings").NDI_1_Enabled = True
+            Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+            Run(ui, "ReadLayoutToLayoutContainer", "")
+            Run(ui, "SetupOutputForEachLayout")
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+            Run(ui, "setup_UI")
+            Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+            Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+        End If
+        Run(ui, "InstanceCLSButtons")
+        Return ui
+    End Function
+
+    Private Shared Sub SelectButton(ByVal ui As frmUI, ByVal i As Integer)
+        GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, i)
+    End Sub
+
+    ' Two image buttons on the surface, gathered into a new video playlist through the editor:
+    ' the playlist file keeps both full paths and the button now holds the playlist.
+    <Fact>
+    Public Sub VideoPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sPics As New List(Of String)
+        For Each i As Integer In {21, 22}
+            Dim sPic As String = ButtonPageTests.BlankImage("pl" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
+            sPics.Add(sPic)
+        Next
+        SelectButton(ui, 23)
+        Dim sName As String = "pl" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsCreateVidImgPlaylist_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmPlayListEdit Then
+                    Dim dgv As DataGridView = CType(Member(f, "dgv_Avail"), DataGridView)
+                    dgv.SelectAll()
+                    CType(Member(f, "btnAdd"), Button).PerformClick()
+                    CType(Member(f, "btnSave"), Button).PerformClick()
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                Else
+                    ButtonPageTests.TypeAndOK(f, sName)
+                End If
+            End Sub)
+
+        Assert.Contains("frmPlayListEdit", seen)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(23)
+        Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, b.SRC_Type)
+        Dim args As Object() = {b.SRC_Path, New clsPlayFile2XML}
+        Assert.True(CBool(tGlob.GetMethod("DeSerializeXmlData").MakeGenericMethod(GetType(clsPlayFile2XML)).Invoke(Nothing, args)))
+        Dim items As clsPlayFile2XML.PlayListItem() = CType(args(1), clsPlayFile2XML).arPlayListItems
+        Assert.Equal(sPics.OrderBy(Function(x) x).ToArray, items.Select(Function(x) x.SrcPath).OrderBy(Function(x) x).ToArray)
+        Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
+    End Sub
+
+    ' An image already in the content folder (with its thumbnail) picked in the existing-media
+    ' browser lands on the first free button from the selected one.
+    <Fact>
+    Public Sub ExistingImage_PickedAndDone_IsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "ex" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim sPic As String = ButtonPageTests.BlankImage(sName & ".png")
+        ' Its thumbnail, where the browser looks for it.
+        ButtonPageTests.BlankImage("Thumbs/" & sName & ".jpg")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 24}, False)
+        SelectButton(ui, 24)
+        Dim bPicked As Boolean = False
+        ButtonPageTests.Answered(Sub() Run(ui, "tsExistImage_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmExistingItems AndAlso Not bPicked Then
+                    bPicked = True
+                    Dim pb As clsExtItmPicBox = ButtonPageTests.AllControls(f).OfType(Of clsExtItmPicBox).First(Function(x) x._SRCFileName = sName)
+                    Run(f, "IMG_Click", pb, EventArgs.Empty)
+                    ' Clicked after this answer returns: Done asks for the surface (with one surface the
+                    ' choice makes itself).
+                    f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnDone"), Button).PerformClick))
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                ElseIf ButtonPageTests.Page().MediaButtons(24).SRC_Type <> clsMediaButton.SRCTypes.None Then
+                    f.Close()
+                End If
+            End Sub)
+
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(24)
+        Assert.Equal(clsMediaButton.SRCTypes.Image, b.SRC_Type)
+        Assert.Equal(sPic, Path.Combine(Path.GetDirectoryName(sPic), Path.GetFileName(b.SRC_Path.Replace("\", "/"))))
+        Assert.Equal("MAIN", b.VideoDestination)
+    End Sub
+
+    ' An audio clip in the content folder's Audio folder, picked in the audio list.
+    <Fact>
+    Public Sub ExistingAudio_PickedInTheList_IsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "au" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".wav"
+        Dim sWav As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Audio", sName)
+        File.WriteAllBytes(sWav, New Byte(63) {})
+        SelectButton(ui, 25)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsExistAudio_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+                dgv.CurrentCell = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ColFile").Value) = sName).Cells(0)
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"diaExistTmpAudio"}, seen.ToArray)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(25)
+        Assert.Equal(clsMediaButton.SRCTypes.Audio, b.SRC_Type)
+        Assert.Equal(sWav, b.SRC_Path.Replace("\", "/"))
+        Assert.Equal("AUDIO", b.VideoDestination)
+    End Sub
+
+    ' A linked button made from its menu item, an image button added to it through the link
+    ' list, then the link's properties: the image is listed and the hot key set is kept.
+    <Fact>
+    Public Sub LinkedButton_ItemAddedThroughTheList_IsListedInItsProperties()
+        Dim ui As frmUI = Up()
+        Dim sLink As String = "ln" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        SelectButton(ui, 26)
+        ButtonPageTests.Answered(Sub() Run(ui, "CreateLinkedItemsToolStripMenuItem_Click", Nothing, EventArgs.Empty), Sub(f) ButtonPageTests.TypeAndOK(f, sLink))
+        Assert.Equal(clsMediaButton.SRCTypes.Linked, ButtonPageTests.Page().MediaButtons(26).SRC_Type)
+
+        Dim sPic As String = ButtonPageTests.BlankImage(sLink & ".png")
+        Dim img As New clsMediaButton With {.ButtonItemNumber = 27, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN", .ButtonGUID = Guid.NewGuid.ToString}
+        Glob("glob_ButtonAvailable", img, False)
+        SelectButton(ui, 27)
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "AddToLinkButtonToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                Dim dgv As DataGridView = CType(Member(f, "dgvFileList"), DataGridView)
+                dgv.CurrentCell = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = sLink & ".lnk").Cells(0)
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({"diaLinkedItems"}, seen.ToArray)
+        Assert.Equal({img.ButtonGUID}, ButtonPageTests.Page().MediaButtons(26).LinkedGUIDList.ToArray)
+
+        SelectButton(ui, 26)
+        Dim listed As New List(Of String)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsEditLinkProp_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                listed.AddRange(CType(Member(f, "lvLinkedItems"), ListView).Items.Cast(Of ListViewItem).Select(Function(x) x.SubItems(4).Text))
+                Dim cbx As ComboBox = CType(Member(f, "cbox_HotKeyValue"), ComboBox)
+                cbx.SelectedIndex = cbx.FindStringExact("W")
+                CType(Member(f, "OK_Button"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({img.ButtonGUID}, listed.ToArray)
+        Assert.Equal("W", ButtonPageTests.Page().MediaButtons(26).HotKeyChar)
+    End Sub
+
+End Class
