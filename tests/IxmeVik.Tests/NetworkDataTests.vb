@@ -19,7 +19,9 @@ Public Class NetworkDataTests
         Glob("glob_OutputSettings").NDI_1_Enabled = True
         Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
         Run(ui, "ReadLayoutToLayoutContainer", "")
-        ' The engine's sign, layers and sections for the layout (as its output set-up does).
+        ' The engine's sign, layers and sections for the layout (as its output set-up does), on a
+        ' fresh engine: the play control plays on sign 0.
+        Engine().Signs.Clear()
         Run(ui, "INIT_AddSigns_Layers_Sections_FromLayout", con.Layouts(0), CShort(-1), CShort(-1))
         Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
         Run(ui, "setup_UI")
@@ -221,8 +223,10 @@ Public Class NetworkDataTests
         rtd.StatCrewXMLPath = sSource
         rtd.StatCrewXPathDef = sDef
         rtd.StatCrewRefreshTimeInSeconds = "1"
+        Dim sc As ucStatCrew = CType(Member(ui, "UcStatCrew1"), ucStatCrew)
+        sc.LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
         Run(ui, "InitStatCrew")
-        Return CType(Member(ui, "UcStatCrew1"), ucStatCrew)
+        Return sc
     End Function
 
     Private Shared Function Game(ByVal iScore As Integer) As String
@@ -239,7 +243,8 @@ Public Class NetworkDataTests
             WaitFor(Function() sc.SnapshotDataFieldValues().Contains("14"))
             Assert.Equal({"14"}, sc.SnapshotDataFieldValues())
             File.WriteAllText(sXml, Game(21))
-            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("21"))
+            File.SetLastWriteTime(sXml, Now.AddSeconds(2))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("21"), 10)
             Assert.Equal({"21"}, sc.SnapshotDataFieldValues())
         Finally
             sc.StopTimer()
