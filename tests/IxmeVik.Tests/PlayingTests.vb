@@ -9,9 +9,11 @@ Public Class PlayingTests
 
     ' The main window behind the licence check with one surface "Main" on NDI 1, brought up as
     ' MainWindowTests does, and a new clip file (the engine stand-in only checks that it is there).
+    ' Where the window is up but its surface has no layers in the engine (NDI 1 was off), the
+    ' engine starts afresh and the outputs are set up again with NDI 1 on.
     Private Function UpWithClip(ByRef sClip As String, Optional ByVal sExt As String = ".mp4") As frmUI
         Dim ui As frmUI = MainWindow()
-        If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 OrElse Engine().Signs.Count = 0 Then
+        If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 Then
             Dim sDir As String = NewContentDir()
             Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
             Dim con As New cls3DLayoutContainer
@@ -29,6 +31,11 @@ Public Class PlayingTests
             Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
             Run(ui, "Setup_4_AddUCMediaBtns_NEW")
             Run(ui, "InstanceCLSButtons")
+        ElseIf Engine().Signs.Count = 0 OrElse Engine().Signs(0).Layers.Count <= FG Then
+            Engine().Signs.Clear()
+            Glob("glob_OutputSettings").NDI_1_Enabled = True
+            Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
+            Run(ui, "SetupOutputForEachLayout")
         End If
         sClip = Path.Combine(Path.GetTempPath(), "ixmevik_" & Guid.NewGuid.ToString("N") & sExt)
         File.WriteAllBytes(sClip, New Byte(15) {})
@@ -75,7 +82,9 @@ Public Class PlayingTests
         Glob("glob_ProgramSettings").HotkeysRequireCNTRL = False
         Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.F5))
 
-        Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
+        Assert.Null(FGClip())
+        Run(ui.ucPlayCntrl(0), "tmr_FG_ClipProperties_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal("", Member(ui.ucPlayCntrl(0), "_ForegroundRunningName"))
     End Sub
 
     <Fact>
