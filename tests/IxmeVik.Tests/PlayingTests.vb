@@ -10,7 +10,7 @@ Public Class PlayingTests
     ' The main window behind the licence check with one surface "Main" on NDI 1, brought up as
     ' MainWindowTests does, and a new clip file (the engine stand-in only checks that it is there).
     ' Where the window is up but its surface has no layers in the engine (NDI 1 was off), the
-    ' engine starts afresh and the outputs are set up again with NDI 1 on.
+    ' engine starts afresh and the outputs and displays are set up again with NDI 1 on.
     Private Function UpWithClip(ByRef sClip As String, Optional ByVal sExt As String = ".mp4") As frmUI
         Dim ui As frmUI = MainWindow()
         If ui.ucPlayCntrl Is Nothing OrElse ui.ucPlayCntrl.Length = 0 Then
@@ -31,11 +31,12 @@ Public Class PlayingTests
             Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
             Run(ui, "Setup_4_AddUCMediaBtns_NEW")
             Run(ui, "InstanceCLSButtons")
-        ElseIf Engine().Signs.Count = 0 OrElse Engine().Signs(0).Layers.Count <= FG Then
+        ElseIf Engine().Signs.Count = 0 OrElse Engine().Signs(0).Layers.Count <= FG OrElse CInt(Glob("glob_GetDisplayIndexFromName", "Main")) < 0 Then
             Engine().Signs.Clear()
             Glob("glob_OutputSettings").NDI_1_Enabled = True
             Glob("glob_OutputSettings").NDI_1_CurrentFormat = 0
             Run(ui, "SetupOutputForEachLayout")
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
         End If
         sClip = Path.Combine(Path.GetTempPath(), "ixmevik_" & Guid.NewGuid.ToString("N") & sExt)
         File.WriteAllBytes(sClip, New Byte(15) {})
