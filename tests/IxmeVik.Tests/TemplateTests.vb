@@ -448,4 +448,45 @@ Public Class TemplateTests
         Assert.Equal(CByte(200), Engine().Signs(0).ColorMask(0))
     End Sub
 
+    <Fact>
+    Public Sub ButtonSubscribedToADataEvent_PlaysItsTemplateWhenTheEventComes()
+        Dim ui As frmUI = UpWithOneChannel()
+        DataSource1()
+        Feed("12:00,1,3,2")
+        Dim sName As String = "sub" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim sTpl As String = Glob("MediaDir").ToString.Replace("\", "/") & sName & ".tmp"
+        Dim tpl As New clsGFXTemplate
+        tpl.GfxElements = {New clsGFXElement With {.GraphicObjName = "t", .GraphicObjText = "GOAL", .GraphicObjType = clsGFXElement.ObjTypes.TextObj,
+                                                   .GraphicObjFont = New clsGFXElement.clsFont With {.FontFamilyName = "Times New Roman", .FontSize = 14},
+                                                   .GraphicObjRectangle = New Rectangle(10, 10, 200, 50), .GraphicObjLocation = New Point(10, 10)}}
+        Assert.True(CBool(Glob("SerializeXmlData", sTpl, tpl)))
+        Dim btn As clsMediaButton = Glob("glob_ButtonPage").MediaButtons(3)
+        btn.SRC_Type = clsMediaButton.SRCTypes.Template : btn.SRC_Path = sTpl : btn.VideoDestination = "MAIN" : btn.ShowOnBackgroundLayer = False
+        SetField(ui, "iSelectedButtonTagNumber", 3)
+        Dim tmr As Timer = AnswerDialogs(
+            Sub(f)
+                If TypeOf f Is diaRTDSubscribe Then
+                    Member(f, "cbox_Data1").SelectedItem = "Home Score Change"
+                    Run(f, "OK_Button_Click", Nothing, EventArgs.Empty)
+                Else
+                    Answer(f, "")
+                End If
+            End Sub)
+        Try
+            Run(ui, "tsAddSubscription_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Assert.Equal("Home Score Change", Glob("glob_ButtonPage").MediaButtons(3).RTD1_Subscription)
+
+        ' (the main window is not shown here: its handle is made, as showing it would, for the posted events)
+        Assert.NotEqual(IntPtr.Zero, Member(ui, "UcExternalData1").Handle)
+        Feed("12:00,1,4,2") ' the home team scores
+        Dim t0 As Date = Now
+        While Member(ui.ucPlayCntrl(0), "_ForegroundGfxTemplate")?.TemplateName <> sName AndAlso Now < t0.AddSeconds(5)
+            Application.DoEvents()
+        End While
+        Assert.Equal(sName, Member(ui.ucPlayCntrl(0), "_ForegroundGfxTemplate")?.TemplateName)
+    End Sub
+
 End Class
