@@ -177,6 +177,7 @@ Public Class TemplateTests
             End While
             Assert.Equal("__BITMAP__", bug.Current?.FileName)
             Assert.Equal(sName, CType(Member(ui.ucPlayCntrl(0), "_ForegroundGfxTemplate"), clsGFXTemplate).TemplateName)
+            ui.ucPlayCntrl(0).Hide_FGBug(True)
         Finally
             tmr.Stop()
         End Try
@@ -487,6 +488,10 @@ Public Class TemplateTests
             Application.DoEvents()
         End While
         Assert.Equal(sName, Member(ui.ucPlayCntrl(0), "_ForegroundGfxTemplate")?.TemplateName)
+        ' Back as the other tests find it: the bug off air, no subscription, no window handle.
+        ui.ucPlayCntrl(0).Hide_FGBug(True)
+        Glob("glob_ButtonPage").MediaButtons(3).RTD1_Subscription = ""
+        Run(ui, "DestroyHandle")
     End Sub
 
 End Class
