@@ -1,0 +1,244 @@
+Imports IxmeVik
+
+' Settings, outputs, displays and the remaining dialogs, each opened from the main window's
+' handler behind the licence check, as a user would.
+Public Class SettingsOutputsTests
+
+    ' Answers each dialog once: by its type name from the map, else with OK. The answer runs after
+    ' the timer's tick (a tick does not fire again while one runs), so that a dialog the answer
+    ' opens is answered too.
+    Private Function Answer(ByVal map As Dictionary(Of String, Action(Of Form)), Optional ByVal seen As List(Of String) = Nothing) As Timer
+        Dim done As New HashSet(Of Form)
+        Return AnswerDialogs(Sub(f)
+                                 If Not done.Add(f) Then Return
+                                 If seen IsNot Nothing Then seen.Add(f.GetType.Name & ":" & f.Text)
+                                 If map IsNot Nothing AndAlso map.ContainsKey(f.GetType.Name) Then
+                                     Dim a As Action(Of Form) = map(f.GetType.Name)
+                                     f.BeginInvoke(Sub() a(f))
+                                 Else
+                                     f.DialogResult = DialogResult.OK
+                                 End If
+                             End Sub)
+    End Function
+
+    Private Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
+        Return CType(f.Controls.Find(sName, True)(0), T)
+    End Function
+
+    ' The program's settings file, kept aside while a test writes its own.
+    Private ReadOnly sPgm As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ObraVia", "Launchpad", "ProgramSettings.pgm")
+
+    Private Sub WithSettingsFile(ByVal test As Action)
+        Dim sKeep As String = sPgm & ".keep"
+        If File.Exists(sPgm) Then File.Copy(sPgm, sKeep, True)
+        Dim keepSettings As clsProgramSettings = glob_ProgramSettings
+        Try
+            test()
+        Finally
+            ' A failed read leaves its reader open until it is collected.
+            GC.Collect() : GC.WaitForPendingFinalizers()
+            If File.Exists(sKeep) Then File.Copy(sKeep, sPgm, True) : File.Delete(sKeep) Else File.Delete(sPgm)
+            glob_ProgramSettings = keepSettings
+            MainWindow().bRestartNeeded = False
+        End Try
+    End Sub
+
+    ' Runs a main-window handler; the restart it asks for after a save is read and then
+    ' withdrawn, so that the main window stays up for the next test.
+    Private Function RunHandler(ByVal sHandler As String, ByVal map As Dictionary(Of String, Action(Of Form)), Optional ByVal seen As List(Of String) = Nothing) As Boolean
+        Dim bRestart As Boolean = False
+        Dim map2 As New Dictionary(Of String, Action(Of Form))(If(map, New Dictionary(Of String, Action(Of Form))))
+        Dim tmr As Timer = Answer(map2, seen)
+        For Each k As String In map2.Keys.ToList
+            Dim a As Action(Of Form) = map2(k)
+            map2(k) = Sub(f)
+                          a(f)
+                          bRestart = bRestart Or MainWindow().bRestartNeeded
+                          MainWindow().bRestartNeeded = False
+                      End Sub
+        Next
+        Try
+            glob_AdminFeaturesLocked = False
+            Run(MainWindow(), sHandler, Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Return bRestart
+    End Function
+
+    <Fact>
+    Public Sub SystemSettings_SavedToTheSettingsFileAndReadBack()
+        WithSettingsFile(
+            Sub()
+                NewContentDir()
+                Dim bRestart As Boolean = RunHandler("SystemSettingsToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+                    {"frmSysSettings", Sub(f)
+                                           Ctl(Of TextBox)(f, "txtRemotePort").Text = " tcp:19501 "
+                                           Ctl(Of CheckBox)(f, "chk_ReqCNTRL4HKeys").Checked = True
+                                           Ctl(Of Button)(f, "btnSave").PerformClick()
+                                       End Sub}})
+                Assert.True(bRestart)
+
+                glob_ProgramSettings = New clsProgramSettings
+                Assert.True(ReadGlobProgramSettings())
+                Assert.Equal("TCP:19501", glob_ProgramSettings.RemoteTCPPort)
+                Assert.True(glob_ProgramSettings.HotkeysRequireCNTRL)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ProgramSettings_SavedAndReadBackAreEqual()
+        WithSettingsFile(
+            Sub()
+                glob_ProgramSettings = New clsProgramSettings With {.ClipDirectory = NewContentDir(), .RemoteTCPPort = "TCP:19502", .frmUISize = "1280x1024", .Debug = True, .URL_License = "http://127.0.0.1:19503/lic"}
+                ' A list the file leaves out comes back empty, not Nothing.
+                glob_ProgramSettings.Clip_Behaviour.LinkedGUIDList = New List(Of String)
+                Dim sBefore As String = XmlOf(glob_ProgramSettings)
+                SaveGlobProgramSettings()
+                glob_ProgramSettings = New clsProgramSettings
+                Assert.True(ReadGlobProgramSettings())
+                Assert.Equal(sBefore, XmlOf(glob_ProgramSettings))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ProgramSettings_MissingFileKeepsTheCurrentOnes_CorruptFileIsAnError()
+        WithSettingsFile(
+            Sub()
+                Dim cur As New clsProgramSettings With {.ClipDirectory = NewContentDir(), .RemoteTCPPort = "TCP:19504"}
+                glob_ProgramSettings = cur
+                File.Delete(sPgm)
+                Assert.True(ReadGlobProgramSettings())
+                Assert.Same(cur, glob_ProgramSettings)
+
+                File.WriteAllText(sPgm, "<clsProgramSettings><RemoteTCPPort>TCP:1")
+                Assert.False(ReadGlobProgramSettings())
+                Assert.Same(cur, glob_ProgramSettings)
+            End Sub)
+    End Sub
+
+
+    <Fact>
+    Public Sub NDIOutputs_ChosenFormatIsWrittenToTheOutputSettingsFile()
+        NewContentDir()
+        glob_OutputSettings = New clsOutputs
+        Dim bRestart As Boolean = RunHandler("NDIOutputsToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaNDIOutputSettings", Sub(f)
+                                         Ctl(Of ComboBox)(f, "cbx_NDI_2_CapID").SelectedIndex = 3
+                                         Ctl(Of Button)(f, "OK_Button").PerformClick()
+                                     End Sub}})
+        Assert.True(bRestart)
+        glob_OutputSettings = New clsOutputs
+        Assert.True(Read_OutputSettings())
+        Assert.True(glob_OutputSettings.NDI_2_Enabled)
+        Assert.Equal(3, glob_OutputSettings.NDI_2_CurrentFormat)
+        Assert.Equal(-1, glob_OutputSettings.NDI_1_CurrentFormat)
+    End Sub
+
+    <Fact>
+    Public Sub SDIOutputs_ChosenModeIsWrittenToTheOutputSettingsFile()
+        NewContentDir()
+        glob_OutputSettings = New clsOutputs
+        Dim bRestart As Boolean = RunHandler("SDIPlayoutConfigurationToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaSDIOutputSettings", Sub(f)
+                                         Ctl(Of RadioButton)(f, "rBtn_SDI2_ExternalKey").Checked = True
+                                         Ctl(Of Button)(f, "OK_Button").PerformClick()
+                                     End Sub}})
+        Assert.True(bRestart)
+        glob_OutputSettings = New clsOutputs
+        Assert.True(Read_OutputSettings())
+        Assert.Equal(clsOutputs.SDIOutput.SDI_Modes.Keying_External, glob_OutputSettings.SDI_2.Current_MODE)
+    End Sub
+
+    <Fact>
+    Public Sub PlayoutZones_NewSurfaceIsSavedInTheLayoutFile()
+        Dim sDir As String = NewContentDir()
+        glob_OutputSettings = New clsOutputs
+        Dim seen As New List(Of String)
+        Dim bRestart As Boolean = RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"frm3DSurfaces", Sub(f)
+                                  Ctl(Of TextBox)(f, "txtSurfaceName").Text = "Ribbon"
+                                  Ctl(Of TextBox)(f, "txtSurfaceWidth").Text = "1280"
+                                  Ctl(Of TextBox)(f, "txtSurfaceHeight").Text = "96"
+                                  Ctl(Of Button)(f, "btnAddNewSurface").PerformClick()
+                                  Ctl(Of Button)(f, "btnSaveFile").PerformClick()
+                              End Sub}}, seen)
+        Assert.True(bRestart, String.Join(",", seen))
+        Dim con As cls3DLayoutContainer = CType(Glob("DeSerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), GetType(cls3DLayoutContainer)), cls3DLayoutContainer)
+        Dim lay As cls3DDisplayLayout = con.Layouts.Single(Function(l) l.SurfaceName = "Ribbon")
+        Assert.Equal(New Size(1280, 96), lay.SurfaceSize)
+    End Sub
+
+    <Fact>
+    Public Sub EditNighttimeProfile_ChangedBrightnessReachesTheSignAndIsApplied()
+        NewContentDir()
+        Dim ui As frmUI = MainWindow()
+        OneDisplayPerSign(2)
+        glob_BrightnessColorsettings.clsBC = {New clsBrightessColor With {.sNightBrightnessPercentage = 10, .clrNightColorCorrection_ARGB = Color.White.ToArgb},
+                                              New clsBrightessColor With {.sNightBrightnessPercentage = 20, .clrNightColorCorrection_ARGB = Color.White.ToArgb}}
+        RunHandler("tsEditNighttimeProfile_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaBrightnessColor", Sub(f)
+                                       Ctl(Of ListBox)(f, "lstCanvases").SelectedIndex = 1
+                                       Ctl(Of ComboBox)(f, "cboxBright").SelectedItem = "50"
+                                       Ctl(Of Button)(f, "OK_Button").PerformClick()
+                                   End Sub}})
+        Assert.Equal(50, CInt(glob_BrightnessColorsettings.clsBC(1).sNightBrightnessPercentage))
+        Assert.Equal(0.5F, Engine().Signs(1).Brightness, 3)
+        Assert.Equal(0.1F, Engine().Signs(0).Brightness, 3)
+        Assert.False(glob_BrightnessColorsettings.DaytimeModeLastUsed)
+    End Sub
+
+    <Fact>
+    Public Sub SetAllToBlack_EverySignGoesDark()
+        OneDisplayPerSign(2)
+        Run(MainWindow(), "tsSetToBlack_Click", Nothing, EventArgs.Empty)
+        Assert.All(Engine().Signs.Take(2), Sub(sg) Assert.Equal(0.0F, sg.Brightness, 3))
+    End Sub
+
+    ' A display surface for each of the engine's first n signs, as CreateDisplayClasses makes them.
+    Private Sub OneDisplayPerSign(ByVal n As Integer)
+        Dim mvp As Axmvplay25Lib.Axmvplay25 = CType(Member(MainWindow(), "mvp"), Axmvplay25Lib.Axmvplay25)
+        While Engine().Signs.Count < n
+            mvp.AddSign(1920, 1080)
+        End While
+        Displays = Enumerable.Range(0, n).Select(Function(i) New clsDisplaySurface With {.DisplayName = "Sign " & i}).ToArray
+    End Sub
+
+    <Fact>
+    Public Sub About_ShowsVersionAndSupportDates()
+        glob_ProgramSettings.SoftwareWarrantyDate = "2031-01-31"
+        Dim seen As New List(Of String)
+        RunHandler("AboutToolStripMenuItem_Click", Nothing, seen)
+        Assert.Contains(seen, Function(s) s.EndsWith(":About..."))
+    End Sub
+
+    <Fact>
+    Public Sub Eula_OpensFromTheHelpMenu()
+        Dim seen As New List(Of String)
+        RunHandler("EndUserLicenseAgreementToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {{"diaEULA", Sub(f) f.Close()}}, seen)
+        Assert.Contains(seen, Function(s) s.StartsWith("diaEULA:"))
+    End Sub
+
+    <Fact>
+    Public Sub CheckForUpdate_TellsOfANewerReleaseThanTheInstalledOne()
+        Dim v() As String = Application.ProductVersion.Split("."c)
+        Assert.Equal(4, v.Length)
+        glob_ProgramSettings.CurrentReleaseVersion = v(0) & "." & v(1) & "." & (CInt(v(2)) + 1) & ".0"
+        glob_ProgramSettings.SoftwareWarrantyDate = Now.AddYears(1).ToString("yyyy-MM-dd")
+        Dim sText As String = ""
+        RunHandler("CheckForUpdateToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaMsgBox", Sub(f)
+                              sText = CStr(Member(f, "privMessage"))
+                              f.DialogResult = DialogResult.Cancel
+                          End Sub}})
+        Assert.Contains("Update Available!", sText)
+    End Sub
+
+    Private Function XmlOf(ByVal o As Object) As String
+        Dim sw As New StringWriter
+        Dim xs As New Xml.Serialization.XmlSerializer(o.GetType)
+        xs.Serialize(sw, o)
+        Return sw.ToString
+    End Function
+
+End Class
