@@ -129,4 +129,45 @@ Public Class clsBlackmagicSettings
             _LP3_SDI2_KF = value
         End Set
     End Property
+    ' Moved in from 007's copy: frmSDIOptions reads and sets them.
+    Private _CardINstalled As Boolean = False
+    Property IsCaptureCardInstalled() As Boolean
+        Get
+            Return _CardINstalled
+        End Get
+        Set(ByVal value As Boolean)
+            _CardINstalled = value
+        End Set
+    End Property
+
+    Private _SwitcherSupported As Boolean = False
+    Property IsSwitcherModeSupported() As Boolean
+        Get
+            Return _SwitcherSupported
+        End Get
+        Set(ByVal value As Boolean)
+            _SwitcherSupported = value
+        End Set
+    End Property
+
+    Private _LP3_SDI1_LE As Boolean = False
+    Property LaunchPad3_SDI1_LiveEnabled() As Boolean
+        Get
+            Return _LP3_SDI1_LE
+        End Get
+        Set(ByVal value As Boolean)
+            _LP3_SDI1_LE = value
+        End Set
+    End Property
+
+    Private _LP3_SDI2_LE As Boolean = False
+    Property LaunchPad3_SDI2_LiveEnabled() As Boolean
+        Get
+            Return _LP3_SDI2_LE
+        End Get
+        Set(ByVal value As Boolean)
+            _LP3_SDI2_LE = value
+        End Set
+    End Property
+
 End Class

@@ -14,12 +14,22 @@ Public Class SettingsOutputsTests
                                  If seen IsNot Nothing Then seen.Add(f.GetType.Name & ":" & f.Text)
                                  If map IsNot Nothing AndAlso map.ContainsKey(f.GetType.Name) Then
                                      Dim a As Action(Of Form) = map(f.GetType.Name)
-                                     f.BeginInvoke(Sub() a(f))
+                                     f.BeginInvoke(Sub()
+                                                       Try
+                                                           a(f)
+                                                       Catch ex As Exception
+                                                           errors.Add(ex.ToString)
+                                                           f.Close()
+                                                       End Try
+                                                   End Sub)
                                  Else
                                      f.DialogResult = DialogResult.OK
                                  End If
                              End Sub)
     End Function
+
+    ' What an answer threw (an exception on the dialog's loop would end the test process).
+    Private ReadOnly errors As New List(Of String)
 
     Private Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
         Return CType(f.Controls.Find(sName, True)(0), T)
@@ -63,6 +73,7 @@ Public Class SettingsOutputsTests
         Finally
             tmr.Stop()
         End Try
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         Return bRestart
     End Function
 
@@ -153,6 +164,7 @@ Public Class SettingsOutputsTests
     <Fact>
     Public Sub PlayoutZones_NewSurfaceIsSavedInTheLayoutFile()
         Dim sDir As String = NewContentDir()
+        Run(MainWindow(), "setMediaDir")
         glob_OutputSettings = New clsOutputs
         Dim seen As New List(Of String)
         Dim bRestart As Boolean = RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
@@ -164,7 +176,8 @@ Public Class SettingsOutputsTests
                                   Ctl(Of Button)(f, "btnSaveFile").PerformClick()
                               End Sub}}, seen)
         Assert.True(bRestart, String.Join(",", seen))
-        Dim con As cls3DLayoutContainer = CType(Glob("DeSerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), GetType(cls3DLayoutContainer)), cls3DLayoutContainer)
+        Assert.True(CBool(Run(MainWindow(), "ReadLayoutToLayoutContainer", "")))
+        Dim con As cls3DLayoutContainer = CType(Glob("tmpLOCntnr"), cls3DLayoutContainer)
         Dim lay As cls3DDisplayLayout = con.Layouts.Single(Function(l) l.SurfaceName = "Ribbon")
         Assert.Equal(New Size(1280, 96), lay.SurfaceSize)
     End Sub
