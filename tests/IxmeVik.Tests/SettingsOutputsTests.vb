@@ -247,6 +247,17 @@ Public Class SettingsOutputsTests
         Assert.Contains("Update Available!", sText)
     End Sub
 
+
+    <Fact>
+    Public Sub CalculateProgramWindowSize_FindsTheSecondDisplay()
+        Dim mon As Display_Settings.Display_Settings = CType(Member(MainWindow(), "myMonitors"), Display_Settings.Display_Settings)
+        Dim second As Display_Settings.Display = mon.Displays.Single(Function(d) Not d.Primary)
+        Dim args() As Object = {Rectangle.Empty, False}
+        Assert.True(CBool(Run(MainWindow(), "CalculateProgramWindowSize", args)))
+        Assert.True(CBool(args(1)))
+        Assert.Equal(second.m_Location.X, CType(args(0), Rectangle).X)
+    End Sub
+
     Private Function XmlOf(ByVal o As Object) As String
         Dim sw As New StringWriter
         Dim xs As New Xml.Serialization.XmlSerializer(o.GetType)
