@@ -85,8 +85,8 @@ Partial Public Class uc_PlayCntrl_2
 
         ' The helper is expected next to the program's own executable.
         Dim sExecPath As String = My.Application.Info.DirectoryPath
-        If Not sExecPath.EndsWith("\") Then
-            sExecPath &= "\"
+        If Not sExecPath.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            sExecPath &= IO.Path.DirectorySeparatorChar
         End If
         sExecPath &= "ScalerControl.exe"
 
@@ -150,7 +150,7 @@ Partial Public Class uc_PlayCntrl_2
         If tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim = "" Then Exit Sub
 
         Dim sExecPath As String = My.Application.Info.DirectoryPath
-        If Not sExecPath.EndsWith("\") Then sExecPath &= "\"
+        If Not sExecPath.EndsWith(IO.Path.DirectorySeparatorChar) Then sExecPath &= IO.Path.DirectorySeparatorChar
         sExecPath &= "ScalerControl.exe"
 
         ' A missing executable exits here without a log entry, unlike SetExternalScalerWindow.
