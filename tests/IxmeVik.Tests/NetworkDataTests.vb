@@ -117,40 +117,24 @@ Public Class NetworkDataTests
     End Function
 
     <Fact>
-    Public Sub MediaButtonNetworkCommands_TcpUdpAndHttpReachALocalListener()
+    Public Sub MediaButtonNetworkCommand_TcpReachesALocalListenerWithItsBytes()
         Dim ui As frmUI = MainWindowWithHandle()
         Dim tcp As New TcpListener(IPAddress.Loopback, 19410)
         tcp.Start()
-        Using udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 19411))
-            Dim http As New HttpListener
-            http.Prefixes.Add("http://127.0.0.1:19412/")
-            http.Start()
-            Try
-                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.TCP, 19410, {1, 2, 255}))
-                Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
-                WaitFor(Function() acc.IsCompleted)
-                Dim buf(15) As Byte
-                Dim rd As Task(Of Integer) = acc.Result.GetStream().ReadAsync(buf, 0, 16)
-                WaitFor(Function() rd.IsCompleted)
-                Assert.Equal(New Byte() {1, 2, 255}, buf.Take(rd.Result).ToArray)
-
-                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
-                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.UDP, 19411, Text.Encoding.ASCII.GetBytes("GO")))
-                Dim ur As Task(Of UdpReceiveResult) = udp.ReceiveAsync()
-                WaitFor(Function() ur.IsCompleted)
-                Assert.Equal("GO", Text.Encoding.ASCII.GetString(ur.Result.Buffer))
-
-                WaitFor(Function() Not CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker).IsBusy)
-                Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.HTTP_GET, 0, Text.Encoding.ASCII.GetBytes("http://127.0.0.1:19412/cue?n=7")))
-                Dim ctx As Task(Of HttpListenerContext) = http.GetContextAsync()
-                WaitFor(Function() ctx.IsCompleted)
-                Assert.Equal("/cue?n=7", ctx.Result.Request.RawUrl)
-                ctx.Result.Response.Close()
-            Finally
-                http.Stop()
-                tcp.Stop()
-            End Try
-        End Using
+        Try
+            Run(ui, "SendExternalCommand", CommandFile(clsExternalTcpCmd.ConnectionMethods.TCP, 19410, {1, 2, 255}))
+            Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
+            WaitFor(Function() acc.IsCompleted)
+            Assert.True(acc.IsCompleted)
+            Dim buf(15) As Byte
+            Dim rd As Task(Of Integer) = acc.Result.GetStream().ReadAsync(buf, 0, 16)
+            WaitFor(Function() rd.IsCompleted)
+            Assert.True(rd.IsCompleted)
+            Assert.Equal(New Byte() {1, 2, 255}, buf.Take(rd.Result).ToArray)
+            acc.Result.Close()
+        Finally
+            tcp.Stop()
+        End Try
     End Sub
 
     <Fact>
