@@ -251,42 +251,14 @@ Partial Public Class frmUI
     ''' Same rule, for layers bound to the first external data source.
     ''' </summary>
     Private Sub UcExternalData1_Data_Ready() Handles UcExternalData1.External_Data_Ready
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.RTD1) = True Then
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.RTD1) = True Then
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.RTD1)
     End Sub
 
     ''' <summary>
     ''' Same rule, for layers bound to the second external data source.
     ''' </summary>
     Private Sub UcExternalData2_External_Data_Ready() Handles UcExternalData2.External_Data_Ready
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.RTD2) = True Then
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.RTD2) = True Then
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.RTD2)
     End Sub
 
 
@@ -343,149 +315,41 @@ Partial Public Class frmUI
     End Sub
 
     Private Sub UcExternalData1_DataEvent(ByVal EventDesc As String) Handles UcExternalData1.External_DataEvent
-        If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
-
-            If Not (glob_ButtonPage Is Nothing) Then
-                If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-                    If glob_ButtonPage.MediaButtons.Length > 0 Then
-                        For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-
-                            ' Both sides are trimmed and upper-cased, so matching ignores case and
-                            ' surrounding spaces. Every button whose subscription matches gets its
-                            ' own queued click, so several buttons can share one event name.
-                            If glob_ButtonPage.MediaButtons(tmpIndex).RTD1_Subscription.Trim.ToUpper = EventDesc.Trim.ToUpper Then
-
-                                Dim del As New PassButtonClick2Preview_delegate(AddressOf PassButtonClick2Preview)
-                                ' BeginInvoke posts the click to the form's UI thread and returns
-                                ' at once. The preview runs after this handler finishes, in match
-                                ' order.
-                                Me.BeginInvoke(del, tmpIndex)
-
-                            End If
-                        Next 'For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-                    End If 'If glob_ButtonPage.MediaButtons.Length > 0 Then
-                End If 'If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-            End If 'If Not (glob_ButtonPage Is Nothing) Then
-
-
-        End If 'If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
+        PlayButtonsSubscribedTo(EventDesc, Function(b) b.RTD1_Subscription)
     End Sub
     ''' <summary>
     ''' Same matching as the first source, but against each button's RTD2 subscription.
     ''' </summary>
     Private Sub UcExternalData2_DataEvent(ByVal EventDesc As String) Handles UcExternalData2.External_DataEvent
-        If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
-
-            If Not (glob_ButtonPage Is Nothing) Then
-                If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-                    If glob_ButtonPage.MediaButtons.Length > 0 Then
-                        For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-
-                            If glob_ButtonPage.MediaButtons(tmpIndex).RTD2_Subscription.Trim.ToUpper = EventDesc.Trim.ToUpper Then
-
-                                Dim del As New PassButtonClick2Preview_delegate(AddressOf PassButtonClick2Preview)
-                                Me.BeginInvoke(del, tmpIndex)
-
-                            End If
-                        Next 'For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-                    End If 'If glob_ButtonPage.MediaButtons.Length > 0 Then
-                End If 'If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-            End If 'If Not (glob_ButtonPage Is Nothing) Then
-
-
-        End If 'If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
+        PlayButtonsSubscribedTo(EventDesc, Function(b) b.RTD2_Subscription)
     End Sub
 
     ''' <summary>
     ''' Same rule as the first two sources, for layers bound to the third external data source.
     ''' </summary>
     Private Sub UcExternalData3_External_Data_Ready() Handles UcExternalData3.External_Data_Ready
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.RTD3) = True Then
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.RTD3) = True Then
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.RTD3)
     End Sub
 
     ''' <summary>
     ''' Same rule, for layers bound to the fourth external data source.
     ''' </summary>
     Private Sub UcExternalData4_External_Data_Ready() Handles UcExternalData4.External_Data_Ready
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.RTD4) = True Then
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.RTD4) = True Then
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.RTD4)
     End Sub
 
     ''' <summary>
     ''' Same matching as the first source, but against each button's RTD3 subscription.
     ''' </summary>
     Private Sub UcExternalData3_DataEvent(ByVal EventDesc As String) Handles UcExternalData3.External_DataEvent
-        If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
-
-            If Not (glob_ButtonPage Is Nothing) Then
-                If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-                    If glob_ButtonPage.MediaButtons.Length > 0 Then
-                        For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-
-                            If glob_ButtonPage.MediaButtons(tmpIndex).RTD3_Subscription.Trim.ToUpper = EventDesc.Trim.ToUpper Then
-
-                                Dim del As New PassButtonClick2Preview_delegate(AddressOf PassButtonClick2Preview)
-                                Me.BeginInvoke(del, tmpIndex)
-
-                            End If
-                        Next
-                    End If
-                End If
-            End If
-
-        End If
+        PlayButtonsSubscribedTo(EventDesc, Function(b) b.RTD3_Subscription)
     End Sub
 
     ''' <summary>
     ''' Same matching as the first source, but against each button's RTD4 subscription.
     ''' </summary>
     Private Sub UcExternalData4_DataEvent(ByVal EventDesc As String) Handles UcExternalData4.External_DataEvent
-        If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
-
-            If Not (glob_ButtonPage Is Nothing) Then
-                If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
-                    If glob_ButtonPage.MediaButtons.Length > 0 Then
-                        For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
-
-                            If glob_ButtonPage.MediaButtons(tmpIndex).RTD4_Subscription.Trim.ToUpper = EventDesc.Trim.ToUpper Then
-
-                                Dim del As New PassButtonClick2Preview_delegate(AddressOf PassButtonClick2Preview)
-                                Me.BeginInvoke(del, tmpIndex)
-
-                            End If
-                        Next
-                    End If
-                End If
-            End If
-
-        End If
+        PlayButtonsSubscribedTo(EventDesc, Function(b) b.RTD4_Subscription)
     End Sub
 
     Private Sub tsEditDaytimeProfile_Click(sender As Object, e As EventArgs) Handles tsEditDaytimeProfile.Click
@@ -606,4 +470,58 @@ Partial Public Class frmUI
         End If
     End Sub
 
+    ''' <summary>
+    ''' Redraws each play control's overlay (FG, BG) that shows the given external data source, unless
+    ''' it is drawing that overlay already.
+    ''' </summary>
+    Private Sub RedrawOverlaysShowing(ByVal eSource As clsGFXElement.ObjTypes)
+        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
+
+            For z As Integer = 0 To ucPlayCntrl.Length - 1
+                If Not ucPlayCntrl(z).bBusyDrawingFG Then
+                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, eSource) = True Then
+                        ucPlayCntrl(z).Draw_FGOverlay()
+                    End If
+                End If
+                If Not ucPlayCntrl(z).bBusyDrawingBG Then
+                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, eSource) = True Then
+                        ucPlayCntrl(z).Draw_BGOverlay()
+                    End If
+                End If
+            Next
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Plays, through the preview path, each button whose subscription (to one data source) names
+    ''' the event, matched without regard to case or surrounding blanks.
+    ''' </summary>
+    Private Sub PlayButtonsSubscribedTo(ByVal EventDesc As String, ByVal subscription As Func(Of clsMediaButton, String))
+        If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
+
+            If Not (glob_ButtonPage Is Nothing) Then
+                If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
+                    If glob_ButtonPage.MediaButtons.Length > 0 Then
+                        For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
+
+                            ' Both sides are trimmed and upper-cased, so matching ignores case and
+                            ' surrounding spaces. Every button whose subscription matches gets its
+                            ' own queued click, so several buttons can share one event name.
+                            If subscription(glob_ButtonPage.MediaButtons(tmpIndex)).Trim.ToUpper = EventDesc.Trim.ToUpper Then
+
+                                Dim del As New PassButtonClick2Preview_delegate(AddressOf PassButtonClick2Preview)
+                                ' BeginInvoke posts the click to the form's UI thread and returns
+                                ' at once. The preview runs after this handler finishes, in match
+                                ' order.
+                                Me.BeginInvoke(del, tmpIndex)
+
+                            End If
+                        Next 'For tmpIndex As Integer = 0 To glob_ButtonPage.MediaButtons.Length - 1
+                    End If 'If glob_ButtonPage.MediaButtons.Length > 0 Then
+                End If 'If Not (glob_ButtonPage.MediaButtons Is Nothing) Then
+            End If 'If Not (glob_ButtonPage Is Nothing) Then
+
+
+        End If 'If EventDesc IsNot Nothing AndAlso Not (String.IsNullOrEmpty(EventDesc) = True) Then
+    End Sub
 End Class
