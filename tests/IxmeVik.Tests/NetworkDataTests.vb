@@ -147,16 +147,28 @@ Public Class NetworkDataTests
         Assert.True(File.Exists(sMark))
     End Sub
 
-    <Fact>
-    Public Sub LiveDataUdpSource_FeedsTheConsolePlugInsDataFields()
-        Dim ui As frmUI = MainWindowWithHandle()
+    ' Starts live data #1 from the settings, as the main window does, with the console plug-in.
+    Private Shared Function StartLiveData(ByVal ui As frmUI, ByVal sConnection As String, Optional ByVal sOnConnect As String = "") As ucExternalData
         Dim uc As ucExternalData = CType(Member(ui, "UcExternalData1"), ucExternalData)
         Dim hWnd As IntPtr = uc.Handle
         Dim rtd As Object = Glob("glob_RTDSettings")
         rtd.RTD_Enabled(1) = True
-        rtd.RTD_Connection(1) = "UDP[19420]"
+        rtd.RTD_Connection(1) = sConnection
+        rtd.RTD_OnConnectMessage(1) = sOnConnect
         rtd.RTD_DLLPath(1) = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll")
         Run(ui, "InitExternalData")
+        Return uc
+    End Function
+
+    Private Shared Sub StopLiveData(ByVal uc As ucExternalData)
+        Glob("glob_RTDSettings").RTD_Enabled(1) = False
+        uc.CloseTranslator()
+        WaitFor(Function() False, 1)
+    End Sub
+
+    <Fact>
+    Public Sub LiveDataUdpSource_FeedsTheConsolePlugInsDataFields()
+        Dim uc As ucExternalData = StartLiveData(MainWindowWithHandle(), "UDP[19420]")
         Try
             ' The plug-in wants its payload wrapped in STX/ETX: the program wraps each datagram.
             Dim b() As Byte = Text.Encoding.ASCII.GetBytes("12:00,1,3,2")
@@ -169,8 +181,57 @@ Public Class NetworkDataTests
             End Using
             Assert.Equal({"12:00", "1", "3", "2"}, uc.ConsoleDataFields)
         Finally
-            rtd.RTD_Enabled(1) = False
-            uc.CloseTranslator()
+            StopLiveData(uc)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LiveDataTcpSource_SendsItsGreetingAndFeedsTheDataFields()
+        Dim tcp As New TcpListener(IPAddress.Loopback, 18100)
+        tcp.Start()
+        Dim uc As ucExternalData = Nothing
+        Try
+            uc = StartLiveData(MainWindowWithHandle(), "TCP[127.0.0.1:18100]", "HELLO")
+            Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
+            WaitFor(Function() acc.IsCompleted)
+            Using peer As TcpClient = acc.Result
+                ' The program greets the console with its on-connect message, then reads its data.
+                Dim buf(15) As Byte
+                Dim rd As Task(Of Integer) = peer.GetStream().ReadAsync(buf, 0, 16)
+                WaitFor(Function() rd.IsCompleted)
+                Assert.Equal("HELLO" & vbCrLf, Text.Encoding.ASCII.GetString(buf, 0, rd.Result))
+                Dim b() As Byte = Text.Encoding.ASCII.GetBytes("08:30,2,5,4")
+                peer.GetStream().Write(b, 0, b.Length)
+                WaitFor(Function() uc.ConsoleDataFields.Contains("08:30"))
+            End Using
+            Assert.Equal({"08:30", "2", "5", "4"}, uc.ConsoleDataFields)
+        Finally
+            If uc IsNot Nothing Then StopLiveData(uc)
+            tcp.Stop()
+        End Try
+    End Sub
+
+    ' A websocket console: answers the program's greeting with a data message.
+    Private Class ConsoleBehavior
+        Inherits WebSocketSharp.Server.WebSocketBehavior
+        Protected Overrides Sub OnMessage(e As WebSocketSharp.MessageEventArgs)
+            If e.Data = "SUBSCRIBE" Then Send("00:45,4,21,20")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub LiveDataWebSocketSource_SendsItsGreetingAndFeedsTheDataFields()
+        Dim ws As New WebSocketSharp.Server.WebSocketServer("ws://127.0.0.1:18101")
+        ws.AddWebSocketService(Of ConsoleBehavior)("/console")
+        ws.Start()
+        Dim uc As ucExternalData = Nothing
+        Try
+            uc = StartLiveData(MainWindowWithHandle(), "ws://127.0.0.1:18101/console", "SUBSCRIBE")
+            WaitFor(Function() uc.ConsoleDataFields.Contains("00:45"), 10)
+            Assert.Equal({"00:45", "4", "21", "20"}, uc.ConsoleDataFields)
+        Finally
+            If uc IsNot Nothing Then StopLiveData(uc)
+            ws.Stop()
         End Try
     End Sub
 
