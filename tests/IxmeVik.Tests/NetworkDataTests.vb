@@ -236,6 +236,52 @@ Public Class NetworkDataTests
     End Sub
 
     <Fact>
+    Public Sub ExternalDataSettings_SavesASourceThatIsReadBackAndFeedsTheLiveDataControl()
+        Dim ui As frmUI = MainWindowWithHandle()
+        NewContentDir()
+        ' The plug-in as loaded earlier through the dialog's load button (a file dialog).
+        Glob("glob_RTDSettings").RTD_DLLPath(1) = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll")
+        Dim tcp As New TcpListener(IPAddress.Loopback, 18102)
+        tcp.Start()
+        Dim seen As New List(Of String)
+        Dim tmr As Windows.Forms.Timer = AnswerDialogs(Sub(f)
+                                             If seen.Count > 1 Then Exit Sub
+                                             CType(Member(f, "chkEnableRTD1"), CheckBox).Checked = True
+                                             CType(Member(f, "txtRTD1Connection"), TextBox).Text = "TCP[127.0.0.1:18102]"
+                                             CType(Member(f, "txtRTD1_onConnectMessage"), TextBox).Text = "HELLO"
+                                             CType(Member(f, "btnSave"), Button).PerformClick()
+                                         End Sub, seen)
+        Dim uc As ucExternalData = CType(Member(ui, "UcExternalData1"), ucExternalData)
+        Try
+            Run(ui, "ExternalDataToolStripMenuItem_Click", ui, EventArgs.Empty)
+            tmr.Stop()
+            Assert.Equal("frmExternalDataSettings", seen(0))
+
+            ' Read back from the saved settings file.
+            Glob("glob_RTDSettings").RTD_Connection(1) = ""
+            Glob("ReadGlobRTDSettings")
+            Dim rtd As Object = Glob("glob_RTDSettings")
+            Assert.True(rtd.RTD_Enabled(1))
+            Assert.Equal("TCP[127.0.0.1:18102]", rtd.RTD_Connection(1))
+            Assert.Equal("HELLO", rtd.RTD_OnConnectMessage(1))
+
+            ' The save started the live-data control on that source.
+            Dim acc As Task(Of TcpClient) = tcp.AcceptTcpClientAsync()
+            WaitFor(Function() acc.IsCompleted)
+            Using peer As TcpClient = acc.Result
+                Dim b() As Byte = Text.Encoding.ASCII.GetBytes("05:00,3,7,9")
+                peer.GetStream().Write(b, 0, b.Length)
+                WaitFor(Function() uc.ConsoleDataFields.Contains("05:00"))
+            End Using
+            Assert.Equal({"05:00", "3", "7", "9"}, uc.ConsoleDataFields)
+        Finally
+            tmr.Stop()
+            StopLiveData(uc)
+            tcp.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RegistryVariable_WrittenUnderItsKey_ReachesTheProgram()
         Dim w As New ucRegKeyWatcher
         Dim iReady As Integer = 0
