@@ -116,9 +116,17 @@ Public Class NetworkDataTests
         Return sFile
     End Function
 
+    ' The network sender's worker, whose end reaches the main window through this thread's
+    ' messages (as on the program's UI thread): a send waits on the worker's end, queued.
+    Private Shared Function NetSender(ByVal ui As frmUI) As ComponentModel.BackgroundWorker
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Return CType(Member(ui, "bgNetSend"), ComponentModel.BackgroundWorker)
+    End Function
+
     <Fact>
     Public Sub MediaButtonNetworkCommand_TcpReachesALocalListenerWithItsBytes()
         Dim ui As frmUI = MainWindowWithHandle()
+        Dim bg As ComponentModel.BackgroundWorker = NetSender(ui)
         Dim tcp As New TcpListener(IPAddress.Loopback, 19410)
         tcp.Start()
         Try
@@ -133,8 +141,89 @@ Public Class NetworkDataTests
             Assert.Equal(New Byte() {1, 2, 255}, buf.Take(rd.Result).ToArray)
             acc.Result.Close()
         Finally
+            WaitFor(Function() Not bg.IsBusy)
             tcp.Stop()
         End Try
+    End Sub
+
+    ' The main window with its button page, as Load builds it.
+    Private Shared Function MainWindowWithButtons() As frmUI
+        Dim ui As frmUI = MainWindowWithSurface()
+        Run(ui, "BuildSubFolders", Glob("MediaDir"))
+        If Not ui.Controls.Find("Panel1", True)(0).Controls.OfType(Of ucMediaBtn).Any Then Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+        Run(ui, "InstanceCLSButtons")
+        Return ui
+    End Function
+
+    ' Sets up button iButton's network command through frmCreateExternalCMD, from its menu handler.
+    Private Shared Function CreateCommand(ByVal ui As frmUI, ByVal iButton As Integer, ByVal sProto As String, ByVal sIP As String, ByVal sPort As String, ByVal sCmd As String) As List(Of String)
+        GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, iButton)
+        Dim seen As New List(Of String), answered As New List(Of Form)
+        Dim tmr As Windows.Forms.Timer = AnswerDialogs(Sub(f)
+                                                           If answered.Contains(f) Then Exit Sub
+                                                           answered.Add(f)
+                                                           seen.Add(f.GetType.Name & ":" & f.Text)
+                                                           If TypeOf f Is frmCreateExternalCMD Then
+                                                               CType(Member(f, sProto), RadioButton).Checked = True
+                                                               CType(Member(f, "txtIP"), TextBox).Text = sIP
+                                                               CType(Member(f, "txtIPPort"), TextBox).Text = sPort
+                                                               CType(Member(f, "txtHEX1"), TextBox).Text = sCmd
+                                                               f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnSave"), Button).PerformClick))
+                                                           Else
+                                                               ' The name prompt, then the saved notice.
+                                                               For Each t As TextBox In AllTextBoxes(f).OfType(Of TextBox)
+                                                                   If t.Visible Then t.Text = "cmd" & iButton.ToString
+                                                               Next
+                                                               f.DialogResult = DialogResult.OK
+                                                               f.Close()
+                                                           End If
+                                                       End Sub)
+        Try
+            Run(ui, "NetworkCommandToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+        End Try
+        Return seen
+    End Function
+
+    Private Shared Function AllTextBoxes(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllTextBoxes(x)))
+    End Function
+
+    <Fact>
+    Public Sub MediaButtonNetworkCommands_SetUpInTheDialog_UdpAndHttpReachALocalListener()
+        Dim ui As frmUI = MainWindowWithButtons()
+        Dim bg As ComponentModel.BackgroundWorker = NetSender(ui)
+        Dim seen As List(Of String) = CreateCommand(ui, 5, "rbtnUDP", "127.0.0.1", "18103", "47 4F")
+        ' The dialog, its name prompt (an InputBox), its saved notice, then the new button saves the
+        ' page, which has no name yet.
+        Assert.Equal({"frmCreateExternalCMD:Create External CMD", "Form:Save as..", "diaMsgBox:Save Success", "Form:Save Button Page"}, seen)
+        CreateCommand(ui, 6, "rbtnHTTP", "", "", "http://127.0.0.1:18104/cue?n=7")
+        Dim btns As Object = Glob("glob_ButtonPage").MediaButtons
+        Assert.Equal(clsMediaButton.SRCTypes.ExternalTcpCmd, CType(btns(5).SRC_Type, clsMediaButton.SRCTypes))
+        Assert.EndsWith("cmd5.ext", CStr(btns(5).SRC_Path))
+        Assert.EndsWith("cmd6.ext", CStr(btns(6).SRC_Path))
+
+        Using udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 18103))
+            Dim http As New HttpListener
+            http.Prefixes.Add("http://127.0.0.1:18104/")
+            http.Start()
+            Try
+                ' The buttons pressed one after the other: the second send waits for the first's end.
+                Run(ui, "PassButtonClick2Preview", 5, 0L)
+                Run(ui, "PassButtonClick2Preview", 6, 0L)
+                Dim ur As Task(Of UdpReceiveResult) = udp.ReceiveAsync()
+                WaitFor(Function() ur.IsCompleted)
+                Assert.Equal("GO", Text.Encoding.ASCII.GetString(ur.Result.Buffer))
+                Dim ctx As Task(Of HttpListenerContext) = http.GetContextAsync()
+                WaitFor(Function() ctx.IsCompleted)
+                Assert.Equal("/cue?n=7", ctx.Result.Request.RawUrl)
+                ctx.Result.Response.Close()
+            Finally
+                WaitFor(Function() Not bg.IsBusy)
+                http.Stop()
+            End Try
+        End Using
     End Sub
 
     <Fact>
