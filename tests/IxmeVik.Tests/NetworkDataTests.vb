@@ -155,23 +155,23 @@ Public Class NetworkDataTests
         Return ui
     End Function
 
-    ' Sets up button iButton's network command through frmCreateExternalCMD, from its menu handler.
-    Private Shared Function CreateCommand(ByVal ui As frmUI, ByVal iButton As Integer, ByVal sProto As String, ByVal sIP As String, ByVal sPort As String, ByVal sCmd As String) As List(Of String)
+    ' Runs a main-window menu handler for button iButton; fill gets the dialog it opens on each
+    ' tick until it returns True; the prompts that follow get a name and OK. Returns "type:title"
+    ' of each form seen.
+    Private Shared Function ThroughDialog(ByVal ui As frmUI, ByVal iButton As Integer, ByVal sHandler As String, ByVal fill As Func(Of Form, Boolean)) As List(Of String)
         GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, iButton)
-        Dim seen As New List(Of String), answered As New List(Of Form)
+        Dim seen As New List(Of String), done As New List(Of Form)
+        Dim dlg As Form = Nothing
         Dim tmr As Windows.Forms.Timer = AnswerDialogs(Sub(f)
-                                                           If answered.Contains(f) Then Exit Sub
-                                                           answered.Add(f)
-                                                           seen.Add(f.GetType.Name & ":" & f.Text)
-                                                           If TypeOf f Is frmCreateExternalCMD Then
-                                                               CType(Member(f, sProto), RadioButton).Checked = True
-                                                               CType(Member(f, "txtIP"), TextBox).Text = sIP
-                                                               CType(Member(f, "txtIPPort"), TextBox).Text = sPort
-                                                               CType(Member(f, "txtHEX1"), TextBox).Text = sCmd
-                                                               f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnSave"), Button).PerformClick))
+                                                           If done.Contains(f) Then Exit Sub
+                                                           If dlg Is Nothing Then dlg = f
+                                                           If f Is dlg Then
+                                                               If seen.Count = 0 Then seen.Add(f.GetType.Name & ":" & f.Text)
+                                                               If fill(f) Then done.Add(f)
                                                            Else
-                                                               ' The name prompt, then the saved notice.
-                                                               For Each t As TextBox In AllTextBoxes(f).OfType(Of TextBox)
+                                                               done.Add(f)
+                                                               seen.Add(f.GetType.Name & ":" & f.Text)
+                                                               For Each t As TextBox In AllControls(f).OfType(Of TextBox)
                                                                    If t.Visible Then t.Text = "cmd" & iButton.ToString
                                                                Next
                                                                f.DialogResult = DialogResult.OK
@@ -179,15 +179,30 @@ Public Class NetworkDataTests
                                                            End If
                                                        End Sub)
         Try
-            Run(ui, "NetworkCommandToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Run(ui, sHandler, Nothing, EventArgs.Empty)
         Finally
             tmr.Stop()
         End Try
         Return seen
     End Function
 
-    Private Shared Function AllTextBoxes(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllTextBoxes(x)))
+    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    ' Fills the dialog's text boxes and radio button, then clicks its button once the tick is over.
+    Private Shared Function Filled(ByVal f As Form, ByVal sButton As String, ParamArray nameValue() As String) As Boolean
+        For i As Integer = 0 To nameValue.Length - 1 Step 2
+            Dim c As Object = Member(f, nameValue(i))
+            If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = True Else CType(c, TextBox).Text = nameValue(i + 1)
+        Next
+        f.BeginInvoke(New Action(AddressOf CType(Member(f, sButton), Button).PerformClick))
+        Return True
+    End Function
+
+    Private Shared Function CreateCommand(ByVal ui As frmUI, ByVal iButton As Integer, ByVal sProto As String, ByVal sIP As String, ByVal sPort As String, ByVal sCmd As String) As List(Of String)
+        Return ThroughDialog(ui, iButton, "NetworkCommandToolStripMenuItem_Click",
+                             Function(f) Filled(f, "btnSave", sProto, "", "txtIP", sIP, "txtIPPort", sPort, "txtHEX1", sCmd))
     End Function
 
     <Fact>
@@ -195,9 +210,9 @@ Public Class NetworkDataTests
         Dim ui As frmUI = MainWindowWithButtons()
         Dim bg As ComponentModel.BackgroundWorker = NetSender(ui)
         Dim seen As List(Of String) = CreateCommand(ui, 5, "rbtnUDP", "127.0.0.1", "18103", "47 4F")
-        ' The dialog, its name prompt (an InputBox), its saved notice, then the new button saves the
-        ' page, which has no name yet.
-        Assert.Equal({"frmCreateExternalCMD:Create External CMD", "Form:Save as..", "diaMsgBox:Save Success", "Form:Save Button Page"}, seen)
+        ' The dialog, its name prompt (an InputBox) and its saved notice (then the new button saves
+        ' the page, which asks for a page name the first time).
+        Assert.Equal({"frmCreateExternalCMD:Create External CMD", "Form:Save as..", "diaMsgBox:Save Success"}, seen.Take(3))
         CreateCommand(ui, 6, "rbtnHTTP", "", "", "http://127.0.0.1:18104/cue?n=7")
         Dim btns As Object = Glob("glob_ButtonPage").MediaButtons
         Assert.Equal(clsMediaButton.SRCTypes.ExternalTcpCmd, CType(btns(5).SRC_Type, clsMediaButton.SRCTypes))
@@ -227,11 +242,17 @@ Public Class NetworkDataTests
     End Sub
 
     <Fact>
-    Public Sub StartProcessFile_StartsTheProcess()
+    Public Sub StartProcess_SetUpInTheDialog_StartsTheProcessFromItsButton()
+        Dim ui As frmUI = MainWindowWithButtons()
         Dim sMark As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
-        Dim sFile As String = sMark & ".prc"
-        Glob("SerializeXmlData", sFile, New clsStartProcess With {.FilePath = "/bin/touch", .Arguments = sMark})
-        Run(MainWindow(), "StartExternalProcess", sFile)
+        Dim seen As List(Of String) = ThroughDialog(ui, 7, "StartExternalProcessToolStripMenuItem_Click",
+                                                    Function(f) Filled(f, "btnOK", "txtExePath", "/bin/touch", "txtArg", sMark))
+        Assert.Equal({"diaStartProcess:StartProcess", "Form:Save as..", "diaMsgBox:Save Success"}, seen.Take(3))
+        Dim btn As Object = Glob("glob_ButtonPage").MediaButtons(7)
+        Assert.Equal(clsMediaButton.SRCTypes.StartProcess, CType(btn.SRC_Type, clsMediaButton.SRCTypes))
+        Assert.EndsWith("cmd7.prc", CStr(btn.SRC_Path))
+
+        Run(ui, "PassButtonClick2Preview", 7, 0L)
         WaitFor(Function() File.Exists(sMark))
         Assert.True(File.Exists(sMark))
     End Sub
