@@ -162,12 +162,18 @@ Public Class NetworkDataTests
         GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, iButton)
         Dim seen As New List(Of String), done As New List(Of Form)
         Dim dlg As Form = Nothing
+        Dim t0 As Date = Now
         Dim tmr As Windows.Forms.Timer = AnswerDialogs(Sub(f)
                                                            If done.Contains(f) Then Exit Sub
                                                            If dlg Is Nothing Then dlg = f
                                                            If f Is dlg Then
                                                                If seen.Count = 0 Then seen.Add(f.GetType.Name & ":" & f.Text)
-                                                               If fill(f) Then done.Add(f)
+                                                               If fill(f) Then
+                                                                   done.Add(f)
+                                                               ElseIf (Now - t0).TotalSeconds > 15 Then
+                                                                   seen.Add("timed out")
+                                                                   f.Close()
+                                                               End If
                                                            Else
                                                                done.Add(f)
                                                                seen.Add(f.GetType.Name & ":" & f.Text)
@@ -507,9 +513,38 @@ Public Class NetworkDataTests
         Assert.Contains(entries, Function(en) en.Message = "event " & sMark AndAlso en.Source = "ObraVia LaunchPad" AndAlso en.EntryType = Diagnostics.EventLogEntryType.Error)
     End Sub
 
+    ' Builds remote button 8 in diaRemoteBuilder (from its menu handler): the server chosen, its
+    ' clips and surfaces requested from it, one of each picked, OK.
+    Private Shared Function BuildRemoteButton(ByVal ui As frmUI) As List(Of String)
+        Dim iStep As Integer = 0
+        Return ThroughDialog(ui, 8, "tsCreateRemote_Click",
+                             Function(f)
+                                 Dim lstMedia As ListBox = CType(Member(f, "lstMEDIA"), ListBox)
+                                 Dim lstSurfaces As ListBox = CType(Member(f, "lstSURFACES"), ListBox)
+                                 If iStep = 0 AndAlso CType(Member(f, "mygbox_CONTENT"), Control).Enabled Then
+                                     CType(Member(f, "lstPrimaryServers"), ListBox).SelectedIndex = 0
+                                     CType(Member(f, "btnRequestMedia"), Button).PerformClick()
+                                     iStep = 1
+                                 ElseIf iStep = 1 AndAlso lstMedia.Items.Contains("clip.png") Then
+                                     CType(Member(f, "btnRequestSurfaces"), Button).PerformClick()
+                                     iStep = 2
+                                 ElseIf iStep = 2 AndAlso lstSurfaces.Items.Contains("Main") Then
+                                     lstMedia.SelectedItem = "clip.png"
+                                     lstSurfaces.SelectedItem = "Main"
+                                     Return Filled(f, "btnOK")
+                                 End If
+                                 Return False
+                             End Function)
+    End Function
+
     <Fact>
-    Public Sub RemoteButton_PlaysOnAnotherInstanceListeningOnThisMachine()
-        Dim ui As frmUI = MainWindowWithHandle()
+    Public Sub RemoteButton_BuiltInTheDialog_PlaysOnAnotherInstanceListeningOnThisMachine()
+        Dim ui As frmUI = MainWindowWithButtons()
+        ' The engine's transitions and curves, as Load reads them.
+        Dim lTrans As List(Of String) = CType(Glob("glob_Transitions"), List(Of String))
+        If lTrans.Count = 0 Then lTrans.AddRange(Engine().getAvailableTransitions().Split(","c))
+        Dim lCurves As List(Of String) = CType(Glob("glob_EaseinCurves"), List(Of String))
+        If lCurves.Count = 0 Then lCurves.AddRange(Engine().getAvailableEasingCurves().Split(","c))
         Dim sPeerMedia As String = Path.Combine(Path.GetTempPath(), "peer_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(sPeerMedia)
         File.WriteAllBytes(Path.Combine(sPeerMedia, "clip.png"), {0})
@@ -518,18 +553,23 @@ Public Class NetworkDataTests
             Dim hWnd As IntPtr = peer.Handle
             AddHandler peer.PlayVideoCommand, Sub(c) played = c
             peer.MediaDir = sPeerMedia
-            peer.TCPPort = 19402
+            peer.TCPPort = 18105
             peer.ServerListening = True
-            Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19402"
+            Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:18105"
             Glob("glob_RemoteServersCollection").Servers = {New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Peer", .ServerIPAddress = "127.0.0.1"}}
             Dim clients As List(Of clsPersistantTCPClient) = CType(Glob("glob_lstRemoteServerTCPClients"), List(Of clsPersistantTCPClient))
             clients.Clear()
             Try
+                Dim seen As List(Of String) = BuildRemoteButton(ui)
+                Assert.Equal("diaRemoteBuilder:RemoteBuilder", seen(0))
+                Dim btn As Object = Glob("glob_ButtonPage").MediaButtons(8)
+                Assert.Equal(clsMediaButton.SRCTypes.RemoteClip, CType(btn.SRC_Type, clsMediaButton.SRCTypes))
+                Assert.Equal({"PLAY", "Peer", "clip.png", "Main"}, {btn.Remote_Command, btn.Remote_PrimaryIP, btn.SRC_Path, btn.Remote_SurfaceName})
+
+                ' The button pressed: the program's clients to its remote servers carry it.
                 Run(ui, "TCPClientList_Create")
                 Run(ui, "TCPClientList_Connect")
-                Dim btn As New clsMediaButton With {.SRC_Type = clsMediaButton.SRCTypes.RemoteClip, .Remote_Command = "PLAY", .Remote_PrimaryIP = "127.0.0.1", .Remote_BackupIP = "",
-                                                   .Remote_SurfaceName = "Zone", .SRC_Path = "clip.png", .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
-                Run(ui, "ProcessRemote", btn, False, 0L)
+                Run(ui, "PassButtonClick2Preview", 8, 0L)
                 WaitFor(Function() played IsNot Nothing)
             Finally
                 For Each c As clsPersistantTCPClient In clients
@@ -541,7 +581,7 @@ Public Class NetworkDataTests
         End Using
         Assert.NotNull(played)
         Assert.EndsWith("clip.png", played.FilePath)
-        Assert.Equal("Zone", played.sTargetSurfaceName)
+        Assert.Equal("Main", played.sTargetSurfaceName)
     End Sub
 
     <Fact>
