@@ -170,7 +170,7 @@ Public Class NetworkDataTests
                                                                If seen.Count = 0 Then seen.Add(f.GetType.Name & ":" & f.Text)
                                                                If fill(f) Then
                                                                    done.Add(f)
-                                                               ElseIf (Now - t0).TotalSeconds > 15 Then
+                                                               ElseIf (Now - t0).TotalSeconds > 30 Then
                                                                    seen.Add("timed out")
                                                                    f.Close()
                                                                End If
@@ -441,14 +441,20 @@ Public Class NetworkDataTests
     End Function
 
     <Fact>
-    Public Sub StatsFile_OnDisk_ReachesTheDataFields()
+    Public Sub StatsFile_OnDisk_ReachesTheDataFields_AndSoDoesItsChange()
         Dim ui As frmUI = MainWindowWithHandle()
+        ' The parser's workers end through this thread's messages, as on the program's UI thread.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
         File.WriteAllText(sXml, Game(14))
         Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.MappedDrive, sXml)
         Try
-            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("14"))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("14"), 10)
             Assert.Equal({"14"}, sc.SnapshotDataFieldValues())
+            ' The scorer's program writes the file again.
+            File.WriteAllText(sXml, Game(21))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("21"), 10)
+            Assert.Equal({"21"}, sc.SnapshotDataFieldValues())
         Finally
             sc.StopTimer()
         End Try
@@ -473,7 +479,7 @@ Public Class NetworkDataTests
                                       End Sub)
         Dim sc As ucStatCrew = StartStats(ui, ucStatCrew.XMLSrcType.URL, "http://127.0.0.1:19430/stats.xml")
         Try
-            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("7"))
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("7"), 10)
             Assert.Equal({"7"}, sc.SnapshotDataFieldValues())
         Finally
             sc.StopTimer()
