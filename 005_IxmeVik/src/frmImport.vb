@@ -1004,7 +1004,7 @@ Public Class frmImport
         ' and is compared by length below.
         If Not System.IO.File.Exists(MediaDir & oSRC_FileInfo.Name) Then
             Try
-                My.Computer.FileSystem.CopyFile(SRC_Media_Orig, MediaDir & oSRC_FileInfo.Name, fileout)
+                FileIO.FileSystem.CopyFile(SRC_Media_Orig, MediaDir & oSRC_FileInfo.Name, fileout)
                 fileout = Nothing
             Catch ex As Exception
                 If Not ex.Message Is Nothing Then

@@ -164,4 +164,73 @@ Public Class ImportAndLinkTests
         Assert.Equal("W", ButtonPageTests.Page().MediaButtons(26).HotKeyChar)
     End Sub
 
+    ' Runs an import handler of the main window as a user would: the format help is read and
+    ' closed, the surface chosen, the file named in the file dialog and opened; the import form
+    ' is closed once the button holds its media (or after a minute). Returns the dialogs seen.
+    Private Shared Function Imported(ByVal ui As frmUI, ByVal sHandler As String, ByVal sFile As String, ByVal iBtn As Integer) As List(Of String)
+        Dim sw As Stopwatch = Stopwatch.StartNew
+        Return ButtonPageTests.Answered(Sub() Run(ui, sHandler, Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmImport Then
+                    If ButtonPageTests.Page().MediaButtons(iBtn).SRC_Type <> clsMediaButton.SRCTypes.None OrElse sw.Elapsed.TotalSeconds > 60 Then f.Close()
+                ElseIf TypeOf f Is diaImportFormat Then
+                    CType(Member(f, "OK_Button"), Button).PerformClick()
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                Else
+                    Dim fd As Object = Member(Application.OpenForms.OfType(Of frmImport).First, "_OpenfileDialog")
+                    CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(fd), ComboBox).Text = sFile
+                    GetType(FileDialog).GetMethod("OnClickOpenSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(fd, {Nothing, EventArgs.Empty})
+                End If
+            End Sub)
+    End Function
+
+    ' A new image named in the import form's file dialog is copied into the content folder and
+    ' put on the selected (free) button, on the chosen surface.
+    <Fact>
+    Public Sub ImportImage_NamedInTheFileDialog_IsCopiedAndPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "im" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".png"
+        Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
+        Using bmp As New Bitmap(64, 36)
+            bmp.Save(sSrc, Imaging.ImageFormat.Png)
+        End Using
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 28}, False)
+        SelectButton(ui, 28)
+
+        Dim seen As List(Of String) = Imported(ui, "tsImportImage_Click", sSrc, 28)
+
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(28)
+        Assert.Equal(clsMediaButton.SRCTypes.Image, b.SRC_Type)
+        Dim sCopy As String = b.SRC_Path.Replace("\", "/")
+        Assert.Equal(Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), sName), sCopy)
+        Assert.True(File.Exists(sCopy))
+        Assert.Equal("MAIN", b.VideoDestination)
+        Assert.Contains("diaImportFormat", seen)
+    End Sub
+
+    ' A new clip (made with ffmpeg) through the video import: copied, its frames read for the
+    ' thumbnail strip, and put on the selected button.
+    <Fact>
+    Public Sub ImportVideo_NamedInTheFileDialog_IsCopiedAndPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "vi" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".mp4"
+        Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
+        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i testsrc=size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sSrc) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 29}, False)
+        ' The model the licence check-in sets (with none set, every clip is refused).
+        Glob("glob_ProgramSettings").LaunchPadVersion = clsProgramSettings.LaunchPad_Models.PRO_3G
+        SelectButton(ui, 29)
+
+        Imported(ui, "tsImportVideo_Click", sSrc, 29)
+
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(29)
+        Assert.Equal(clsMediaButton.SRCTypes.Video, b.SRC_Type)
+        Assert.Equal(File.ReadAllBytes(sSrc), File.ReadAllBytes(b.SRC_Path.Replace("\", "/")))
+        Assert.Equal("MAIN", b.VideoDestination)
+    End Sub
+
 End Class
