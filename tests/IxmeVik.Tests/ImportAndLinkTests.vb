@@ -164,9 +164,10 @@ Public Class ImportAndLinkTests
         Assert.Equal("W", ButtonPageTests.Page().MediaButtons(26).HotKeyChar)
     End Sub
 
-    ' Runs an import handler of the main window as a user would: the format help is read and
-    ' closed, the surface chosen, the file named in the file dialog and opened; the import form
-    ' is closed once the button holds its media (or after a minute). Returns the dialogs seen.
+    ' Runs an import handler of the main window as a user would: the format help (where asked) is
+    ' read and closed, the surface chosen, the file named in the file dialog and opened; the
+    ' import form is closed once the button holds its media (or after a minute). Returns the
+    ' dialogs seen.
     Private Shared Function Imported(ByVal ui As frmUI, ByVal sHandler As String, ByVal sFile As String, ByVal iBtn As Integer) As List(Of String)
         Dim sw As Stopwatch = Stopwatch.StartNew
         Return ButtonPageTests.Answered(Sub() Run(ui, sHandler, Nothing, EventArgs.Empty),
@@ -179,7 +180,8 @@ Public Class ImportAndLinkTests
                     f.DialogResult = DialogResult.OK
                     f.Close()
                 Else
-                    Dim fd As Object = Member(Application.OpenForms.OfType(Of frmImport).First, "_OpenfileDialog")
+                    Dim imp As frmImport = Application.OpenForms.OfType(Of frmImport).FirstOrDefault
+                    Dim fd As Object = If(imp Is Nothing, Member(ui, "_OpenFileDialog"), Member(imp, "_OpenfileDialog"))
                     CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(fd), ComboBox).Text = sFile
                     GetType(FileDialog).GetMethod("OnClickOpenSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(fd, {Nothing, EventArgs.Empty})
                 End If
@@ -231,6 +233,25 @@ Public Class ImportAndLinkTests
         Assert.Equal(clsMediaButton.SRCTypes.Video, b.SRC_Type)
         Assert.Equal(File.ReadAllBytes(sSrc), File.ReadAllBytes(b.SRC_Path.Replace("\", "/")))
         Assert.Equal("MAIN", b.VideoDestination)
+    End Sub
+
+    ' A new audio clip named in the main window's file dialog is copied into the Audio folder and
+    ' put on the selected button.
+    <Fact>
+    Public Sub ImportAudio_NamedInTheFileDialog_IsCopiedToTheAudioFolderAndPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "ai" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".wav"
+        Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
+        File.WriteAllBytes(sSrc, New Byte(63) {})
+        SelectButton(ui, 31)
+
+        Imported(ui, "tsImportAudio_Click", sSrc, 31)
+
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(31)
+        Assert.Equal(clsMediaButton.SRCTypes.Audio, b.SRC_Type)
+        Assert.Equal(Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Audio", sName), b.SRC_Path.Replace("\", "/"))
+        Assert.True(File.Exists(b.SRC_Path.Replace("\", "/")))
+        Assert.Equal("AUDIO", b.VideoDestination)
     End Sub
 
 End Class
