@@ -24,8 +24,10 @@ Public Class MediaButtonTests
         f.Close()
     End Sub
 
-    ' Copy and paste go through the system clipboard, which under Mono (X11) carries no
-    ' program object: paste finds no button there. Cut is tested up to the clipboard.
+    ' Copy and cut hand the button itself to Clipboard.SetDataObject. Mono's clipboard keeps no
+    ' format for a plain object (only for one inside an IDataObject, which .NET on Windows wraps
+    ' it in by itself), so paste finds no button there after them. Cut is tested up to the
+    ' clipboard, and paste with the button put there inside a DataObject.
     <Fact>
     Public Sub Cut_EmptiesTheButtonAndSavesThePage()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
@@ -127,6 +129,35 @@ Public Class MediaButtonTests
         Assert.Equal("diaMsgBox", seen.Last)
         Assert.Equal(CStr(Glob("Displays")(0).DisplayName).Trim.ToUpper, Page().MediaButtons(14).VideoDestination)
         Assert.Equal("NONE", Page().MediaButtons(14).HotKeyChar)
+    End Sub
+
+    <Fact>
+    Public Sub Paste_TakesTheSelectedPlace_WithANewGUID_AndClearsHotKeyAndSchedule()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ButtonPageTests.SavedAs(ui)
+        Dim src As clsMediaButton = ImageButton(15)
+        src.HotKeyChar = "P"
+        src.ButtonGUID = Guid.NewGuid.ToString
+        src.ButtonSchedule.IsScheduled = True
+        SelectButton(ui, 15)
+        Run(ui, "CopyToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Assert.True(CType(Member(ui, "tsEditPaste"), ToolStripMenuItem).Enabled)
+        Clipboard.SetDataObject(New DataObject(src), True)
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 16}, False)
+        SelectButton(ui, 16)
+
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "PasteToolStripMenuItem_Click", Nothing, EventArgs.Empty), AddressOf OK)
+
+        Assert.Equal({"diaMsgBox", "diaMsgBox"}, seen.ToArray)
+        Dim b As clsMediaButton = Page().MediaButtons(16)
+        Assert.Equal(16, b.ButtonItemNumber)
+        Assert.Equal(src.SRC_Path, b.SRC_Path)
+        Assert.NotEqual(src.ButtonGUID, b.ButtonGUID)
+        Assert.Equal("", b.HotKeyChar)
+        Assert.False(b.ButtonSchedule.IsScheduled)
+        Assert.Equal("P", Page().MediaButtons(15).HotKeyChar)
+        Dim after As IDataObject = Clipboard.GetDataObject()
+        Assert.True(after Is Nothing OrElse Not after.GetDataPresent(GetType(clsMediaButton)))
     End Sub
 
 End Class
