@@ -33,20 +33,13 @@ Public Class ImportAndLinkTests
         GetType(frmUI).GetField("iSelectedButtonTagNumber", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(ui, i)
     End Sub
 
-    ' Two image buttons on the surface, gathered into a new video playlist through the editor:
-    ' the playlist file keeps both full paths and the button now holds the playlist.
-    <Fact>
-    Public Sub VideoPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
-        Dim ui As frmUI = Up()
-        Dim sPics As New List(Of String)
-        For Each i As Integer In {21, 22}
-            Dim sPic As String = ButtonPageTests.BlankImage("pl" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
-            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
-            sPics.Add(sPic)
-        Next
-        SelectButton(ui, 23)
+    ' Runs a create-playlist handler of the main window on the button: the name typed, the
+    ' surface chosen (where asked), every offered item added in the editor and the playlist
+    ' saved. Returns the button and the items of its playlist file.
+    Private Shared Function MadePlaylist(ByVal ui As frmUI, ByVal sHandler As String, ByVal iBtn As Integer, ByRef items As clsPlayFile2XML.PlayListItem()) As clsMediaButton
+        SelectButton(ui, iBtn)
         Dim sName As String = "pl" & Guid.NewGuid.ToString("N").Substring(0, 6)
-        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, "tsCreateVidImgPlaylist_Click", Nothing, EventArgs.Empty),
+        Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, sHandler, Nothing, EventArgs.Empty),
             Sub(f)
                 If TypeOf f Is frmPlayListEdit Then
                     Dim dgv As DataGridView = CType(Member(f, "dgv_Avail"), DataGridView)
@@ -62,12 +55,73 @@ Public Class ImportAndLinkTests
             End Sub)
 
         Assert.Contains("frmPlayListEdit", seen)
-        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(23)
-        Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, b.SRC_Type)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(iBtn)
         Dim args As Object() = {b.SRC_Path, New clsPlayFile2XML}
         Assert.True(CBool(tGlob.GetMethod("DeSerializeXmlData").MakeGenericMethod(GetType(clsPlayFile2XML)).Invoke(Nothing, args)))
-        Dim items As clsPlayFile2XML.PlayListItem() = CType(args(1), clsPlayFile2XML).arPlayListItems
-        Assert.Equal(sPics.OrderBy(Function(x) x).ToArray, items.Select(Function(x) x.SrcPath).OrderBy(Function(x) x).ToArray)
+        items = CType(args(1), clsPlayFile2XML).arPlayListItems
+        Return b
+    End Function
+
+    Private Shared Function Sorted(ByVal items As clsPlayFile2XML.PlayListItem()) As String()
+        Return items.Select(Function(x) x.SrcPath.Replace("\", "/")).OrderBy(Function(x) x).ToArray
+    End Function
+
+    ' Two image buttons on the surface, gathered into a new video playlist through the editor:
+    ' the playlist file keeps both full paths and the button now holds the playlist.
+    <Fact>
+    Public Sub VideoPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sPics As New List(Of String)
+        For Each i As Integer In {21, 22}
+            Dim sPic As String = ButtonPageTests.BlankImage("pl" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
+            sPics.Add(sPic)
+        Next
+        Dim items As clsPlayFile2XML.PlayListItem() = Nothing
+        Dim b As clsMediaButton = MadePlaylist(ui, "tsCreateVidImgPlaylist_Click", 23, items)
+
+        Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, b.SRC_Type)
+        Assert.Equal(sPics.OrderBy(Function(x) x).ToArray, Sorted(items))
+        Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
+    End Sub
+
+    ' Two audio buttons gathered into a new audio playlist: no surface is asked for, the
+    ' button plays it on AUDIO.
+    <Fact>
+    Public Sub AudioPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sWavs As New List(Of String)
+        For Each i As Integer In {32, 33}
+            Dim sWav As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Audio", "pa" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".wav")
+            File.WriteAllBytes(sWav, New Byte(63) {})
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Audio, .SRC_Path = sWav, .ThumbnailPath = "AUDIO", .VideoDestination = "AUDIO"}, False)
+            sWavs.Add(sWav)
+        Next
+        Dim items As clsPlayFile2XML.PlayListItem() = Nothing
+        Dim b As clsMediaButton = MadePlaylist(ui, "tsCreateAudioPlaylist_Click", 34, items)
+
+        Assert.Equal(clsMediaButton.SRCTypes.AudioPlaylist, b.SRC_Type)
+        Assert.Equal("AUDIO", b.VideoDestination)
+        Assert.Equal(sWavs.OrderBy(Function(x) x).ToArray, Sorted(items))
+    End Sub
+
+    ' Two template buttons on the surface gathered into a new template (bug) playlist.
+    <Fact>
+    Public Sub TemplatePlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sTemps As New List(Of String)
+        For Each i As Integer In {35, 36}
+            Dim sXml As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Templates", "pt" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".xml")
+            File.WriteAllText(sXml, "<x/>")
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Template, .SRC_Path = sXml, .ThumbnailPath = "", .VideoDestination = "MAIN"}, False)
+            sTemps.Add(sXml)
+        Next
+        Dim items As clsPlayFile2XML.PlayListItem() = Nothing
+        Dim b As clsMediaButton = MadePlaylist(ui, "tsCreateGfxPlaylist_Click", 37, items)
+
+        Assert.Equal(clsMediaButton.SRCTypes.BugPlaylist, b.SRC_Type)
+        Assert.Equal("MAIN", b.VideoDestination)
+        Assert.Equal(sTemps.OrderBy(Function(x) x).ToArray, Sorted(items))
         Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
     End Sub
 
