@@ -213,4 +213,48 @@ Public Class ButtonPageTests
         Assert.True(CType(ui.Controls.Find("rbtnTab" & sPanel.Substring(5), True)(0), RadioButton).Checked)
     End Sub
 
+    ' The content folder's root file, where the backup server leaves its stamp.
+    Private Shared Function RootFile() As String
+        Return CStr(Glob("glob_ProgramSettings").ClipDirectory).Replace("\", "/").TrimEnd("/"c) & "/_LaunchpadRoot.sys"
+    End Function
+
+    ' Load's backup step after the licence check: with no backup stamp the check finds no backup
+    ' server, and Load then shows the manual-backup reminder (shown here as Load shows it) with
+    ' the content folder; it counts down and closes by itself with OK.
+    <Fact>
+    Public Sub Backup_WithNoBackupStamp_ManualReminderShowsTheContentFolderAndClosesItself()
+        Dim ui As frmUI = UpWindow()
+        File.WriteAllText(RootFile(), "root")
+        Dim args As Object() = {False, False, ""}
+        Run(ui, "BackupServer_CheckLastBackup", args)
+        Assert.False(CBool(args(0)))
+
+        Dim sShown As String = Nothing
+        Using dia As New diaManualBackup
+            dia.sBackupPath = Glob("glob_ProgramSettings").ClipDirectory
+            Answered(Sub() dia.ShowDialog(ui),
+                Sub(f)
+                    sShown = CType(Member(f, "lblPath"), Label).Text
+                    For i As Integer = 1 To 40
+                        If f.DialogResult = DialogResult.OK Then Exit For
+                        Run(f, "tmrAutoClose_Tick", Nothing, EventArgs.Empty)
+                    Next
+                End Sub)
+            Assert.Equal(CStr(Glob("glob_ProgramSettings").ClipDirectory), sShown)
+            Assert.Equal(DialogResult.OK, dia.DialogResult)
+            Assert.Equal("AutoClose in [0] Seconds.", dia.Text)
+        End Using
+    End Sub
+
+    ' With the backup server's stamp last written five days ago, the check reports it overdue.
+    <Fact>
+    Public Sub Backup_StampOlderThanTwoDays_IsOverdueByItsDays()
+        Dim ui As frmUI = UpWindow()
+        File.WriteAllText(RootFile(), "root" & vbCrLf & "Backup 1")
+        File.SetLastWriteTime(RootFile(), Now.AddDays(-5))
+        Dim args As Object() = {False, False, ""}
+        Run(ui, "BackupServer_CheckLastBackup", args)
+        Assert.Equal({True, True, "5"}, args)
+    End Sub
+
 End Class
