@@ -277,4 +277,51 @@ Public Class PlayingTests
         End Try
     End Sub
 
+    ' The switcher's input panels act on play controls showing live (PGM) with a card in inline
+    ' mode: set so here, its live layer on.
+    Private Function LiveOn(ByVal ui As frmUI) As uc_PlayCntrl_2
+        Dim pc As uc_PlayCntrl_2 = ui.ucPlayCntrl(0)
+        pc.SwitcherModeSupported = True
+        Member(pc, "LEDLive").On = True
+        Return pc
+    End Function
+
+    <Fact>
+    Public Sub SwitcherInputPanel_Clicked_SwitchesTheLiveLayerToThatInputsDevice()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        Glob("glob_OutputSettings").lstAvailableInputDeviceNames = New List(Of String) From {"DeckLink SDI (2)"}
+        Dim pc As uc_PlayCntrl_2 = LiveOn(ui)
+        Try
+            Run(ui, "pnlInput_Preview_MouseUp", Member(ui, "pnlInput2_Preview"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+
+            Assert.Equal("DeckLink SDI (2)", Glob("glob_BlackmagicSetings").Switcher_SelectedInput)
+            Assert.Equal("DeckLink SDI (2)", CType(Member(pc, "lblLiveSrcDesc"), Label).Text)
+            Assert.Equal(Color.FromArgb(155, 55, 220, 39), CType(Member(ui, "gbxInput2"), myGroupbox).GroupBorderColor)
+            Assert.Equal(Color.Silver, CType(Member(ui, "gbxInput1"), myGroupbox).GroupBorderColor)
+        Finally
+            pc.SwitcherModeSupported = False
+        End Try
+    End Sub
+
+    ' The transition picked in the switcher's transitions panel is the one the live layer is
+    ' taken off with (a click on the live LED).
+    <Fact>
+    Public Sub SwitcherTransition_Picked_IsUsedToTakeTheLiveLayerOff()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        CType(Member(ui, "rbTrans_Fade"), RadioButton).Checked = True
+        Assert.Equal("Crossfade", Glob("glob_ProgramSettings").Switcher_SelectedTransition)
+        Dim pc As uc_PlayCntrl_2 = LiveOn(ui)
+        Try
+            Run(pc, "LEDLive_Click", Nothing, EventArgs.Empty)
+
+            Assert.Equal("Crossfade", Engine().Signs(0).Layers(1).NextOptions.Transition)
+            Assert.False(CBool(Member(pc, "LEDLive").On))
+        Finally
+            pc.SwitcherModeSupported = False
+            CType(Member(ui, "rbTrans_Cut"), RadioButton).Checked = True
+        End Try
+    End Sub
+
 End Class
