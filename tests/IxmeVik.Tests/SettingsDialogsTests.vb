@@ -55,15 +55,16 @@ Public Class SettingsDialogsTests
     End Function
 
     ' The start-up search looks for content folders under C:\ or D:\, which Mono does not have;
-    ' the test gives the main window the two folders that search would have found.
-    <Fact>
-    Public Sub ContentFolder_ChosenInTheDialog_BecomesTheClipDirectory()
+    ' the test gives the main window the two folders that search would have found, A in use, and
+    ' picks B in the dialog. Returns the row marked when the dialog came up.
+    Private Function PickSecondContentFolder(ByVal sButton As String, ByRef sA As String, ByRef sB As String) As Integer
         Dim ui As frmUI = MainWindow()
-        Dim sA As String = NewContentDir().TrimEnd("/"c)
-        Dim sB As String = NewContentDir().TrimEnd("/"c)
+        sA = NewContentDir().TrimEnd("/"c)
+        sB = NewContentDir().TrimEnd("/"c)
         glob_ProgramSettings.ClipDirectory = sA & "\"
         glob_ProgramSettings.LastUsedBtnPage = "Main.btn"
-        GetType(frmUI).GetField("myContentFolders", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ui, New List(Of String) From {sA, sB})
+        Dim fi As FieldInfo = GetType(frmUI).GetField("myContentFolders", BindingFlags.Instance Or BindingFlags.NonPublic)
+        fi.SetValue(ui, New List(Of String) From {sA, sB})
         Dim iRowSelected As Integer = -1
         Try
             Dim seen As List(Of String) = Answered(Sub() Run(ui, "setMediaDir"), New Dictionary(Of String, Action(Of Form)) From {
@@ -71,24 +72,40 @@ Public Class SettingsDialogsTests
                                                   Dim dgv As DataGridView = Ctl(Of DataGridView)(f, "dgvFileList")
                                                   iRowSelected = dgv.CurrentCell.RowIndex
                                                   dgv.CurrentCell = dgv.Rows(1).Cells(0)
-                                                  Ctl(Of Button)(f, "OK_Button").PerformClick()
+                                                  Ctl(Of Button)(f, sButton).PerformClick()
                                               End Sub}})
             Assert.Equal({"diaSelectContentDirectory"}, seen.ToArray)
         Finally
-            GetType(frmUI).GetField("myContentFolders", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ui, Nothing)
+            fi.SetValue(ui, Nothing)
         End Try
-        ' The folder in use was the one marked when the dialog came up.
-        Assert.Equal(0, iRowSelected)
+        Return iRowSelected
+    End Function
+
+    <Fact>
+    Public Sub ContentFolder_ChosenInTheDialog_BecomesTheClipDirectory()
+        Dim sA As String = "", sB As String = ""
+        Assert.Equal(0, PickSecondContentFolder("OK_Button", sA, sB))
         Assert.Equal(sB & "\", glob_ProgramSettings.ClipDirectory)
         Assert.Equal(sB & "\", MediaDir)
         Assert.Equal("", glob_ProgramSettings.LastUsedBtnPage)
     End Sub
 
+    ' Only OK (or the auto-close) takes the marked row: Cancel keeps the folder in use and the page.
+    <Fact>
+    Public Sub ContentFolder_Cancel_KeepsTheFolderInUseAndTheLastPage()
+        Dim sA As String = "", sB As String = ""
+        PickSecondContentFolder("Cancel_Button", sA, sB)
+        Assert.Equal(sA & "\", glob_ProgramSettings.ClipDirectory)
+        Assert.Equal("Main.btn", glob_ProgramSettings.LastUsedBtnPage)
+    End Sub
+
+    ' The key is taken from another button on the same surface and layer, which keeps none.
     <Fact>
     Public Sub HotKeys_ChangedFromTheHotKeyViewer_IsSavedWithThePage()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
         Dim sFile As String = ButtonPageTests.SavedAs(ui)
         ImageButton(20, "J")
+        ImageButton(22, "M")
         Dim sListed As String = ""
         Dim seen As List(Of String) = Answered(Sub() Run(ui, "tsHotKeysViewer_Click", Nothing, EventArgs.Empty), New Dictionary(Of String, Action(Of Form)) From {
             {"frmHotKeys", Sub(f)
@@ -110,6 +127,7 @@ Public Class SettingsDialogsTests
         Assert.StartsWith("Item[20] SourceFile: dlg20_", sListed)
         Assert.Equal("M", glob_ButtonPage.MediaButtons(20).HotKeyChar)
         Assert.Equal("M", ReadPage(sFile).MediaButtons(20).HotKeyChar)
+        Assert.Equal("NONE", ReadPage(sFile).MediaButtons(22).HotKeyChar)
     End Sub
 
     ' The work splash covers the clearing of every button of a new page (and the start of a
