@@ -265,7 +265,7 @@ Partial Public Class frmTemplate
                 ' throws, and that exception is swallowed here, so the steps below still run with
                 ' DestFile.
                 Try
-                    My.Computer.FileSystem.CopyFile(newFile, DestFile, UIo)
+                    FileIO.FileSystem.CopyFile(newFile, DestFile, UIo)
                     ' A size mismatch aborts before the template is changed.
                     If SRC.Length <> DST.Length Then
                         If Me Is Nothing Or Me.IsDisposed Then Exit Sub
@@ -410,7 +410,7 @@ Partial Public Class frmTemplate
                 Dim UIo As Microsoft.VisualBasic.FileIO.UIOption
                 UIo = Microsoft.VisualBasic.FileIO.UIOption.AllDialogs
                 Try
-                    My.Computer.FileSystem.CopyFile(newFile, DestFile, UIo)
+                    FileIO.FileSystem.CopyFile(newFile, DestFile, UIo)
                     If SRC.Length <> DST.Length Then
                         If Me Is Nothing Or Me.IsDisposed Then Exit Sub
                         Dim tstFrm As New diaMsgBox("Source file and copy are different sizes.", "Copy Error", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
@@ -612,7 +612,7 @@ Partial Public Class frmTemplate
             Dim UIo As Microsoft.VisualBasic.FileIO.UIOption
             UIo = Microsoft.VisualBasic.FileIO.UIOption.AllDialogs
             Try
-                My.Computer.FileSystem.CopyFile(newFile, DST, UIo)
+                FileIO.FileSystem.CopyFile(newFile, DST, UIo)
                 If SRC.Length <> DestFile.Length Then
 
                     Dim tstFrm As New diaMsgBox("Source file and copy are different sizes.", "Copy Error", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)

@@ -184,6 +184,40 @@ Public Class TemplateTests
     End Sub
 
     <Fact>
+    Public Sub PictureFromOutsideTheTemplatesFolder_IsCopiedIn_AndTheSavedTemplateReopensWithIt()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim sPic As String = Path.Combine(Path.GetTempPath(), "logo_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".png")
+        Using bmp As New Bitmap(64, 32)
+            bmp.Save(sPic, Imaging.ImageFormat.Png)
+        End Using
+        Dim ed As frmTemplate = NewTemplateInEditor(ui)
+        Dim seen As New List(Of String)
+        Dim tmr As Timer = AnswerDialogs(Sub(f) Answer(f, If(f.GetType.Name = "DialogForm", sPic, "Logo")), seen)
+        Try
+            Member(ed, "lstGfxObjs").SelectedIndex = -1
+            Run(ed, "btnAddPic_Click", Nothing, EventArgs.Empty)
+            Dim sCopy As String = Glob("MediaDir").ToString.Replace("\", "/") & "Templates/" & Path.GetFileName(sPic)
+            Assert.True(File.Exists(sCopy))
+            Dim el As clsGFXElement = CType(Member(ed, "myGfxTemplate"), clsGFXTemplate).GfxElements.Last
+            Assert.Equal(clsGFXElement.ObjTypes.ImageObj, el.GraphicObjType)
+            Assert.Equal("Logo", el.GraphicObjName)
+            ' (the copy showed no dialog of its own: only the file dialog and the name prompt)
+            Assert.Equal({"DialogForm", "Form"}, seen)
+            Run(ed, "btnSave_Click", Nothing, EventArgs.Empty)
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+
+            Run(ui, "EditTemplateToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            ed = CType(Member(ui, "myTemplateEditor"), frmTemplate)
+            el = CType(Member(ed, "myGfxTemplate"), clsGFXTemplate).GfxElements.Single(Function(x) x.GraphicObjName = "Logo")
+            Assert.Equal(sCopy, el.GraphicObjMediaPath.Replace("\", "/"))
+            Assert.Equal(New Size(64, 32), el.GraphicObjRectangle.Size)
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DataBoundText_ShowsTheLiveField_AndItsRuleHidesItWhenTheConditionFails()
         Dim ui As frmUI = UpWithOneChannel()
         DataSource1()
