@@ -10,7 +10,7 @@ Imports IxmeVik
 Public Class TemplateTests
 
     ' The main window behind the licence check with one channel, "Main", as MainWindowTests brings it up.
-    Private Shared Function UpWithOneChannel() As frmUI
+    Friend Shared Function UpWithOneChannel() As frmUI
         Dim ui As frmUI = MainWindow()
         If ui.ucPlayCntrl IsNot Nothing AndAlso ui.ucPlayCntrl.Length > 0 AndAlso Engine().Signs.Count > 0 AndAlso Engine().Signs(0).Layers.Count > 6 Then Return ui
         Engine().Signs.Clear() ' (signs other tests added by hand, without the layout's layers)
@@ -35,7 +35,7 @@ Public Class TemplateTests
     End Function
 
     ' Types the text into an input box (or any dialog with one text box) and presses its OK.
-    Private Shared Sub Answer(ByVal f As Form, ByVal sText As String)
+    Friend Shared Sub Answer(ByVal f As Form, ByVal sText As String)
         If f.GetType.Name = "DialogForm" Then ' a file dialog: the path as the file name, then Open
             For Each cb As ComboBox In AllControls(f).OfType(Of ComboBox).Where(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
                 cb.Text = sText
@@ -49,7 +49,7 @@ Public Class TemplateTests
         f.Close()
     End Sub
 
-    Private Shared Sub SetField(ByVal obj As Object, ByVal sName As String, ByVal value As Object)
+    Friend Shared Sub SetField(ByVal obj As Object, ByVal sName As String, ByVal value As Object)
         obj.GetType().InvokeMember(sName, Reflection.BindingFlags.SetField Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, obj, {value})
     End Sub
 
@@ -59,7 +59,7 @@ Public Class TemplateTests
     End Function
 
     ' Live data source 1 with the console plug-in loaded; Feed passes a frame of fields to it byte by byte.
-    Private Shared Function DataSource1() As ucExternalData
+    Friend Shared Function DataSource1() As ucExternalData
         Dim ui As frmUI = MainWindow()
         If Member(ui, "UcExternalData1").Supported_Data_Fields Is Nothing Then
             Run(Member(ui, "UcExternalData1"), "InitializeTranslator", "", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll"), False, False)
@@ -67,7 +67,7 @@ Public Class TemplateTests
         Return Member(ui, "UcExternalData1")
     End Function
 
-    Private Shared Sub Feed(ByVal sFields As String)
+    Friend Shared Sub Feed(ByVal sFields As String)
         Dim rtd As clsDynRTD = Member(DataSource1(), "myclsRTD")
         For Each b As Byte In {CByte(2)}.Concat(System.Text.Encoding.ASCII.GetBytes(sFields)).Concat({CByte(3)})
             rtd.PassByte(b)
@@ -75,7 +75,7 @@ Public Class TemplateTests
     End Sub
 
     ' A new template open in the editor, as the main window's "create template" makes it.
-    Private Shared Function NewTemplateInEditor(ByVal ui As frmUI) As frmTemplate
+    Friend Shared Function NewTemplateInEditor(ByVal ui As frmUI) As frmTemplate
         SetField(ui, "iSelectedButtonTagNumber", 1)
         Dim tmr As Timer = AnswerDialogs(Sub(f) Answer(f, "tpl" & Guid.NewGuid.ToString("N").Substring(0, 6)))
         Try
