@@ -232,7 +232,7 @@ Partial Public Class frmUI
         If e.Control = True Then
             e.SuppressKeyPress = True
             Dim sHKeyChar As String = String.Empty
-            Select Case e.KeyValue
+            Select Case e.KeyCode
                 Case 96
                     sHKeyChar = "0"
                 Case 97
@@ -260,7 +260,7 @@ Partial Public Class frmUI
                     Catch ex As Exception
                         sHKeyChar = String.Empty
                     End Try
-            End Select 'Select Case e.KeyValue
+            End Select 'Select Case e.KeyCode
 
             'JUST PASS THE FIRST CHARACTER ALONG
             sHKeyChar = sHKeyChar.Trim.ToUpper
@@ -307,7 +307,7 @@ Partial Public Class frmUI
             Dim sKey As String = e.KeyCode.ToString
             LOG.AddMSG("Process FX Key " + sKey, False)
             'Clip LIVE
-            Select Case e.KeyValue
+            Select Case e.KeyCode
 
                 Case Keys.F1
 
@@ -385,7 +385,7 @@ Partial Public Class frmUI
                     If mvp.getSignCount > -1 And glob_ProgramSettings IsNot Nothing Then
                         setSwitcherInput("4", LastTransition)
                     End If
-            End Select 'Select Case e.KeyValue
+            End Select 'Select Case e.KeyCode
 
         End If
 

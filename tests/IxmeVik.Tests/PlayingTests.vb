@@ -257,10 +257,8 @@ Public Class PlayingTests
         Assert.Equal("", pnl.BackgroundImageSRC)
     End Sub
 
-    ' (Ctrl+F5 itself cannot be shown here: Mono's KeyEventArgs.KeyValue keeps the modifier bits,
-    ' so Process_Function_Keys' Select on KeyValue matches no F-key while Ctrl is down.)
     <Fact>
-    Public Sub LiveKeys_WhenSetToNeedCtrl_DoNothingAlone_StopAllPanelStillActs()
+    Public Sub LiveKeys_WhenSetToNeedCtrl_DoNothingAlone_ActWithCtrl()
         Dim sClip As String = Nothing
         Dim ui As frmUI = UpWithClip(sClip)
         SetButton(13, sClip)
@@ -270,7 +268,7 @@ Public Class PlayingTests
             Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.F5))
             Assert.Equal(mvplay25Engine.ClipState.Running, FGClip().State)
 
-            Run(Member(ui, "UcStopAll1"), "btnHideAll_FG_Clips_Click", Nothing, EventArgs.Empty)
+            Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.F5 Or Keys.Control))
             Assert.True(FGClip() Is Nothing OrElse FGClip().State <> mvplay25Engine.ClipState.Running)
         Finally
             Glob("glob_ProgramSettings").HotkeysRequireCNTRL = False
