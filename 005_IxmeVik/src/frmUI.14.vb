@@ -136,7 +136,7 @@ Partial Public Class frmUI
       If iSelectedButtonTagNumber <> -1 Then
          ' The whole button object goes on the clipboard. Paste is only offered once something has
          ' been copied or cut.
-         Clipboard.SetDataObject(glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber), True)
+         Clipboard.SetDataObject(New DataObject(glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber)), True)
          tsEditPaste.Enabled = True
          tsEditPaste.Visible = True
       End If
@@ -161,7 +161,7 @@ Partial Public Class frmUI
       End If
       ' The clipboard is filled only after the link warning is accepted. A cancelled cut leaves
       ' the previous clipboard content and the button unchanged.
-      Clipboard.SetDataObject(glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber), True)
+      Clipboard.SetDataObject(New DataObject(glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber)), True)
       tsEditPaste.Enabled = True
       tsEditPaste.Visible = True
 

@@ -24,10 +24,6 @@ Public Class MediaButtonTests
         f.Close()
     End Sub
 
-    ' Copy and cut hand the button itself to Clipboard.SetDataObject. Mono's clipboard keeps no
-    ' format for a plain object (only for one inside an IDataObject, which .NET on Windows wraps
-    ' it in by itself), so paste finds no button there after them. Cut is tested up to the
-    ' clipboard, and paste with the button put there inside a DataObject.
     <Fact>
     Public Sub Cut_EmptiesTheButtonAndSavesThePage()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
@@ -142,7 +138,6 @@ Public Class MediaButtonTests
         SelectButton(ui, 15)
         Run(ui, "CopyToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Assert.True(CType(Member(ui, "tsEditPaste"), ToolStripMenuItem).Enabled)
-        Clipboard.SetDataObject(New DataObject(src), True)
         Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 16}, False)
         SelectButton(ui, 16)
 
