@@ -523,6 +523,7 @@ Public Class NetworkDataTests
     ' clips and surfaces requested from it, one of each picked, OK.
     Private Shared Function BuildRemoteButton(ByVal ui As frmUI) As List(Of String)
         Dim iStep As Integer = 0
+        Dim tClick As Date
         Return ThroughDialog(ui, 8, "tsCreateRemote_Click",
                              Function(f)
                                  Dim lstMedia As ListBox = CType(Member(f, "lstMEDIA"), ListBox)
@@ -530,14 +531,19 @@ Public Class NetworkDataTests
                                  If iStep = 0 AndAlso CType(Member(f, "mygbox_CONTENT"), Control).Enabled Then
                                      CType(Member(f, "lstPrimaryServers"), ListBox).SelectedIndex = 0
                                      CType(Member(f, "btnRequestMedia"), Button).PerformClick()
+                                     tClick = Now
                                      iStep = 1
                                  ElseIf iStep = 1 AndAlso lstMedia.Items.Contains("clip.png") Then
                                      CType(Member(f, "btnRequestSurfaces"), Button).PerformClick()
+                                     tClick = Now
                                      iStep = 2
                                  ElseIf iStep = 2 AndAlso lstSurfaces.Items.Contains("Main") Then
                                      lstMedia.SelectedItem = "clip.png"
                                      lstSurfaces.SelectedItem = "Main"
                                      Return Filled(f, "btnOK")
+                                 ElseIf iStep > 0 AndAlso (Now - tClick).TotalSeconds > 5 Then
+                                     ' A request that came back empty (its reply timed out) is asked again.
+                                     iStep -= 1
                                  End If
                                  Return False
                              End Function)
