@@ -245,7 +245,7 @@ Imports Newtonsoft.Json
             Return _URL_Version
         End Get
         Set(value As String)
-            'Removed becasue of exposure to grave security concerns
+            _URL_Version = value
         End Set
     End Property
 

@@ -233,10 +233,30 @@ Public Class SettingsOutputsTests
     End Sub
 
     <Fact>
-    Public Sub CheckForUpdate_TellsOfANewerReleaseThanTheInstalledOne()
+    Public Sub CheckForUpdate_TellsOfTheNewerReleaseTheVersionServerGave()
         Dim v() As String = Application.ProductVersion.Split("."c)
         Assert.Equal(4, v.Length)
-        glob_ProgramSettings.CurrentReleaseVersion = v(0) & "." & v(1) & "." & (CInt(v(2)) + 1) & ".0"
+        Dim sNewer As String = v(0) & "." & v(1) & "." & (CInt(v(2)) + 1) & ".0"
+        ' The version request that a successful licence check-in makes, to a server on this machine.
+        glob_ProgramSettings.URL_Version = "http://127.0.0.1:18401"
+        Dim http As New Net.HttpListener
+        http.Prefixes.Add("http://127.0.0.1:18401/")
+        http.Start()
+        Dim sPath As String = ""
+        Dim serve As Threading.Tasks.Task = http.GetContextAsync().ContinueWith(
+            Sub(t)
+                sPath = t.Result.Request.Url.AbsolutePath
+                Dim data() As Byte = Text.Encoding.ASCII.GetBytes(sNewer & vbCrLf)
+                t.Result.Response.OutputStream.Write(data, 0, data.Length)
+                t.Result.Response.Close()
+            End Sub)
+        Try
+            Assert.True(CBool(Run(Member(MainWindow(), "myClsUnlock"), "CheckCurrentVersion")))
+        Finally
+            http.Stop()
+        End Try
+        Assert.EndsWith("/current_version.txt", sPath)
+        Assert.Equal(sNewer, glob_ProgramSettings.CurrentReleaseVersion)
         glob_ProgramSettings.SoftwareWarrantyDate = Now.AddYears(1).ToString("yyyy-MM-dd")
         Dim sText As String = ""
         RunHandler("CheckForUpdateToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
