@@ -1,9 +1,3 @@
-Imports System.Collections.Generic
-Imports System.Drawing
-Imports System.IO
-Imports System.Linq
-Imports System.Reflection
-Imports System.Windows.Forms
 Imports IxmeVik
 
 ' The main window is frmUI's default instance, as the program runs it. Its Load (splash, settings,

@@ -1,9 +1,3 @@
-Imports System.Collections.Generic
-Imports System.Drawing
-Imports System.IO
-Imports System.Linq
-Imports System.Reflection
-Imports System.Windows.Forms
 Imports IxmeVik
 
 ' Data in templates (issue 15): the manual override of live data, stats and clock text, and an

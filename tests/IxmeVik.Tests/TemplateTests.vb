@@ -1,8 +1,3 @@
-Imports System.Collections.Generic
-Imports System.Drawing
-Imports System.IO
-Imports System.Linq
-Imports System.Windows.Forms
 Imports IxmeVik
 
 ' Templates and graphics (issue 15): from the main window's handlers through the template
