@@ -277,7 +277,8 @@ Public Class ImportAndLinkTests
             p.WaitForExit()
         End Using
         Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 29}, False)
-        ' The model the licence check-in sets (with none set, every clip is refused).
+        ' The model that a found SDI card sets at start (the engine stand-in has none; with no model
+        ' set, every clip is refused).
         Glob("glob_ProgramSettings").LaunchPadVersion = clsProgramSettings.LaunchPad_Models.PRO_3G
         SelectButton(ui, 29)
 
