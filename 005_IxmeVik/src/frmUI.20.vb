@@ -262,56 +262,18 @@ Partial Public Class frmUI
     End Sub
 
 
+    ''' <summary>
+    ''' Headshot elements are redrawn on events from both stat sources.
+    ''' </summary>
     Private Sub UcStatCrew1_ReadyForReading() Handles UcStatCrew1.ReadyForReading
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    ' Headshot elements are redrawn on events from both stat sources. Or evaluates
-                    ' all three checks every time.
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrewObj) = True Or _
-                   ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest) = True Or _
-                   ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrew_Headshot_Home) = True Then
-
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrewObj) = True Or _
-                   ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest) = True Or _
-                   ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrew_Headshot_Home) = True Then
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.StatCrewObj, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest, clsGFXElement.ObjTypes.StatCrew_Headshot_Home)
     End Sub
 
     ''' <summary>
     ''' Same as the first stat source but keyed on StatCrewObj2, plus the shared headshot types.
     ''' </summary>
     Private Sub UcStatCrew2_ReadyForReading() Handles UcStatCrew2.ReadyForReading
-        If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
-
-            For z As Integer = 0 To ucPlayCntrl.Length - 1
-                If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrewObj2) = True Or _
-                                   ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest) = True Or _
-                               ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, clsGFXElement.ObjTypes.StatCrew_Headshot_Home) = True Then
-
-                        ucPlayCntrl(z).Draw_FGOverlay()
-                    End If
-                End If
-                If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrewObj2) = True Or _
-                                ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest) = True Or _
-                        ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, clsGFXElement.ObjTypes.StatCrew_Headshot_Home) = True Then
-
-                        ucPlayCntrl(z).Draw_BGOverlay()
-                    End If
-                End If
-            Next
-        End If
+        RedrawOverlaysShowing(clsGFXElement.ObjTypes.StatCrewObj2, clsGFXElement.ObjTypes.StatCrew_Headshot_Guest, clsGFXElement.ObjTypes.StatCrew_Headshot_Home)
     End Sub
 
     Private Sub UcExternalData1_DataEvent(ByVal EventDesc As String) Handles UcExternalData1.External_DataEvent
@@ -471,20 +433,20 @@ Partial Public Class frmUI
     End Sub
 
     ''' <summary>
-    ''' Redraws each play control's overlay (FG, BG) that shows the given external data source, unless
+    ''' Redraws each play control's overlay (FG, BG) that shows any of the given data sources, unless
     ''' it is drawing that overlay already.
     ''' </summary>
-    Private Sub RedrawOverlaysShowing(ByVal eSource As clsGFXElement.ObjTypes)
+    Private Sub RedrawOverlaysShowing(ByVal ParamArray eSources() As clsGFXElement.ObjTypes)
         If ucPlayCntrl IsNot Nothing AndAlso ucPlayCntrl.Length > 0 Then
 
             For z As Integer = 0 To ucPlayCntrl.Length - 1
                 If Not ucPlayCntrl(z).bBusyDrawingFG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, eSource) = True Then
+                    If eSources.Any(Function(t) ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.FG, t)) Then
                         ucPlayCntrl(z).Draw_FGOverlay()
                     End If
                 End If
                 If Not ucPlayCntrl(z).bBusyDrawingBG Then
-                    If ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, eSource) = True Then
+                    If eSources.Any(Function(t) ucPlayCntrl(z).HasVariables_ByType(enumButtonLayer.BG, t)) Then
                         ucPlayCntrl(z).Draw_BGOverlay()
                     End If
                 End If
