@@ -66,8 +66,10 @@ Public Class ImportAndLinkTests
         Return items.Select(Function(x) x.SrcPath.Replace("\", "/")).OrderBy(Function(x) x).ToArray
     End Function
 
-    ' Two image buttons on the surface, gathered into a new video playlist through the editor:
-    ' the playlist file keeps both full paths and the button now holds the playlist.
+    ' Two image buttons and two 3 s clips (made with ffmpeg, named as the import names them) on
+    ' the surface, gathered into a new video playlist through the editor: the playlist file keeps
+    ' all four full paths, the images 5 s, the clips their lengths (the shell's media duration),
+    ' and the button now holds the playlist.
     <Fact>
     Public Sub VideoPlaylist_Saved_KeepsItsItemsAndIsPutOnTheButton()
         Dim ui As frmUI = Up()
@@ -77,12 +79,20 @@ Public Class ImportAndLinkTests
             Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
             sPics.Add(sPic)
         Next
+        For Each i As Integer In {19, 20}
+            Dim sClip As String = CStr(Glob("MediaDir")) & "pv" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".mp4"
+            Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i testsrc=size=320x180:rate=25 -t 3 -pix_fmt yuv420p " & sClip.Replace("\", "/")) With {.UseShellExecute = False})
+                p.WaitForExit()
+            End Using
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Video, .SRC_Path = sClip, .ThumbnailPath = "", .VideoDestination = "MAIN"}, False)
+            sPics.Add(sClip.Replace("\", "/"))
+        Next
         Dim items As clsPlayFile2XML.PlayListItem() = Nothing
         Dim b As clsMediaButton = MadePlaylist(ui, "tsCreateVidImgPlaylist_Click", 23, items)
 
         Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, b.SRC_Type)
         Assert.Equal(sPics.OrderBy(Function(x) x).ToArray, Sorted(items))
-        Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
+        Assert.All(items, Sub(x) Assert.Equal(If(x.SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Video, 3.0, 5.0), x.DelayInSeconds))
     End Sub
 
     ' Two audio buttons gathered into a new audio playlist: no surface is asked for, the
