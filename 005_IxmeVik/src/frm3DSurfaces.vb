@@ -142,7 +142,7 @@ Public Class frm3DSurfaces
                 End If
                 If glob_OutputSettings.NDI_1_Enabled Then cbox_RenderDevices.Items.Add("NDI 1")
                 If glob_OutputSettings.NDI_2_Enabled Then cbox_RenderDevices.Items.Add("NDI 2")
-                If glob_OutputSettings.NDI_2_Enabled Then cbox_RenderDevices.Items.Add("NDI 3")
+                If glob_OutputSettings.NDI_3_Enabled Then cbox_RenderDevices.Items.Add("NDI 3")
                 If glob_OutputSettings.NDI_4_Enabled Then cbox_RenderDevices.Items.Add("NDI 4")
             End If
             cbox_RenderDevices.SelectedIndex = 0

@@ -183,6 +183,20 @@ Public Class SettingsOutputsTests
     End Sub
 
     <Fact>
+    Public Sub PlayoutZones_OffersTheNDIOutputThatIsOn()
+        NewContentDir()
+        Run(MainWindow(), "setMediaDir")
+        glob_OutputSettings = New clsOutputs With {.NDI_3_Enabled = True}
+        Dim items As New List(Of String)
+        RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"frm3DSurfaces", Sub(f)
+                                  items.AddRange(Ctl(Of ComboBox)(f, "cbox_RenderDevices").Items.Cast(Of String))
+                                  f.Close()
+                              End Sub}})
+        Assert.Equal({"GFX", "NDI 3"}, items)
+    End Sub
+
+    <Fact>
     Public Sub EditNighttimeProfile_ChangedBrightnessReachesTheSignAndIsApplied()
         NewContentDir()
         Dim ui As frmUI = MainWindow()
