@@ -221,9 +221,9 @@ Partial Public Class frmUI
 
     ''' <summary>
     ''' Function keys are processed first on every key release. With Ctrl held, numpad 0 to 9 (key
-    ''' values 96 to 105) become the digits "0" to "9". Any other key goes through KeysConverter,
-    ''' and only single-character results reach the buttons, so names such as "F5" or "Space" are
-    ''' ignored.
+    ''' values 96 to 105) and the top-row digits (48 to 57) become "0" to "9". Any other key goes
+    ''' through KeysConverter, and only single-character results reach the buttons, so names such
+    ''' as "F5" or "Space" are ignored.
     ''' </summary>
     Private Sub frmUI_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         Process_Function_Keys(e.KeyValue, e, False)
@@ -253,6 +253,8 @@ Partial Public Class frmUI
                     sHKeyChar = "8"
                 Case 105
                     sHKeyChar = "9"
+                Case 48 To 57
+                    sHKeyChar = ChrW(e.KeyCode)
                 Case Else
                     Dim kCONV As New KeysConverter
                     Try

@@ -120,6 +120,17 @@ Public Class PlayingTests
     End Sub
 
     <Fact>
+    Public Sub CtrlTopRowDigit_PlaysTheButtonWithThatDigit()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        SetButton(1, sClip).HotKeyChar = "7"
+
+        Run(ui, "frmUI_KeyUp", ui, New KeyEventArgs(Keys.D7 Or Keys.Control))
+
+        Assert.Equal(sClip, FGClip()?.FileName)
+    End Sub
+
+    <Fact>
     Public Sub ScheduledButton_FiresAtItsMinuteOnce_NotAtAnother()
         Dim sClip As String = Nothing, sOther As String = Nothing
         Dim ui As frmUI = UpWithClip(sClip)
