@@ -606,12 +606,27 @@ Partial Public Class frmUI
    Private Sub tsDownloadLormeTix_Click(sender As System.Object, e As System.EventArgs) Handles tsDownloadSceneDeck.Click
       System.Diagnostics.Process.Start("http://www.product-downloads.example")
    End Sub
+   ' Cursor.Hide and Cursor.Show count on Windows, so each is called once in turn.
+   Private bMouseHidden As Boolean = False
    Private Sub frmUI_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-      Cursor.Show()
+      If bMouseHidden Then Cursor.Show()
+      bMouseHidden = False
+      tmrMouseHide.Stop()
+      tmrMouseHide.Start()
    End Sub
 
    Private Sub frmUI_MouseEnter(sender As Object, e As System.EventArgs) Handles MyBase.MouseEnter
-      Cursor.Show()
+      If bMouseHidden Then Cursor.Show()
+      bMouseHidden = False
+      tmrMouseHide.Stop()
+      tmrMouseHide.Start()
+   End Sub
+
+   ' The cursor is hidden over the main window once the mouse has rested there for the interval.
+   Private Sub tmrMouseHide_Tick(sender As Object, e As System.EventArgs) Handles tmrMouseHide.Tick
+      tmrMouseHide.Stop()
+      Cursor.Hide()
+      bMouseHidden = True
    End Sub
    Private Sub myClsUnlock_WarrantyUpdate(sHardwareDate As String, sSoftwareDate As String, sLicense As String, sOrg As String, sSystemName As String, sSystemFriendlyName As String) Handles myClsUnlock.WarrantyUpdate
       glob_ProgramSettings.HardwareWarrantyDate = sHardwareDate

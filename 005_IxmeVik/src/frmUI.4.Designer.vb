@@ -40,6 +40,7 @@ Partial Class frmUI
     Friend WithEvents pnlInput2_Preview As System.Windows.Forms.Panel
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents tmrGetPreviewVideoFormat As System.Windows.Forms.Timer
+    Friend WithEvents tmrMouseHide As System.Windows.Forms.Timer
     Friend WithEvents gbxInputMisc As myGroupbox
     Friend WithEvents picInput_Misc_CLR As System.Windows.Forms.PictureBox
 End Class

@@ -16,6 +16,7 @@ Partial Public Class frmUI
 
         tmrGetPreviewVideoFormat.Enabled = False
         tmrLicenseCheck.Enabled = False
+        tmrMouseHide.Enabled = False
         tmr1SecondHeatbeat.Enabled = False
         UcRegKeyWatcher1.tmrReadKeys.Enabled = False
 

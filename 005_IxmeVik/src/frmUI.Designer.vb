@@ -106,6 +106,7 @@ Partial Class frmUI
         Me.tmr1SecondHeatbeat = New System.Windows.Forms.Timer(Me.components)
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.tmrGetPreviewVideoFormat = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrMouseHide = New System.Windows.Forms.Timer(Me.components)
         Me.mvp = New Axmvplay25Lib.Axmvplay25()
         Me.UcButtonScheduler1 = New IxmeVik.ucButtonScheduler()
         Me.UcPerformance1 = New IxmeVik.ucPerformance()
@@ -884,6 +885,10 @@ Partial Class frmUI
         'tmrGetPreviewVideoFormat
         '
         Me.tmrGetPreviewVideoFormat.Interval = 5000
+        '
+        'tmrMouseHide
+        '
+        Me.tmrMouseHide.Interval = 5000
         '
         'mvp
         '

@@ -97,4 +97,28 @@ Public Class MainWindowTests
         Assert.All(pnl.Controls.OfType(Of ucMediaBtn), Sub(b) Assert.Equal(Not bBefore, b.ShowPropertyIcons))
     End Sub
 
+    ' Mono's X11 driver shows the cursor whatever Cursor.Hide/Show say: what a test sees is the
+    ' timer that the mouse starts and the window's record of the cursor that its tick hid.
+    <Fact>
+    Public Sub MouseResting_HidesTheCursorAfterTheInterval_MovingAgainShowsIt()
+        Dim ui As frmUI = MainWindow()
+        Dim tmr As Timer = CType(Member(ui, "tmrMouseHide"), Timer)
+        Assert.Equal(5000, tmr.Interval)
+        Run(ui, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
+        Assert.True(tmr.Enabled)
+        tmr.Interval = 50
+        Dim t As Date = Now.AddSeconds(5)
+        While tmr.Enabled AndAlso Now < t
+            Application.DoEvents()
+        End While
+        Assert.True(CBool(Member(ui, "bMouseHidden")))
+        Assert.False(tmr.Enabled)
+
+        Run(ui, "OnMouseEnter", EventArgs.Empty)
+        Assert.False(CBool(Member(ui, "bMouseHidden")))
+        Assert.True(tmr.Enabled)
+        tmr.Stop()
+        tmr.Interval = 5000
+    End Sub
+
 End Class
