@@ -363,6 +363,9 @@ Public Class Display_Settings
             ' UpdateModes must run first, because the trackbar range and value below are read from
             ' the Sizes list it rebuilds.
             UpdateModes()
+            ' The depth and frequency boxes are filled again from the lists of the display now selected.
+            If (ctrl_bpp IsNot Nothing) Then BPPDisplay = ctrl_bpp
+            If (ctrl_Frequency IsNot Nothing) Then FrequencyDisplay = ctrl_Frequency
             If ctrl_Panel IsNot Nothing Then
                 For c As Integer = 0 To ctrl_Displays.Count - 1
                     If value = c Then

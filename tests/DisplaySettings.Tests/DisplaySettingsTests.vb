@@ -1,4 +1,5 @@
 Imports Display_Settings
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' The jobs of Display_Settings against the display stand-in (stubs/winapi): the Xvfb screen and
@@ -74,6 +75,21 @@ Public Class DisplaySettingsTests
 
             Assert.Contains(Messages, Function(M) M.Contains(Disp.DeviceName) AndAlso M.Contains("DISP_CHANGE_BADMODE"))
             Assert.Equal(OldSize, Settings.Displays(Index).Size)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheDepthBoxFollowsTheDisplayChosen()
+        Using Settings As New Display_Settings.Display_Settings(), Selection As New ComboBox(), Bpp As New ComboBox()
+            ' The Xvfb screen at its own size lists 24 bit, which the second monitor lacks.
+            Settings.Displays(0).Size = Settings.Displays(0).Modes.First(Function(M) M.BitsPerPixel = 24).Size
+            Settings.DisplaySelection = Selection
+            Settings.BPPDisplay = Bpp
+            Selection.SelectedIndex = 1
+
+            Bpp.SelectedIndex = Bpp.Items.Count - 1
+
+            Assert.Equal(Bpp.Text, Settings.Displays(1).BitsPerPixel & " bit")
         End Using
     End Sub
 End Class
