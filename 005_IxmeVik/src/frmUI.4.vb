@@ -363,10 +363,10 @@ Partial Public Class frmUI
             ' CreateDirectory also makes missing parents and does nothing for existing folders.
             ' One failure ends the whole loop silently.
             Dim sDirsToMake() As String = New String() {"Shutdown",
-                                                        "Headshots",
-                                                        "Headshots\Home",
-                                                        "Headshots\Visitor",
-                                                        "Displaylayouts",
+                                                        "headshots",
+                                                        "headshots\home",
+                                                        "headshots\visitor",
+                                                        "DisplayLayouts",
                                                         "RTD",
                                                         "Audio",
                                                         "Startup",
@@ -374,7 +374,7 @@ Partial Public Class frmUI
                                                         "Templates",
                                                         "Thumbs",
                                                         "ButtonPages",
-                                                        "Playlists"}
+                                                        "PlayLists"}
             Dim sDir As String = String.Empty
             For Each sDir In sDirsToMake
                 If Not String.IsNullOrEmpty(sDir) Then IO.Directory.CreateDirectory(sMediaDir & sDir)

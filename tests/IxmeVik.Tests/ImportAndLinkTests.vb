@@ -125,6 +125,22 @@ Public Class ImportAndLinkTests
         Assert.All(items, Sub(x) Assert.Equal(5.0, x.DelayInSeconds))
     End Sub
 
+    ' An audio playlist saved in the editor is offered by the existing-playlist picker, and the
+    ' one picked is put on another button.
+    <Fact>
+    Public Sub ExistingPlaylist_SavedInTheEditor_IsOfferedAndPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sWav As String = Path.Combine(CStr(Glob("MediaDir")).Replace("\", "/"), "Audio", "ep" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".wav")
+        File.WriteAllBytes(sWav, New Byte(63) {})
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 38, .SRC_Type = clsMediaButton.SRCTypes.Audio, .SRC_Path = sWav, .ThumbnailPath = "AUDIO", .VideoDestination = "AUDIO"}, False)
+        Dim sPlaylist As String = MadePlaylist(ui, "tsCreateAudioPlaylist_Click", 39, Nothing).SRC_Path
+        SelectButton(ui, 40)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsExistingPlaylists_Audio_Click", Nothing, EventArgs.Empty), Sub(f) ButtonPageTests.PickPage(f, sPlaylist.Replace("\", "/")))
+
+        Assert.Equal(clsMediaButton.SRCTypes.AudioPlaylist, ButtonPageTests.Page().MediaButtons(40).SRC_Type)
+        Assert.Equal(sPlaylist, ButtonPageTests.Page().MediaButtons(40).SRC_Path)
+    End Sub
+
     ' An image already in the content folder (with its thumbnail) picked in the existing-media
     ' browser lands on the first free button from the selected one.
     <Fact>

@@ -163,8 +163,10 @@ Public Class SettingsOutputsTests
 
     <Fact>
     Public Sub PlayoutZones_NewSurfaceIsSavedInTheLayoutFile()
-        Dim sDir As String = NewContentDir()
+        ' A content folder as the start makes it: its sub-folders come from BuildSubFolders.
+        Directory.Delete(Path.Combine(NewContentDir(), "DisplayLayouts"))
         Run(MainWindow(), "setMediaDir")
+        Run(MainWindow(), "BuildSubFolders", Glob("MediaDir"))
         glob_OutputSettings = New clsOutputs
         Dim seen As New List(Of String)
         Dim bRestart As Boolean = RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
