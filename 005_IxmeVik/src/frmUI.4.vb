@@ -514,7 +514,7 @@ Partial Public Class frmUI
                             Try
                                 ' Files go to the recycle bin rather than being deleted outright.
                                 ' A failure is logged and the loop continues.
-                                My.Computer.FileSystem.DeleteFile(fname, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                                FileIO.FileSystem.DeleteFile(fname, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                             Catch ex As Exception
                                 LOG.AddMSG(String.Format("Failed to delete {0}: {1}", fi.Name, ex.Message), True)
                             End Try

@@ -133,6 +133,19 @@ Public Class ButtonPageTests
         Assert.Equal(sOld, File.ReadAllText(backups(0)))
     End Sub
 
+    ' Load's purge of page archives: one older than a year is removed, a younger one is kept.
+    <Fact>
+    Public Sub Purge_ArchiveOlderThanAYear_IsRemoved()
+        Dim ui As frmUI = UpWindow()
+        Dim sOld As String = Path.Combine(PagesDir(), "old.btn.20")
+        Dim sNew As String = Path.Combine(PagesDir(), "new.btn.21")
+        File.WriteAllText(sOld, "x") : File.SetLastWriteTime(sOld, Now.AddDays(-400))
+        File.WriteAllText(sNew, "x") : File.SetLastWriteTime(sNew, Now.AddDays(-300))
+        Run(ui, "CleanOldButtonPageBackups", Glob("MediaDir"))
+        Assert.False(File.Exists(sOld))
+        Assert.True(File.Exists(sNew))
+    End Sub
+
     <Fact>
     Public Sub Open_CorruptPageFile_KeepsThePageShown()
         Dim ui As frmUI = UpWindow()
