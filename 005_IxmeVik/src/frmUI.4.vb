@@ -363,10 +363,10 @@ Partial Public Class frmUI
             ' CreateDirectory also makes missing parents and does nothing for existing folders.
             ' One failure ends the whole loop silently.
             Dim sDirsToMake() As String = New String() {"Shutdown",
-                                                        "Headshots",
-                                                        "Headshots\Home",
-                                                        "Headshots\Visitor",
-                                                        "Displaylayouts",
+                                                        "headshots",
+                                                        "headshots\home",
+                                                        "headshots\visitor",
+                                                        "DisplayLayouts",
                                                         "RTD",
                                                         "Audio",
                                                         "Startup",
@@ -374,7 +374,7 @@ Partial Public Class frmUI
                                                         "Templates",
                                                         "Thumbs",
                                                         "ButtonPages",
-                                                        "Playlists"}
+                                                        "PlayLists"}
             Dim sDir As String = String.Empty
             For Each sDir In sDirsToMake
                 If Not String.IsNullOrEmpty(sDir) Then IO.Directory.CreateDirectory(sMediaDir & sDir)
@@ -514,7 +514,7 @@ Partial Public Class frmUI
                             Try
                                 ' Files go to the recycle bin rather than being deleted outright.
                                 ' A failure is logged and the loop continues.
-                                My.Computer.FileSystem.DeleteFile(fname, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                                FileIO.FileSystem.DeleteFile(fname, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                             Catch ex As Exception
                                 LOG.AddMSG(String.Format("Failed to delete {0}: {1}", fi.Name, ex.Message), True)
                             End Try
