@@ -843,7 +843,7 @@ Public Module modGlobals
             ' A stored path that no longer exists is looked up again by file name alone under
             ' MediaDir. For example, a Video at "E:\Old\show.mov" is retried as MediaDir &
             ' "show.mov". Audio is retried under "Audio\", templates under "Templates\" and
-            ' playlists under "Playlists\". If it is not there either, the button becomes None
+            ' playlists under "PlayLists\". If it is not there either, the button becomes None
             ' with an empty path.
             If Not System.IO.File.Exists(ButtonCLS.SRC_Path.Trim) Then
                 LOG.AddMSG("ButtonSRC [" & ButtonCLS.SRC_Path.Trim & "] Missing", True)
@@ -887,8 +887,8 @@ Public Module modGlobals
                     If Not ButtonCLS.SRC_Path.Trim = "" Then
                         Dim fiTmp As New System.IO.FileInfo(ButtonCLS.SRC_Path.Trim)
                         If fiTmp IsNot Nothing Then
-                            If System.IO.File.Exists(MediaDir & "Playlists\" & fiTmp.Name) Then
-                                ButtonCLS.SRC_Path = MediaDir & "Playlists\" & fiTmp.Name.Trim
+                            If System.IO.File.Exists(MediaDir & "PlayLists\" & fiTmp.Name) Then
+                                ButtonCLS.SRC_Path = MediaDir & "PlayLists\" & fiTmp.Name.Trim
                                 fiTmp = Nothing
                             Else
                                 ButtonCLS.SRC_Type = clsMediaButton.SRCTypes.None

@@ -155,4 +155,17 @@ Public Class MediaButtonTests
         Assert.True(after Is Nothing OrElse Not after.GetDataPresent(GetType(clsMediaButton)))
     End Sub
 
+    ' A playlist button whose stored folder is gone is found again by its name in the content
+    ' folder's PlayLists folder, where the editor saves playlists.
+    <Fact>
+    Public Sub PlaylistButton_StoredFolderGone_IsFoundInThePlayListsFolder()
+        ButtonPageTests.UpWindow()
+        Dim sName As String = "moved_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".xml"
+        File.WriteAllText(CStr(Glob("MediaDir")) & "PlayLists\" & sName, "<x/>")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 17, .SRC_Type = clsMediaButton.SRCTypes.VideoPlaylist, .SRC_Path = "/gone/" & sName, .VideoDestination = "MAIN"}, False)
+
+        Assert.Equal(clsMediaButton.SRCTypes.VideoPlaylist, Page().MediaButtons(17).SRC_Type)
+        Assert.Equal(CStr(Glob("MediaDir")) & "PlayLists\" & sName, Page().MediaButtons(17).SRC_Path)
+    End Sub
+
 End Class
