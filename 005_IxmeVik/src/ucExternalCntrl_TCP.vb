@@ -90,6 +90,8 @@ Public Class ucExternalCntrl_TCP
 
         ' Reset the shutdown flag so a restart is not cancelled by the previous stop.
         Interlocked.Exchange(_shuttingDown, 0)
+        ' The handle, made on this (the UI) thread, is what the events below are invoked through.
+        Dim hWnd As IntPtr = Me.Handle
 
         ' TCP INIT
         Try

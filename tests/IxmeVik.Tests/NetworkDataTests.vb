@@ -36,9 +36,6 @@ Public Class NetworkDataTests
     Private Shared Function MainWindowWithHandle() As frmUI
         Dim ui As frmUI = MainWindow()
         Dim hWnd As IntPtr = ui.Handle
-        ' Mono marshals to the UI thread only from a control whose own handle exists.
-        hWnd = CType(Member(ui, "UcExternalCntrl_TCP1"), Control).Handle
-        hWnd = CType(Member(ui, "UcExternalCntrl_TCP2"), Control).Handle
         Return ui
     End Function
 
@@ -72,16 +69,18 @@ Public Class NetworkDataTests
     Public Sub ExternalControlServer_FromTheRemoteTCPPortSetting_AnswersAndPlaysOnThePlayControl()
         Dim ui As frmUI = MainWindowWithSurface()
         Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19401"
-        Run(ui, "IntExternalControl")
+        Run(ui, "setupTcpServer")
         Try
             Assert.Contains("Main", Ask(19401, "[A]"))
             Assert.Contains("clip.png", Ask(19401, "[B]"))
             Assert.Equal("HB-OK" & vbLf, Ask(19401, "heartbeat"))
-            Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+            Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .BGLayer = True, .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
             Dim sPlay As String = New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)
-            Ask(19401, sPlay)
-            WaitFor(Function() Engine().Opened.Any(Function(o) o.FileName.EndsWith("clip.png")))
-            Assert.Contains(Engine().Opened, Function(o) o.FileName.EndsWith("clip.png"))
+            Assert.Equal("OK" & vbLf, Ask(19401, sPlay))
+            ' The event reaches the main window's thread, whose engine plays it on the BG clip layer.
+            Dim bg As Func(Of mvplay25Engine.Clip) = Function() Engine().Signs(0).Layers(2).Current
+            WaitFor(Function() bg() IsNot Nothing)
+            Assert.EndsWith("clip.png", bg()?.FileName)
         Finally
             CType(Member(ui, "UcExternalCntrl_TCP1"), ucExternalCntrl_TCP).ServerListening = False
         End Try
