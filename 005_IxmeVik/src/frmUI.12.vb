@@ -402,6 +402,7 @@ Partial Public Class frmUI
     End Sub
     Private Sub IntExternalControl2()
         UcExternalCntrl_TCP2.TCPPort = 12321
+        UcExternalCntrl_TCP2.MediaDir = MediaDir
         UcExternalCntrl_TCP2.ServerListening = True
     End Sub
     Private Sub HandleUCExtTCP_Event(ByVal ChannelNumber As Integer, ByVal ClipPath As String, ByVal FileExtention As String, ByVal bByPassPreview As Boolean, ByVal bLoop As Boolean, ByVal bTempHideBug As Boolean)

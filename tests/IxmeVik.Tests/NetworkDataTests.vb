@@ -108,6 +108,20 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SecondServer_StartedWithACardInInlineMode_ListsTheContentFoldersMedia()
+        Dim ui As frmUI = MainWindowWithSurface()
+        Glob("glob_ProgramSettings").RemoteTCPPort = "NONE"
+        Glob("glob_OutputSettings").AreAnyDevicesIn_InLineMode = True
+        Run(ui, "setupTcpServer")
+        Try
+            Assert.Contains("clip.png", Ask(12321, "[B]"))
+        Finally
+            Glob("glob_OutputSettings").AreAnyDevicesIn_InLineMode = False
+            CType(Member(ui, "UcExternalCntrl_TCP2"), ucExternalCntrl_TCP).ServerListening = False
+        End Try
+    End Sub
+
     ' A media button's network command file, as frmCreateExternalCMD saves it.
     Private Shared Function CommandFile(ByVal proto As clsExternalTcpCmd.ConnectionMethods, ByVal iPort As Integer, ByVal b() As Byte) As String
         Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".tcp")
