@@ -8,23 +8,41 @@ Public Class MainWindowTests
     <Fact>
     Public Sub BehindLicenceCheck_MainWindowComesUpWithPlayControlsAndMediaButtons()
         Dim sDir As String = NewContentDir()
-        Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "NDI 1"}
+        Dim lay As New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080), .RenderToOutput = "GFX"}
+        lay.arSections = {New cls3DDisplayLayout.clsSection With {.SectionName = "Section 1", .rSRC = New Rectangle(0, 0, 1920, 1080), .rDST = New Rectangle(0, 0, 1920, 1080)}}
         Dim con As New cls3DLayoutContainer
         con.Layouts = {lay}
         Assert.True(CBool(Glob("SerializeXmlData", Path.Combine(sDir, "DisplayLayouts", "3DLayout.dlt"), con)))
+        ' A new user: no transition or curve list yet, so the start asks the engine for them.
+        Dim sLists As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ObraVia", "Launchpad")
+        File.Delete(Path.Combine(sLists, "Transitions01052016.lst"))
+        File.Delete(Path.Combine(sLists, "Curves.lst"))
+        ' The engine's shader file that ships beside IxmeVik.exe, put beside the running program (here the test host).
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(frmUI).Assembly.Location), "TxEffect.cso"), Path.Combine(Application.StartupPath, "TxEffect.cso"), True)
 
         Dim ui As frmUI = MainWindow()
-        Run(ui, "setMediaDir")
-        Run(ui, "BuildSubFolders", Glob("MediaDir"))
-        Glob("Read_OutputSettings")
-        Assert.True(CBool(Run(ui, "ReadLayoutToLayoutContainer", "")))
-        Run(ui, "SetupOutputForEachLayout")
-        Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
-        Run(ui, "setup_UI")
-        Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
-        Run(ui, "Setup_4_AddUCMediaBtns_NEW")
-        Run(ui, "InstanceCLSButtons")
+        Dim seen As New List(Of String)
+        Dim tmr As Timer = AnswerDialogs(Nothing, seen)
+        Try
+            Run(ui, "setMediaDir")
+            Run(ui, "BuildSubFolders", Glob("MediaDir"))
+            Glob("Read_OutputSettings")
+            Assert.True(CBool(Run(ui, "ReadLayoutToLayoutContainer", "")))
+            Run(ui, "SetupOutputForEachLayout")
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+            Run(ui, "RequestTransitions_Curves")
+            Glob("glob_ReadBrightnessColorSettings")
+            Run(ui, "setup_UI")
+            Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
+            Run(ui, "Setup_4_AddUCMediaBtns_NEW")
+            Run(ui, "InstanceCLSButtons")
+        Finally
+            tmr.Stop()
+        End Try
 
+        Assert.Empty(seen)
+        Assert.Equal(Engine().getAvailableTransitions.Split(","c), File.ReadAllLines(Path.Combine(sLists, "Transitions01052016.lst")))
+        Assert.Equal(Engine().getAvailableEasingCurves.Split(","c), File.ReadAllLines(Path.Combine(sLists, "Curves.lst")))
         Assert.Single(ui.ucPlayCntrl)
         Assert.Equal("Main", ui.ucPlayCntrl(0).DisplayName)
         Assert.Contains(ui.ucPlayCntrl(0), ui.Controls.Find("flpUcPlayControls", True)(0).Controls.Cast(Of Control))
