@@ -233,10 +233,9 @@ Public Class SettingsOutputsTests
     End Sub
 
     <Fact>
-    Public Sub CheckForUpdate_TellsOfTheNewerReleaseTheVersionServerGave()
-        Dim v() As String = Application.ProductVersion.Split("."c)
-        Assert.Equal(4, v.Length)
-        Dim sNewer As String = v(0) & "." & v(1) & "." & (CInt(v(2)) + 1) & ".0"
+    Public Sub CheckForUpdate_TellsOfTheNewerReleaseTheVersionServerGave_NotOfTheSameOne()
+        ' The program is 3.0.0.50 (IxmeVik.vbproj).
+        Dim sNewer As String = "3.0.0.51"
         ' The version request that a successful licence check-in makes, to a server on this machine.
         glob_ProgramSettings.URL_Version = "http://127.0.0.1:18401"
         Dim http As New Net.HttpListener
@@ -265,6 +264,15 @@ Public Class SettingsOutputsTests
                               f.DialogResult = DialogResult.Cancel
                           End Sub}})
         Assert.Contains("Update Available!", sText)
+        ' The program's own version tells of nothing: no dialog.
+        glob_ProgramSettings.CurrentReleaseVersion = "3.0.0.50"
+        sText = ""
+        RunHandler("CheckForUpdateToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaMsgBox", Sub(f)
+                              sText = CStr(Member(f, "privMessage"))
+                              f.DialogResult = DialogResult.Cancel
+                          End Sub}})
+        Assert.Equal("", sText)
     End Sub
 
 
