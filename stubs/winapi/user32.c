@@ -1,7 +1,7 @@
 /*
  * Stand-in for the display functions of Windows' user32.dll (the display driver's side), for
  * running the project under Mono on Linux: Mono loads this libuser32.so in place of user32.dll.
- * It reports this machine's X screens (one display each; a plain 1280x1024x24 display when no X
+ * It reports this machine's X screens or Xinerama heads (one display each; a plain 1280x1024x24 display when no X
  * server answers) and the further monitors named in WINAPI_DISPLAYS ("1920x1080x32,1280x1024x24"),
  * side by side, the first one primary at 0,0. Each display offers a few common sizes at 16 and
  * 32 bits (and its own size and depth) at 50 and 60 Hz. ChangeDisplaySettingsExA keeps what it
@@ -101,6 +101,8 @@ static void add_display(int w, int h, int bpp, const char *monitor)
     }
 }
 
+typedef struct { int screen; short x, y, w, h; } XINERAMA_SCREEN;
+
 /* libX11 is opened at run time, so no X headers are needed to build this file. */
 static void add_x_screens(void)
 {
@@ -115,12 +117,28 @@ static void add_x_screens(void)
     int (*close_display)(void *) = (int (*)(void *))dlsym(x11, "XCloseDisplay");
     void *dpy = open_display && count && width && height && depth && close_display ? open_display(NULL) : NULL;
     if (dpy) {
-        for (int i = 0; i < count(dpy); i++) {
+        /* With Xinerama the X screens make one, and its heads are the monitors, as Mono's
+         * Screen.AllScreens lists them (Xvfb puts every head at 0,0: here they stay side by side). */
+        void *xin = dlopen("libXinerama.so.1", RTLD_NOW);
+        int (*active)(void *) = xin ? (int (*)(void *))dlsym(xin, "XineramaIsActive") : NULL;
+        XINERAMA_SCREEN *(*query)(void *, int *) = xin ? (XINERAMA_SCREEN *(*)(void *, int *))dlsym(xin, "XineramaQueryScreens") : NULL;
+        int n = 0;
+        XINERAMA_SCREEN *head = active && query && active(dpy) ? query(dpy, &n) : NULL;
+        if (!head)
+            n = count(dpy);
+        for (int i = 0; i < n; i++) {
             char monitor[128];
             snprintf(monitor, sizeof monitor, "X screen %s.%d", getenv("DISPLAY") ? getenv("DISPLAY") : "", i);
-            add_display(width(dpy, i), height(dpy, i), depth(dpy, i), monitor);
+            if (head)
+                add_display(head[i].w, head[i].h, depth(dpy, 0), monitor);
+            else
+                add_display(width(dpy, i), height(dpy, i), depth(dpy, i), monitor);
         }
+        if (head)
+            ((int (*)(void *))dlsym(x11, "XFree"))(head);
         close_display(dpy);
+        if (xin)
+            dlclose(xin);
     }
     dlclose(x11);
 }

@@ -1,15 +1,15 @@
 Imports Display_Settings
 
 ''' <summary>
-''' The jobs of Display_Settings against the display stand-in (stubs/winapi): the Xvfb screen and
-''' the second monitor that displays.runsettings names. The stand-in keeps what a test applies, so
+''' The jobs of Display_Settings against the display stand-in (stubs/winapi): the two Xvfb
+''' screens and the monitor that displays.runsettings names. The stand-in keeps what a test applies, so
 ''' each test starts from whatever the displays show.
 ''' </summary>
 Public Class DisplaySettingsTests
     <Fact>
     Public Sub ListsTheDisplaysAndTheirModes()
         Using Settings As New Display_Settings.Display_Settings()
-            Assert.Equal(2, Settings.Displays.Length)
+            Assert.Equal(3, Settings.Displays.Length)
             Assert.StartsWith("X screen", Settings.Displays(0).MonitorName)
             Assert.Equal(1, Settings.Displays.Count(Function(D) D.Primary))
             For Each D As Display In Settings.Displays

@@ -36,6 +36,8 @@ Public Class MainWindowTests
             Run(ui, "Create_ucPlayCtrl_UI", Glob("tmpLOCntnr"))
             Run(ui, "Setup_4_AddUCMediaBtns_NEW")
             Run(ui, "InstanceCLSButtons")
+            ' The heartbeat that Load's timer runs each second.
+            Run(ui, "tmr1Second_Tick", Nothing, EventArgs.Empty)
         Finally
             tmr.Stop()
         End Try
@@ -43,6 +45,8 @@ Public Class MainWindowTests
         Assert.Empty(seen)
         Assert.Equal(Engine().getAvailableTransitions.Split(","c), File.ReadAllLines(Path.Combine(sLists, "Transitions01052016.lst")))
         Assert.Equal(Engine().getAvailableEasingCurves.Split(","c), File.ReadAllLines(Path.Combine(sLists, "Curves.lst")))
+        ' The GFX program window, on the second display, stays shown after the heartbeat.
+        Assert.True(CType(Member(ui, "_DVI_Form"), Form).Visible)
         Assert.Single(ui.ucPlayCntrl)
         Assert.Equal("Main", ui.ucPlayCntrl(0).DisplayName)
         Assert.Contains(ui.ucPlayCntrl(0), ui.Controls.Find("flpUcPlayControls", True)(0).Controls.Cast(Of Control))
