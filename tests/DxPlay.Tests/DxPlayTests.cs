@@ -41,6 +41,16 @@ namespace DxPlay.Tests
             playback.Dispose();
         }
 
+        // The media framework took either separator, so the program joins clip paths with backslashes.
+        [Fact]
+        public void PathWrittenWithBackslashes_IsProbedAndAFrameGrabbed()
+        {
+            global::DxPlay.DxPlay playback = new global::DxPlay.DxPlay(Clip.Replace('/', '\\'));
+            Assert.Equal(new System.Drawing.Size(160, 120), playback.getVideoSize());
+            Assert.Equal(new System.Drawing.Size(160, 120), playback.getSnapShotFrame().Size);
+            playback.Dispose();
+        }
+
         [Fact]
         public void ExtractsThumbnailsAndOneFrameAtAPercentage()
         {

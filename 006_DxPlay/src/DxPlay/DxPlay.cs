@@ -25,7 +25,7 @@ namespace DxPlay
         public bool preserveAlpha = false;
         Control m_control;
         bool m_showVideo;
-        string m_fileName;
+        string m_fileName, m_path;
         GraphState m_state = GraphState.Uninitialized;
         double m_duration, m_timePerFrame, m_position;
         Size m_videoSize;
@@ -45,10 +45,12 @@ namespace DxPlay
         {
             m_control = control;
             m_fileName = fileName;
+            // The media framework took either separator; ffprobe and ffmpeg take the path as written.
+            m_path = fileName.Replace('\\', Path.DirectorySeparatorChar);
             m_showVideo = showVideo;
             m_state = GraphState.Loading;
             IMediaAnalysis info;
-            try { info = FFProbe.Analyse(fileName); }
+            try { info = FFProbe.Analyse(m_path); }
             catch (Exception ex) { throw new COMException("Cannot render " + fileName + ": " + ex.Message); }
             if (info.PrimaryVideoStream == null)
                 throw new COMException("No video stream in " + fileName);
@@ -171,7 +173,7 @@ namespace DxPlay
             string png = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".png");
             try
             {
-                FFMpegArguments.FromFileInput(m_fileName, false, o => o.WithCustomArgument("-ss " + position.ToString("0.###", CultureInfo.InvariantCulture)))
+                FFMpegArguments.FromFileInput(m_path, false, o => o.WithCustomArgument("-ss " + position.ToString("0.###", CultureInfo.InvariantCulture)))
                     .OutputToFile(png, true, o => o.WithCustomArgument("-frames:v 1 -pix_fmt " + (preserveAlpha ? "rgba" : "rgb24")))
                     .ProcessSynchronously();
                 return new Bitmap(new MemoryStream(File.ReadAllBytes(png)));
