@@ -1227,9 +1227,11 @@ Public Class frmImport
             If Not Img Is Nothing Then
                 Try
                     ' The source image was disposed at End Using, before this save overwrites the
-                    ' file it was read from. Save with no format argument encodes by the bitmap's
-                    ' raw format, not by the file's extension.
-                    Img.Save(ImgPath)
+                    ' file it was read from. Save encodes by the bitmap's raw format, not by the
+                    ' file's extension.
+                    Using fs As New FileStream(ImgPath, FileMode.Create)
+                        Img.Save(fs, Img.RawFormat)
+                    End Using
                 Catch ex As Exception
                     ErrorOccured = True
                     If Not ex Is Nothing Then
@@ -1302,7 +1304,7 @@ Public Class frmImport
                         End If
                         Source.Dispose()
                         Source = Nothing
-                        SetThumbnailCapture(NewImage, sName)
+                        SetThumbnailCapture(NewImage, Path.GetFileNameWithoutExtension(sName) & ".jpg")
                     End If
                 Catch ex As Exception
                     Add2_lstStatus("Could not build thumbnail image from SRC image.", True)
@@ -1840,7 +1842,9 @@ Public Class frmImport
                             error1 = False
                         End If
                         Try
-                            scaledBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                            Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                                scaledBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                            End Using
                             scaledBMP.Dispose()
                         Catch ex As Exception
                             error1 = True
@@ -2032,13 +2036,17 @@ Public Class frmImport
             If System.IO.File.Exists(MediaDir & "\Thumbs\" & FileName & ".jpg") Then
                 Try
                     System.IO.File.Delete(MediaDir & "\Thumbs\" & FileName & ".jpg")
-                    capBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                    Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                        capBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                    End Using
                 Catch ex As Exception
                     error1 = True
                 End Try
             Else
                 Try
-                    capBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                    Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                        capBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                    End Using
                 Catch ex As Exception
                     error1 = True
                 End Try
@@ -2308,7 +2316,9 @@ Public Class frmImport
                                 End Try
                             End If
                             Try
-                                ImageThumbnail.Save(SRC_Media_Thumb, Imaging.ImageFormat.Jpeg)
+                                Using fs As New FileStream(SRC_Media_Thumb, FileMode.Create)
+                                    ImageThumbnail.Save(fs, Imaging.ImageFormat.Jpeg)
+                                End Using
                                 ImageThumbnail.Dispose()
                                 ImageThumbnail = Nothing
                             Catch ex As Exception

@@ -514,7 +514,9 @@ Partial Public Class frmTemplate
                     End If
 
                     Try
-                        IntroFrameBMP.Save(DestFold & System.IO.Path.GetFileNameWithoutExtension(SRC.Name) & ".png", Imaging.ImageFormat.Png)
+                        Using fs As New FileStream(DestFold & System.IO.Path.GetFileNameWithoutExtension(SRC.Name) & ".png", FileMode.Create)
+                            IntroFrameBMP.Save(fs, Imaging.ImageFormat.Png)
+                        End Using
                     Catch ex As Exception
 
                     End Try

@@ -219,15 +219,22 @@ Public Class ImportAndLinkTests
     End Sub
 
     ' Runs an import handler of the main window as a user would: the format help (where asked) is
-    ' read and closed, the surface chosen, the file named in the file dialog and opened; the
-    ' import form is closed once the button holds its media (or after a minute). Returns the
-    ' dialogs seen.
+    ' read and closed, the surface chosen, the file named in the file dialog and opened; once the
+    ' button holds its media, Next and Capture Thumbnail end the import (the import form is closed
+    ' if it is still open after that, or after a minute). Returns the dialogs seen.
     Private Shared Function Imported(ByVal ui As frmUI, ByVal sHandler As String, ByVal sFile As String, ByVal iBtn As Integer) As List(Of String)
         Dim sw As Stopwatch = Stopwatch.StartNew
+        Dim bCaptured As Boolean = False
         Return ButtonPageTests.Answered(Sub() Run(ui, sHandler, Nothing, EventArgs.Empty),
             Sub(f)
                 If TypeOf f Is frmImport Then
-                    If ButtonPageTests.Page().MediaButtons(iBtn).SRC_Type <> clsMediaButton.SRCTypes.None OrElse sw.Elapsed.TotalSeconds > 60 Then f.Close()
+                    If bCaptured OrElse sw.Elapsed.TotalSeconds > 60 Then
+                        f.Close()
+                    ElseIf ButtonPageTests.Page().MediaButtons(iBtn).SRC_Type <> clsMediaButton.SRCTypes.None Then
+                        bCaptured = True
+                        CType(Member(f, "btnNxt_copy"), Button).PerformClick()
+                        CType(Member(f, "btnSaveThumb"), Button).PerformClick()
+                    End If
                 ElseIf TypeOf f Is diaImportFormat Then
                     CType(Member(f, "OK_Button"), Button).PerformClick()
                 ElseIf TypeOf f Is diaSelectDisplay Then
@@ -242,14 +249,29 @@ Public Class ImportAndLinkTests
             End Sub)
     End Function
 
+    ' The button's face is drawn from the thumbnail that the program looks up for its media
+    ' (Thumbs\<name>.jpg in the content folder), and shows that thumbnail's colour.
+    Private Shared Sub AssertFaceFromThumbnail(ByVal iBtn As Integer, ByVal clr As Color)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(iBtn)
+        Dim sThumb As String = CStr(Glob("glob_FindThumbnailPath", b.SRC_Path))
+        Assert.Equal(Path.GetFileNameWithoutExtension(b.SRC_Path.Replace("\", "/")) & ".jpg", Path.GetFileName(sThumb.Replace("\", "/")))
+        Dim args As Object() = {Nothing, iBtn}
+        tGlob.GetMethod("glob_Find_ucMediaButton").Invoke(Nothing, args)
+        Dim btn As ucMediaBtn = CType(args(0), ucMediaBtn)
+        Assert.Equal(sThumb.Replace("\", "/").Replace("//", "/"), btn.ThumbNailPath.Replace("\", "/").Replace("//", "/"))
+        Dim px As Color = CType(btn.picbox_ThumbNail.BackgroundImage, Bitmap).GetPixel(48, 43)
+        Assert.True(Math.Abs(CInt(px.R) - clr.R) + Math.Abs(CInt(px.G) - clr.G) + Math.Abs(CInt(px.B) - clr.B) < 60, px.ToString)
+    End Sub
+
     ' A new image named in the import form's file dialog is copied into the content folder and
-    ' put on the selected (free) button, on the chosen surface.
+    ' put on the selected (free) button, on the chosen surface, with its thumbnail as its face.
     <Fact>
     Public Sub ImportImage_NamedInTheFileDialog_IsCopiedAndPutOnTheButton()
         Dim ui As frmUI = Up()
         Dim sName As String = "im" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".png"
         Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
         Using bmp As New Bitmap(64, 36)
+            Graphics.FromImage(bmp).Clear(Color.Red)
             bmp.Save(sSrc, Imaging.ImageFormat.Png)
         End Using
         Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 28}, False)
@@ -264,16 +286,19 @@ Public Class ImportAndLinkTests
         Assert.True(File.Exists(sCopy))
         Assert.Equal("MAIN", b.VideoDestination)
         Assert.Contains("diaImportFormat", seen)
+        AssertFaceFromThumbnail(28, Color.Red)
     End Sub
 
-    ' A new clip (made with ffmpeg) through the video import: copied, its frames read for the
-    ' thumbnail strip, and put on the selected button.
+    ' A new clip (made with ffmpeg) through the video import, with the content folder set as the
+    ' program stores it (ending in a backslash): copied, its frames read for the thumbnail strip,
+    ' and put on the selected button with its thumbnail as its face.
     <Fact>
     Public Sub ImportVideo_NamedInTheFileDialog_IsCopiedAndPutOnTheButton()
         Dim ui As frmUI = Up()
+        Glob("glob_ProgramSettings").ClipDirectory = Glob("MediaDir")
         Dim sName As String = "vi" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".mp4"
         Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
-        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i testsrc=size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sSrc) With {.UseShellExecute = False})
+        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i color=c=blue:size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sSrc) With {.UseShellExecute = False})
             p.WaitForExit()
         End Using
         Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 29}, False)
@@ -288,6 +313,7 @@ Public Class ImportAndLinkTests
         Assert.Equal(clsMediaButton.SRCTypes.Video, b.SRC_Type)
         Assert.Equal(File.ReadAllBytes(sSrc), File.ReadAllBytes(b.SRC_Path.Replace("\", "/")))
         Assert.Equal("MAIN", b.VideoDestination)
+        AssertFaceFromThumbnail(29, Color.Blue)
     End Sub
 
     ' A new audio clip named in the main window's file dialog is copied into the Audio folder and

@@ -212,6 +212,33 @@ Public Class TemplateTests
         End Try
     End Sub
 
+    ' An intro video chosen in the editor is copied into the Templates folder, a frame of it is
+    ' read and saved beside it, and the template takes both.
+    <Fact>
+    Public Sub IntroVideo_ChosenInTheEditor_IsSetWithAFrameOfIt()
+        Dim ui As frmUI = UpWithOneChannel()
+        Dim sClip As String = Path.Combine(Path.GetTempPath(), "intro_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".mp4")
+        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i color=c=blue:size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sClip) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Dim ed As frmTemplate = NewTemplateInEditor(ui)
+        Dim tmr As Timer = AnswerDialogs(Sub(f) Answer(f, sClip))
+        Try
+            Run(ed, "btnAddIntroVid_Click", Nothing, EventArgs.Empty)
+            Dim tpl As clsGFXTemplate = CType(Member(ed, "myGfxTemplate"), clsGFXTemplate)
+            Dim sTemplates As String = Glob("MediaDir").ToString.Replace("\", "/") & "Templates/"
+            Assert.Equal(sTemplates & Path.GetFileName(sClip), tpl.BugIntroVideo.Replace("\", "/"))
+            Assert.Equal(sTemplates & Path.GetFileNameWithoutExtension(sClip) & ".png", tpl.BugIntroVideoSampleFrame.Replace("\", "/"))
+            Using frame As New Bitmap(sTemplates & Path.GetFileNameWithoutExtension(sClip) & ".png")
+                Dim px As Color = frame.GetPixel(frame.Width \ 2, frame.Height \ 2)
+                Assert.True(px.B > 200 AndAlso px.R < 50 AndAlso px.G < 50, px.ToString)
+            End Using
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DataBoundText_ShowsTheLiveField_AndItsRuleHidesItWhenTheConditionFails()
         Dim ui As frmUI = UpWithOneChannel()
