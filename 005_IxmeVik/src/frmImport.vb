@@ -54,6 +54,11 @@ Public Class frmImport
     ''' and the frame helpers read iSelectedDisplayIndex.
     ''' </summary>
     Private Sub frmImport_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
+        ' Mono raises Shown before ShowDialog runs its loop (.NET raises it from within), and a form
+        ' closed before that loop runs makes ShowDialog throw: the import runs inside the loop.
+        BeginInvoke(New MethodInvoker(AddressOf ShownImport))
+    End Sub
+    Private Sub ShownImport()
         Import_ShowFormatHelp()
         If Import_SelectDestination() Then
 
@@ -233,7 +238,7 @@ Public Class frmImport
                         Else
                             'Nevermind
                             Me.Hide()
-                            Me.Dispose()
+                            Me.Close()
                         End If
                     End If
                 End If
@@ -314,12 +319,12 @@ Public Class frmImport
                             If Me Is Nothing Or Me.IsDisposed Then Exit Sub
                             diaA.ShowDialog(Me)
                             diaA.Dispose()
-                            Me.Dispose()
+                            Me.Close()
 
                         End If
 
                         Me.Hide()
-                        Me.Dispose()
+                        Me.Close()
 
 
                     ElseIf eSelectedType = FileType.Image Then
@@ -378,18 +383,18 @@ Public Class frmImport
                                     End If
                                 Else
                                     Me.Hide()
-                                    Me.Dispose()
+                                    Me.Close()
                                 End If
                             Else
                                 Dim diaA As New diaMsgBox("Batch import Complete." & vbNewLine & "Please right click on an available button and Select 'From Existing'", "Import Complete", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                                 If Me Is Nothing Or Me.IsDisposed Then Exit Sub
                                 diaA.ShowDialog(Me)
                                 diaA.Dispose()
-                                Me.Dispose()
+                                Me.Close()
                             End If
 
                             Me.Hide()
-                            Me.Dispose()
+                            Me.Close()
                             Exit Sub
                         End If
                     End If
@@ -718,7 +723,7 @@ Public Class frmImport
                         End If
 
                         diaA.Dispose()
-                        Me.Dispose()
+                        Me.Close()
                     End If
                 End If
             End If
@@ -819,7 +824,7 @@ Public Class frmImport
                                 End If
                             Else
                                 Me.Hide()
-                                Me.Dispose()
+                                Me.Close()
                                 Return False
                             End If
                         End If
@@ -1013,7 +1018,7 @@ Public Class frmImport
                     LOG.AddMSG("frmImport->CopyFile [DST Does Not Exist - Copy] No Exception Message", True)
                 End If
                 Me.Hide()
-                Me.Dispose()
+                Me.Close()
                 ErrorOccured = True
             End Try
             If ErrorOccured Then
@@ -2432,8 +2437,8 @@ Public Class frmImport
                     End If
                     rPanel.picbox_ThumbNail_Refresh()
                     'set button records for import
-                    Me.Dispose()
                     Me.Close()
+                    Me.Dispose()
                 End If
             End If
         End If

@@ -264,7 +264,8 @@ Public Class ImportAndLinkTests
     End Sub
 
     ' A new image named in the import form's file dialog is copied into the content folder and
-    ' put on the selected (free) button, on the chosen surface, with its thumbnail as its face.
+    ' put on the selected (free) button, on the chosen surface, with its thumbnail as its face;
+    ' the program's windows are enabled again afterwards.
     <Fact>
     Public Sub ImportImage_NamedInTheFileDialog_IsCopiedAndPutOnTheButton()
         Dim ui As frmUI = Up()
@@ -287,6 +288,36 @@ Public Class ImportAndLinkTests
         Assert.Equal("MAIN", b.VideoDestination)
         Assert.Contains("diaImportFormat", seen)
         AssertFaceFromThumbnail(28, Color.Red)
+        AssertNoWindowLeftDisabled(ui)
+    End Sub
+
+    ' ShowDialog disables the program's open windows while the dialog runs: all are enabled again
+    ' after it, and no modal dialog is left open.
+    Private Shared Sub AssertNoWindowLeftDisabled(ByVal ui As frmUI)
+        Assert.True(ui.Enabled)
+        Assert.All(Application.OpenForms.Cast(Of Form), Sub(f) Assert.True(f.Enabled, f.Name))
+        Assert.Empty(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal))
+    End Sub
+
+    ' The file dialog cancelled: the import form ends, and the program's windows are enabled
+    ' again with no dialog left open.
+    <Fact>
+    Public Sub ImportImage_CancelledInTheFileDialog_LeavesTheMainWindowEnabled()
+        Dim ui As frmUI = Up()
+        SelectButton(ui, 30)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsImportImage_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is diaImportFormat Then
+                    CType(Member(f, "OK_Button"), Button).PerformClick()
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                ElseIf f.GetType.Name = "DialogForm" Then
+                    ButtonPageTests.AllControls(f).OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = "Cancel").PerformClick()
+                End If
+            End Sub)
+
+        AssertNoWindowLeftDisabled(ui)
     End Sub
 
     ' A new clip (made with ffmpeg) through the video import, with the content folder set as the
