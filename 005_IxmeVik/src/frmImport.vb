@@ -54,6 +54,11 @@ Public Class frmImport
     ''' and the frame helpers read iSelectedDisplayIndex.
     ''' </summary>
     Private Sub frmImport_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
+        ' Mono raises Shown before ShowDialog runs its loop (.NET raises it from within), and a form
+        ' closed before that loop runs makes ShowDialog throw: the import runs inside the loop.
+        BeginInvoke(New MethodInvoker(AddressOf ShownImport))
+    End Sub
+    Private Sub ShownImport()
         Import_ShowFormatHelp()
         If Import_SelectDestination() Then
 
@@ -233,7 +238,7 @@ Public Class frmImport
                         Else
                             'Nevermind
                             Me.Hide()
-                            Me.Dispose()
+                            Me.Close()
                         End If
                     End If
                 End If
@@ -314,12 +319,12 @@ Public Class frmImport
                             If Me Is Nothing Or Me.IsDisposed Then Exit Sub
                             diaA.ShowDialog(Me)
                             diaA.Dispose()
-                            Me.Dispose()
+                            Me.Close()
 
                         End If
 
                         Me.Hide()
-                        Me.Dispose()
+                        Me.Close()
 
 
                     ElseIf eSelectedType = FileType.Image Then
@@ -378,18 +383,18 @@ Public Class frmImport
                                     End If
                                 Else
                                     Me.Hide()
-                                    Me.Dispose()
+                                    Me.Close()
                                 End If
                             Else
                                 Dim diaA As New diaMsgBox("Batch import Complete." & vbNewLine & "Please right click on an available button and Select 'From Existing'", "Import Complete", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                                 If Me Is Nothing Or Me.IsDisposed Then Exit Sub
                                 diaA.ShowDialog(Me)
                                 diaA.Dispose()
-                                Me.Dispose()
+                                Me.Close()
                             End If
 
                             Me.Hide()
-                            Me.Dispose()
+                            Me.Close()
                             Exit Sub
                         End If
                     End If
@@ -718,7 +723,7 @@ Public Class frmImport
                         End If
 
                         diaA.Dispose()
-                        Me.Dispose()
+                        Me.Close()
                     End If
                 End If
             End If
@@ -819,7 +824,7 @@ Public Class frmImport
                                 End If
                             Else
                                 Me.Hide()
-                                Me.Dispose()
+                                Me.Close()
                                 Return False
                             End If
                         End If
@@ -1013,7 +1018,7 @@ Public Class frmImport
                     LOG.AddMSG("frmImport->CopyFile [DST Does Not Exist - Copy] No Exception Message", True)
                 End If
                 Me.Hide()
-                Me.Dispose()
+                Me.Close()
                 ErrorOccured = True
             End Try
             If ErrorOccured Then
@@ -1227,9 +1232,11 @@ Public Class frmImport
             If Not Img Is Nothing Then
                 Try
                     ' The source image was disposed at End Using, before this save overwrites the
-                    ' file it was read from. Save with no format argument encodes by the bitmap's
-                    ' raw format, not by the file's extension.
-                    Img.Save(ImgPath)
+                    ' file it was read from. Save encodes by the bitmap's raw format, not by the
+                    ' file's extension.
+                    Using fs As New FileStream(ImgPath, FileMode.Create)
+                        Img.Save(fs, Img.RawFormat)
+                    End Using
                 Catch ex As Exception
                     ErrorOccured = True
                     If Not ex Is Nothing Then
@@ -1302,7 +1309,7 @@ Public Class frmImport
                         End If
                         Source.Dispose()
                         Source = Nothing
-                        SetThumbnailCapture(NewImage, sName)
+                        SetThumbnailCapture(NewImage, Path.GetFileNameWithoutExtension(sName) & ".jpg")
                     End If
                 Catch ex As Exception
                     Add2_lstStatus("Could not build thumbnail image from SRC image.", True)
@@ -1840,7 +1847,9 @@ Public Class frmImport
                             error1 = False
                         End If
                         Try
-                            scaledBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                            Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                                scaledBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                            End Using
                             scaledBMP.Dispose()
                         Catch ex As Exception
                             error1 = True
@@ -2032,13 +2041,17 @@ Public Class frmImport
             If System.IO.File.Exists(MediaDir & "\Thumbs\" & FileName & ".jpg") Then
                 Try
                     System.IO.File.Delete(MediaDir & "\Thumbs\" & FileName & ".jpg")
-                    capBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                    Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                        capBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                    End Using
                 Catch ex As Exception
                     error1 = True
                 End Try
             Else
                 Try
-                    capBMP.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
+                    Using fs As New FileStream(MediaDir & "\Thumbs\" & FileName & ".jpg", FileMode.Create)
+                        capBMP.Save(fs, Imaging.ImageFormat.Jpeg)
+                    End Using
                 Catch ex As Exception
                     error1 = True
                 End Try
@@ -2308,7 +2321,9 @@ Public Class frmImport
                                 End Try
                             End If
                             Try
-                                ImageThumbnail.Save(SRC_Media_Thumb, Imaging.ImageFormat.Jpeg)
+                                Using fs As New FileStream(SRC_Media_Thumb, FileMode.Create)
+                                    ImageThumbnail.Save(fs, Imaging.ImageFormat.Jpeg)
+                                End Using
                                 ImageThumbnail.Dispose()
                                 ImageThumbnail = Nothing
                             Catch ex As Exception
@@ -2422,8 +2437,8 @@ Public Class frmImport
                     End If
                     rPanel.picbox_ThumbNail_Refresh()
                     'set button records for import
-                    Me.Dispose()
                     Me.Close()
+                    Me.Dispose()
                 End If
             End If
         End If
