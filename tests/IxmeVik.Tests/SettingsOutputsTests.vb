@@ -274,20 +274,17 @@ Public Class SettingsOutputsTests
         Assert.Equal(sNewer, glob_ProgramSettings.CurrentReleaseVersion)
         glob_ProgramSettings.SoftwareWarrantyDate = Now.AddYears(1).ToString("yyyy-MM-dd")
         Dim sText As String = ""
-        RunHandler("CheckForUpdateToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+        Dim answer As New Dictionary(Of String, Action(Of Form)) From {
             {"diaMsgBox", Sub(f)
                               sText = CStr(Member(f, "privMessage"))
                               f.DialogResult = DialogResult.Cancel
-                          End Sub}})
+                          End Sub}}
+        RunHandler("CheckForUpdateToolStripMenuItem_Click", answer)
         Assert.Contains("Update Available!", sText)
         ' The program's own version tells of nothing: no dialog.
         glob_ProgramSettings.CurrentReleaseVersion = "3.0.0.50"
         sText = ""
-        RunHandler("CheckForUpdateToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
-            {"diaMsgBox", Sub(f)
-                              sText = CStr(Member(f, "privMessage"))
-                              f.DialogResult = DialogResult.Cancel
-                          End Sub}})
+        RunHandler("CheckForUpdateToolStripMenuItem_Click", answer)
         Assert.Equal("", sText)
     End Sub
 
