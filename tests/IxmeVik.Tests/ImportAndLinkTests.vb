@@ -245,9 +245,10 @@ Public Class ImportAndLinkTests
     End Sub
 
     ' Runs an import handler of the main window as a user would: the format help (where asked) is
-    ' read and closed, the surface chosen, the file named in the file dialog and opened; once the
-    ' button holds its media, Next and Capture Thumbnail end the import (the import form is closed
-    ' if it is still open after that, or after a minute). Returns the dialogs seen.
+    ' read and closed, the surface chosen, the file (or several, each quoted) named in the file
+    ' dialog and opened; once the button holds its media, Next and Capture Thumbnail end the import
+    ' (the import form is closed if it is still open after that, or after a minute). Returns the
+    ' dialogs seen.
     Private Shared Function Imported(ByVal ui As frmUI, ByVal sHandler As String, ByVal sFile As String, ByVal iBtn As Integer) As List(Of String)
         Dim sw As Stopwatch = Stopwatch.StartNew
         Dim bCaptured As Boolean = False
@@ -315,6 +316,30 @@ Public Class ImportAndLinkTests
         Assert.Contains("diaImportFormat", seen)
         AssertFaceFromThumbnail(28, Color.Red)
         AssertNoWindowLeftDisabled(ui)
+    End Sub
+
+    ' Several images named together in the file dialog (a batch: no capture step): each is put on a
+    ' free button from the selected one, with its thumbnail as its face.
+    <Fact>
+    Public Sub ImportImages_SeveralNamedInTheFileDialog_EachButtonsFaceComesFromItsThumbnail()
+        Dim ui As frmUI = Up()
+        Dim sFiles As New List(Of String)
+        For i As Integer = 0 To 1
+            Dim sSrc As String = Path.Combine(Path.GetTempPath(), "ib" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".png")
+            Using bmp As New Bitmap(320, 180)
+                Graphics.FromImage(bmp).Clear({Color.Red, Color.Blue}(i))
+                bmp.Save(sSrc, Imaging.ImageFormat.Png)
+            End Using
+            sFiles.Add("""" & sSrc & """")
+        Next
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 41}, False)
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 42}, False)
+        SelectButton(ui, 41)
+
+        Imported(ui, "tsImportImage_Click", String.Join(" ", sFiles), 41)
+
+        AssertFaceFromThumbnail(41, Color.Red)
+        AssertFaceFromThumbnail(42, Color.Blue)
     End Sub
 
     ' ShowDialog disables the program's open windows while the dialog runs: all are enabled again
