@@ -81,9 +81,7 @@ Public Class ImportAndLinkTests
         Next
         For Each i As Integer In {19, 20}
             Dim sClip As String = CStr(Glob("MediaDir")) & "pv" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".mp4"
-            Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i testsrc=size=320x180:rate=25 -t 3 -pix_fmt yuv420p " & sClip.Replace("\", "/")) With {.UseShellExecute = False})
-                p.WaitForExit()
-            End Using
+            MakeClip(sClip.Replace("\", "/"), "red", 3)
             Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Video, .SRC_Path = sClip, .ThumbnailPath = "", .VideoDestination = "MAIN"}, False)
             sPics.Add(sClip.Replace("\", "/"))
         Next
@@ -380,9 +378,7 @@ Public Class ImportAndLinkTests
         Glob("glob_ProgramSettings").ClipDirectory = Glob("MediaDir")
         Dim sName As String = "vi" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".mp4"
         Dim sSrc As String = Path.Combine(Path.GetTempPath(), sName)
-        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i color=c=blue:size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sSrc) With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
+        MakeClip(sSrc, "blue", 2)
         Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 29}, False)
         ' The model that a found SDI card sets at start (the engine stand-in has none; with no model
         ' set, every clip is refused).

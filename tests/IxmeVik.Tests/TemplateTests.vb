@@ -218,9 +218,7 @@ Public Class TemplateTests
     Public Sub IntroVideo_ChosenInTheEditor_IsSetWithAFrameOfIt()
         Dim ui As frmUI = UpWithOneChannel()
         Dim sClip As String = Path.Combine(Path.GetTempPath(), "intro_" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".mp4")
-        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i color=c=blue:size=320x180:rate=25 -t 2 -pix_fmt yuv420p " & sClip) With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
+        MakeClip(sClip, "blue", 2)
         Dim ed As frmTemplate = NewTemplateInEditor(ui)
         Dim tmr As Timer = AnswerDialogs(Sub(f) Answer(f, sClip))
         Try

@@ -57,4 +57,11 @@ Public Module TestHelpers
         Return CType(CType(Member(MainWindow(), "mvp"), Axmvplay25Lib.Axmvplay25).GetOcx(), mvplay25Engine.Mvplay25Engine)
     End Function
 
+    ' A clip of one colour made with ffmpeg, 320x180 at 25 fps.
+    Public Sub MakeClip(ByVal sPath As String, ByVal sColour As String, ByVal iSeconds As Integer)
+        Using p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -f lavfi -i color=c=" & sColour & ":size=320x180:rate=25 -t " & iSeconds & " -pix_fmt yuv420p " & sPath) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+    End Sub
+
 End Module
