@@ -208,6 +208,7 @@ namespace DxPlay
                 {
                     MessageBox.Show("Failed to open file: " + ex.Message, "Open Error",
                         MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    return;
                 }
             }
 
