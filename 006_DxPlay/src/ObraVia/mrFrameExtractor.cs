@@ -222,6 +222,9 @@ namespace ObraVia
                     else
                         frames.Add(bmp);
 
+                    if ((max_width > 0) || (max_height > 0))
+                        bmp.Dispose();
+
                     //fire event
                     if (FrameExtracted != null)
                         FrameExtracted(this, x, mark, duration);
@@ -261,7 +264,7 @@ namespace ObraVia
         {
             if (index < frames.Count)
                 return (Bitmap)frames[index];
-            return new Bitmap(0, 0);
+            return new Bitmap(1, 1);
         }
         /// <summary>
         /// Returns false while a run is in progress. numFrames of 0 switches to single-frame mode
@@ -285,7 +288,8 @@ namespace ObraVia
         {
             if (null != m_worker)
             {
-                m_worker.Abort();
+                if (m_worker != Thread.CurrentThread)
+                    m_worker.Abort();
                 m_worker = null;
             }
         }
