@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using ObraVia;
@@ -75,6 +76,19 @@ namespace DxPlay.Tests
             Assert.Equal(1.0, marks[0], 3);
         }
 
+        // The extractor clears busy before FrameExtractionFinished, so that a handler may start the next run.
+        [Fact]
+        public void AFinishedHandlerStartsTheNextExtraction()
+        {
+            mrFrameExtractor extractor = new mrFrameExtractor();
+            int finished = 0;
+            extractor.FrameExtractionFinished += s => { if (++finished == 1) extractor.ExtractFrame(Clip, 50); };
+            Assert.True(extractor.ExtractFrame(Clip, 10));
+            WaitFor(() => finished == 2);
+            Assert.Equal(2, finished);
+            Assert.Equal(1, extractor.getFrameCount());
+        }
+
         [Fact]
         public void ExtractorReportsAFileThatIsNotAVideo()
         {
@@ -123,6 +137,37 @@ namespace DxPlay.Tests
             pause.PerformClick();
             Assert.Equal("Pause", pause.Text);
             WaitFor(() => !pause.Enabled);
+            Assert.Equal("Start", start.Text);
+            form.Close();
+        }
+
+        [Fact]
+        public void StartWhilePausedWithAFileThatCannotBeOpened_ShowsTheErrorAndKeepsTheForm()
+        {
+            string text = Path.GetTempFileName();
+            File.WriteAllText(text, "not a video");
+            formPlayback form = new formPlayback();
+            form.Show();
+            Button start = Find<Button>(form, "btnStart"), pause = Find<Button>(form, "btnPause");
+            Find<TextBox>(form, "editFileName").Text = Clip;
+            start.PerformClick();
+            start.PerformClick();
+            pause.PerformClick();
+            Assert.Equal("Play", pause.Text);
+
+            Find<TextBox>(form, "editFileName").Text = text;
+            List<string> errors = new List<string>();
+            Timer answer = new Timer { Interval = 200 };
+            answer.Tick += (s, e) =>
+            {
+                foreach (Form f in new List<Form>(Application.OpenForms.Cast<Form>()))
+                    if (f != form && f.Modal) { errors.Add(f.Text); f.Close(); }
+            };
+            answer.Start();
+            start.PerformClick();
+            answer.Stop();
+            Assert.Equal(new[] { "Open Error" }, errors);
+            Assert.False(pause.Enabled);
             Assert.Equal("Start", start.Text);
             form.Close();
         }
