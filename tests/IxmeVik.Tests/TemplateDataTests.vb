@@ -1,6 +1,6 @@
 Imports IxmeVik
 
-' Data in templates (issue 15): the manual override of live data, stats and clock text, and an
+' Data in templates: the manual override of live data, stats and clock text, and an
 ' animation whose frame follows the data; the main window is brought up as TemplateTests does.
 Public Class TemplateDataTests
 

@@ -1,6 +1,6 @@
 Imports IxmeVik
 
-' Templates and graphics (issue 15): from the main window's handlers through the template
+' Templates and graphics: from the main window's handlers through the template
 ' editor to a saved template that plays on a channel; graphic rules; data bound to templates.
 Public Class TemplateTests
 
