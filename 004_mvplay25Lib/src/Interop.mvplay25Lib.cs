@@ -27,18 +27,18 @@ namespace mvplay25Lib {
 		private ArrayList m_aEventSinkHelpers;
 		private IConnectionPoint m_ConnectionPoint;
 		private void Init() {
-			IConnectionPoint a = null;
+			IConnectionPoint connectionPoint = null;
 			Guid riid = new Guid(new byte[] { 176, 108, 104, 210, 45, 136, 128, 73, 186, 199, 249, 218, 221, 209, 46, 176 });
-			m_ConnectionPointContainer.FindConnectionPoint(ref riid, out a);
-			this.m_ConnectionPoint = a;
+			m_ConnectionPointContainer.FindConnectionPoint(ref riid, out connectionPoint);
+			this.m_ConnectionPoint = connectionPoint;
 			this.m_aEventSinkHelpers = new ArrayList();
 		}
 		/// <summary>
 		/// Throws InvalidCastException unless the object is an IConnectionPointContainer. Init is
 		/// not called here, so the connection point and sink list stay null until it runs.
 		/// </summary>
-		public _Dmvplay2Events_EventProvider(object a) {
-			this.m_ConnectionPointContainer = (IConnectionPointContainer)a;
+		public _Dmvplay2Events_EventProvider(object connectionPointContainer) {
+			this.m_ConnectionPointContainer = (IConnectionPointContainer)connectionPointContainer;
 		}
 		public void Dispose() {
 			this.Finalize();
