@@ -275,27 +275,27 @@ Partial Public Class frmUI
     ''' </summary>
     Private Function INIT_ReSizeSDI_PgmForm(ByVal SDIChannel As String) As Boolean
         Dim sDevName As String = ""
-        Dim eee As Integer = -1
+        Dim iCapID As Integer = -1
         LOG.AddMSG("INIT_ReSizeSDI_PgmForm " & SDIChannel, False)
         If SDIChannel.ToUpper = "1" Then
             sDevName = glob_OutputSettings.SDI_1.Output_DeviceName
-            eee = glob_OutputSettings.SDI_1.CapID
+            iCapID = glob_OutputSettings.SDI_1.CapID
         ElseIf SDIChannel.ToUpper = "2" Then
             sDevName = glob_OutputSettings.SDI_2.Output_DeviceName
-            eee = glob_OutputSettings.SDI_2.CapID
+            iCapID = glob_OutputSettings.SDI_2.CapID
         ElseIf SDIChannel.ToUpper = "3" Then
             sDevName = glob_OutputSettings.SDI_3.Output_DeviceName
-            eee = glob_OutputSettings.SDI_3.CapID
+            iCapID = glob_OutputSettings.SDI_3.CapID
         ElseIf SDIChannel.ToUpper = "4" Then
             sDevName = glob_OutputSettings.SDI_4.Output_DeviceName
-            eee = glob_OutputSettings.SDI_4.CapID
+            iCapID = glob_OutputSettings.SDI_4.CapID
         Else
             LOG.AddMSG("Improper SDI Channel", True)
             Return False
         End If
-        LOG.AddMSG("INIT_ReSizeSDI_PgmForm DeviceName= " & sDevName & " CapID= " & eee, False)
+        LOG.AddMSG("INIT_ReSizeSDI_PgmForm DeviceName= " & sDevName & " CapID= " & iCapID, False)
         ' A CapID of -1 means no capability is selected, so no resolution can be queried.
-        If String.IsNullOrEmpty(sDevName) Or eee = -1 Then
+        If String.IsNullOrEmpty(sDevName) Or iCapID = -1 Then
             LOG.AddMSG("INIT_ReSizeSDI_PgmForm ERROR DeviceName or CapabilityID is Missing!", True)
             Return False
         End If
@@ -308,7 +308,7 @@ Partial Public Class frmUI
         Try
             ' The returned width and height are used below; renderTime, frameDur and n are not
             ' used after this call. bSuccess becomes False only if this call throws.
-            mvp.getDecklinkVideoOutResolution(sDevName, eee, w, h, renderTime, frameDur, n)
+            mvp.getDecklinkVideoOutResolution(sDevName, iCapID, w, h, renderTime, frameDur, n)
 
         Catch ex As Exception
             bSuccess = False

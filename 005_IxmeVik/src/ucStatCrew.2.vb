@@ -1462,12 +1462,12 @@ Public Class ucStatCrew
                     If sXPath.Contains("<") And sXPath.Contains(">") Then
                         ' it CONATINS shortcode
                         If sXPath.ToUpper.Contains("GUESTPLAYER") Then
-                            Dim OPASPLayOR As String = Me.xpDS.SelectedPlayer_GUEST.ToString.Trim
-                            sXPath = sXPath.Replace("<GUESTPLAYER>", OPASPLayOR)
+                            Dim sGuestPlayer As String = Me.xpDS.SelectedPlayer_GUEST.ToString.Trim
+                            sXPath = sXPath.Replace("<GUESTPLAYER>", sGuestPlayer)
 
                         ElseIf sXPath.ToUpper.Contains("HOMEPLAYER") Then
-                            Dim OPASPLayOR As String = Me.xpDS.SelectedPlayer_HOME.ToString.Trim
-                            sXPath = sXPath.Replace("<HOMEPLAYER>", OPASPLayOR)
+                            Dim sHomePlayer As String = Me.xpDS.SelectedPlayer_HOME.ToString.Trim
+                            sXPath = sXPath.Replace("<HOMEPLAYER>", sHomePlayer)
                         End If
                     End If
                 End If

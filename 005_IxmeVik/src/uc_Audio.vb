@@ -470,18 +470,18 @@ Public Class uc_Audio
     ''' </summary>
     Private Function SecondsToTimeFormat(ByVal totalSeconds As Integer) As String
 
-        Dim zBoolNegativeDetected3 As Boolean = False   ' tracks whether to put a '-' on the output
+        Dim negative As Boolean = False   ' tracks whether to put a '-' on the output
         Dim minutes As Integer = totalSeconds \ 60 ' retrieves the minutes, preserving the negative sign
         If (minutes < 0) Then
-            zBoolNegativeDetected3 = True
+            negative = True
             minutes = Math.Abs(minutes)
         End If
         Dim seconds As Integer = Math.Abs(totalSeconds Mod 60)     ' retrieves the seconds
         If (seconds < 0) Then
-            zBoolNegativeDetected3 = True
+            negative = True
             seconds = Math.Abs(seconds)
         End If
-        Return If(zBoolNegativeDetected3 = True, "-", "") & String.Format("{0:D2}:{1:D2}", minutes, seconds) ' applies a negative sign and formats time
+        Return If(negative = True, "-", "") & String.Format("{0:D2}:{1:D2}", minutes, seconds) ' applies a negative sign and formats time
     End Function
 
     'Abstracting away the repeated error message code to keep the code DRY

@@ -159,7 +159,7 @@ Partial Public Class uc_PlayCntrl
         Dim minutes As String = String.Empty
         Dim minutesInSeconds As Integer
         Dim secondsLeftOver As Integer
-        Dim bNegravation As Boolean = False
+        Dim bNegative As Boolean = False
         ' CInt rounds to the nearest whole second, with halves going to the even number, so 2.5
         ' becomes 2.
         Dim iWholeSeconds As Integer = CInt(iTotalSeconds)
@@ -172,19 +172,19 @@ Partial Public Class uc_PlayCntrl
         ' once as a prefix, giving "-01:05". For -30, minutes are 0 and only the seconds carry the
         ' sign, giving "-00:30".
         If minutesInSeconds < 0 Then
-            bNegravation = True
+            bNegative = True
             minutesInSeconds = minutesInSeconds * -1
         End If
 
         secondsLeftOver = iWholeSeconds Mod 60
 
         If secondsLeftOver < 0 Then
-            bNegravation = True
+            bNegative = True
             secondsLeftOver = secondsLeftOver * -1
         End If
 
         Dim sNeg As String = ""
-        If bNegravation = True Then
+        If bNegative = True Then
             sNeg = "-"
         End If
 
@@ -210,7 +210,7 @@ Partial Public Class uc_PlayCntrl
 
         If dblClipPosition >= 0 Then
             'clip position message
-            Dim s34 As String = String.Format("{0,3:f3}", dblClipPosition)
+            Dim sClipPos As String = String.Format("{0,3:f3}", dblClipPosition)
         End If
 
         ' A negative position is shown as "-/-". A negative duration is treated as 0.
@@ -540,7 +540,7 @@ Partial Public Class uc_PlayCntrl
 
         If dblClipPosition >= 0 Then
             'clip position message
-            Dim s34 As String = String.Format("{0,3:f3}", dblClipPosition)
+            Dim sClipPos As String = String.Format("{0,3:f3}", dblClipPosition)
         End If
 
         If dblClipPosition < 0 Then
