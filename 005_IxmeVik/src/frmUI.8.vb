@@ -700,7 +700,7 @@ Partial Public Class frmUI
                     ''------------------------------------------------------------
                     '' Determine the best place to put the context menu
                     ''------------------------------------------------------------
-                    Dim gButtonXY As New Point(CInt(-1), CInt(-1))
+                    Dim gButtonXY As New Point(-1, -1)
                     '' get the buttons offset location WITHIN the Panel
                     '' its "position 0, 0" is this panels upper left point
                     If Integer.TryParse(CStr(DirectCast(Controls.Find("Button" & CStr(iSelectedButtonTagNumber), True)(0), ucMediaBtn).Location.X), gButtonXY.X) Then
@@ -715,7 +715,7 @@ Partial Public Class frmUI
                             '' Calculate the size of the button.
                             ''------------------------------------------------------------
                             '' ini size
-                            Dim gButtonSize As New Size(CInt(0), CInt(0))
+                            Dim gButtonSize As New Size(0, 0)
                             '' convert and assign height
                             If Integer.TryParse(CStr(DirectCast(Controls.Find("Button" & CStr(iSelectedButtonTagNumber), True)(0), ucMediaBtn).Size.Height), gButtonSize.Height) Then
                                 '' convert & assign width
@@ -733,10 +733,10 @@ Partial Public Class frmUI
                                         Dim gMenuSize As Size = ContextMenuStrip1.Size
 
                                         '' set the X
-                                        gMenu_XY.X = CInt(Panel1.Location.X + gBtnRect.Location.X) + 0
+                                        gMenu_XY.X = (Panel1.Location.X + gBtnRect.Location.X) + 0
 
                                         '' set the Y
-                                        gMenu_XY.Y = CInt(Panel1.Location.Y + gBtnRect.Location.Y) - (gMenuSize.Height - 50)
+                                        gMenu_XY.Y = (Panel1.Location.Y + gBtnRect.Location.Y) - (gMenuSize.Height - 50)
 
                                         ' The menu's bottom sits 50 px below the button's top. For
                                         ' example, a button at (120, 300) with Panel1 at (10, 40)
