@@ -272,7 +272,7 @@ Public Class clsGifAnimator
                     ' Row i starts at y = i * cell height. For example, frame 3 with height 100
                     ' lands at y = 300.
                     Dim dRect As New Rectangle(0, i * Me._GIFReSizeTo.Height, Me._GIFReSizeTo.Width, Me._GIFReSizeTo.Height)
-                    g.DrawImage(myPNG.ToBitmap(CInt(i)), dRect)
+                    g.DrawImage(myPNG.ToBitmap(i), dRect)
 
 
                 Next

@@ -622,7 +622,7 @@ Public Class frm3DSurfaces
     ''' either end does nothing.
     ''' </summary>
     Private Sub MoveSelectedNode(dir As MoveDirection)
-        Dim selectedNode As TreeNode = CType(Me.tvSurfaces.SelectedNode, TreeNode)
+        Dim selectedNode As TreeNode = Me.tvSurfaces.SelectedNode
         If selectedNode Is Nothing Then Return
 
         Dim siblings As TreeNodeCollection
@@ -670,7 +670,7 @@ Public Class frm3DSurfaces
     ''' are off with no selection.
     ''' </summary>
     Private Sub UpdateMoveButtons()
-        Dim selectedNode As TreeNode = CType(Me.tvSurfaces.SelectedNode, TreeNode)
+        Dim selectedNode As TreeNode = Me.tvSurfaces.SelectedNode
 
         If selectedNode Is Nothing Then
             btnMoveNodeUp.Enabled = False

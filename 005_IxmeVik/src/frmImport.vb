@@ -521,7 +521,7 @@ Public Class frmImport
             maxAllowedDataRate = 950
         End If
 
-        Dim duration As Double = CDbl(playback.getDuration)
+        Dim duration As Double = playback.getDuration
         If duration <= 0 Then
             Add2_lstStatus("Data rate calculation was negative", True)
             Return False
@@ -534,7 +534,7 @@ Public Class frmImport
         'Convert to bits
         fileSize = (fileSize * 8)
         'divide
-        Dim dataRate As Double = CDbl(fileSize) / CDbl(duration)
+        Dim dataRate As Double = CDbl(fileSize) / duration
         ' Bits divided by duration, then by a million. Example: a 100,000,000-byte file with a
         ' duration of 40 gives 800,000,000 / 40 / 1,000,000 = 20.
         dataRate = (dataRate / 1000000) 'mbps

@@ -129,7 +129,7 @@ Partial Public Class frmTemplate
                     ' which is Regular.
                     If fLastSelectedFont IsNot Nothing Then
                         newFont.FontFamilyName = fLastSelectedFont.FontFamily.Name.ToString
-                        newFont.FontSize = CSng(fLastSelectedFont.Size)
+                        newFont.FontSize = fLastSelectedFont.Size
                         newFont.FontStyle = CInt(fLastSelectedFont.Style)
 
                         myGfxTemplate.GfxElements(iInsert).GraphicObjFont = newFont
@@ -272,7 +272,7 @@ Partial Public Class frmTemplate
 
                     If fLastSelectedFont IsNot Nothing Then
                         newFont.FontFamilyName = fLastSelectedFont.FontFamily.Name.ToString
-                        newFont.FontSize = CSng(fLastSelectedFont.Size)
+                        newFont.FontSize = fLastSelectedFont.Size
                         newFont.FontStyle = CInt(fLastSelectedFont.Style)
 
                         myGfxTemplate.GfxElements(iInsert).GraphicObjFont = newFont
