@@ -379,7 +379,7 @@ Public Class diaGfxRuleEditor
     Private Sub SetRTDVisibility(externalData As Object, ParamArray controls() As Control)
         ' externalData is typed Object, so _ConMeth is resolved at run time by late binding. A
         ' control without that member throws here rather than at compile time.
-        Dim shouldShow As Boolean = (externalData._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected)
+        Dim shouldShow As Boolean = (externalData._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected)
         For Each item As Control In controls
             If TypeOf item Is ComboBox Then
                 ' Tab pages always stay visible. Only the combo is hidden when no connection

@@ -87,10 +87,10 @@ Public Class diaRTDSubscribe
         End If
     End Function
     Private Sub ShowExternalOptions()
-        SetRTDControlsVisibility(frmUI.UcExternalData1._ConMeth.oe, cbox_Data1, btnRemoveRTD1_Subscription)
-        SetRTDControlsVisibility(frmUI.UcExternalData2._ConMeth.oe, cbox_Data2, btnRemoveRTD2_Subscription)
-        SetRTDControlsVisibility(frmUI.UcExternalData3._ConMeth.oe, cbox_Data3, btnRemoveRTD3_Subscription)
-        SetRTDControlsVisibility(frmUI.UcExternalData4._ConMeth.oe, cbox_Data4, btnRemoveRTD4_Subscription)
+        SetRTDControlsVisibility(frmUI.UcExternalData1._ConMeth.Method, cbox_Data1, btnRemoveRTD1_Subscription)
+        SetRTDControlsVisibility(frmUI.UcExternalData2._ConMeth.Method, cbox_Data2, btnRemoveRTD2_Subscription)
+        SetRTDControlsVisibility(frmUI.UcExternalData3._ConMeth.Method, cbox_Data3, btnRemoveRTD3_Subscription)
+        SetRTDControlsVisibility(frmUI.UcExternalData4._ConMeth.Method, cbox_Data4, btnRemoveRTD4_Subscription)
 
         PopulateComboBox(frmUI.UcExternalData1.Available_Data_Events, cbox_Data1)
         PopulateComboBox(frmUI.UcExternalData2.Available_Data_Events, cbox_Data2)

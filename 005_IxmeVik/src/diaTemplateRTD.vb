@@ -131,7 +131,7 @@ Public Class diaTemplateRTD
     Private Sub SetRTDVisibility2(ByVal externalData As Object, ByVal ParamArray controls() As Control)
         ' The tab, combo and add button for a feed are shown only when that feed has a connection
         ' method selected.
-        Dim visible As Boolean = (externalData._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected)
+        Dim visible As Boolean = (externalData._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected)
         For Each control As Control In controls
             control.Visible = visible
         Next

@@ -626,10 +626,10 @@ Partial Public Class frmUI
                 '' Show options
                 Dim bRemoteDbEnabled As Boolean = False
                 '' is it either a disabled or one of two enabled
-                If (UcExternalData1._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
-                    UcExternalData2._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
-                    UcExternalData3._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
-                     UcExternalData4._ConMeth.oe <> ucExternalData.ConnectionMethod.ConMethods.NotSelected) Then
+                If (UcExternalData1._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
+                    UcExternalData2._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
+                    UcExternalData3._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Or
+                     UcExternalData4._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected) Then
                     ' The subscription item is shown when any one of the four external data
                     ' sources is not disabled.
                     bRemoteDbEnabled = True

@@ -45,7 +45,7 @@ Public Class ucExternalData
         Private _Port As Integer = 0
         Private _OnConectMSG As String = ""
 
-        Public Property an() As ConMethods
+        Public Property Method() As ConMethods
             Set(ByVal value As ConMethods)
                 _ConMethod = value
             End Set
@@ -555,7 +555,7 @@ Public Class ucExternalData
             ' branch. The order of these branches decides the transport.
             If sConnection.Trim.ToUpper.Contains("COM") And sConnection.Trim.ToUpper.Contains("WS:") = False And sConnection.Trim.ToUpper.Contains("WSS:") = False Then
                 LOG.AddMSG("RTD Connection: SERIAL", False)
-                _ConMeth.an = ConnectionMethod.ConMethods.Serial
+                _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
 
                 'Serial connection
@@ -618,7 +618,7 @@ Public Class ucExternalData
                         _ConMeth.Port = iPort
                         TCPClient.Server_Port = iPort
 
-                        _ConMeth.an = ConnectionMethod.ConMethods.TCP
+                        _ConMeth.Method = ConnectionMethod.ConMethods.TCP
                         gPortOpen = True
                         Me.lblProtocolDesc.Text = myclsRTD.DataSourceDescription
 
@@ -650,7 +650,7 @@ Public Class ucExternalData
                 '6000
                 If IsNumeric(sConnection) Then
                     Dim iPort As Integer = -1
-                    _ConMeth.an = ConnectionMethod.ConMethods.UDP
+                    _ConMeth.Method = ConnectionMethod.ConMethods.UDP
                     Try
                         iPort = CInt(sConnection)
                         _ConMeth.Port = iPort
@@ -695,7 +695,7 @@ Public Class ucExternalData
             ElseIf sConnection.ToUpper.Contains("WS://") Or sConnection.ToUpper.Contains("WSS://") Then
                 LOG.AddMSG("RTD Connection: WebSocket", False)
 
-                _ConMeth.an = ConnectionMethod.ConMethods.WebSocket
+                _ConMeth.Method = ConnectionMethod.ConMethods.WebSocket
                 ' This value is only stored in _ConMeth. The WebSocket client gets the URL as
                 ' given, including any port it contains.
                 _ConMeth.Port = 8080
@@ -1018,13 +1018,13 @@ Public Class ucExternalData
         If gPortOpen = True Then
             'used to check the com port
 
-            If Me._ConMeth.an <> ConnectionMethod.ConMethods.NotSelected Then
+            If Me._ConMeth.Method <> ConnectionMethod.ConMethods.NotSelected Then
                 ' Every tick drops the light to yellow. It only turns green again when data
                 ' arrives, so a feed that goes silent shows yellow within one interval.
                 SetLED(LEDState._Waiting)
             End If
 
-            If Me._ConMeth.an = ConnectionMethod.ConMethods.Serial Then
+            If Me._ConMeth.Method = ConnectionMethod.ConMethods.Serial Then
                 If SerialPort.IsOpen = False Then
                     Dim bHasError As Boolean = False
                     Dim sErrorMessage As String = String.Empty
@@ -1065,11 +1065,11 @@ Public Class ucExternalData
                         End If
                     End If
                 End If
-            ElseIf Me._ConMeth.an = ConnectionMethod.ConMethods.TCP Then
+            ElseIf Me._ConMeth.Method = ConnectionMethod.ConMethods.TCP Then
                 'Nothing to do here. The events handle the rest
-            ElseIf Me._ConMeth.an = ConnectionMethod.ConMethods.UDP Then
+            ElseIf Me._ConMeth.Method = ConnectionMethod.ConMethods.UDP Then
                 'Nothing to do here. The events handle the rest
-            ElseIf Me._ConMeth.an = ConnectionMethod.ConMethods.WebSocket Then
+            ElseIf Me._ConMeth.Method = ConnectionMethod.ConMethods.WebSocket Then
                 'Nothing to do here. The events handle the rest
             End If
             ' After the first tick, serial reopen attempts and the yellow reset happen once a

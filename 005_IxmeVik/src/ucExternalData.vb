@@ -55,7 +55,7 @@ Public Class ucExternalData
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Property oe As ConMethods
+        Property Method As ConMethods
             Set(ByVal value As ConMethods)
                 _ConMethod = value
             End Set
@@ -64,7 +64,7 @@ Public Class ucExternalData
             End Get
         End Property
         ''' <summary>
-        ''' ComPort name if oe = ConMethods.[Serial]
+        ''' ComPort name if Method = ConMethods.[Serial]
         ''' </summary>
         ''' <value></value>
         ''' <returns></returns>
@@ -78,7 +78,7 @@ Public Class ucExternalData
             End Get
         End Property
         ''' <summary>
-        ''' IP Address if oe = ConMethods.TCP or ConMethods.UDP
+        ''' IP Address if Method = ConMethods.TCP or ConMethods.UDP
         ''' </summary>
         ''' <value></value>
         ''' <returns></returns>
@@ -92,7 +92,7 @@ Public Class ucExternalData
             End Get
         End Property
         ''' <summary>
-        ''' Port Number if oe = ConMethods.TCP or ConMethods.UDP
+        ''' Port Number if Method = ConMethods.TCP or ConMethods.UDP
         ''' </summary>
         ''' <value></value>
         ''' <returns></returns>
@@ -504,7 +504,7 @@ Public Class ucExternalData
 
             If sConnection.Trim.ToUpper.Contains("COM") And Not sConnection.Trim.ToUpper.Contains("WS:") And Not sConnection.Trim.ToUpper.Contains("WSS:") Then
                 If LOG IsNot Nothing Then LOG.AddMSG("RTD Connection: SERIAL", False)
-                _ConMeth.oe = ConnectionMethod.ConMethods.Serial
+                _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
                 If myclsRTD IsNot Nothing Then
                     With SerialPort
@@ -542,7 +542,7 @@ Public Class ucExternalData
                         iPort = CInt(sParts(1))
                         _ConMeth.Port = iPort
                         TCPClient.Server_Port = iPort
-                        _ConMeth.oe = ConnectionMethod.ConMethods.TCP
+                        _ConMeth.Method = ConnectionMethod.ConMethods.TCP
                         gPortOpen = True
                         If myclsRTD.DataSourceDescription IsNot Nothing Then
                             lblProtocolDesc.Text = myclsRTD.DataSourceDescription
@@ -562,7 +562,7 @@ Public Class ucExternalData
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 If IsNumeric(sConnection) Then
-                    _ConMeth.oe = ConnectionMethod.ConMethods.UDP
+                    _ConMeth.Method = ConnectionMethod.ConMethods.UDP
                     Try
                         _ConMeth.Port = CInt(sConnection)
                         UDPListener.UDPListeningPort = CInt(sConnection)
@@ -602,7 +602,7 @@ Public Class ucExternalData
                     Catch ex As Exception
                     End Try
                 End If
-                _ConMeth.oe = ConnectionMethod.ConMethods.WebSocket
+                _ConMeth.Method = ConnectionMethod.ConMethods.WebSocket
                 gPortOpen = True
                 If myclsRTD.DataSourceDescription IsNot Nothing Then
                     lblProtocolDesc.Text = myclsRTD.DataSourceDescription
@@ -1084,13 +1084,13 @@ Public Class ucExternalData
     'LED -------------------------------------------------------------------
     Private Sub tmrPortCheck_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPortCheck.Tick
         If gPortOpen = True Then
-            Select Case _ConMeth.oe
+            Select Case _ConMeth.Method
                 Case ConnectionMethod.ConMethods.NotSelected
                 Case Else
                     SetLED(LEDState._Waiting)
             End Select
 
-            Select Case _ConMeth.oe
+            Select Case _ConMeth.Method
                 Case ConnectionMethod.ConMethods.Serial
                     If Not SerialPort.IsOpen Then
                         Dim bError As Boolean = False

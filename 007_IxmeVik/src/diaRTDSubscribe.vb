@@ -83,7 +83,7 @@ Public Class diaRTDSubscribe
     Private Sub ShowExternalOptions()
 
         ' This only hides the controls. The lists below are still filled, and OK still saves them.
-        If frmUI.UcExternalData1._ConMeth.p = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
+        If frmUI.UcExternalData1._ConMeth.Method = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
             cbox_Data1.Visible = False
             btnRemoveRTD1_Subscription.Visible = False
         Else
@@ -92,7 +92,7 @@ Public Class diaRTDSubscribe
 
         End If
 
-        If frmUI.UcExternalData2._ConMeth.p = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
+        If frmUI.UcExternalData2._ConMeth.Method = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
             cbox_Data2.Visible = False
             btnRemoveRTD2_Subscription.Visible = False
         Else

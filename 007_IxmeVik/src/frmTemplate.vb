@@ -117,7 +117,7 @@ Partial Public Class frmTemplate
         'show/hide fields based on connection settings
 
         'SET ZONE 1 DATA SOURCE
-        If frmUI.UcExternalData1._ConMeth.p = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
+        If frmUI.UcExternalData1._ConMeth.Method = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
             tab_RTD1.Visible = False
             cbox_Data1.Visible = False
             btnAddDynamicText1.Visible = False
@@ -128,7 +128,7 @@ Partial Public Class frmTemplate
         End If
 
         'SET ZONE 2 DATA SOURCE
-        If frmUI.UcExternalData2._ConMeth.p = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
+        If frmUI.UcExternalData2._ConMeth.Method = ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
             tab_RTD2.Visible = False
             cbox_Data2.Visible = False
             btnAddDynamicText2.Visible = False

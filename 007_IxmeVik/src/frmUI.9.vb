@@ -545,8 +545,8 @@ Partial Public Class frmUI
                 ' Either external data control having a connection method selected counts as
                 ' remote. This only decides whether Add Subscription is shown.
                 Dim bItemIsFromRemote As Boolean = False
-                If UcExternalData1._ConMeth.p <> ucExternalData.ConnectionMethod.ConMethods.NotSelected _
-                  Or UcExternalData2._ConMeth.p <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
+                If UcExternalData1._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected _
+                  Or UcExternalData2._ConMeth.Method <> ucExternalData.ConnectionMethod.ConMethods.NotSelected Then
                     bItemIsFromRemote = True
                 End If
 

@@ -26,7 +26,7 @@ Public Class ucExternalData
     Public HighSpeedDrawing As Boolean = True
     Public _ConMeth As New ConnectionMethod
     ''' <summary>
-    ''' Holds the settings parsed by InitializeTranslator. While p is NotSelected the tick attempts
+    ''' Holds the settings parsed by InitializeTranslator. While Method is NotSelected the tick attempts
     ''' no connection.
     ''' </summary>
     Public Class ConnectionMethod
@@ -38,7 +38,7 @@ Public Class ucExternalData
         End Enum
 
         Private _ConMethod As ConMethods = ConMethods.NotSelected
-        Public Property p As ConMethods
+        Public Property Method As ConMethods
             Get
                 Return _ConMethod
             End Get
@@ -148,7 +148,7 @@ Public Class ucExternalData
             ' Accepted forms are anything containing "COM", "TCP[host:port]" and "UDP[port]". The
             ' COM test runs first, so it wins if a string matches more than one.
             If sConnection.Trim.ToUpper.Contains("COM") Then
-                _ConMeth.p = ConnectionMethod.ConMethods.Serial
+                _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
 
                 If myclsRTD IsNot Nothing Then
@@ -184,7 +184,7 @@ Public Class ucExternalData
                     If IsNumeric(ar(1)) Then
                         Port = CInt(ar(1))
                         _ConMeth.Port = Port
-                        _ConMeth.p = ConnectionMethod.ConMethods.TCP
+                        _ConMeth.Method = ConnectionMethod.ConMethods.TCP
                         gPortOpen = True
                         lblProtocolDesc.Text = myclsRTD.DataSourceDescription
                     End If
@@ -195,7 +195,7 @@ Public Class ucExternalData
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 If IsNumeric(sConnection) Then
-                    _ConMeth.p = ConnectionMethod.ConMethods.UDP
+                    _ConMeth.Method = ConnectionMethod.ConMethods.UDP
                     Try
                         _ConMeth.Port = CInt(sConnection)
                     Catch ex As Exception
@@ -390,13 +390,13 @@ Public Class ucExternalData
     Private Sub tmrPortCheck_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrPortCheck.Tick
         If Not gPortOpen Then Exit Sub
 
-        If _ConMeth.p <> ConnectionMethod.ConMethods.NotSelected Then
+        If _ConMeth.Method <> ConnectionMethod.ConMethods.NotSelected Then
             ' A Forms timer ticks on the UI thread, so SetLED is called directly. Each tick turns
             ' a green lamp back to yellow until the next Data_Ready.
             SetLED(LEDState._Waiting)
         End If
 
-        If _ConMeth.p = ConnectionMethod.ConMethods.Serial Then
+        If _ConMeth.Method = ConnectionMethod.ConMethods.Serial Then
             If Not SerialPort.IsOpen Then
                 Try
                     SerialPort.Open()
@@ -420,7 +420,7 @@ Public Class ucExternalData
 
                 End Try
             End If
-        ElseIf _ConMeth.p = ConnectionMethod.ConMethods.TCP Then
+        ElseIf _ConMeth.Method = ConnectionMethod.ConMethods.TCP Then
             'Check if TCP Connected
             If _ConMeth.IPAddress <> "" And _
                _ConMeth.Port > 0 And _
@@ -446,7 +446,7 @@ Public Class ucExternalData
                     End If
                 End Try
             End If
-        ElseIf _ConMeth.p = ConnectionMethod.ConMethods.UDP Then
+        ElseIf _ConMeth.Method = ConnectionMethod.ConMethods.UDP Then
             If _ConMeth.Port > 0 Then
                 Try
                     Dim flag As Boolean = False
