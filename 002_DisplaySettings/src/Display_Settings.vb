@@ -710,10 +710,13 @@ Public Class Display_Settings
 
         ' If the chosen primary differs from the one Windows currently reports, the primary is
         ' switched before the other settings are staged.
-        If PrimaryDisplayID <> PrimaryDisplayRegistryID Then
-            SetPrimaryDisplay(m_Displays(PrimaryDisplayRegistryID).DeviceName, m_Displays(PrimaryDisplayID).DeviceName)
+        Dim PrimaryDDK As New WinAPI.DISPLAY_DEVICE
+        PrimaryDDK.cb = Runtime.InteropServices.Marshal.SizeOf(PrimaryDDK)
+        WinAPI.EnumDisplayDevices(Nothing, PrimaryDisplayRegistryID, PrimaryDDK, 0)
+        If PrimaryDDK.DeviceName <> m_Displays(PrimaryDisplayID).DeviceName Then
+            SetPrimaryDisplay(PrimaryDDK.DeviceName, m_Displays(PrimaryDisplayID).DeviceName)
         End If
-        Dim Result As WinAPI.DisplaySetting_Results
+        Dim Result As WinAPI.DisplaySetting_Results = WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL
         Dim Waittime As Date
 
         For Each Disp As Display In Displays
@@ -732,6 +735,7 @@ Public Class Display_Settings
                 ' calls further down.
                 Dim DetachResult As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Disp.DeviceName, DEV, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY Or WinAPI.DeviceFlags.CDS_NORESET, 0)
                 RaiseEvent DebugMSG(" -UpdateSettings \ NotAttached \ Device= " & Disp.DeviceName.ToString & " " & DetachResult.ToString())
+                If DetachResult <> WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL Then Result = DetachResult
             Else
                 Dim DEV As New WinAPI.DEVMODE
                 DEV.dmDeviceName = New [String](New Char(31) {})
@@ -744,8 +748,11 @@ Public Class Display_Settings
                 DEV.dmPosition.y = Disp.Location.Y
                 DEV.dmBitsPerPel = Disp.BitsPerPixel
                 DEV.dmDisplayFrequency = Disp.Frequency
-                Dim AttachResult As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Disp.DeviceName, DEV, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY Or WinAPI.DeviceFlags.CDS_NORESET Or WinAPI.DeviceFlags.CDS_SET_PRIMARY, 0)
+                Dim AttachFlags As WinAPI.DeviceFlags = WinAPI.DeviceFlags.CDS_UPDATEREGISTRY Or WinAPI.DeviceFlags.CDS_NORESET
+                If Disp.Primary Then AttachFlags = AttachFlags Or WinAPI.DeviceFlags.CDS_SET_PRIMARY
+                Dim AttachResult As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Disp.DeviceName, DEV, 0, AttachFlags, 0)
                 RaiseEvent DebugMSG(" -UpdateSettings \ Attached \ Device= " & Disp.DeviceName & " " & AttachResult.ToString())
+                If AttachResult <> WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL Then Result = AttachResult
             End If
         Next
 
@@ -764,9 +771,10 @@ Public Class Display_Settings
             DisplaySettingsp.dmDeviceName = New [String](New Char(31) {})
             DisplaySettingsp.dmFormName = New [String](New Char(31) {})
             DisplaySettingsp.dmSize = CType(Runtime.InteropServices.Marshal.SizeOf(DisplaySettingsp), Short)
-            Dim Resultsp As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(m_Displays(c).DeviceName, DisplaySettingsp, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY, 0)
+            Dim Resultsp As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Displays(c).DeviceName, DisplaySettingsp, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY, 0)
             WinAPI.OutputDebugString(Resultsp.ToString() & vbCrLf)
-            RaiseEvent DebugMSG(" -UpdateSettings \ Other \ Device= " & m_Displays(c).DeviceName.ToString & " " & Resultsp.ToString())
+            RaiseEvent DebugMSG(" -UpdateSettings \ Other \ Device= " & Displays(c).DeviceName.ToString & " " & Resultsp.ToString())
+            If Resultsp <> WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL Then Result = Resultsp
         Next
         ' The devices are enumerated again so that the component reflects what Windows actually
         ' applied. This replaces m_Displays and resets the selection to 0.
