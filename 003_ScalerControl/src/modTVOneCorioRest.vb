@@ -191,16 +191,16 @@ Module modTVOneCorioRest
                 Dim CMD As String = ""
 
                 'Check if we need to Increment
-                If Math.Abs(CInt(DesiredWindow.CanXCentre) - (CInt(CurrentWindow.CanXCentre) + StepX)) > StepX Then
+                If Math.Abs(CInt(DesiredWindow.CanXCentre) - (CInt(CurrentWindow.CanXCentre) + StepX)) > Math.Abs(StepX) Then
                     CurrentWindow.CanXCentre = CDbl(CurrentWindow.CanXCentre) + CInt(StepX)
                 End If
-                If Math.Abs(CInt(DesiredWindow.CanYCentre) - (CInt(CurrentWindow.CanYCentre) + StepY)) > StepY Then
+                If Math.Abs(CInt(DesiredWindow.CanYCentre) - (CInt(CurrentWindow.CanYCentre) + StepY)) > Math.Abs(StepY) Then
                     CurrentWindow.CanYCentre = CDbl(CurrentWindow.CanYCentre) + CInt(StepY)
                 End If
-                If Math.Abs(CInt(DesiredWindow.CanWidth) - (CInt(CurrentWindow.CanWidth) + StepW)) > StepW Then
+                If Math.Abs(CInt(DesiredWindow.CanWidth) - (CInt(CurrentWindow.CanWidth) + StepW)) > Math.Abs(StepW) Then
                     CurrentWindow.CanWidth = CDbl(CurrentWindow.CanWidth) + CInt(StepW)
                 End If
-                If Math.Abs(CInt(DesiredWindow.CanHeight) - (CInt(CurrentWindow.CanHeight) + StepH)) > StepH Then
+                If Math.Abs(CInt(DesiredWindow.CanHeight) - (CInt(CurrentWindow.CanHeight) + StepH)) > Math.Abs(StepH) Then
                     CurrentWindow.CanHeight = CDbl(CurrentWindow.CanHeight) + CInt(StepH)
                 End If
 
@@ -387,15 +387,23 @@ Module modTVOneCorioRest
     End Function
 
     ''' <summary>
-    ''' The first call creates the client, and the constructor connects to the scaler at once. Later
+    ''' The first call creates the client and connects it to the scaler at once. Later
     ''' calls reuse the client and reconnect only if it has dropped.
     ''' </summary>
     Private Function CLI_OpenClient() As Boolean
-        If client Is Nothing Then
-            client = New TcpClient(ArgValues.IP, TV1_IPPORT)
-        ElseIf client.Connected = False Then
-            client.Connect(ArgValues.IP, TV1_IPPORT)
-        End If
+        Try
+            If client Is Nothing Then
+                client = New TcpClient()
+                client.Connect(ArgValues.IP, TV1_IPPORT)
+            ElseIf client.Connected = False Then
+                client.Connect(ArgValues.IP, TV1_IPPORT)
+            End If
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+            LOG(ex.Message)
+            Return False
+        End Try
+        Return True
     End Function
     Private Function CLI_CloseClient() As Boolean
         If client IsNot Nothing Then
@@ -439,9 +447,13 @@ Module modTVOneCorioRest
                 'Get Response
                 Threading.Thread.Sleep(100)
                 timeout = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
-                    numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
-                    message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
+                While Now() < timeout And Not message.Contains("!")
+                    If stream.DataAvailable Then
+                        numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
+                        message = message & System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
+                    Else
+                        Threading.Thread.Sleep(10)
+                    End If
                 End While
 
 
@@ -548,9 +560,9 @@ Module modTVOneCorioRest
                 'Get Response
                 Threading.Thread.Sleep(100)
                 timeout = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
+                While stream.DataAvailable And Now() < timeout
                     numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
-                    message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
+                    message = message & System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
                 End While
 
                 'Return the Value
@@ -724,7 +736,7 @@ Module modTVOneCorioRest
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
 
-            Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+            Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
             Dim request As Net.HttpWebRequest = System.Net.WebRequest.Create(sURL)
             request.Headers.Add("Authorization", "Basic " & GetEncodeHeader)
@@ -745,7 +757,7 @@ Module modTVOneCorioRest
 
 
                 'Write the Command to the REST API Request Stream
-                bytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+                bytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
                 requestStream.Write(bytes, 0, bytes.Length)
                 requestStream.Flush()
                 requestStream.Close()
@@ -777,7 +789,7 @@ Module modTVOneCorioRest
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
 
-            Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+            Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
             Dim request As Net.HttpWebRequest = System.Net.WebRequest.Create(sURL)
             request.Headers.Add("Authorization", "Basic " & GetEncodeHeader)
@@ -798,7 +810,7 @@ Module modTVOneCorioRest
 
 
                 'Write the Command to the REST API Request Stream
-                bytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+                bytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
                 requestStream.Write(bytes, 0, bytes.Length)
                 requestStream.Flush()
                 requestStream.Close()
@@ -851,6 +863,12 @@ Module modTVOneCorioRest
                 requestStream.Write(bytes, 0, bytes.Length)
                 requestStream.Close()
                 requestStream.Dispose()
+
+                Dim response As Net.HttpWebResponse = request.GetResponse
+                If response.StatusCode = Net.HttpStatusCode.OK Then
+                    gblnReturn = True
+                End If
+                response.Close()
 
                 request = Nothing
 
