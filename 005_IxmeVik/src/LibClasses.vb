@@ -64,7 +64,7 @@ Public Class clsMediaButton 'this contains all the variables and methods for eac
     Public Sub AddPlayListItem(Path As String)
         'adds a new item onto the end of the playlist parameter
 
-        If myPlayItems.Length = 0 Then
+        If myPlayItems Is Nothing OrElse myPlayItems.Length = 0 Then
             ReDim myPlayItems(0)
             myPlayItems(0) = Path
         Else
