@@ -26,6 +26,7 @@ ByVal IsError As Boolean)
 
 #Region "private vars"
     Private dtLastMessageReceived As DateTime = Nothing
+    Private iReconnecting As Integer = 0
     Public onConnectMessage As String = String.Empty
 #End Region
 #End Region
@@ -74,8 +75,13 @@ ByVal IsError As Boolean)
         AddHandler socket.OnOpen, Sub() OnOpen()
         AddHandler socket.OnClose, AddressOf OnClose
         System.Net.ServicePointManager.Expect100Continue = True
-        System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
+        System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls
         socket.Connect()
+        If Not socket.IsAlive Then
+            RaiseEvent StatusMessage("WebSocket connection failed", True)
+            tmrConnectionCheck.Enabled = True
+            Exit Sub
+        End If
         RaiseEvent StatusMessage("Connected to WebSocket", False)
         Try
             Threading.ThreadPool.QueueUserWorkItem(AddressOf ReceiveLoop)
@@ -108,13 +114,15 @@ ByVal IsError As Boolean)
             RaiseEvent StatusMessage(sErr, True)
             Exit Sub
         End If
-        socket.Close()
+        If socket IsNot Nothing Then
+            socket.Close()
+        End If
     End Sub
     Public Sub Send(ByVal message As String)
         Try
             socket.Send(message)
         Catch ex As Exception
-
+            RaiseEvent StatusMessage(If(ex.Message, String.Empty), True)
         End Try
     End Sub
 #End Region
@@ -216,7 +224,14 @@ ByVal IsError As Boolean)
     End Sub
 
     Private Sub Reconnect(ByVal state As Object)
-        ConnectClient()
+        If Threading.Interlocked.CompareExchange(iReconnecting, 1, 0) <> 0 Then
+            Exit Sub
+        End If
+        Try
+            ConnectClient()
+        Finally
+            Threading.Interlocked.Exchange(iReconnecting, 0)
+        End Try
     End Sub
 #End Region
 
