@@ -9,6 +9,7 @@ Imports System.Net
 Public Class WebSocketClient
     Public URL As String = String.Empty
     Private socket As WebSocket
+    Private iReconnecting As Integer = 0
     Dim WithEvents tmrConnectionCheck As Timers.Timer
     Public Event StatusMessage(ByVal sMessage As String, ByVal IsError As Boolean)
     Public Event DataReceived(ByVal bMessage() As Byte)
@@ -125,8 +126,8 @@ Public Class WebSocketClient
             Exit Sub
         End If
 
-        ' This requires that ConnectClient has already created a socket.
-        socket.Close()
+        ' There is nothing to close until ConnectClient has created a socket.
+        If socket IsNot Nothing Then socket.Close()
 
 
     End Sub
@@ -138,6 +139,7 @@ Public Class WebSocketClient
             If ex IsNot Nothing Then
                 If ex.Message IsNot Nothing Then
                     Dim ErrMsg As String = ex.Message
+                    RaiseEvent StatusMessage(ErrMsg, True)
                 End If
             End If
         End Try
@@ -195,8 +197,9 @@ Public Class WebSocketClient
     End Sub
 
     Private Sub OnError(ByVal sender As Object, ByVal e As ErrorEventArgs)
-        If e Is Nothing AndAlso e.Message IsNot Nothing Then
+        If e IsNot Nothing AndAlso e.Message IsNot Nothing Then
             Dim ErrMsg As String = e.Message
+            RaiseEvent StatusMessage(ErrMsg, True)
         End If
     End Sub
 
@@ -251,7 +254,12 @@ Public Class WebSocketClient
     ''' Reusing ConnectClient closes the dead socket and attaches handlers to the new one.
     ''' </summary>
     Private Sub Reconnect(ByVal state As Object)
-        ConnectClient()
+        If Interlocked.CompareExchange(iReconnecting, 1, 0) <> 0 Then Exit Sub
+        Try
+            ConnectClient()
+        Finally
+            Interlocked.Exchange(iReconnecting, 0)
+        End Try
     End Sub
 
     Private Sub tmrConnectionCheck_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmrConnectionCheck.Elapsed
