@@ -84,9 +84,9 @@ Public Class cGradientBox
 
         ' Mouse-over takes priority over search result, which takes priority over the plain frame
         ' colour.
-        If (Me.Highlighted_MouseOver) Then
+        If (Me.Highlighted_MouseOver OrElse Me._highlightedMouseOver) Then
             newBackColor = Me._frameColorMouseOver
-        ElseIf (Me.Highlighted_SearchResult) Then
+        ElseIf (Me.Highlighted_SearchResult OrElse Me._highlightedSearchResult) Then
             newBackColor = Me._frameColorSearchResult
         Else
             newBackColor = Me._frameColor
