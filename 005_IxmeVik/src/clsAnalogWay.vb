@@ -38,26 +38,33 @@ Public Class clsAnalogWay
 
     ''' <summary>
     ''' Shared, so all instances share one pending rectangle. SetParams writes it, and the worker
-    ''' reads it several times while sending.
+    ''' copies it once before sending.
     ''' </summary>
     Private Shared NewSizeLoc As Rectangle
+    Private Shared ReadOnly sizeLocLock As New Object
+    Private sizeLocPending As Boolean
     Private Sub bgWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
+        Dim sizeLoc As Rectangle
+        SyncLock sizeLocLock
+            sizeLoc = NewSizeLoc
+            sizeLocPending = False
+        End SyncLock
         ' An all-zero rectangle compares equal to Nothing, so it sends nothing.
-        If NewSizeLoc = Nothing Then Exit Sub
-        ' Negative positions are clamped to 0 in the shared field itself, not in a copy.
-        If NewSizeLoc.X < 0 Then NewSizeLoc.X = 0
-        If NewSizeLoc.Y < 0 Then NewSizeLoc.Y = 0
+        If sizeLoc = Nothing Then Exit Sub
+        ' Negative positions are clamped to 0 in the copy.
+        If sizeLoc.X < 0 Then sizeLoc.X = 0
+        If sizeLoc.Y < 0 Then sizeLoc.Y = 0
 
-        ' IPPort = Nothing means port 0, so port 0 counts as unset even when the address is a
-        ' serial port name.
-        If IPAddress = "" Or IPPort = Nothing Then Exit Sub
+        ' IPPort = Nothing means port 0, which counts as unset only for a dotted network address.
+        If IPAddress = "" OrElse (IPPort = Nothing And Me.IPAddress.Split(".").Length > 1) Then Exit Sub
         ' Any dot in the address selects TCP, and this is checked before the COM test.
         If Me.IPAddress.Split(".").Length > 1 Then
             'Network
-            SetParamsNet(NewSizeLoc)
+            SetParamsNet(sizeLoc)
         Else
             If Me.IPAddress.ToUpper.Contains("COM") = True Then
                 'Com
+                SyncLock myComPort
                 With myComPort
                     ' Settings are reapplied before each open, because SerialPort refuses a
                     ' PortName change while the port is open.
@@ -78,18 +85,18 @@ Public Class clsAnalogWay
                     ' Order is width, height, X, Y, then "1TK", each followed by 150 ms. For
                     ' Rectangle(10, 20, 1280, 720) the text sent is "1,2,1280pW", "1,2,720pS",
                     ' "1,2,32778pH", "1,2,32788pV", "1TK".
-                    DataS = StrToByteArray("1,2," & NewSizeLoc.Width.ToString & "pW")
+                    DataS = StrToByteArray("1,2," & sizeLoc.Width.ToString & "pW")
                     myComPort.Write(DataS, 0, DataS.Length)
                     System.Threading.Thread.Sleep(150)
-                    DataS = StrToByteArray("1,2," & NewSizeLoc.Height.ToString & "pS")
+                    DataS = StrToByteArray("1,2," & sizeLoc.Height.ToString & "pS")
                     myComPort.Write(DataS, 0, DataS.Length)
                     System.Threading.Thread.Sleep(150)
                     ' X and Y are sent with 32768 added, so after clamping the sent value is never
                     ' below 32768.
-                    DataS = StrToByteArray("1,2," & 32768 + NewSizeLoc.X & "pH") '32768
+                    DataS = StrToByteArray("1,2," & 32768 + sizeLoc.X & "pH") '32768
                     myComPort.Write(DataS, 0, DataS.Length)
                     System.Threading.Thread.Sleep(150)
-                    DataS = StrToByteArray("1,2," & 32768 + NewSizeLoc.Y & "pV")
+                    DataS = StrToByteArray("1,2," & 32768 + sizeLoc.Y & "pV")
                     myComPort.Write(DataS, 0, DataS.Length)
                     System.Threading.Thread.Sleep(150)
                     DataS = StrToByteArray("1TK")
@@ -104,19 +111,28 @@ Public Class clsAnalogWay
 
                     Debug.Print(ex.ToString)
                 End Try
+                End SyncLock
             Else
                 'IP for Web Scaleing
             End If
         End If
     End Sub
 
+    Private Sub bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
+        ' A rectangle stored while the worker was busy is sent by a further run.
+        If sizeLocPending And Not bgWorker.IsBusy Then bgWorker.RunWorkerAsync()
+    End Sub
+
     ''' <summary>
     ''' Stores the rectangle and starts the worker, then returns True at once whatever the send
-    ''' later does. A call made while the worker is busy starts no new run, but the stored rectangle
-    ''' is still replaced.
+    ''' later does. A call made while the worker is busy starts no new run at once; the stored
+    ''' rectangle is replaced and sent by a further run when the current one ends.
     ''' </summary>
     Public Function SetParams(ByVal rNewSizeLoc As System.Drawing.Rectangle) As Boolean
-        NewSizeLoc = rNewSizeLoc
+        SyncLock sizeLocLock
+            NewSizeLoc = rNewSizeLoc
+            sizeLocPending = True
+        End SyncLock
         rNewSizeLoc = Nothing
 
         With Me.bgWorker
@@ -220,6 +236,7 @@ Public Class clsAnalogWay
             If Me.IPAddress.ToUpper.Contains("COM") = True Then
                 'Com
 
+                SyncLock myComPort
                 With myComPort
                     .BaudRate = 9600
                     .DataBits = 8
@@ -247,6 +264,7 @@ Public Class clsAnalogWay
                     myComPort.Close()
                     rtn = False
                 End Try
+                End SyncLock
             Else
                 'IP for Web Scaleing
             End If
@@ -269,11 +287,11 @@ Public Class clsAnalogWay
             Dim CMD As String
 
             If nwStream.CanWrite And nwStream.CanRead Then
-                ' The text order here differs from the serial form: "KT8,2" here, "8,2KT" there.
+                ' The text order here matches the serial form: "8,2KT".
                 If ChromaEnabled = True Then
-                    CMD = "KT8,2"
+                    CMD = "8,2KT"
                 Else 'chroma off
-                    CMD = "KT8,0"
+                    CMD = "8,0KT"
                 End If
 
                 Dim sendBytesC As [Byte]() = StrToByteArray(CMD)
