@@ -94,6 +94,7 @@ Public Class clsConnectorVBLs
                 regVBLNameRoot.SetValue("VBLType", clsVBL.myType.ToString())
                 regVBLNameRoot.SetValue("VBLValue", clsVBL.myValue.ToString())
                 regVBLNameRoot.SetValue("MaxChars", clsVBL.myMaxChr.ToString())
+                regVBLNameRoot.SetValue("Justify", CInt(clsVBL.myJustify).ToString())
                 ' In VB a Nothing description also compares equal to "", so both become e.g.
                 ' "Variable3". This also changes the caller's object.
                 If clsVBL.myDesc = "" Then clsVBL.myDesc = "Variable" & VBLNumber
@@ -101,10 +102,10 @@ Public Class clsConnectorVBLs
             Catch ex As Exception
             End Try
             'Release reg keys
-            If regSoftware IsNot Nothing Then regSoftware = Nothing
-            If regMotionRoc IsNot Nothing Then regMotionRoc = Nothing
-            If regConnVBL IsNot Nothing Then regConnVBL = Nothing
-            If regVBLNameRoot IsNot Nothing Then regVBLNameRoot = Nothing
+            If regVBLNameRoot IsNot Nothing Then regVBLNameRoot.Close()
+            If regConnVBL IsNot Nothing Then regConnVBL.Close()
+            If regMotionRoc IsNot Nothing Then regMotionRoc.Close()
+            If regSoftware IsNot Nothing Then regSoftware.Close()
         End Sub
 
         Public Function GetVBL(ByVal VBLNumber As Integer) As classVBL
@@ -149,6 +150,8 @@ Public Class clsConnectorVBLs
                 End If
             End If
 
+            If regVBL IsNot Nothing Then regVBL.Close()
+
             clsVBL.VBLValue = Justify(clsVBL)
 
             'Return data
@@ -169,7 +172,7 @@ Public Class clsConnectorVBLs
             'If no max char defined then exit function
             If clsVBL.myMaxChr > 0 Then
                 'If String value is longer than the max char then trim
-                If NewVBLValue.Length > clsVBL.myMaxChr Then
+                If Len(NewVBLValue) > clsVBL.myMaxChr Then
                     ' Keeps the first MaxChar characters, e.g. "BREAKING NEWS" with MaxChar 8
                     ' gives "BREAKING".
                     NewVBLValue = NewVBLValue.Remove(clsVBL.myMaxChr, NewVBLValue.Length - clsVBL.MaxChar)
