@@ -88,6 +88,7 @@ Public Class clsConnectorVBLs
                 key4.SetValue("VBLType", clsVBL.myType.ToString)
                 key4.SetValue("VBLValue", clsVBL.myValue.ToString)
                 key4.SetValue("MaxChars", clsVBL.myMaxChr.ToString)
+                key4.SetValue("Justify", CInt(clsVBL.myJustify))
                 ' An empty description becomes "Variable" plus the number, both in the registry
                 ' and on the passed object.
                 If clsVBL.myDesc = "" Then
@@ -98,10 +99,10 @@ Public Class clsConnectorVBLs
 
             End Try
 
-            If key IsNot Nothing Then key = Nothing
-            If key2 IsNot Nothing Then key2 = Nothing
-            If key3 IsNot Nothing Then key3 = Nothing
-            If key4 IsNot Nothing Then key4 = Nothing
+            If key IsNot Nothing Then key.Close()
+            If key2 IsNot Nothing Then key2.Close()
+            If key3 IsNot Nothing Then key3.Close()
+            If key4 IsNot Nothing Then key4.Close()
         End Sub
 
         ''' <summary>
@@ -148,6 +149,8 @@ Public Class clsConnectorVBLs
                 End If
             End If
 
+            If key IsNot Nothing Then key.Close()
+
             ' Also applied on load, so callers always see the fitted value.
             clsVBL.VBLValue = Justify(clsVBL)
 
@@ -162,7 +165,7 @@ Public Class clsConnectorVBLs
         Private Function Justify(ByVal clsVBL As classVBL) As String
             Dim newValue As String = clsVBL.myValue
 
-            If clsVBL.myMaxChr > 0 Then
+            If clsVBL.myMaxChr > 0 AndAlso newValue IsNot Nothing Then
                 If newValue.Length > clsVBL.myMaxChr Then
                     newValue = newValue.Remove(clsVBL.myMaxChr, newValue.Length - clsVBL.MaxChar)
                 Else
