@@ -213,26 +213,32 @@ Public Class clsDBLogger
         End If
 
         If MySQL_Conn.State = ConnectionState.Closed Then
-            MySQL_Conn.Open()
+            Dim myQueryResults As MySqlDataReader = Nothing
+            Try
+                MySQL_Conn.Open()
 
-            Dim myQueryResults As MySqlDataReader = myDBCommand.ExecuteReader()
-            If myQueryResults.FieldCount > 0 Then
-                Do While myQueryResults.Read()
-                    If myQueryResults.GetString(0).ToString.ToLower = TableName.ToLower Then
-                        myTableExists = True
-                        Exit Do
-                    End If
-                Loop
-            End If
-            myQueryResults.Close()
-            myQueryResults = Nothing
+                myQueryResults = myDBCommand.ExecuteReader()
+                If myQueryResults.FieldCount > 0 Then
+                    Do While myQueryResults.Read()
+                        If myQueryResults.GetString(0).ToString.ToLower = TableName.ToLower Then
+                            myTableExists = True
+                            Exit Do
+                        End If
+                    Loop
+                End If
+                myQueryResults.Close()
+                myQueryResults = Nothing
 
-            myDBCommand.Dispose()
-            myDBCommand = Nothing
+                myDBCommand.Dispose()
+                myDBCommand = Nothing
 
-            myQueryStr = Nothing
-
-            MySQL_Conn.Close()
+                myQueryStr = Nothing
+            Finally
+                If myQueryResults IsNot Nothing Then
+                    myQueryResults.Close()
+                End If
+                MySQL_Conn.Close()
+            End Try
         End If
         Return myTableExists
     End Function
@@ -278,10 +284,12 @@ Public Class clsDBLogger
             End Try
 
             If myHaveError = True Then
+                MySQL_Conn.Close()
                 Return myTables
             End If
 
             If myQueryResults Is Nothing Then
+                MySQL_Conn.Close()
                 Return myTables
             End If
 
@@ -294,6 +302,8 @@ Public Class clsDBLogger
                     myI += 1
                 Loop
             Else
+                myQueryResults.Close()
+                MySQL_Conn.Close()
                 Return myTables
             End If
 
@@ -340,7 +350,7 @@ Public Class clsDBLogger
         End If
 
         If DROP = True Then
-            myQueryStr = "DROP TABLE IF EXISTS " & TableName
+            myQueryStr = "DROP TABLE IF EXISTS `launchpad`.`" & TableName.Replace("`", "``") & "`"
         End If
 
         ' Logged before it runs, so a failing statement still shows in the log.
@@ -364,6 +374,7 @@ Public Class clsDBLogger
                 Dim myQueryResults As Integer = myDBCommand.ExecuteNonQuery()
             Catch ex As Exception
                 Dim strErr As String = ex.Message
+                LOG.AddMSG("clsDBLogger->TableMGMNT->Execute " & strErr, True)
                 myHaveError = True
             End Try
             MySQL_Conn.Close()
@@ -377,7 +388,7 @@ Public Class clsDBLogger
     ''' <summary>
     ''' Inserts one playback row. Any empty name or a RunTime of exactly 0 skips the insert without
     ''' notice. A negative RunTime passes this check and is stored as 0. Insert errors are
-    ''' swallowed.
+    ''' logged and not raised.
     ''' </summary>
     Public Sub AddRecord(ByVal TableName As String, ByVal ChannelName As String, ByVal ClipName As String, ByVal RunTime As Double)
         If MySQL_Conn Is Nothing Then
@@ -394,9 +405,9 @@ Public Class clsDBLogger
             End If
         End If
         If Not TableName = "" And Not ChannelName = "" And Not ClipName = "" And Not RunTime = 0 Then
-            ' TableName is spliced into the SQL text, while the other values go in as parameters.
-            ' All three get the same character replacement and length limit.
-            TableName = CleanseData(TableName)
+            ' TableName is spliced into the SQL text as a quoted identifier, matching the CREATE,
+            ' while the other values go in as parameters with character replacement and length limit.
+            TableName = TableName.Replace("`", "``")
             ChannelName = CleanseData(ChannelName)
             ClipName = CleanseData(ClipName)
             'ADD UNDERSCORE IF TEXT IS NUMBER ONLY
@@ -417,7 +428,7 @@ Public Class clsDBLogger
                 tmpDec = 0
             End If
 
-            Dim myQueryStr As String = "INSERT INTO launchpad." & TableName & " (Date,Channel,ClipName,RunTime) VALUES(@Date,@Channel,@ClipName,@RunTime)"
+            Dim myQueryStr As String = "INSERT INTO `launchpad`.`" & TableName & "` (Date,Channel,ClipName,RunTime) VALUES(@Date,@Channel,@ClipName,@RunTime)"
             If Not myQueryStr = "" Then
                 Dim myDBCommand As New MySqlCommand(myQueryStr, MySQL_Conn)
                 ' Now is converted with the current culture's format, so the stored text depends
@@ -445,6 +456,7 @@ Public Class clsDBLogger
                     Catch ex As Exception
                         If ex IsNot Nothing Then
                             Dim mystr As String = ex.Message
+                            LOG.AddMSG("clsDBLogger->AddRecord->Insert " & mystr, True)
                         End If
                     End Try
                     MySQL_Conn.Close()
