@@ -30,6 +30,10 @@ Public Class clsDBLogger
             Return myConnStr
         End Get
         Set(value As String)
+            If MySQL_Conn IsNot Nothing AndAlso value <> myConnStr Then
+                MySQL_Conn.Dispose()
+                MySQL_Conn = Nothing
+            End If
             myConnStr = value
             ' Only a non-blank string leads to EnsureConnection, and any failure there is
             ' swallowed, so setting this property does not throw while the connection is being
@@ -46,8 +50,8 @@ Public Class clsDBLogger
     ''' <returns>True if the connection is successfully initialized, False otherwise.</returns>
     Private Function EnsureConnection() As Boolean
         Try
-            ' The connection is rebuilt only when it is missing or Broken, so a new
-            ' ConnectionString does not replace an existing Closed or Open connection.
+            ' The connection is rebuilt when it is missing or Broken. Setting a new
+            ' ConnectionString releases the old connection, so it is rebuilt here.
             If MySQL_Conn Is Nothing OrElse MySQL_Conn.State = ConnectionState.Broken Then
                 MySQL_Conn?.Dispose()
                 MySQL_Conn = New MySqlConnection(myConnStr)
@@ -90,7 +94,7 @@ Public Class clsDBLogger
     ''' <returns>True if the database creation is successful, False otherwise.</returns>
     Public Function CreateDB() As Boolean
         ' No database is named in this string, so the statement can run before launchpad exists.
-        Dim noDBconn As String = "User id=root;server=127.0.0.1;password=YOUR_DB_PASSWORD"
+        Dim noDBconn As String = ServerConnStr()
         ' There is no IF NOT EXISTS, so this fails and returns False when launchpad is already
         ' there. DoesDBExist can be checked first.
         Dim SQLcmd As String = "CREATE DATABASE launchpad"
@@ -114,7 +118,7 @@ Public Class clsDBLogger
     ''' <returns>True if the database exists, False otherwise.</returns>
     Public Function DoesDBExist() As Boolean
         Dim dbExists As Boolean = False
-        Dim ConnStr As String = "User id=root;server=127.0.0.1;password=YOUR_DB_PASSWORD"
+        Dim ConnStr As String = ServerConnStr()
         Using con As New MySqlConnection(ConnStr)
             Try
                 con.Open()
@@ -219,6 +223,7 @@ Public Class clsDBLogger
             Catch ex As Exception
                 Dim errMsg As String = ex.Message
                 NoErr = True
+                MySQL_Conn.Close()
             End Try
 
             If NoErr Then Return Nothing
@@ -303,6 +308,7 @@ Public Class clsDBLogger
         Catch ex As Exception
             Dim errMsg As String = ex.Message
             sqlConnError = True
+            LOG?.AddMSG("clsDBLogger->TableMGMNT: " & errMsg, True)
         End Try
 
         ' The connection is closed whether or not the command failed.
@@ -388,6 +394,7 @@ Public Class clsDBLogger
             temp.Append(ChrW(asciCntr))
         Next
         For asciCntr = 91 To 96 ' Nbrs/Symb. 3 (91-96)
+            If asciCntr = 92 OrElse asciCntr = 93 Then temp.Append("\")
             temp.Append(ChrW(asciCntr))
         Next
         For asciCntr = 123 To 127 ' Nbrs/Symb. 4 (123-127)
@@ -425,6 +432,19 @@ Public Class clsDBLogger
         ' A name must start with a letter and may have up to 63 more letters, digits or
         ' underscores, so it is 1 to 64 characters long.
         Return Regex.IsMatch(tableName, "^[a-zA-Z][a-zA-Z0-9_]{0,63}$")
+    End Function
+
+    Private Function ServerConnStr() As String
+        ' Before a connection string is set (the callers check and create the database first),
+        ' the built-in local account is used.
+        If String.IsNullOrWhiteSpace(myConnStr) Then Return "User id=root;server=127.0.0.1;password=YOUR_DB_PASSWORD"
+        Try
+            Dim csb As New MySqlConnectionStringBuilder(myConnStr)
+            csb.Database = ""
+            Return csb.ConnectionString
+        Catch ex As Exception
+            Return myConnStr
+        End Try
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
