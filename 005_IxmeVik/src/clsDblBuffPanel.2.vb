@@ -55,7 +55,7 @@ Public Class clsDblBuffPanel
         End Get
         Set(ByVal value As Integer)
             myGrid = value
-            If value > 0 Then Me.Update()
+            If value > 0 Then Me.Invalidate()
         End Set
     End Property
     Public Property ShowGrid() As Boolean
@@ -111,12 +111,14 @@ Public Class clsDblBuffPanel
         e.Graphics.ScaleTransform(CSng(scaleEx), CSng(scaleEx))
 
         ' TextureBrush repeats the image, so BackgroundImage is tiled rather than stretched.
-        Dim bgBrush As New TextureBrush(Me.BackgroundImage)
-        Try
-            e.Graphics.FillRectangle(bgBrush, New Rectangle(0, 0, DisplaySize.Width, DisplaySize.Height))
-        Catch ex As Exception
-        End Try
-        bgBrush.Dispose() : bgBrush = Nothing
+        If Me.BackgroundImage IsNot Nothing Then
+            Dim bgBrush As New TextureBrush(Me.BackgroundImage)
+            Try
+                e.Graphics.FillRectangle(bgBrush, New Rectangle(0, 0, DisplaySize.Width, DisplaySize.Height))
+            Catch ex As Exception
+            End Try
+            bgBrush.Dispose() : bgBrush = Nothing
+        End If
 
 
         If myGfxTemplate IsNot Nothing Then
