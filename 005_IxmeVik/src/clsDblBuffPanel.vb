@@ -123,6 +123,8 @@ Public Class clsDblBuffPanel
                 _gridSize = value
                 If value > 0 Then
                     InvalidateGrid()
+                Else
+                    InvalidateContent()
                 End If
             End If
         End Set
@@ -236,7 +238,7 @@ Public Class clsDblBuffPanel
             Dim extension = Path.GetExtension(filePath).ToUpperInvariant()
             ' The extension is upper-cased, keeps its leading dot, and is looked up in
             ' SUPPORTED_IMAGE_EXTENSIONS.
-            Return SUPPORTED_IMAGE_EXTENSIONS.Contains(extension)
+            Return extension.Length > 1 AndAlso (SUPPORTED_IMAGE_EXTENSIONS & ".").Contains(extension & ".")
         Catch
             Return False
         End Try
@@ -372,6 +374,8 @@ Public Class clsDblBuffPanel
                     Catch
                         ' Ignore drawing errors
                     End Try
+                Case Else
+                    Exit For
             End Select
         Next
 
