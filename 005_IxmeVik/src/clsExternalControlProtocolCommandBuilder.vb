@@ -144,7 +144,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             Return ""
         End If
@@ -453,13 +453,13 @@ Public Class clsExternalControlProtocolCommandBuilder
 
     ''' <summary>
     ''' Builds a command only when TargetVariable is non-empty and numeric; otherwise returns "".
-    ''' The body is built as raw bytes: the ID byte, the value and the description, each followed by
+    ''' The body is built as raw bytes: the ID digits, the value and the description, each followed by
     ''' byte 42, then 93. VariableValue and VariableDescription must not be Nothing.
     ''' </summary>
     Public Function BuildSetVBLCMD(ByVal clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
         If clsClip.TargetVariable <> "" And IsNumeric(clsClip.TargetVariable) = True Then
-            ' Asc takes only the first character, so "12" and "1" give the same ID byte.
-            Dim intID As Byte = Asc(clsClip.TargetVariable.ToString)
+            ' The ID is sent as its digit characters, so "1" gives the single byte 49 and "12" gives two bytes.
+            Dim intID() As Byte = System.Text.Encoding.UTF8.GetBytes(clsClip.TargetVariable.ToString)
             Dim tmpStr() As Byte = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableDescription.Trim)
             Dim tmpVal() As Byte = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableValue.Trim)
 
@@ -467,8 +467,8 @@ Public Class clsExternalControlProtocolCommandBuilder
             Dim cur_bound_index As Integer
 
             cur_bound_index = tmpARR.GetUpperBound(0)
-            Array.Resize(tmpARR, cur_bound_index + 1 + 1)
-            tmpARR(cur_bound_index + 1) = intID
+            Array.Resize(tmpARR, cur_bound_index + intID.Length + 1)
+            intID.CopyTo(tmpARR, cur_bound_index + 1)
 
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
@@ -504,7 +504,7 @@ Public Class clsExternalControlProtocolCommandBuilder
     End Function
 
     ''' <summary>
-    ''' Same checks and byte layout as BuildSetVBLCMD; only the second header byte differs.
+    ''' Same checks as BuildSetVBLCMD and the same byte layout for a one-digit ID; only the second header byte differs.
     ''' </summary>
     Public Function BuildSetBrightnessCMD(ByVal clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
         If clsClip.TargetVariable <> "" And IsNumeric(clsClip.TargetVariable) = True Then
