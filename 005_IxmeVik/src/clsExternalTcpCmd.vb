@@ -128,7 +128,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             sCMD = ""
         End If
