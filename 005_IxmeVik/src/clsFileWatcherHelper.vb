@@ -7,6 +7,9 @@ Public Class clsFileWatcherHelper
     Private WithEvents fileWatcher As FileSystemWatcher
     Private backgroundWorker As BackgroundWorker
     Private watchPath As String
+    Private watchIsFile As Boolean
+    Private watchFilter As String = "*.*"
+    Private watchIncludeSubdirectories As Boolean = True
 
     Public Event FileChanged(ByVal sender As Object, ByVal e As FileChangeEventArgs)
     Public Event FileRenamed(ByVal sender As Object, ByVal e As FileRenameEventArgs)
@@ -37,6 +40,7 @@ Public Class clsFileWatcherHelper
             End If
 
             watchPath = filePathToWatch
+            watchIsFile = True
 
             ' Stop any existing watcher
             StopWatching()
@@ -69,6 +73,7 @@ Public Class clsFileWatcherHelper
         Catch ex As Exception
             If Not ex Is Nothing Then
                 Dim errorMsg As String = ex.Message
+                RaiseEvent WatcherError(Me, errorMsg)
             End If
 
         End Try
@@ -85,6 +90,9 @@ Public Class clsFileWatcherHelper
             ' This is stored before the watcher is built, so OnError and OnFileRenamed use it even
             ' if setup later fails.
             watchPath = pathToWatch
+            watchIsFile = False
+            watchFilter = filter
+            watchIncludeSubdirectories = includeSubdirectories
             ' Stop any existing watcher
             StopWatching()
 
@@ -117,6 +125,7 @@ Public Class clsFileWatcherHelper
         Catch ex As Exception
             If Not ex Is Nothing Then
                 Dim errorMsg As String = ex.Message
+                RaiseEvent WatcherError(Me, errorMsg)
             End If
         End Try
     End Sub
@@ -157,13 +166,13 @@ Public Class clsFileWatcherHelper
         Try
             If e Is Nothing Then Return
 
-            ' A rename onto the watched file name counts as a rename, otherwise as a delete
+            ' When a single file is watched, a rename onto its name counts as a rename, otherwise as a delete
             Dim expectedFileName As String = Path.GetFileName(watchPath)
             Dim currentFileName As String = Path.GetFileName(e.FullPath)
 
-            ' With no watchPath, every rename is reported as Renamed with the new path.
+            ' With no watchPath, or a watched folder, every rename is reported as Renamed with the new path.
             Dim useDeleteCreateBehavior As Boolean = True
-            If Not String.IsNullOrEmpty(watchPath) Then
+            If Not String.IsNullOrEmpty(watchPath) AndAlso watchIsFile Then
                 useDeleteCreateBehavior = String.Equals(currentFileName, expectedFileName, StringComparison.OrdinalIgnoreCase)
             End If
 
@@ -205,17 +214,23 @@ Public Class clsFileWatcherHelper
 
     'Handle watcher errors
     Private Sub OnError(sender As Object, e As ErrorEventArgs)
+        RaiseEvent WatcherError(Me, If(e?.GetException()?.Message, "File watcher error"))
         ' This blocks the thread that raised the error for five seconds before the watcher is
         ' rebuilt.
         Thread.Sleep(5000)
         Try
             ' Restart watching if there is an error
             If Not String.IsNullOrEmpty(watchPath) Then
-                StartWatching(watchPath)
+                If watchIsFile Then
+                    StartWatchingFile(watchPath)
+                Else
+                    StartWatching(watchPath, watchFilter, watchIncludeSubdirectories)
+                End If
             End If
         Catch ex As Exception
             If Not ex Is Nothing Then
                 Dim errorMsg As String = ex.Message
+                RaiseEvent WatcherError(Me, errorMsg)
             End If
         End Try
     End Sub
