@@ -529,6 +529,8 @@ Imports System.IO
                             Return False
                         End If
                     Else
+                        g.Dispose()
+                        g = Nothing
                         Return False
                     End If
 
@@ -654,9 +656,9 @@ Imports System.IO
             myText = _myRule.ReturnTextValue
         End If
 
-        If myForceUpperCase = True Then myText = myText.ToUpper
-
         If myText.ToLower.Contains("<br>") Then myText = myText.Replace("<br>", vbNewLine)
+
+        If myForceUpperCase = True Then myText = myText.ToUpper
 
         If myText Is Nothing Then myText = ""
     End Sub
@@ -1581,7 +1583,9 @@ Imports System.IO
                     ' With no headshot path, the editor draws the built-in HomeHead or VisitorHead
                     ' image; the live player draws nothing.
                     Try
-                        myImage = New Bitmap(CType(My.Resources.HomeHead.Clone, Bitmap))
+                        Using bmpRes As Bitmap = My.Resources.HomeHead, bmpClone As Bitmap = CType(bmpRes.Clone, Bitmap)
+                            myImage = New Bitmap(bmpClone)
+                        End Using
                     Catch ex As Exception
                         myImage = Nothing
                     End Try
@@ -1599,7 +1603,9 @@ Imports System.IO
                     End Try
                 Else
                     Try
-                        myImage = New Bitmap(CType(My.Resources.VisitorHead.Clone, Bitmap))
+                        Using bmpRes As Bitmap = My.Resources.VisitorHead, bmpClone As Bitmap = CType(bmpRes.Clone, Bitmap)
+                            myImage = New Bitmap(bmpClone)
+                        End Using
                     Catch ex As Exception
                         myImage = Nothing
                     End Try
