@@ -500,7 +500,7 @@ Public Class clsGFXElement
             Return myPNGDir
         End Get
         Set(ByVal value As String)
-            If BuildPNGArray(myPNGDir) = True Then
+            If BuildPNGArray(value) = True Then
                 myPNGDir = value
             End If
         End Set
@@ -691,7 +691,10 @@ Public Class clsGFXElement
 
             ' When the image cannot be loaded this returns False with ScaledBMP already replaced
             ' by a blank bitmap of the requested size, which is why callers dispose it on False.
-            If imgSRC Is Nothing Then Return False
+            If imgSRC Is Nothing Then
+                gfx.Dispose()
+                Return False
+            End If
             Dim rSRCRect As New System.Drawing.Rectangle(0, 0, imgSRC.Width, imgSRC.Height)
             Dim rDSTRect As New System.Drawing.Rectangle(0, 0, iDesiredWidth, iDesiredHeight)
 
@@ -761,22 +764,23 @@ Public Class clsGFXElement
                 If RA = clsGfxRules.ResultActions.HIDE Then Return True ' Then we do not want to draw it since we are overriding what is currently displayed.
 
                 ' myText is passed ByRef and overwritten with the resolved value, so after a draw
-                ' GraphicObjText holds the live data (or "[ ]" in design view) rather than the
+                ' GraphicObjText holds the live data rather than the
                 ' designed text.
                 myGFXObjTyp_ReturnTextValue(myGFXObjTyp, myText)
                 If myText Is Nothing Then myText = ""
+                Dim sDrawText As String = myText
                 If (uc_playerCntrl_Calling = False) Then  'Do not put 0 or "[ ]" in object or database.   This is only to see an object in graphics design.
                     ' The placeholder keeps empty text visible and selectable in design view; in
                     ' the player an empty value stays empty.
-                    If String.IsNullOrWhiteSpace(myText) Then myText = "[ ]"
+                    If String.IsNullOrWhiteSpace(sDrawText) Then sDrawText = "[ ]"
                 End If
 
                 If IsRTDType(myGFXObjTyp) = True Then
                     ' RTD values change often, so they take the DrawString path with solid colour
                     ' only: no shadow, stroke or gradient.
-                    GraphicObj_GoDraw_Text_ULTRAFAST_V2(refGFX, myText)
+                    GraphicObj_GoDraw_Text_ULTRAFAST_V2(refGFX, sDrawText)
                 Else
-                    GraphicObj_GoDraw_Text(refGFX, myText)
+                    GraphicObj_GoDraw_Text(refGFX, sDrawText)
                 End If
 
             Case ObjTypes.ImageObj
@@ -973,7 +977,7 @@ Public Class clsGFXElement
 
         If myReturnText.ToLower.Contains("<br>") Then
             'replace the break tag with a cr lf combo.
-            myReturnText = myReturnText.Replace("<br>", vbCrLf)
+            myReturnText = System.Text.RegularExpressions.Regex.Replace(myReturnText, "<br>", vbCrLf, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
 
         If myReturnText Is Nothing Then myReturnText = ""
@@ -1506,8 +1510,12 @@ Public Class clsGFXElement
         ' The property hash covers text, font, alignment and rectangle; any change drops both
         ' cached paths so they are rebuilt with the new layout and font size.
         If Not String.Equals(myLastDrawnPropertyHash, sLocalPropertyHash, StringComparison.OrdinalIgnoreCase) Then
+            If pthDropShadow IsNot Nothing Then pthDropShadow.Dispose()
             pthDropShadow = Nothing
+            If pthPrimaryText IsNot Nothing Then pthPrimaryText.Dispose()
             pthPrimaryText = Nothing
+            If myGradientBrush IsNot Nothing Then myGradientBrush.Dispose()
+            myGradientBrush = Nothing
             myLastDrawnPropertyHash = sLocalPropertyHash
         End If
 
@@ -1516,10 +1524,15 @@ Public Class clsGFXElement
         ' on this draw.
         If Not String.Equals(myLastDrawnColorHash, sLocalColorHash, StringComparison.OrdinalIgnoreCase) Then
             'the text color has changed for this text object
+            If mySolidColorBrush IsNot Nothing Then mySolidColorBrush.Dispose()
             mySolidColorBrush = Nothing
+            If mySolidColorBrush2 IsNot Nothing Then mySolidColorBrush2.Dispose()
             mySolidColorBrush2 = Nothing
+            If myAlphaBlackBrush IsNot Nothing Then myAlphaBlackBrush.Dispose()
             myAlphaBlackBrush = Nothing
+            If myStrokePen IsNot Nothing Then myStrokePen.Dispose()
             myStrokePen = Nothing
+            If myGradientBrush IsNot Nothing Then myGradientBrush.Dispose()
             myGradientBrush = Nothing
             myLastDrawnColorHash = sLocalColorHash
         End If
@@ -2258,7 +2271,11 @@ Public Class clsGFXElement
             ' nothing.
             If myGFXObjTyp = ObjTypes.StatCrew_Headshot_Home Then
                 Try
-                    bit1 = New Bitmap(CType(My.Resources.HomeHead.Clone, Bitmap))
+                    Using resHead As Bitmap = My.Resources.HomeHead
+                        Using resClone As Bitmap = CType(resHead.Clone, Bitmap)
+                            bit1 = New Bitmap(resClone)
+                        End Using
+                    End Using
                 Catch ex As Exception
                     bit1 = Nothing
                 End Try
@@ -2276,7 +2293,11 @@ Public Class clsGFXElement
                 End Try
             Else
                 Try
-                    bit1 = New Bitmap(CType(My.Resources.VisitorHead.Clone, Bitmap))
+                    Using resHead As Bitmap = My.Resources.VisitorHead
+                        Using resClone As Bitmap = CType(resHead.Clone, Bitmap)
+                            bit1 = New Bitmap(resClone)
+                        End Using
+                    End Using
                 Catch ex As Exception
                     bit1 = Nothing
                 End Try
@@ -2383,7 +2404,7 @@ CurlyBracket:
         End Select
 
         ''SUPPORTED RULES ====================================================================================================================
-        If _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
+        If _myRule.Param_Operator IsNot Nothing AndAlso _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
             If myGifAnimator Is Nothing Then Exit Sub
             If myGifAnimator.bPNGFramesVertFilmStrip Is Nothing Then Exit Sub
             If myGifAnimator.NumberOfFrames <= 0 Then Exit Sub
@@ -2478,7 +2499,7 @@ FINAL_GO_DRAW_FRAME_SECTION:
                  ObjTypes.SystemDateTime, ObjTypes.RTD2, ObjTypes.StatCrewObj2, ObjTypes.RTD3, ObjTypes.RTD4
                 RenderTextToElementBitmap(myText)
             Case ObjTypes.ImageObj
-                If ScaledBMP Is Nothing Then
+                If ScaledBMP Is Nothing OrElse ScaledBMP.Width <> myRectangle.Width OrElse ScaledBMP.Height <> myRectangle.Height Then
                     If glob_FileExists(myMediaPath) Then
                         CreateScaledBitmap(myMediaPath, myRectangle.Width, myRectangle.Height)
                     End If
@@ -2928,8 +2949,8 @@ FINAL_GO_DRAW_FRAME_SECTION:
         Dim minFontSize As Single = 4 'The smallest font size that we will consider.
         Dim maxFontSize As Single = baseFont.Size 'The largest font size that we will consider.
 
-        'Declare a variable to hold the current 'best' font size that we know will fit within the rectangle.
-        Dim bestFontSize As Single = maxFontSize
+        'Declare a variable to hold the current 'best' font size, starting from the minimum size.
+        Dim bestFontSize As Single = minFontSize
 
         'Make the largest font we will consider the currently selected font.
         Dim textSize As SizeF
