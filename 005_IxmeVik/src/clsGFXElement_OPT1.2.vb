@@ -93,6 +93,9 @@ Imports System.IO
     <XmlIgnore> Dim _lastUseAntiAlias As Boolean = True
     <XmlIgnore> Dim _lastTextAlign As Alignment
     <XmlIgnore> Dim _lastMediaPath As String = ""
+    <XmlIgnore> Dim _textDrawLive As Boolean = False
+    <XmlIgnore> Dim _textOverlayX As Integer = 0
+    <XmlIgnore> Dim _textOverlayY As Integer = 0
 
     Dim _myRule As New clsGfxRules
     Public Property Rule As clsGfxRules
@@ -671,7 +674,7 @@ Imports System.IO
 
                 ' A Nothing result from the loader counts as a failed rescale.
                 Dim srcImage As Image = modGlobals.SafeImageFromFile(sImgSrc)
-                If srcImage Is Nothing Then Return False
+                If srcImage Is Nothing Then scaledGFX.Dispose() : Return False
 
                 Dim srcRect As New Rectangle(0, 0, srcImage.Width, srcImage.Height)
                 Dim destRect As New Rectangle(0, 0, iDesiredWidth, iDesiredHeight)
@@ -682,6 +685,8 @@ Imports System.IO
                     srcImage.Dispose() : srcImage = Nothing
                 Catch ex As Exception
                     bDrawFailed = True
+                    If scaledGFX IsNot Nothing Then scaledGFX.Dispose()
+                    If srcImage IsNot Nothing Then srcImage.Dispose()
                 End Try
 
                 If Not bDrawFailed Then
@@ -703,7 +708,7 @@ Imports System.IO
 
     ''' <summary>
     ''' Inside this method myText and myGFXObjTyp are the parameters, not the fields. GoDraw passes
-    ''' the field myText itself ByRef for the real draw and a local for the dirty check. A type not
+    ''' a local copy of the field myText ByRef for the real draw and a local for the dirty check. A type not
     ''' handled below leaves the incoming text unchanged.
     ''' </summary>
     Private Sub myGFXObjTyp_ReturnTextValue(ByVal myGFXObjTyp As clsGFXElement.ObjTypes, ByRef myText As String)
@@ -817,7 +822,7 @@ Imports System.IO
         ' Nothing is turned into "" before the string calls below, which would otherwise throw.
         If myText Is Nothing Then myText = ""
         If myForceUpperCase Then myText = myText.ToUpper
-        If myText.ToLower.Contains("<br>") Then myText = myText.Replace("<br>", vbCrLf)
+        If myText.ToLower.Contains("<br>") Then myText = System.Text.RegularExpressions.Regex.Replace(myText, "<br>", vbCrLf, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
         If myText Is Nothing Then myText = ""
     End Sub
@@ -966,8 +971,8 @@ Imports System.IO
                 ScaledBMP = Nothing
             End If
         Else
-            ' Any mismatch in width or height triggers a rescale.
-            If Not ScaledBMP.Width = Me.myRectangle.Width Or Not ScaledBMP.Height = Me.myRectangle.Height Then
+            ' Any mismatch in width or height, or a changed source path, triggers a rescale.
+            If Not ScaledBMP.Width = Me.myRectangle.Width Or Not ScaledBMP.Height = Me.myRectangle.Height Or _lastMediaPath <> myMediaPath Then
                 If Not CreateScaledBitmap(myMediaPath, Me.myRectangle.Width, Me.myRectangle.Height) Then
                     ScaledBMP.Dispose()
                     ScaledBMP = Nothing
@@ -1095,7 +1100,7 @@ Imports System.IO
             ' The comparison uses trimmed text, so a change in leading or trailing spaces alone
             ' does not mark the element dirty. This fetch only decides dirtiness; the text is
             ' fetched again below when the element is actually drawn.
-            If tmpGFXObjTxtValue.Trim <> myText.Trim Then
+            If tmpGFXObjTxtValue.Trim <> _lastDrawnText.Trim Then
                 IsDirty = True
             End If
         End If
@@ -1148,17 +1153,18 @@ Imports System.IO
 
         Select Case myGFXObjTyp
             Case ObjTypes.TextObj, ObjTypes.RTD1, ObjTypes.StatCrewObj, ObjTypes.WebVariable, ObjTypes.SystemDateTime, ObjTypes.RTD2, ObjTypes.StatCrewObj2
-                Me.myGFXObjTyp_ReturnTextValue(CType(Me.myGFXObjTyp, clsGFXElement.ObjTypes), Me.myText)
-                If Me.myText Is Nothing Then Me.myText = ""
+                Dim sDrawText As String = Me.myText
+                Me.myGFXObjTyp_ReturnTextValue(CType(Me.myGFXObjTyp, clsGFXElement.ObjTypes), sDrawText)
+                If sDrawText Is Nothing Then sDrawText = ""
                 If uc_playerCntrl_Calling = False Then
                     ' In the designer an empty value is replaced by "[ ]" so there is something to
-                    ' draw. The placeholder is written into myText, so GraphicObjText returns "[
-                    ' ]" afterwards.
-                    If Me.myText.Trim = "" Then
-                        Me.myText = "[ ]"
+                    ' draw. The placeholder is only drawn; myText keeps its value.
+                    If sDrawText.Trim = "" Then
+                        sDrawText = "[ ]"
                     End If
                 End If
-                GraphicObj_GoDraw_Text(refGFX, Me.myText)
+                _textDrawLive = uc_playerCntrl_Calling : _textOverlayX = OverlayLocationX : _textOverlayY = OverlayLocationY
+                GraphicObj_GoDraw_Text(refGFX, sDrawText)
 
             Case ObjTypes.ImageObj
                 Me.myGFXObjTyp_Image_ReturnPath()
@@ -1366,12 +1372,11 @@ Imports System.IO
                             End While
                         Else
                         End If
-                        ' Points are converted to pixels for AddString's em size: at 96 dpi, 24 pt
-                        ' gives 32. With wrapping on, myFont.Size is passed to AddString without
-                        ' this conversion.
-                        adjustedFontSize = (newGFX.DpiY * adjustedFontSize) / 72
-                        If adjustedFontSize <= 0 Then adjustedFontSize = myFont.Size
                     End If
+                    ' Points are converted to pixels for AddString's em size, with or without
+                    ' wrapping: at 96 dpi, 24 pt gives 32.
+                    adjustedFontSize = (newGFX.DpiY * adjustedFontSize) / 72
+                    If adjustedFontSize <= 0 Then adjustedFontSize = myFont.Size
                     Dim adjustedRect As New Rectangle(3, 3, myRectangle.Width, myRectangle.Height)
 
                     ' The shadow is 125-alpha black filled at the same position as the text and
@@ -1464,9 +1469,9 @@ Imports System.IO
                         End While
                     Else
                     End If
-                    adjustedFontSize = (refGFX.DpiY * adjustedFontSize) / 72
-                    If adjustedFontSize <= 0 Then adjustedFontSize = myFont.Size
                 End If
+                adjustedFontSize = (refGFX.DpiY * adjustedFontSize) / 72
+                If adjustedFontSize <= 0 Then adjustedFontSize = myFont.Size
 
                 If myShowDropShadow Then
                     Using myTextPath As New Drawing2D.GraphicsPath
@@ -1500,9 +1505,9 @@ Imports System.IO
                 Exit Sub
             End Try
         End If
-        ' This is reached after a redraw or when the cache still matches. The player offset is not
-        ' applied here, so positions are in the element's own coordinates.
-        DrawCachedText(refGFX, False, 0, 0)
+        ' This is reached after a redraw or when the cache still matches. The player offset comes
+        ' from the values GoDraw recorded for this draw.
+        DrawCachedText(refGFX, _textDrawLive, _textOverlayX, _textOverlayY)
     End Sub
 
     Private Sub DrawCachedText(ByRef refGFX As Graphics, ByVal uc_playerCntrl_Calling As Boolean, ByVal OverlayLocationX As Integer, ByVal OverlayLocationY As Integer)
@@ -1782,7 +1787,9 @@ Imports System.IO
             If uc_playerCntrl_Calling = False Then
                 If myGFXObjTyp = ObjTypes.StatCrew_Headshot_Home Then
                     Try
-                        myHeadshotImage = New Bitmap(CType(My.Resources.HomeHead.Clone, Bitmap))
+                        Using resHead As Bitmap = My.Resources.HomeHead, resClone As Bitmap = CType(resHead.Clone, Bitmap)
+                            myHeadshotImage = New Bitmap(resClone)
+                        End Using
                     Catch ex As Exception
                         myHeadshotImage = Nothing
                     End Try
@@ -1798,7 +1805,9 @@ Imports System.IO
 
                 Else
                     Try
-                        myHeadshotImage = New Bitmap(CType(My.Resources.VisitorHead.Clone, Bitmap))
+                        Using resHead As Bitmap = My.Resources.VisitorHead, resClone As Bitmap = CType(resHead.Clone, Bitmap)
+                            myHeadshotImage = New Bitmap(resClone)
+                        End Using
                     Catch ex As Exception
                         myHeadshotImage = Nothing
                     End Try
