@@ -757,6 +757,8 @@ Public Class clsGFXElement_OPT1
                     myImg = Nothing
                 Catch ex As Exception
                     bError = True
+                    If Not gfx Is Nothing Then gfx.Dispose()
+                    gfx = Nothing
                 End Try
 
                 If bError = False Then
@@ -778,6 +780,7 @@ Public Class clsGFXElement_OPT1
         End If
 
 
+        If Not gfx Is Nothing Then gfx.Dispose()
         Return False
     End Function
     ''' <summary>
@@ -1186,7 +1189,7 @@ Public Class clsGFXElement_OPT1
         Else
             ' A rectangle resized since the last draw forces a rescale. If the rescale fails, the
             ' raw-file path below is used instead.
-            If ScaledBMP.Width <> myRectangle.Width Or ScaledBMP.Height <> myRectangle.Height Then
+            If ScaledBMP.Width <> myRectangle.Width Or ScaledBMP.Height <> myRectangle.Height Or _lastMediaPath <> myMediaPath Then
                 If CreateScaledBitmap(myMediaPath, myRectangle.Width, myRectangle.Height) = False Then
                     ScaledBMP.Dispose()
                     ScaledBMP = Nothing
@@ -1400,21 +1403,23 @@ Public Class clsGFXElement_OPT1
         End If
 
         '*************************
-        If myGFXObjTyp = ObjTypes.TextObj Or myGFXObjTyp = ObjTypes.RTD1 Or myGFXObjTyp = ObjTypes.StatCrewObj Or myGFXObjTyp = ObjTypes.WebVariable Or myGFXObjTyp = ObjTypes.SystemDateTime Or myGFXObjTyp = ObjTypes.RTD2 Or myGFXObjTyp = ObjTypes.StatCrewObj2 Then
+        If myGFXObjTyp = ObjTypes.TextObj Or myGFXObjTyp = ObjTypes.RTD1 Or myGFXObjTyp = ObjTypes.StatCrewObj Or myGFXObjTyp = ObjTypes.WebVariable Or myGFXObjTyp = ObjTypes.SystemDateTime Or myGFXObjTyp = ObjTypes.RTD2 Or myGFXObjTyp = ObjTypes.StatCrewObj2 Or myGFXObjTyp = ObjTypes.RTD3 Or myGFXObjTyp = ObjTypes.RTD4 Then
             'A DYNAMIC TEXT Obj is always updated to the dest canvas
-            myGFXObjTyp_ReturnTextValue(myGFXObjTyp, myText)
+            Dim sDrawText As String = myText
+            myGFXObjTyp_ReturnTextValue(myGFXObjTyp, sDrawText)
+            If myGFXObjTyp <> ObjTypes.TextObj Then myText = sDrawText
 
             '************* DRAW TEXT ******************
-            If myText Is Nothing Then myText = ""
-            ' The local declared in the earlier check is out of scope here, so myText is the
-            ' field. Writing it directly bypasses the setter and leaves IsDirty untouched. On the
-            ' editor canvas, blank text is shown as "[ ]".
+            If sDrawText Is Nothing Then sDrawText = ""
+            ' The text to draw is kept in a local; only fetched values of the data-driven types
+            ' are written to the field, directly, which bypasses the setter and leaves IsDirty
+            ' untouched. On the editor canvas, blank text is shown as "[ ]".
             If uc_playerCntrl_Calling = False Then
-                If myText.Trim = "" Then
-                    myText = "[ ]"
+                If sDrawText.Trim = "" Then
+                    sDrawText = "[ ]"
                 End If
             End If
-            GraphicObj_GoDraw_Text(refGFX, myText)
+            GraphicObj_GoDraw_Text(refGFX, sDrawText)
 
         ElseIf myGFXObjTyp = ObjTypes.ImageObj Then
             myGFXObjTyp_Image_ReturnPath()
@@ -2025,7 +2030,7 @@ Public Class clsGFXElement_OPT1
                     myMediaPath = myDefaultBackgrndVideo
                     Exit Sub
                 End If
-            ElseIf Not glob_FileExists(myMediaPath) Then
+            ElseIf glob_FileExists(myMediaPath) Then
                 Dim mySourceFileInfo As System.IO.FileInfo = Nothing
                 mySourceFileInfo = New System.IO.FileInfo(myMediaPath)
                 If Not mySourceFileInfo Is Nothing Then
@@ -2300,7 +2305,9 @@ Public Class clsGFXElement_OPT1
                     Try
                         ' Drawing from a new bitmap means the dispose further down acts on a
                         ' private copy, not on the resource.
-                        myImg = New Bitmap(CType(My.Resources.HomeHead.Clone, Bitmap))
+                        Using resImg As Bitmap = My.Resources.HomeHead, resClone As Bitmap = CType(resImg.Clone, Bitmap)
+                            myImg = New Bitmap(resClone)
+                        End Using
                     Catch ex As Exception
                         myImg = Nothing
                     End Try
@@ -2319,7 +2326,9 @@ Public Class clsGFXElement_OPT1
                     End Try
                 Else
                     Try
-                        myImg = New Bitmap(CType(My.Resources.VisitorHead.Clone, Bitmap))
+                        Using resImg As Bitmap = My.Resources.VisitorHead, resClone As Bitmap = CType(resImg.Clone, Bitmap)
+                            myImg = New Bitmap(resClone)
+                        End Using
                     Catch ex As Exception
                         myImg = Nothing
                     End Try
@@ -2422,7 +2431,7 @@ NOMEDIA_OR_HEADSHOT:
         If raTMP <> clsGfxRules.ResultActions.HIDE Then
             ' Draws only when the operator is SHOW_FRAME_NUMBER in any letter case; surrounding
             ' spaces are not trimmed for this test.
-            If _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
+            If _myRule.Param_Operator IsNot Nothing AndAlso _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
                 If Not myGifAnimator Is Nothing Then
                     If Not myGifAnimator.bPNGFramesVertFilmStrip Is Nothing Then
                         If myGifAnimator.NumberOfFrames > 0 Then
