@@ -690,10 +690,14 @@ Public Class clsGfxRules
                                 'errorcheck
                                 retBool = False
                             Else
-                                ' Only the list and the index bound are checked before reading,
-                                ' and the element's ToString is used as it is.
+                                ' The list, the index bound and a null element are checked before
+                                ' reading, and the element's ToString is used as it is.
                                 If frmUI.UcStatCrew1.StatCrew_Data_Field_Values.Count > _ParamB_Idx Then
                                     'EXTRACT VALUES
+                                    If frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx) Is Nothing Then
+                                        retBool = False
+                                        Exit Select
+                                    End If
                                     sParamBValue = frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
                                     retBool = True
                                 Else
@@ -851,7 +855,11 @@ Public Class clsGfxRules
                 'frame number is passed as ParamA, the value must be numeric.
                 If IsNumeric(sParamA) = True Then
                     Dim _framenumber As Integer = 0
-                    _framenumber = CType(sParamA, Integer)
+                    Try
+                        _framenumber = CType(sParamA, Integer)
+                    Catch ex As Exception
+                        Return False
+                    End Try
                     sParamA = _framenumber.ToString
                     bResult = True
                     bRetBool = True
