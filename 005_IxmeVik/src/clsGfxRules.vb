@@ -874,8 +874,10 @@ Public Class clsGfxRules
                                             Case Else
                                                 Select Case frmUI.UcStatCrew1.StatCrew_Data_Field_Values.Count > _ParamB_Idx
                                                     Case True
-                                                        sParamBValue = frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
-                                                        ExtractDataObjValues_ParamB = True
+                                                        If Not frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx) Is Nothing Then
+                                                            sParamBValue = frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
+                                                            ExtractDataObjValues_ParamB = True
+                                                        End If
                                                     Case Else
                                                         ExtractDataObjValues_ParamB = False
                                                 End Select
@@ -893,8 +895,10 @@ Public Class clsGfxRules
                                             Case Else
                                                 Select Case frmUI.UcStatCrew2.StatCrew_Data_Field_Values.Count > _ParamB_Idx
                                                     Case True
-                                                        sParamBValue = frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
-                                                        ExtractDataObjValues_ParamB = True
+                                                        If Not frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx) Is Nothing Then
+                                                            sParamBValue = frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
+                                                            ExtractDataObjValues_ParamB = True
+                                                        End If
                                                     Case Else
                                                         ExtractDataObjValues_ParamB = False
                                                 End Select
