@@ -68,7 +68,7 @@ Public Class clsGifAnimator
         Set(ByVal value As Boolean)
             ' The value goes to Ok2Run, so setting this also opens or closes the GrabNextFrame
             ' gate.
-            _AutoStart = True : Ok2Run = value
+            _AutoStart = value : Ok2Run = value
         End Set
     End Property
     Public Property KeepOpenAtEnd() As Boolean
@@ -233,7 +233,7 @@ Public Class clsGifAnimator
         myBMP = Nothing
         If ParentCanvasWidth > 0 And ParentCanvasHeight > 0 Then
             myBMP = New Bitmap(ParentCanvasWidth, ParentCanvasHeight, Imaging.PixelFormat.Format32bppArgb)
-            Return CType(myBMP.Clone, System.Drawing.Bitmap)
+            Return myBMP
         Else
             Return Nothing
         End If
@@ -319,9 +319,8 @@ Public Class clsGifAnimator
                 If myLoadError = False And myPNG.NumEmbeddedPNG > 0 Then
 
                     Dim iLastFrame As Integer = myPNG.NumEmbeddedPNG - 1
-                    ' At least two frames are needed. With one frame, nothing below runs, the
-                    ' state is unchanged and the function returns False.
-                    If iLastFrame > 0 Then
+                    ' A single frame is accepted and fills a strip one frame tall.
+                    If iLastFrame >= 0 Then
 
                         ' Then, loop over them to extract information
                         Dim bHadNothing As Boolean = False
@@ -589,13 +588,9 @@ Public Class clsGifAnimator
                         ElseIf _LoopGif = True Then
 
 
-                            ' The play control restarts at frame 0, while other callers stay on
-                            ' the last frame.
-                            If CalledByucPlayCntrl = False Then
-                                iCurrentFrame = myPNG.NumEmbeddedPNG - 1
-                            Else
-                                iCurrentFrame = 0
-                            End If
+                            ' Every caller draws the last frame here. The play control then
+                            ' restarts at frame 0, while other callers stay on the last frame.
+                            iCurrentFrame = myPNG.NumEmbeddedPNG - 1
 
                             Dim Error2 As Boolean = False
 
@@ -626,6 +621,9 @@ Public Class clsGifAnimator
                                 Error2 = True
 
                             End Try
+                            If CalledByucPlayCntrl = True Then
+                                iCurrentFrame = 0
+                            End If
                             If Error2 = False Then
 
 
