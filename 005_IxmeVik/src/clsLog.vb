@@ -464,7 +464,7 @@ ReopenStreams:
                     End If
 
                     ' Close the persistent file writers and streams
-                    If _logWriter IsNot Nothing Then
+                    If _logWriter IsNot Nothing AndAlso _logWriter.BaseStream IsNot Nothing Then
                         _logWriter.Flush()
                         _logWriter.Close()
                         _logWriter.Dispose()
@@ -474,7 +474,7 @@ ReopenStreams:
                         _logStream.Dispose()
                     End If
 
-                    If _memoryWriter IsNot Nothing Then
+                    If _memoryWriter IsNot Nothing AndAlso _memoryWriter.BaseStream IsNot Nothing Then
                         _memoryWriter.Flush()
                         _memoryWriter.Close()
                         _memoryWriter.Dispose()
