@@ -119,11 +119,11 @@ Public Class clsMediaButton
     Public myPlayItems() As String
 
     Public Sub AddPlayListItem(ByVal Path As String)
-        If myPlayItems.Length = 0 Then
-            ReDim myPlayItems(1)
+        If myPlayItems Is Nothing OrElse myPlayItems.Length = 0 Then
+            ReDim myPlayItems(0)
             myPlayItems(0) = Path
         Else
-            ReDim Preserve myPlayItems(myPlayItems.Length - 1)
+            ReDim Preserve myPlayItems(myPlayItems.Length)
             myPlayItems(myPlayItems.Length - 1) = Path
         End If
     End Sub
