@@ -56,7 +56,9 @@ Public Class clsPersistantTCPClient
         ' Commands are sent first-in first-out, one per loop pass, and only when no incoming bytes
         ' are waiting. The queue is cleared on every reconnect, so anything queued before it is
         ' dropped.
-        commandQueue.Add(bCommand)
+        SyncLock commandQueue
+            commandQueue.Add(bCommand)
+        End SyncLock
     End Sub
 
     ' ============================================================ 
@@ -150,7 +152,9 @@ Public Class clsPersistantTCPClient
                     'Attempt to reconnect after 5 seconds of no connection
                     Threading.Thread.Sleep(5000)
                     'clear commands queue
-                    commandQueue.Clear()
+                    SyncLock commandQueue
+                        commandQueue.Clear()
+                    End SyncLock
                     'Raise Reconnect Event
                     RaiseEvent ReConnect()
                     'Create new Client
@@ -159,8 +163,8 @@ Public Class clsPersistantTCPClient
                     client.Connect(Server_IPAddress, Server_Port)
                     'Issue OnConnectMessage
                     If OnConnectMessage.Trim <> "" Then
-                        ' On reconnect the message is sent as is, with no line ending added.
-                        EnqueueCommand(System.Text.Encoding.ASCII.GetBytes(OnConnectMessage))
+                        ' On reconnect the message is sent with CRLF, as on the first connect.
+                        EnqueueCommand(System.Text.Encoding.ASCII.GetBytes(OnConnectMessage & vbCrLf))
                     End If
                 End If
 
@@ -185,16 +189,22 @@ Public Class clsPersistantTCPClient
                     dtLastIO = Now()
                 ElseIf (commandQueue.Count > 0) Then
                     'Send Command Data
-                    If Not commandQueue(0) Is Nothing Then
+                    Dim bNext() As Byte
+                    SyncLock commandQueue
+                        bNext = commandQueue(0)
+                    End SyncLock
+                    If Not bNext Is Nothing Then
                         Try
                             ' A failed write is only logged, and the command is still removed
                             ' below, so it is never retried.
-                            client.GetStream().Write(commandQueue(0), 0, commandQueue(0).Length)
+                            client.GetStream().Write(bNext, 0, bNext.Length)
                         Catch sendException As Exception
                             Console.WriteLine("Error sending TCP packet: " & sendException.Message)
                         End Try
                         'Remove the command from the queue
-                        commandQueue.RemoveAt(0)
+                        SyncLock commandQueue
+                            commandQueue.RemoveAt(0)
+                        End SyncLock
                     End If
 
                     ' Set I/O Time
@@ -206,8 +216,9 @@ Public Class clsPersistantTCPClient
                     dtLastIO = Now()
                 End If
             Catch ex As Exception
-                If (client.Connected = True) Then
-                    client.Close()
+                Dim failedClient As TcpClient = client
+                If (Not failedClient Is Nothing) Then
+                    failedClient.Close()
                 End If
 
                 Dim msg As String = ""
