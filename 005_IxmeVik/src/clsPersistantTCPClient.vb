@@ -108,7 +108,12 @@ Public Class clsPersistantTCPClient
                 RaiseEvent ConnectError("Connection attempt timed out after " & connectionTimeout & " ms")
             Else
                 ' Connection successful
-                newClient.EndConnect(result)
+                Try
+                    newClient.EndConnect(result)
+                Catch
+                    newClient.Close()
+                    Throw
+                End Try
 
                 SyncLock clientLock
                     client = newClient
@@ -218,10 +223,20 @@ Public Class clsPersistantTCPClient
                             Dim newClient As New TcpClient
                             ' This synchronous Connect has no timeout of its own and can block the
                             ' loop.
-                            newClient.Connect(Server_IPAddress, Server_Port)
+                            Try
+                                newClient.Connect(Server_IPAddress, Server_Port)
+                            Catch
+                                newClient.Close()
+                                Throw
+                            End Try
 
                             SyncLock clientLock
+                                If client IsNot Nothing Then client.Close()
                                 client = newClient
+                                If DisconnectRequest Then
+                                    client.Close()
+                                    client = Nothing
+                                End If
                             End SyncLock
                             If OnConnectMessage.Trim() <> "" Then EnqueueCommand(System.Text.Encoding.ASCII.GetBytes(OnConnectMessage & vbCrLf))
 
@@ -302,7 +317,7 @@ Public Class clsPersistantTCPClient
                     ' Any exception drops the client, so the next pass treats the link as lost and
                     ' reconnects after the 5-second wait.
                     SyncLock clientLock
-                        If client IsNot Nothing AndAlso client.Connected Then
+                        If client IsNot Nothing Then
                             client.Close()
                             client = Nothing
                             If LOG IsNot Nothing Then LOG.AddMSG("clsPersistantTCPClient: BackgroundWorker_Dowork Exception : Closed and Disposed", False)
