@@ -103,6 +103,7 @@ Public Class clsPieChart
             ' Fill with the defined slice color 
             Dim mybrush As New SolidBrush(Slices(i).SliceColor)
             MyGraphics.FillPie(mybrush, PieChartRec.ChartSize, StartAngle, SliceAngle)
+            mybrush.Dispose()
             'Increment the StartAngle for the next slice 
             StartAngle += SliceAngle
         Next
@@ -115,6 +116,7 @@ Public Class clsPieChart
             MyGraphics.FillPie(Brushes.Black, PieChartRec.ChartSize, StartAngle, lastAngle)
         End If
 
+        MyGraphics.Dispose()
         Return myDrawing
     End Function
 End Class
