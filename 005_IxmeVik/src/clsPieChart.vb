@@ -28,6 +28,7 @@ Public Class clsPieChart
             g.DrawPie(Pens.Transparent, r2, X_StartAngle, X)
             Dim brush2 As SolidBrush = New SolidBrush(Slices(i).SliceColor)
             g.FillPie(brush2, PieChartRec.ChartSize, X_StartAngle, X)
+            brush2.Dispose()
             X_StartAngle += X
         Next
         ' Any unallocated remainder is filled black, so slices totalling 80 percent leave a
@@ -38,6 +39,7 @@ Public Class clsPieChart
             g.FillPie(Brushes.Black, PieChartRec.ChartSize, X_StartAngle, lastX)
         End If
 
+        g.Dispose()
         Return thebmp
 
     End Function
