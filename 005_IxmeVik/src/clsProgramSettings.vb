@@ -514,13 +514,13 @@ Imports Newtonsoft.Json
         Get
             If Not _LaunchPadVersion = LaunchPad_Models.NotSet Then
                 If _LaunchPadVersion = LaunchPad_Models.CG Then
-                    _LaunchPadVersion_MaxPixelLoads = LaunchPad_Models.CG
+                    _LaunchPadVersion_MaxPixelLoads = CType(LaunchPad_Model_MaxPixelLoads.CG, LaunchPad_Models)
                 ElseIf _LaunchPadVersion = LaunchPad_Models.MINI Then
-                    _LaunchPadVersion_MaxPixelLoads = LaunchPad_Models.MINI
+                    _LaunchPadVersion_MaxPixelLoads = CType(LaunchPad_Model_MaxPixelLoads.MINI, LaunchPad_Models)
                 ElseIf _LaunchPadVersion = LaunchPad_Models.PRO_3G Then
-                    _LaunchPadVersion_MaxPixelLoads = LaunchPad_Models.PRO_3G
+                    _LaunchPadVersion_MaxPixelLoads = CType(LaunchPad_Model_MaxPixelLoads.PRO_3G, LaunchPad_Models)
                 ElseIf _LaunchPadVersion = LaunchPad_Models.PRO_4k Then
-                    _LaunchPadVersion_MaxPixelLoads = LaunchPad_Models.PRO_4k
+                    _LaunchPadVersion_MaxPixelLoads = CType(LaunchPad_Model_MaxPixelLoads.PRO_4k, LaunchPad_Models)
                 End If
             Else
                 _LaunchPadVersion_MaxPixelLoads = LaunchPad_Models.NotSet
