@@ -229,10 +229,10 @@ Public Class clsTVOne
     ''' failed first TCP send, or an address with neither a dot nor COM leaves it unset.
     ''' </summary>
     Private Sub bgWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
+        Dim NewSizeLoc As Rectangle = DirectCast(e.Argument, Rectangle)
         'Ensure location and size values are non-negative
         If NewSizeLoc.X < 0 Then NewSizeLoc.X = 0
-        ' The clamped values are written back into the shared field, so they stay there after the
-        ' run.
+        ' The clamped values are written into this run's own copy of the rectangle.
         If NewSizeLoc.Y < 0 Then NewSizeLoc.Y = 0
 
         'Deal with invalid IP address data
@@ -322,13 +322,14 @@ Public Class clsTVOne
     ''' </summary>
     Public Function SetParams(ByVal rNewSizeLoc As Rectangle) As Boolean
         NewSizeLoc = rNewSizeLoc
+        Dim SizeLocArg As Rectangle = rNewSizeLoc
         rNewSizeLoc = Nothing
 
         bgWorker.WorkerReportsProgress = False
         bgWorker.WorkerSupportsCancellation = False
 
         If (bgWorker.IsBusy <> True) And (Not bgWorker.CancellationPending) Then
-            bgWorker.RunWorkerAsync()
+            bgWorker.RunWorkerAsync(SizeLocArg)
             Return True
         Else
             Return False
