@@ -70,7 +70,7 @@ Public Class clsUDPListener
 
             ' ReportProgress runs ProgressChanged on the thread that started the worker when that
             ' thread is the Windows Forms UI thread, so DataReceived handlers run there.
-            backgroundWorker.ReportProgress(0, bytes)
+            DirectCast(sender, System.ComponentModel.BackgroundWorker).ReportProgress(0, bytes)
             System.Threading.Thread.Sleep(1)
         Loop
         listener.Close()
