@@ -99,7 +99,7 @@ Public Class clsUDPListener
             Throw New ObjectDisposedException(GetType(clsUDPListener).Name)
         End If
 
-        If Interlocked.CompareExchange(_isListening, 0, 0) = 1 Then
+        If Interlocked.CompareExchange(_isListening, 1, 0) = 1 Then
             LogMessage("Listener is already running")
             Return
         End If
@@ -108,6 +108,7 @@ Public Class clsUDPListener
         ' thrown.
         If UDPListeningPort < 1 OrElse UDPListeningPort > 65535 Then
             Dim errorMsg As String = $"Invalid port number: {UDPListeningPort}. Must be between 1 and 65535."
+            Interlocked.Exchange(_isListening, 0)
             SafeRaiseErrorOccurred(errorMsg, New ArgumentOutOfRangeException(NameOf(UDPListeningPort)))
             Return
         End If
@@ -120,6 +121,7 @@ Public Class clsUDPListener
             LogMessage($"Starting UDP listener on port {UDPListeningPort}")
         Catch ex As Exception
             Dim errorMsg As String = $"Failed to start UDP listener on port {UDPListeningPort}"
+            Interlocked.Exchange(_isListening, 0)
             LogMessage($"{errorMsg}: {ex.Message}")
             SafeRaiseErrorOccurred(errorMsg, ex)
         End Try
@@ -312,7 +314,12 @@ Public Class clsUDPListener
         ' Only the first call gets past this, so repeated Dispose calls do nothing.
         If Interlocked.CompareExchange(_isDisposed, 1, 0) = 0 Then
             If disposing Then
-                StopListener()
+                Try
+                    cancellationTokenSource?.Cancel()
+                    udpClient?.Close()
+                Catch ex As Exception
+                    LogMessage($"Error while stopping listener: {ex.Message}")
+                End Try
 
                 ' Wait for task 2s
                 Try
@@ -436,6 +443,8 @@ Public Class clsUDPListener
             Dim errorMsg = $"Port {UDPListeningPort} is already in use by another application"
             LogMessage(errorMsg)
             SafeRaiseErrorOccurred(errorMsg, ex)
+        Catch ex As OperationCanceledException
+            LogMessage("UDP listener cancelled")
         Catch ex As Exception
             Dim errorMsg = $"Failed to initialize UDP listener on port {UDPListeningPort}"
             LogMessage($"{errorMsg}: {ex.Message}")
