@@ -18,7 +18,7 @@ Public Class clsVirScrBrd_Soccer
     Public Sub GetScoreboardData()
 
 
-        Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer")
+        Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer").Close()
         Dim Regists As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", False)
         Data_Fields(0) = CStr(Regists.GetValue("H_Score", "00"))
         Data_Fields(1) = CStr(Regists.GetValue("H_Shots", "00"))
@@ -31,6 +31,7 @@ Public Class clsVirScrBrd_Soccer
         Data_Fields(8) = CStr(Regists.GetValue("G_CK", "00"))
         Data_Fields(9) = CStr(Regists.GetValue("G_Fouls", "00"))
         Data_Fields(10) = CStr(Regists.GetValue("Half", "0"))
+        Regists.Close()
 
 
     End Sub
@@ -76,9 +77,11 @@ Public Class clsVirScrBrd_Soccer
         If ClockVal <> "" Then
             ClockVal = CalculateNewClockValue(ClockVal, nClockRunning, nIncreasing)
             Data_Fields(11) = ClockVal
+            KeyVirScrBrd.Close()
             KeyVirScrBrd = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", True)
             KeyVirScrBrd.SetValue("ClockValue", ClockVal)
         End If
+        KeyVirScrBrd.Close()
 
 
     End Sub
