@@ -19,7 +19,7 @@ Public Class clsVirScrBrd_Soccer
     Public Sub GetScoreboardData()
         ' Creating the key first means a first run still finds a key, and every read falls back to
         ' its default.
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer")
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer").Close()
         Dim rkSBData As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", False)
         ' A missing value yields "00", so a fresh board shows zeros.
         Data_Fields(0) = rkSBData.GetValue("H_Score", "00")
@@ -35,6 +35,7 @@ Public Class clsVirScrBrd_Soccer
         Data_Fields(9) = rkSBData.GetValue("G_Fouls", "00")
 
         Data_Fields(10) = rkSBData.GetValue("Half", "0")
+        rkSBData.Close()
     End Sub
 
     Public Sub GetClock()
@@ -77,38 +78,47 @@ Public Class clsVirScrBrd_Soccer
                     'werk de waarde van de scoreboard clock bij:
                     sClockValue = CalculateNewClockValue(sClockValue, ClockIsRunning, ClockIncrease)
                     Data_Fields(11) = sClockValue
+                    rkSBData.Close()
                     rkSBData = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", True)
                     rkSBData.SetValue("ClockValue", sClockValue)
                 End If
+                rkSBData.Close()
             End If
         End If
     End Sub
 
     ''' <summary>
-    ''' Adding "00:" turns "mm:ss" into hours:minutes:seconds for parsing. Counting up, "12:59"
-    ''' becomes "13:00", and "59:59" wraps to "00:00" because the hour is not formatted.
+    ''' The "mm:ss" value is read as minutes and seconds. Counting up, "12:59"
+    ''' becomes "13:00", and "59:59" becomes "60:00".
     ''' </summary>
     Private Function CalculateNewClockValue(ByVal CurClkVal As String, ByVal ClkRunning As Boolean, ByVal ClkIncrease As Boolean) As String
         Dim sNewClkValue As String
         If Not CurClkVal.Contains(":") Then
             sNewClkValue = "Error"
+            Return sNewClkValue
         End If
         'default.date toevoegen aan de waarde van de clock
-        Dim tcur As DateTime = DateTime.Parse("00:" + CurClkVal)
+        Dim parts() As String = CurClkVal.Split(":"c)
+        Dim tcur As DateTime = DateTime.MinValue.AddMinutes(Integer.Parse(parts(0))).AddSeconds(Integer.Parse(parts(1)))
         If ClkRunning = True Then
             If ClkIncrease = True Then
                 tcur = tcur.AddSeconds(1)
             Else
-                ' A countdown holds at "00:00" instead of wrapping to "59:59".
-                If tcur.Minute = 0 And tcur.Second = 0 Then
-                    sNewClkValue = tcur.ToString("mm:ss")
+                ' A countdown holds at "00:00" instead of going below zero.
+                If tcur = DateTime.MinValue Then
+                    sNewClkValue = FormatClock(tcur)
                     Return sNewClkValue
                 Else
                     tcur = tcur.AddSeconds(-1)
                 End If
             End If
         End If
-        sNewClkValue = tcur.ToString("mm:ss")
+        sNewClkValue = FormatClock(tcur)
         Return sNewClkValue
+    End Function
+
+    Private Function FormatClock(ByVal t As DateTime) As String
+        Dim span As TimeSpan = t - DateTime.MinValue
+        Return CInt(Math.Floor(span.TotalMinutes)).ToString("00") & ":" & span.Seconds.ToString("00")
     End Function
 End Class
