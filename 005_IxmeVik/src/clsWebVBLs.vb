@@ -168,9 +168,8 @@ Public Class clsWebVBLs
                     End If
 
                     VBLType = clsVBL.myType.ToString
-                    ' A Nothing value makes ToString throw. The Catch below then swallows the
-                    ' error, and none of the remaining values are written.
-                    VBLValue = clsVBL.myValue.ToString
+                    ' A Nothing value is stored as an empty string.
+                    VBLValue = If(clsVBL.myValue, "")
                     VBLMaxChar = clsVBL.myMaxChr.ToString
                     VBLDescript = clsVBL.myDesc.ToString()
 
@@ -190,6 +189,10 @@ Public Class clsWebVBLs
 
                     If CStr(myVBLKey.GetValue("VBLDesc")) <> VBLDescript Then
                         myVBLKey.SetValue("VBLDesc", VBLDescript)
+                    End If
+
+                    If CStr(myVBLKey.GetValue("Justify")) <> CInt(clsVBL.myJustify).ToString Then
+                        myVBLKey.SetValue("Justify", CInt(clsVBL.myJustify).ToString)
                     End If
 
                 Catch ex As Exception
@@ -301,6 +304,8 @@ Public Class clsWebVBLs
                                     MyString = MyString.PadRight(clsVBL.MaxChar)
                                 Case Justification.Right
                                     MyString = MyString.PadLeft(clsVBL.MaxChar)
+                                Case Justification.Center
+                                    MyString = MyString.PadLeft(MyString.Length + (clsVBL.MaxChar - MyString.Length) \ 2).PadRight(clsVBL.MaxChar)
                             End Select
                     End Select
                 End If
