@@ -264,7 +264,7 @@ Public Class diaBrightnessColor
                                     ' Selection only happens when the rounded string equals an
                                     ' item text exactly. Otherwise the brightness control keeps
                                     ' its previous entry.
-                                    cboxBright.SelectedItem = Math.Round(CDbl(glob_BrightnessColorsettings.clsBC(idx).sDayBrightnessPercentage), 1).ToString
+                                    cboxBright.SelectedItem = Math.Round(CDbl(glob_BrightnessColorsettings.clsBC(idx).sDayBrightnessPercentage), 2).ToString
                                 Else
                                     newC = Color.FromArgb(glob_BrightnessColorsettings.clsBC(idx).clrNightColorCorrection_ARGB)
                                     If newC.R > -1 And newC.R <= 255 Then
@@ -279,7 +279,7 @@ Public Class diaBrightnessColor
                                         sbBlue.Value = newC.B
                                     End If
 
-                                    cboxBright.SelectedItem = Math.Round(CDbl(glob_BrightnessColorsettings.clsBC(idx).sNightBrightnessPercentage), 1).ToString
+                                    cboxBright.SelectedItem = Math.Round(CDbl(glob_BrightnessColorsettings.clsBC(idx).sNightBrightnessPercentage), 2).ToString
                                 End If
                             End If
                         End If
@@ -360,7 +360,7 @@ Public Class diaBrightnessColor
                     End If
                 End If
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyRed->" & ex.Message, True)
             End Try
         End If
     End Sub
@@ -393,7 +393,7 @@ Public Class diaBrightnessColor
                     End If
                 End If
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyGreen->" & ex.Message, True)
             End Try
         End If
     End Sub
@@ -426,7 +426,7 @@ Public Class diaBrightnessColor
                     End If
                 End If
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyBlue->" & ex.Message, True)
             End Try
         End If
     End Sub
