@@ -773,8 +773,8 @@ Public Class diaExistTmpAudio
             ' Either OK or Yes from the message box counts as confirmation.
             If dlgRes = Windows.Forms.DialogResult.OK Or dlgRes = Windows.Forms.DialogResult.Yes Then
                 'Delete it!
+                Dim bError As Boolean = False
                 If glob_FileExists(txtSelectedTemplatePath.Text.Trim) Then
-                    Dim bError As Boolean = False
 
                     Try
                         ' The file goes to the recycle bin, and only errors show a system dialog.
@@ -795,7 +795,7 @@ Public Class diaExistTmpAudio
                 'Delete items in buttons...
                 If Not lstButtonItems Is Nothing Then
                     If lstButtonItems.Count > 0 Then
-                        frmUI.ClearBtn(-1, lstButtonItems)
+                        If Not bError Then frmUI.ClearBtn(-1, lstButtonItems)
                     End If
                 End If
             End If
