@@ -105,9 +105,9 @@ Public Class diaExternalDataOverride
             Try
                 ' 2019.07.22 - corrected the manual column. Old code copied from Real Values instead of manual values array.
                 row(0) = New String(x.ToString)
-                row(1) = New String(Data_Field_Desc(x).ToString)
+                row(1) = New String(If(Data_Field_Desc(x) Is Nothing, String.Empty, Data_Field_Desc(x).ToString))
                 row(2) = New String(If(Data_Fields(x) Is Nothing, String.Empty, Data_Fields(x).ToString))
-                row(3) = New String(If(Manual_Data_Fields Is Nothing OrElse Manual_Data_Fields(x) Is Nothing, String.Empty, Manual_Data_Fields(x).ToString))
+                row(3) = New String(If(Manual_Data_Fields Is Nothing OrElse x >= Manual_Data_Fields.Length OrElse Manual_Data_Fields(x) Is Nothing, String.Empty, Manual_Data_Fields(x).ToString))
                 row(4) = New String("Clear")
                 dgvRTDValues.Rows.Add(row)
             Catch ex As Exception
