@@ -578,6 +578,7 @@ Public Class diaGfxRuleEditor
                     Me.lblOperatorDesc.Text = "Used on .APNG files. Play the frame number defined by the first value. Second value must be >= 0. The second value will be added to the first. (Second value is ignored)"
 
                 Case "STOP_AT_FRAME_NUMBER"
+                    Me.lblOperatorDesc.Text = "Used on .APNG files. Stop playback at the frame number defined by the first value."
 
                 Case "CALC_PERCENTAGE"
                     Me.lblOperatorDesc.Text = "Used on text object. First value / Second Value, then multiplied by 100. (Requires two numbers)"
