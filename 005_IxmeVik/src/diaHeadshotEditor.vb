@@ -44,7 +44,9 @@ Public Class diaHeadshotEditor
 
     Private Sub lstRoster_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstRoster.SelectedIndexChanged
         Dim sImagePath As String = ""
+        Dim oldPreview As Drawing.Image = Me.pbxHeadshotPreview.BackgroundImage
         Me.pbxHeadshotPreview.BackgroundImage = Nothing
+        If oldPreview Is Nothing = False Then oldPreview.Dispose()
 
         If Me.lstRoster.SelectedIndex > -1 Then
             btnChangeHeadshotImage.Enabled = True
@@ -161,7 +163,7 @@ Public Class diaHeadshotEditor
                 If diaOpenFile.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
                 Dim sSelectedImage As String = ""
                 sSelectedImage = diaOpenFile.FileName
-                If sSelectedImage <> "" And IO.File.Exists(sSelectedImage) And sSelectedImage.StartsWith("._") = False Then
+                If sSelectedImage <> "" And IO.File.Exists(sSelectedImage) And IO.Path.GetFileName(sSelectedImage).StartsWith("._") = False Then
                     Me.pbxHeadshotPreview.BackgroundImage = Nothing
                     Dim sDestFolder As String = ""
 
@@ -255,7 +257,7 @@ Public Class diaHeadshotEditor
         ' Case-insensitive substring match. An empty filter matches every name, because IndexOf of
         ' an empty string returns 0.
         Dim temp = (From it As String In lFullRoster
-               Where it.ToString.IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0)
+               Where it Is Nothing = False AndAlso it.ToString.IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0)
 
         Me.lstRoster.BeginUpdate()
 
