@@ -107,6 +107,7 @@ Public Class diaLinkedItems
                 If LnkLookUpTBl IsNot Nothing Then
                     'We have our List now time to fill the datagrid
                     dgvFileList.Columns.Add("ColName", "LinkName")
+                    dgvFileList.Columns("ColName").SortMode = DataGridViewColumnSortMode.NotSortable
                     ' Sort the table before filling the grid, so that grid row N is always table
                     ' entry N. AddToLinkButton looks the row index up in this table, so sorting
                     ' only the grid would link to the wrong button.
