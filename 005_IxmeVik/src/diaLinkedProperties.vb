@@ -26,6 +26,7 @@ Public Class diaLinkedProperties
 
                 'now check if this link has a custom thumb set
                 If Not String.IsNullOrEmpty(mb.ThumbnailPath) Then
+                    myThumbNailPath = mb.ThumbnailPath
                     LoadCustomThumbnail(mb.ThumbnailPath)
                 End If
 
@@ -136,6 +137,7 @@ Public Class diaLinkedProperties
                 Next
 
                 'assign available hotkeys
+                cbox_HotKeyValue.Items.Clear()
                 cbox_HotKeyValue.Items.Add("NONE")
                 Dim iChar As Integer = 48
                 Do While iChar <= 57
@@ -156,7 +158,7 @@ Public Class diaLinkedProperties
                     glob_ButtonPage.MediaButtons(iParentButtonIndex).HotKeyChar = "NONE"
                 End If
                 Dim iPos As Integer = -1
-                iPos = cbox_HotKeyValue.FindString(glob_ButtonPage.MediaButtons(iParentButtonIndex).HotKeyChar.Trim.ToUpper)
+                iPos = cbox_HotKeyValue.FindStringExact(glob_ButtonPage.MediaButtons(iParentButtonIndex).HotKeyChar.Trim.ToUpper)
                 If iPos >= 0 Then
                     cbox_HotKeyValue.SelectedIndex = iPos
                 End If
