@@ -466,9 +466,9 @@ Public Class diaMediaBtnOptions
             Next
             If pMda.HotKeyChar = "" Then pMda.HotKeyChar = "NONE"
             index = -1
-            ' FindString matches the start of an item and ignores case. It returns the first item
-            ' that begins with the text, and -1 leaves the current selection.
-            index = cbox_HotKeyValue.FindString(pMda.HotKeyChar.Trim.ToUpper)
+            ' FindStringExact matches a whole item and ignores case. It returns -1 when no item
+            ' matches, and -1 leaves the current selection.
+            index = cbox_HotKeyValue.FindStringExact(pMda.HotKeyChar.Trim.ToUpper)
             If index >= 0 Then cbox_HotKeyValue.SelectedIndex = index
 
 
