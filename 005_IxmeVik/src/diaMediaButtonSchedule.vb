@@ -37,6 +37,7 @@ Public Class diaMediaButtonSchedule
             Dim dla As New diaMsgBox("Are you sure you want to schedule this button to run automatically?", "Confirm",
                                True, True, False, True, False, 1.0F, diaMsgBox.FontSize.Font_16)
             Dim drla = dla.ShowDialog(Me)
+            dla.Dispose()
             ' Any other answer leaves this dialog open for changes.
             If drla = DialogResult.OK Or drla = DialogResult.Yes Then
                 CollectScheduleInfo()
@@ -47,6 +48,7 @@ Public Class diaMediaButtonSchedule
             Dim dla As New diaMsgBox("Remove item schedule?", "Confirm",
                                True, True, False, True, False, 1.0F, diaMsgBox.FontSize.Font_16)
             Dim drla = dla.ShowDialog(Me)
+            dla.Dispose()
             If drla = DialogResult.OK Or drla = DialogResult.Yes Then
                 ' Only the flag is reset. Dates, time and recur code keep their values, so callers
                 ' should check Selected_IsScheduled first.
@@ -109,6 +111,9 @@ Public Class diaMediaButtonSchedule
         If chkItemIsScheduled.Checked Then
             myGbxRecur.Enabled = True
             myGbxScheduleOptions.Enabled = True
+        Else
+            myGbxRecur.Enabled = False
+            myGbxScheduleOptions.Enabled = False
         End If
     End Sub
 End Class
