@@ -3,6 +3,7 @@ Public Class diaRemoteBuilder
     Private _SelectedPrimaryServerIP As String = ""
     Private _SelectedBackupServerIP As String = ""
     Private _ObjectsEnabled As Boolean = True
+    Private _PendingTransitionName As String = ""
 
 
 
@@ -90,11 +91,11 @@ Public Class diaRemoteBuilder
                 If lstPrimaryServers.Items.Count > 0 Then
                     Dim bFoundServer As Boolean = False
                     For iIndx = 0 To lstPrimaryServers.Items.Count - 1
-                        ' Rows read "Name : IP", so the stored IP is found by substring, and the
-                        ' first row containing it wins. After Exit For, iIndx holds the matching
+                        ' Rows read "Name : IP", so the stored IP is matched at the row's end, and
+                        ' the first row ending in it wins. After Exit For, iIndx holds the matching
                         ' row. Without a match it ends at Count, which is why bFoundServer is
                         ' tested too.
-                        If lstPrimaryServers.Items(iIndx).ToString.Contains(btn.Remote_PrimaryIP) Then
+                        If lstPrimaryServers.Items(iIndx).ToString.EndsWith(" : " & btn.Remote_PrimaryIP, StringComparison.Ordinal) Then
                             bFoundServer = True
                             Exit For
                         End If
@@ -127,9 +128,9 @@ Public Class diaRemoteBuilder
             End If
 
             If btn.TransitionName <> "" Then
-                lstTransitions.SelectedItem = btn.TransitionName
+                _PendingTransitionName = btn.TransitionName
             Else
-                lstTransitions.SelectedItem = "Crossfade"
+                _PendingTransitionName = "Crossfade"
             End If
 
             If btn.ShowOnBackgroundLayer = True Then
@@ -208,6 +209,7 @@ Public Class diaRemoteBuilder
                                     lstTransitions.Items.Add(sTrans)
                                 End If
                             Next
+                            If _PendingTransitionName <> "" Then lstTransitions.SelectedItem = _PendingTransitionName
 
                             ' These groups are enabled only when servers exist and both transition
                             ' lists are non-empty.
@@ -219,15 +221,16 @@ Public Class diaRemoteBuilder
                             ' Expects a setting shaped like "TCP:port". For example, "tcp:2000 "
                             ' trims and upper-cases to "TCP:2000", splits to {"TCP","2000"} and
                             ' gives port 2000. Any other shape, including an extra colon, falls
-                            ' back to 1001. A non-numeric part after the colon makes CInt throw.
+                            ' back to 1001, as does a non-numeric part after the colon.
                             ' This block runs only when both the transition and ease-in lists are
                             ' non-empty; otherwise RemotePort is left as the client had it.
                             If glob_ProgramSettings.RemoteTCPPort <> "" And glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Contains("TCP") Then
                                 Dim sPort As String() = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(CChar(":"))
                                 If Not sPort Is Nothing Then
                                     If sPort.Length = 2 Then
-                                        If Not sPort(1) Is Nothing Then
-                                            _Rem.RemotePort = CInt(sPort(1))
+                                        Dim iPort As Integer
+                                        If Not sPort(1) Is Nothing AndAlso Integer.TryParse(sPort(1), iPort) Then
+                                            _Rem.RemotePort = iPort
                                         Else
                                             _Rem.RemotePort = 1001
                                         End If
@@ -299,12 +302,15 @@ Public Class diaRemoteBuilder
         End If
     End Sub
 
+    Private Function ServerIPFromRow(ByVal sRow As String) As String
+        Return sRow.Substring(sRow.LastIndexOf(" : ", StringComparison.Ordinal) + 3)
+    End Function
+
     Private Sub lstPrimaryServers_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstPrimaryServers.SelectedIndexChanged
         If lstPrimaryServers.SelectedIndex > -1 Then
-            ' Relies on each row of lstPrimaryServers sitting at the same index as its entry in
-            ' glob_RemoteServersCollection.Servers. LoadRemoteServers adds a row only for servers
-            ' with both a name and an IP, so this holds only when no entry was skipped.
-            _SelectedPrimaryServerIP = glob_RemoteServersCollection.Servers(lstPrimaryServers.SelectedIndex).ServerIPAddress
+            ' The IP is read back from the row text, which LoadRemoteServers writes as
+            ' "Name : IP", so skipped server entries do not shift the result.
+            _SelectedPrimaryServerIP = ServerIPFromRow(lstPrimaryServers.Items(lstPrimaryServers.SelectedIndex).ToString)
             btnRequestMedia.Enabled = True
             btnRequestSurfaces.Enabled = True
             btnTestRemoteCommand.Enabled = True
@@ -313,9 +319,8 @@ Public Class diaRemoteBuilder
 
     Private Sub lstBackupServers_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstBackupServers.SelectedIndexChanged
         If lstBackupServers.SelectedIndex > -1 Then
-            ' Same index rule as the primary list: the row index is used directly as an index into
-            ' Servers.
-            _SelectedBackupServerIP = glob_RemoteServersCollection.Servers(lstBackupServers.SelectedIndex).ServerIPAddress
+            ' Same rule as the primary list: the IP is read back from the row text.
+            _SelectedBackupServerIP = ServerIPFromRow(lstBackupServers.Items(lstBackupServers.SelectedIndex).ToString)
         End If
         ' A backup equal to the primary is dropped. Setting SelectedIndex to -1 raises this
         ' handler again before the next line runs. That nested call sees index -1, skips the
@@ -779,12 +784,14 @@ Public Class diaRemoteBuilder
         setupRemoteClipOptions(remoteoptions)
         ' setupRemoteClipOptions has just selected the first zone if any exist. So this is false
         ' only when the zone list is empty and the type is not audio. In that case nothing is
-        ' saved, yet the dialog still closes with OK.
+        ' saved and the dialog closes as Cancel.
         If lstSURFACES.SelectedIndex >= 0 Or rbtn_AUDIO.Checked = True Or rbtn_AudioPL.Checked = True Then
             PostNewButton(remoteoptions)
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Else
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         End If
 
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 
