@@ -307,12 +307,25 @@ Public Class diaRemoteBuilder
             End If
         End If
     End Sub
+    Private Function ServerIndexForRow(ByVal row As Integer) As Integer
+        Dim n As Integer = -1
+        For i As Integer = 0 To (glob_RemoteServersCollection.Servers.Length - 1)
+            If glob_RemoteServersCollection.Servers(i) IsNot Nothing Then
+                If glob_RemoteServersCollection.Servers(i).ServerIPAddress <> "" And glob_RemoteServersCollection.Servers(i).ServerName <> "" Then
+                    n += 1
+                    If n = row Then Return i
+                End If
+            End If
+        Next
+        Return row
+    End Function
     Private Sub lstPrimaryServers_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstPrimaryServers.SelectedIndexChanged
         If Me.lstPrimaryServers.SelectedIndex > -1 Then
-            ' The list index is used directly as an index into Servers, so this relies on the list
-            ' holding one row per server, in the order LoadRemoteServers added them.
-            _SelectedPrimaryServerIP = glob_RemoteServersCollection.Servers(Me.lstPrimaryServers.SelectedIndex).ServerIPAddress
-            _SelectedPrimaryServerName = glob_RemoteServersCollection.Servers(Me.lstPrimaryServers.SelectedIndex).ServerName
+            ' The list row is mapped back to its server by counting the servers that
+            ' LoadRemoteServers added, in the same order.
+            Dim iSrv As Integer = Me.ServerIndexForRow(Me.lstPrimaryServers.SelectedIndex)
+            _SelectedPrimaryServerIP = glob_RemoteServersCollection.Servers(iSrv).ServerIPAddress
+            _SelectedPrimaryServerName = glob_RemoteServersCollection.Servers(iSrv).ServerName
             '
             Me.btnRequestMedia.Enabled = True
             Me.btnRequestSurfaces.Enabled = True
@@ -321,15 +334,17 @@ Public Class diaRemoteBuilder
     End Sub
     Private Sub lstBackupServers_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstBackupServers.SelectedIndexChanged
         If Me.lstBackupServers.SelectedIndex > -1 Then
-            Me._SelectedBackupServerIP = glob_RemoteServersCollection.Servers(Me.lstBackupServers.SelectedIndex).ServerIPAddress
-            Me._SelectedBackupServerName = glob_RemoteServersCollection.Servers(Me.lstBackupServers.SelectedIndex).ServerName
+            Dim iSrv As Integer = Me.ServerIndexForRow(Me.lstBackupServers.SelectedIndex)
+            Me._SelectedBackupServerIP = glob_RemoteServersCollection.Servers(iSrv).ServerIPAddress
+            Me._SelectedBackupServerName = glob_RemoteServersCollection.Servers(iSrv).ServerName
         End If
         ' A backup that matches the primary is rejected. Setting SelectedIndex to -1 raises this
-        ' handler again; there the comparison still matches, so it only clears the IP again. This
+        ' handler again; there the comparison still matches, so it only clears the backup again. This
         ' check also runs when no backup row is selected.
         If Me._SelectedBackupServerIP.Trim = Me._SelectedPrimaryServerIP.Trim Then
             Me.lstBackupServers.SelectedIndex = -1
             Me._SelectedBackupServerIP = ""
+            Me._SelectedBackupServerName = ""
         End If
     End Sub
 
@@ -706,7 +721,11 @@ Public Class diaRemoteBuilder
         '
         '                                        HOT KEY
         '
-        btn.HotKeyChar = Me.cbox_HotKeyValue.Items(Me.cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim
+        If Me.cbox_HotKeyValue.SelectedIndex >= 0 Then
+            btn.HotKeyChar = Me.cbox_HotKeyValue.Items(Me.cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim
+        Else
+            btn.HotKeyChar = "NONE"
+        End If
         '
         '
         glob_ButtonAvailable(btn, True)
@@ -747,8 +766,8 @@ Public Class diaRemoteBuilder
 
 
     ''' <summary>
-    ''' The media type is read before the await, so the list is filled for the type that was
-    ''' selected at click time.
+    ''' The media type is read before the await, and the list is filled only if that type is
+    ''' still selected when the reply arrives.
     ''' </summary>
     Private Async Sub btnRequestMedia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRequestMedia.Click
         If Me._SelectedPrimaryServerIP.Trim <> "" Then
@@ -758,43 +777,43 @@ Public Class diaRemoteBuilder
             Me.lstMEDIA.Items.Clear()
             Dim aMedia As New List(Of String)
             If Me.rbtn_AUDIO.Checked Then
-                If Await _Rem.RequestAudioAsync(aMedia) Then
+                If (Await _Rem.RequestAudioAsync(aMedia)) AndAlso Me.rbtn_AUDIO.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_BUGS.Checked Then
-                If Await _Rem.RequestBugsAsync(aMedia) Then
+                If (Await _Rem.RequestBugsAsync(aMedia)) AndAlso Me.rbtn_BUGS.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_Clips.Checked Then
-                If Await _Rem.RequestClipsAsync(aMedia) Then
+                If (Await _Rem.RequestClipsAsync(aMedia)) AndAlso Me.rbtn_Clips.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_VideoPL.Checked Then
-                If Await _Rem.RequestVideoPlaylistAsync(aMedia) Then
+                If (Await _Rem.RequestVideoPlaylistAsync(aMedia)) AndAlso Me.rbtn_VideoPL.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_BugPL.Checked Then
-                If Await _Rem.RequestBugPlaylistAsync(aMedia) Then
+                If (Await _Rem.RequestBugPlaylistAsync(aMedia)) AndAlso Me.rbtn_BugPL.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_AudioPL.Checked Then
-                If Await _Rem.RequestAudioPlaylistAsync(aMedia) Then
+                If (Await _Rem.RequestAudioPlaylistAsync(aMedia)) AndAlso Me.rbtn_AudioPL.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
                 End If
             ElseIf Me.rbtn_LinkItems.Checked Then
-                If Await _Rem.RequestLinkItemsAsync(aMedia) Then
+                If (Await _Rem.RequestLinkItemsAsync(aMedia)) AndAlso Me.rbtn_LinkItems.Checked Then
                     For i As Integer = 0 To (aMedia.Count - 1)
                         Me.lstMEDIA.Items.Add(aMedia(i))
                     Next
