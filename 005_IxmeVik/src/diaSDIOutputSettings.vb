@@ -72,13 +72,13 @@ Public Class diaSDIOutputSettings
         If glob_OutputSettings Is Nothing Then
             ' No SDI mode, default to none amongst all
             rBtn_SDI1_None.Checked = True
-            glob_OutputSettings.SDI_1.CapID = -1
+            cbx_SDI_1_CapID.SelectedIndex = -1
             rBtn_SDI2_None.Checked = True
-            glob_OutputSettings.SDI_2.CapID = -1
+            cbx_SDI_2_CapID.SelectedIndex = -1
             rBtn_SDI3_None.Checked = True
-            glob_OutputSettings.SDI_3.CapID = -1
+            cbx_SDI_3_CapID.SelectedIndex = -1
             rBtn_SDI4_None.Checked = True
-            glob_OutputSettings.SDI_4.CapID = -1
+            cbx_SDI_4_CapID.SelectedIndex = -1
             Exit Sub
         End If
 
@@ -478,21 +478,21 @@ Public Class diaSDIOutputSettings
         Dim btnName As String = CType(sender, Button).Name
         Select Case btnName
             Case "btnRemoveSDI_1"
-                cbx_SDI_1_CapID.SelectedIndex = -1
                 rBtn_SDI1_None.Checked = True
                 If glob_OutputSettings IsNot Nothing Then glob_OutputSettings.SDI_1.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.None
+                cbx_SDI_1_CapID.SelectedIndex = -1
             Case "btnRemoveSDI_2"
-                cbx_SDI_2_CapID.SelectedIndex = -1
                 rBtn_SDI2_None.Checked = True
                 If glob_OutputSettings IsNot Nothing Then glob_OutputSettings.SDI_2.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.None
+                cbx_SDI_2_CapID.SelectedIndex = -1
             Case "btnRemoveSDI_3"
-                cbx_SDI_3_CapID.SelectedIndex = -1
                 rBtn_SDI3_None.Checked = True
                 If glob_OutputSettings IsNot Nothing Then glob_OutputSettings.SDI_3.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.None
+                cbx_SDI_3_CapID.SelectedIndex = -1
             Case "btnRemoveSDI_4"
-                cbx_SDI_4_CapID.SelectedIndex = -1
                 rBtn_SDI4_None.Checked = True
                 If glob_OutputSettings IsNot Nothing Then glob_OutputSettings.SDI_4.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.None
+                cbx_SDI_4_CapID.SelectedIndex = -1
         End Select
 
         ' Repaints the dialog so the cleared combo and reset radio button show at once.
@@ -529,6 +529,7 @@ Public Class diaSDIOutputSettings
             Dim cbObj As RadioButton = CType(sender, RadioButton)
             ' A control without a name cannot be matched to an output, so it is skipped.
             If cbObj.Name.Trim = "" Then Exit Sub
+            If glob_OutputSettings Is Nothing Then Exit Sub
 
             Select Case cbObj.Name
 
