@@ -64,9 +64,11 @@ Public Class diaSelectContentDirectory
                 If sLastUsedFolder.EndsWith("\") Then
                     sLastUsedFolder = sLastUsedFolder.TrimEnd("\"c)
                 End If
-                ' FindString matches the first item that starts with the text, ignoring case,
-                ' which is why the trailing backslash is trimmed first.
-                Dim idx As Integer = Me.lstbxAvailFolders.FindString(sLastUsedFolder)
+                ' An exact item (with or without a trailing backslash) is preferred, ignoring case;
+                ' otherwise FindString matches the first item that starts with the text.
+                Dim idx As Integer = Me.lstbxAvailFolders.FindStringExact(sLastUsedFolder)
+                If idx = -1 Then idx = Me.lstbxAvailFolders.FindStringExact(sLastUsedFolder & "\")
+                If idx = -1 Then idx = Me.lstbxAvailFolders.FindString(sLastUsedFolder)
                 If idx <> -1 Then
                     Me.lstbxAvailFolders.SetSelected(idx, True)
                 Else
