@@ -102,7 +102,7 @@ Public Class diaSelectPlayer
     ''' </summary>
     Private Function FindMyString(searchString As String) As Integer
 
-        Dim myType As Object = (From it In lFullRoster Where it.ToString().IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0)
+        Dim myType As Object = (From it In lFullRoster Where Not String.IsNullOrEmpty(it) AndAlso it.ToString().IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0 Order By it)
 
         lstRosterNames.BeginUpdate()
         lstRosterNames.Items.Clear()
