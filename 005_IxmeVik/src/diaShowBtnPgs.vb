@@ -127,6 +127,7 @@ Public Class diaShowBtnPgs
                         End If
                     End If
                 End If
+                If Not File.Exists(SelectedItem) Then SelectedItem = ""
                 ' The list is rebuilt from disk even when the prompt was declined, which clears
                 ' the selection.
                 lstButtonPages.Items.Clear()
@@ -238,6 +239,7 @@ Public Class diaShowBtnPgs
                     lstButtonPages.SetSelected(i, False)
                 End If
             Next
+            If SelectedItem <> "" AndAlso Not File.Exists(SelectedItem) Then SelectedItem = ""
             lstButtonPages.TopIndex = 0
             lstButtonPages.Items.Clear()
             lstButtonPages.Update()
