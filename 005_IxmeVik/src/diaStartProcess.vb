@@ -13,7 +13,9 @@ Public Class diaStartProcess
         BuildClass(cmd)
 
         ' Save the contents to XML
+        bSaveFailed = False
         SaveCMDtoXML(cmd)
+        If bSaveFailed Then Exit Sub
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
@@ -50,6 +52,7 @@ Public Class diaStartProcess
     ''' Set by LoadExisting; when not empty, saving overwrites that file and skips the name prompt.
     ''' </summary>
     Private sExistingFileLoaded As String = ""
+    Private bSaveFailed As Boolean = False
     Private Sub SaveCMDtoXML(ByRef extCMD As clsStartProcess)
         Dim bError As Boolean
         Dim sName As String = sExistingFileLoaded.Trim
@@ -66,7 +69,7 @@ Public Class diaStartProcess
             ' Create the folder on demand
             If IO.Directory.Exists(MediaDir & "ExternalCmds\") = False Then
                 Try : IO.Directory.CreateDirectory(MediaDir & "ExternalCmds\")
-                Catch ex As Exception : bError = True : End Try
+                Catch ex As Exception : bError = True : bSaveFailed = True : MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Save failed") : End Try
             End If
 
             If bError = False Then
@@ -96,7 +99,7 @@ Public Class diaStartProcess
                     PublishNewButton(sFullFilePath)
 
                     Me.Close()
-                Catch ex As Exception : bError = True : End Try
+                Catch ex As Exception : bError = True : bSaveFailed = True : MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Save failed") : End Try
 
             End If
 
