@@ -115,15 +115,18 @@ Public Class diaTemplateRTD
 
     ''' <summary>
     ''' externalData is late bound, so a missing Supported_Data_Fields member fails only at run
-    ''' time. Nothing entries are left out, so a combo index equals the field index only while no
-    ''' Nothing precedes it.
+    ''' time. Nothing entries are shown as blank entries, so a combo index always equals the field
+    ''' index.
     ''' </summary>
     Private Sub PopulateSupportedFields(ByVal externalData As Object, ByVal comboBox As ComboBox)
         Dim fields As String() = TryCast(externalData.Supported_Data_Fields, String())
         If fields Is Nothing OrElse fields.Length <= 0 Then Return
 
         For Each field As String In fields
-            If field Is Nothing Then Continue For
+            If field Is Nothing Then
+                comboBox.Items.Add(String.Empty)
+                Continue For
+            End If
             comboBox.Items.Add(field)
         Next
     End Sub
@@ -145,7 +148,7 @@ Public Class diaTemplateRTD
             btnAddStatCrewObj.Visible = True
             'add to combobox
             For Each desc As String In frmUI.UcStatCrew1.StatCrew_Data_Field_Desc
-                If (desc IsNot Nothing) Then cbox_SCFields.Items.Add(desc)
+                cbox_SCFields.Items.Add(If(desc, String.Empty))
             Next
         Else
             cbox_SCFields.Visible = False
@@ -157,7 +160,7 @@ Public Class diaTemplateRTD
             btnAddStatCrewObj2.Visible = True
             'add to combobox
             For Each desc As String In frmUI.UcStatCrew2.StatCrew_Data_Field_Desc
-                If (desc IsNot Nothing) Then cbox_SCFields2.Items.Add(desc)
+                cbox_SCFields2.Items.Add(If(desc, String.Empty))
             Next
         Else
             cbox_SCFields2.Visible = False
@@ -176,9 +179,9 @@ Public Class diaTemplateRTD
         'fill the combobox with available UsrVBLs
         For i As Integer = 0 To 63
             ' The VBL numbers run 0 to 63, and AddWebVBLText receives the combo index, so a
-            ' skipped VBL shifts every later entry's index.
+            ' VBL without a description is kept as a blank entry.
             tmpVbl = tmpVbl.GetVBL(i)
-            If tmpVbl IsNot Nothing AndAlso tmpVbl.VBLDesc IsNot Nothing Then cbox_UsrVbls.Items.Add(tmpVbl.VBLDesc)
+            If tmpVbl IsNot Nothing AndAlso tmpVbl.VBLDesc IsNot Nothing Then cbox_UsrVbls.Items.Add(tmpVbl.VBLDesc) Else cbox_UsrVbls.Items.Add(String.Empty)
         Next
         tmpVbl = Nothing
 
