@@ -123,7 +123,7 @@ Public Class frm3DSurfaces
 
                 If glob_OutputSettings.NDI_1_Enabled Then cbox_RenderDevices.Items.Add("NDI 1")
                 If glob_OutputSettings.NDI_2_Enabled Then cbox_RenderDevices.Items.Add("NDI 2")
-                If glob_OutputSettings.NDI_2_Enabled Then cbox_RenderDevices.Items.Add("NDI 3")
+                If glob_OutputSettings.NDI_3_Enabled Then cbox_RenderDevices.Items.Add("NDI 3")
                 If glob_OutputSettings.NDI_4_Enabled Then cbox_RenderDevices.Items.Add("NDI 4")
             End If
             ' PRO_4k keeps the full device list but hides the live video options, the same way as
@@ -334,7 +334,9 @@ Public Class frm3DSurfaces
                 ei.ScalerDefaultPreset = txtDefaultScalerPreset.Text.Trim
 
                 'We are fitting it to its matching deivce caps to (possibly) adapt to a Resolution switch
-                If cbox_RenderDevices.SelectedItem.ToString.Contains("-") Then
+                If cbox_RenderDevices.SelectedItem Is Nothing Then
+                    ' No device is selected, so the stored output is kept.
+                ElseIf cbox_RenderDevices.SelectedItem.ToString.Contains("-") Then
                     Dim sDev() = cbox_RenderDevices.SelectedItem.ToString.Split("-")
                     If sDev.Length > 0 Then ei.RenderToOutput = sDev(0)
                 Else
@@ -344,18 +346,18 @@ Public Class frm3DSurfaces
                 ' parts. Otherwise the surface keeps its previous colour.
                 Dim s() As String = txtSurfaceBGColor.Text.Split(",")
                 If s.Length = 3 Then
-                    Dim ii As Integer = -1
+                    Dim ii As Integer = 0
                     If IsNumeric(s(0)) Then
                         ii = CInt(s(0))
                         ' A component outside 0..255 becomes 0.
                         If (ii) < 0 Or ii > 255 Then ii = 0
                     End If
-                    Dim iii As Integer = -1
+                    Dim iii As Integer = 0
                     If IsNumeric(s(1)) Then
                         iii = CInt(s(1))
                         If (iii) < 0 Or iii > 255 Then iii = 0
                     End If
-                    Dim iv As Integer = -1
+                    Dim iv As Integer = 0
                     If IsNumeric(s(2)) Then
                         iv = CInt(s(2))
                         If (iv) < 0 Or iv > 255 Then iv = 0
@@ -527,6 +529,7 @@ Public Class frm3DSurfaces
 
                     tvSurfaces.SelectedNode.Text = txtSectionName.Text
                     tvSurfaces.SelectedNode.Name = txtSectionName.Text
+                    ei.SectionName = txtSectionName.Text
                     Dim inrec As New Drawing.Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
                     Dim outrec As New Drawing.Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
 
@@ -557,6 +560,7 @@ Public Class frm3DSurfaces
                 If txtSectionName.Text = "" Then txtSectionName.Text = "NewSection"
                 n.Name = txtSectionName.Text
                 n.Text = txtSectionName.Text
+                ei.SectionName = txtSectionName.Text
                 Dim InRect As New Drawing.Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
                 Dim OutRect As New Drawing.Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
                 ei.InRec = InRect
@@ -579,6 +583,7 @@ Public Class frm3DSurfaces
     End Sub
     Private Sub btnSaveFile_Click(sender As Object, e As EventArgs) Handles btnSaveFile.Click
         ParseNodesInto3DDisplayLayout(False)
+        If Me.IsDisposed Then Exit Sub
         Dim myMsgBox As New diaMsgBox("Settings have been saved. Please restart LaunchPad to apply changes", "Restart Required", True, False, False, True, False, 1.0, diaMsgBox.FontSize.Font_16)
         myMsgBox.ShowDialog(Me)
         If Not myMsgBox Is Nothing Then myMsgBox.Dispose()
@@ -637,11 +642,11 @@ Public Class frm3DSurfaces
         Dim f As String = ""
         If bCreateBackUp Then
             Dim s As String = ""
-            ' The name carries year, month and day without zero padding. Repeated backups on one
-            ' day therefore target the same file name.
+            ' The name carries year, month and day, with month and day padded to two digits.
+            ' Repeated backups on one day therefore target the same file name.
             s = Now.Year.ToString.Trim
-            s = s & Now.Month.ToString.Trim
-            s = s & Now.Day.ToString.Trim
+            s = s & Now.Month.ToString("00")
+            s = s & Now.Day.ToString("00")
             f = "3DLayout_" & s & ".dlt"
         Else
             f = "3DLayout.dlt"
@@ -660,6 +665,7 @@ Public Class frm3DSurfaces
             If Not (SerializeXmlData(s, myLayoutCntnr)) Then
                 Dim myMsgBox As New diaMsgBox("Error saving Layout File", "Error", False, False, False, False, False, 1.0, diaMsgBox.FontSize.Font_16)
                 myMsgBox.ShowDialog(Me)
+                myMsgBox.Dispose()
                 Me.Close()
                 Me.Dispose()
             End If
