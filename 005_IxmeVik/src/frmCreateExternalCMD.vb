@@ -27,6 +27,7 @@ Public Class frmCreateExternalCMD
             If bBadInput = True Then
                 Dim dia As New diaMsgBox(msgText, "Could not save.", True, False, False, False, False, 1, diaMsgBox.FontSize.Font_16)
                 dia.ShowDialog(Me)
+                dia.Dispose()
                 Exit Sub
             End If
             extCMD.IPAddress = txtIP.Text.Trim
@@ -128,11 +129,13 @@ Public Class frmCreateExternalCMD
                 dia.ShowDialog(Me)
                 If Not dia Is Nothing Then dia.Dispose()
                 ' The button is published and the form closed only after serialization succeeds.
-                ' An exception is swallowed and leaves the dialog open.
+                ' An exception is reported to the user and leaves the dialog open.
                 PublishNewButton(sFile)
                 Me.Close()
             Catch ex As Exception
-
+                Dim diaErr As New diaMsgBox("Could not save." & vbNewLine & ex.Message, "Could not save.", True, False, False, False, False, 1, diaMsgBox.FontSize.Font_16)
+                diaErr.ShowDialog(Me)
+                diaErr.Dispose()
             End Try
         End If
     End Sub
@@ -184,9 +187,8 @@ Public Class frmCreateExternalCMD
         ' to parse and rejects the whole command.
         Dim words As String() = Text.Split(New Char() {" "c})
         If words Is Nothing Then Return False
-        ' Input with fewer than two tokens is rejected, so a one-byte command such as "0D" is not
-        ' stored.
-        If words.Length <= 1 Then Return False
+        ' Input with no tokens is rejected. A one-byte command such as "0D" is accepted.
+        If words.Length < 1 Then Return False
         Dim sValue As String
         Dim bValue As Byte
         Dim bcurValue As Byte
