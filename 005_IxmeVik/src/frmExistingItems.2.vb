@@ -398,15 +398,17 @@ Public Class frmExistingItems
         Linked = 5
     End Enum
     Private Sub btnDone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDone.Click
-        ' btnDone is enabled again only on the paths that reach glob_ButtonAvailable; every early
-        ' Exit Sub below leaves it disabled.
+        ' btnDone is enabled again on the paths that reach glob_ButtonAvailable, when no free
+        ' button is found and when the display dialog is cancelled; other early Exit Sub paths
+        ' leave it disabled.
         btnDone.Enabled = False
 
 
         ' The search starts at the button that received the drop and moves upward only. -1 means
         ' no free button from there to the end, and nothing is created.
-        myTargetBtn = GetNextAvailableButtonIndex(myTargetBtn)
-        If myTargetBtn < 0 Then Exit Sub
+        Dim iNextBtn As Integer = GetNextAvailableButtonIndex(myTargetBtn)
+        If iNextBtn < 0 Then btnDone.Enabled = True : Exit Sub
+        myTargetBtn = iNextBtn
 
         If Not (sSelectedButton_SourceMediaPath Is Nothing) AndAlso sSelectedButton_SourceMediaPath <> "" Then
             If File.Exists(sSelectedButton_SourceMediaPath) Then
@@ -463,6 +465,8 @@ Public Class frmExistingItems
                         Dim diaSelectDisplay As diaSelectDisplay = New diaSelectDisplay
                         If diaSelectDisplay.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
 
+                            diaSelectDisplay.Dispose()
+                            btnDone.Enabled = True
                             Exit Sub
                         End If
                         ' The display must be read before Dispose. It is trimmed and upper-cased,
@@ -517,6 +521,8 @@ Public Class frmExistingItems
                         Dim diaSelectDisplay As diaSelectDisplay = New diaSelectDisplay
                         If diaSelectDisplay.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
                            
+                            diaSelectDisplay.Dispose()
+                            btnDone.Enabled = True
                             Exit Sub
                         End If
                         Dim sSelectedDisplay As String = diaSelectDisplay.lstbx_Displays.Text.Trim.ToUpper
@@ -552,7 +558,7 @@ Public Class frmExistingItems
         ' Zoom sets a fixed factor of 1 or 2, so thumbs are 90x75 or 180x150. The page size stays
         ' at 60 and iPageNumber is kept.
         ThumbZoom = 2
-        For Each c As System.Windows.Forms.Control In flpExisting.Controls
+        For Each c As System.Windows.Forms.Control In New System.Collections.ArrayList(flpExisting.Controls)
             c.Dispose()
         Next
         flpExisting.Controls.Clear()
@@ -570,9 +576,16 @@ Public Class frmExistingItems
 
     End Sub
     Private DefaultThumbSize As New Size(90, 75)
+
+    Private Sub DisposeThumbs()
+        For Each c As System.Windows.Forms.Control In New System.Collections.ArrayList(flpExisting.Controls)
+            c.Dispose()
+        Next
+    End Sub
    
     Private Sub btnPageBack_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPageBack.Click
         If iPageNumber > 0 Then
+            DisposeThumbs()
             flpExisting.Controls.Clear()
             Me.Refresh()
             iPageNumber = iPageNumber - 1
@@ -585,6 +598,7 @@ Public Class frmExistingItems
     ''' from it.
     ''' </summary>
     Private Sub btnPageForward_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPageForward.Click
+        DisposeThumbs()
         flpExisting.Controls.Clear()
         flpExisting.Update()
         iPageNumber = iPageNumber + 1
@@ -593,6 +607,7 @@ Public Class frmExistingItems
 
     Private Sub lstAlphabet_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstAlphabet.SelectedIndexChanged
         If lstAlphabet.SelectedIndex >= 0 Then
+            DisposeThumbs()
             flpExisting.Controls.Clear()
             flpExisting.Update()
             ' The filtered list changes length with the letter, so paging restarts at the first
@@ -604,7 +619,7 @@ Public Class frmExistingItems
 
     Private Sub btnZoomOut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnZoomOut.Click
         ThumbZoom = 1
-        For Each c As System.Windows.Forms.Control In flpExisting.Controls
+        For Each c As System.Windows.Forms.Control In New System.Collections.ArrayList(flpExisting.Controls)
             c.Dispose()
         Next
         flpExisting.Controls.Clear()
@@ -691,7 +706,7 @@ Public Class frmExistingItems
 
                             ' The thumbnails are disposed before the panel is cleared and rebuilt
                             ' from a fresh folder listing.
-                            For Each c As System.Windows.Forms.Control In flpExisting.Controls
+                            For Each c As System.Windows.Forms.Control In New System.Collections.ArrayList(flpExisting.Controls)
 
                                 c.Dispose()
 
