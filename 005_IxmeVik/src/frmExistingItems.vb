@@ -95,7 +95,9 @@ Public Class frmExistingItems
                 Try
                     Dim files() As String = Directory.GetFiles(MediaDir, ext, SearchOption.TopDirectoryOnly)
                     If files IsNot Nothing Then
-                        MasterFileList.AddRange(files)
+                        For Each f As String In files
+                            If Not MasterFileList.Contains(f) Then MasterFileList.Add(f)
+                        Next
                     End If
                 Catch ex As Exception
                 End Try
@@ -424,7 +426,10 @@ Public Class frmExistingItems
 
                             Dim frmBtnText As New diaSelectDisplay
                             Dim frmResult As DialogResult = frmBtnText.ShowDialog(Me)
-                            If frmResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
+                            If frmResult = Windows.Forms.DialogResult.Cancel Then
+                                frmBtnText.Dispose()
+                                Exit Sub
+                            End If
                             ' The display name is trimmed and upper-cased before being stored. An
                             ' empty choice abandons the add.
                             Dim Destination As String = frmBtnText.lstbx_Displays.Text.Trim.ToUpper
@@ -483,7 +488,10 @@ Public Class frmExistingItems
 
                         Dim frmBtnImage As New diaSelectDisplay
                         Dim result As DialogResult = frmBtnImage.ShowDialog(Me)
-                        If result = Windows.Forms.DialogResult.Cancel Then Exit Sub
+                        If result = Windows.Forms.DialogResult.Cancel Then
+                            frmBtnImage.Dispose()
+                            Exit Sub
+                        End If
                         Dim Destination As String = frmBtnImage.lstbx_Displays.Text.Trim.ToUpper
                         frmBtnImage.Close()
                         frmBtnImage.Dispose()
