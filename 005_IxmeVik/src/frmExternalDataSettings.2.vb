@@ -105,6 +105,7 @@ Partial Public Class frmExternalDataSettings
             RefreshOnConnectUI(i)
         Next
 
+        _statCrewPathSrcType = glob_RTDSettings.StatCrewXMLSrcType
         ShowXMLGroupbox_1_BasedOnType()
         ShowXMLGroupbox_2_BasedOnType()
 
@@ -116,6 +117,9 @@ Partial Public Class frmExternalDataSettings
     End Sub
 
 #Region "Private Functions"
+
+    ' Source type that the stored StatCrewXMLPath belongs to.
+    Private _statCrewPathSrcType As clsRTDSettings.XMLSrcType
 
     ''' <summary>
     ''' One path field holds the mapped-drive path, the FTP host name or the URL, depending on the
@@ -154,7 +158,7 @@ Partial Public Class frmExternalDataSettings
                 txtFTP_Password1.Text = ""
                 txtFTP_Username1.Text = ""
                 txt_XMLURLPath1.Text = ""
-                txt_XMLMapPath1.Text = glob_RTDSettings.StatCrewXMLPath
+                txt_XMLMapPath1.Text = If(_statCrewPathSrcType = clsRTDSettings.XMLSrcType.MappedDrive, glob_RTDSettings.StatCrewXMLPath, "")
                 gbox_Map_Info1.Location = gbox_loc
                 gbox_Map_Info1.Visible = True
 
@@ -179,7 +183,7 @@ Partial Public Class frmExternalDataSettings
                 txtFTP_HostName1.Text = ""
                 txtFTP_Password1.Text = ""
                 txtFTP_Username1.Text = ""
-                txt_XMLURLPath1.Text = glob_RTDSettings.StatCrewXMLPath
+                txt_XMLURLPath1.Text = If(_statCrewPathSrcType = clsRTDSettings.XMLSrcType.URL, glob_RTDSettings.StatCrewXMLPath, "")
                 txt_XMLMapPath1.Text = ""
                 gbox_URL_Info1.Location = gbox_loc
                 gbox_URL_Info1.Visible = True
@@ -680,7 +684,7 @@ Partial Public Class frmExternalDataSettings
                 If fvi IsNot Nothing Then
                     ' Appends to the label's existing text, so the designer text stays as a
                     ' prefix. Feeds with no path or a missing file keep only that text.
-                    _lblCurrRTDDesc(i).Text = _lblCurrRTDDesc(i).Text & fvi.FileDescription.ToString
+                    _lblCurrRTDDesc(i).Text = _lblCurrRTDDesc(i).Text & fvi.FileDescription
                 End If
                 fvi = Nothing
             End If
