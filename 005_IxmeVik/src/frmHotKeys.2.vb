@@ -160,6 +160,7 @@ Public Class frmHotKeys
                                 ' Confirm
                                 Dim iQuestion As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                                 Dim iResult As DialogResult = iQuestion.ShowDialog(Me)
+                                iQuestion.Dispose()
                                 ' Both OK and Yes count as confirming the clear.
                                 If iResult = Windows.Forms.DialogResult.OK Or iResult = Windows.Forms.DialogResult.Yes Then
                                     ' Clear the subscription
@@ -176,6 +177,7 @@ Public Class frmHotKeys
                                 ' Confirm
                                 Dim iQuestion As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                                 Dim iResult As DialogResult = iQuestion.ShowDialog(Me)
+                                iQuestion.Dispose()
                                 If iResult = Windows.Forms.DialogResult.OK Or iResult = Windows.Forms.DialogResult.Yes Then
                                     ' Clear the subscription
                                     If Not glob_ButtonPage Is Nothing AndAlso _
