@@ -206,6 +206,7 @@ Public Class frmHotKeys
                         ElseIf rbRTD1_Events.Checked Then
                             Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                             Dim result As DialogResult = dia.ShowDialog(Me)
+                            dia.Dispose()
                             ' Either OK or Yes from the confirmation box counts as consent to
                             ' clear.
                             If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
@@ -214,6 +215,7 @@ Public Class frmHotKeys
                         ElseIf rbRTD2_Events.Checked Then
                             Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                             Dim result As DialogResult = dia.ShowDialog(Me)
+                            dia.Dispose()
                             If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
                                 glob_ButtonPage.MediaButtons(iSelected_Button).RTD2_Subscription = ""
                             End If
@@ -263,7 +265,7 @@ Public Class frmHotKeys
     ''' <summary>
     ''' Both lists are cleared before refilling, so no entries from the previous mode remain.
     ''' </summary>
-    Private Sub rb_CheckedChanged(sender As Object, e As EventArgs) Handles rbHotKeys.CheckedChanged, rbRTD1_Events.CheckedChanged, rbRTD2_Events.CheckedChanged
+    Private Sub rb_CheckedChanged(sender As Object, e As EventArgs) Handles rbHotKeys.CheckedChanged, rbRTD1_Events.CheckedChanged, rbRTD2_Events.CheckedChanged, rbRTD3_Events.CheckedChanged, rbRTD4_Events.CheckedChanged, rbScheduled.CheckedChanged
         lstAvailableHotKeys.Items.Clear()
         lstCurrentButtons.Items.Clear()
         If rbHotKeys.Checked Then
