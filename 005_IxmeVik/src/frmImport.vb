@@ -465,6 +465,7 @@ Public Class frmImport
         Loop
         If playback.getState = DxPlay.DxPlay.GraphState.Loading Then
             Add2_lstStatus("Timeout loading video..", True)
+            playback.Dispose()
             Return False
         End If
         Dim vidDimensions As Size = playback.getVideoSize
@@ -472,6 +473,7 @@ Public Class frmImport
         Add2_lstStatus("Video dimention: " & vidDimensions.Width.ToString & "x" & vidDimensions.Height.ToString)
         If vidDimensions.Width <= 0 Or vidDimensions.Height <= 0 Then
             Add2_lstStatus("Clip dimension is invalid.", True)
+            playback.Dispose()
             Return False
         End If
 
@@ -493,6 +495,7 @@ Public Class frmImport
         ' every clip fails here.
         If vidSize > maxAllowedPixelsPerFrame Then
             Add2_lstStatus("Clip dimension exceeds max allowed size.", True)
+            playback.Dispose()
             Return False
         End If
 
@@ -524,6 +527,7 @@ Public Class frmImport
         Dim duration As Double = playback.getDuration
         If duration <= 0 Then
             Add2_lstStatus("Data rate calculation was negative", True)
+            playback.Dispose()
             Return False
         End If
         If Not playback Is Nothing Then
@@ -966,9 +970,9 @@ Public Class frmImport
 
         Me.Update()
 
-        ' The paths are compared as plain strings, so this matches only a source written exactly
-        ' as MediaDir & name.
-        If MediaDir & oSRC_FileInfo.Name = SRC_Media_Orig Then 'Mediadir comes from cglobals
+        ' The paths are compared ignoring letter case, so this matches a source written as
+        ' MediaDir & name in any case.
+        If String.Equals(MediaDir & oSRC_FileInfo.Name, SRC_Media_Orig, StringComparison.OrdinalIgnoreCase) Then 'Mediadir comes from cglobals
             Add2_lstStatus("Source file and destination are the same!", True)
             Add2_lstStatus("Use the option 'Use Exiting' rather than 'Import New'")
             Me.Update()
@@ -1245,6 +1249,8 @@ Public Class frmImport
                         End If
                     End If
 
+                Finally
+                    Img.Dispose()
                 End Try
                 If ErrorOccured Then
                     Add2_lstStatus("ERROR Saving File " & ImgPath, True)
@@ -1531,7 +1537,7 @@ Public Class frmImport
                                 Catch ex As Exception
                                     imgGrabFullsize = Nothing
                                 End Try
-                                Add2_lstStatus("Combined Image is " & imgGrabFullsize.Width.ToString & "x" & imgGrabFullsize.Height.ToString)
+                                If Not imgGrabFullsize Is Nothing Then Add2_lstStatus("Combined Image is " & imgGrabFullsize.Width.ToString & "x" & imgGrabFullsize.Height.ToString)
 
                                 If Not imgGrabFullsize Is Nothing Then
                                     Try
@@ -1574,7 +1580,7 @@ Public Class frmImport
                                 Catch ex As Exception
                                     imgGrabFullsize = Nothing
                                 End Try
-                                Add2_lstStatus("Combined Image is " & imgGrabFullsize.Width.ToString & "x" & imgGrabFullsize.Height.ToString)
+                                If Not imgGrabFullsize Is Nothing Then Add2_lstStatus("Combined Image is " & imgGrabFullsize.Width.ToString & "x" & imgGrabFullsize.Height.ToString)
 
 
                                 If Not imgGrabFullsize Is Nothing Then
@@ -1956,6 +1962,7 @@ Public Class frmImport
                         TmpImageGraphic = Nothing
                     End If
                     'reload the scaled image as the image thumbnail here for proper scaling coords.
+                    ImageThumbnail.Dispose()
                     ImageThumbnail = New Bitmap(TmpImage)
                     TmpImage.Dispose()
                 End If
