@@ -300,8 +300,8 @@ Public Class frmPlayListEdit
         If DeSerializeXmlData(Me.PLPath, tmpPlXML) Then
             If tmpPlXML IsNot Nothing Then
                 If tmpPlXML.arPlayListItems IsNot Nothing Then
-                    Me.PlayItems = tmpPlXML.arPlayListItems
-                    For Each aPlayItem In Me.PlayItems
+                    Dim listedItems As New ArrayList
+                    For Each aPlayItem In tmpPlXML.arPlayListItems
                         'what if an item was removed from desktop? does the playlist xml stay the same as a playfile?
                         'will just have to do some checking here to be strict with the playlist data matching the actual file, otherwise HUGE problem
                         If aPlayItem.SrcPath.Trim <> "" AndAlso File.Exists(aPlayItem.SrcPath.Trim) Then
@@ -315,6 +315,7 @@ Public Class frmPlayListEdit
                                 If fInfo IsNot Nothing Then
                                     Try
                                         Me.lst_PlayList.Items.Add(fInfo.Name)
+                                        listedItems.Add(aPlayItem)
                                     Catch ex As Exception
 
                                     End Try
@@ -323,6 +324,7 @@ Public Class frmPlayListEdit
                             End If
                         End If
                     Next
+                    Me.PlayItems = CType(listedItems.ToArray(GetType(clsPlayFile2XML.PlayListItem)), clsPlayFile2XML.PlayListItem())
                     ' The source names must be in the combo before TimingSrcChannel is used as an
                     ' index into it. This call also disables the combo and hides its label, so the
                     ' local master branch below turns them back on.
@@ -335,7 +337,7 @@ Public Class frmPlayListEdit
                         If tmpPlXML.TimingRole = clsPlayFile2XML.PlaylistTimingRole.ListenToLocalMaster Then
                             Me.cbox_TimeSynchTo.Enabled = Me.Enabled
                             Me.lblTimingSRC.Visible = True
-                            Me.cbox_TimeSynchTo.SelectedIndex = CInt(tmpPlXML.TimingSrcChannel)
+                            Me.cbox_TimeSynchTo.SelectedIndex = If(CInt(tmpPlXML.TimingSrcChannel) < Me.cbox_TimeSynchTo.Items.Count, CInt(tmpPlXML.TimingSrcChannel), -1)
                             Me.cbox_TimeSynchTo.Refresh()
                         Else
                             Me.cbox_TimeSynchTo.SelectedIndex = -1
@@ -434,6 +436,10 @@ Public Class frmPlayListEdit
 
             Exit Sub
         End If
+        If tmpPlayItem Is Nothing Then
+            Me.plDialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
+        End If
         Me.PlayItems = tmpPlayItem
         tmpPlayItem = Nothing
 
@@ -467,11 +473,13 @@ Public Class frmPlayListEdit
         End If
 
         ' The old file is deleted before the new one is written. If the delete fails, nothing is
-        ' written and plDialogResult becomes Cancel. If serialisation then fails, no playlist file
-        ' is left at that path.
+        ' written and plDialogResult becomes Cancel. If serialisation then fails, the old contents
+        ' are written back to that path.
+        Dim oldPlayFile() As Byte = Nothing
         If File.Exists(playFileXML.PlayFilePath) Then
             'delete current voice file to prevent infinate loop giving /m and /f permissions to file here prevents it no matter what
             Try
+                oldPlayFile = File.ReadAllBytes(playFileXML.PlayFilePath)
                 File.Delete(playFileXML.PlayFilePath)
             Catch ex As Exception
                 If Me IsNot Nothing And Not Me.IsDisposed Then
@@ -498,6 +506,12 @@ Public Class frmPlayListEdit
 
 
         If SerializeXmlData(playFileXML.PlayFilePath, playFileXML) = False Then
+            If oldPlayFile IsNot Nothing Then
+                Try
+                    File.WriteAllBytes(playFileXML.PlayFilePath, oldPlayFile)
+                Catch ex As Exception
+                End Try
+            End If
             Dim MsgError As New diaMsgBox("ERROR: Could not serialize data",
                                           "Save Error",
                                           True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
@@ -574,6 +588,7 @@ Public Class frmPlayListEdit
         If tmpFinfo Is Nothing Then Exit Sub
         If String.IsNullOrEmpty(tmpFinfo.FullName) Then Exit Sub
         tmpFNameNoEXT = Path.GetFileNameWithoutExtension(tmpFinfo.FullName)
+        Dim oldPreview As Image = Me.picPreview.Image
         If File.Exists(sThumbDir & tmpFNameNoEXT & ".bmp") Then
             Me.picPreview.Image = SafeImageFromFile(sThumbDir & tmpFNameNoEXT & ".bmp")
         ElseIf File.Exists(sThumbDir & tmpFNameNoEXT & ".jpg") Then
@@ -581,6 +596,7 @@ Public Class frmPlayListEdit
         Else
             Me.picPreview.Image = Nothing
         End If
+        If oldPreview IsNot Nothing AndAlso oldPreview IsNot Me.picPreview.Image Then oldPreview.Dispose()
     End Sub
 
     Private Sub lst_PlayList_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles lst_PlayList.DrawItem
@@ -649,6 +665,7 @@ Public Class frmPlayListEdit
             Catch ex As Exception
                 tmpFNameNoEXT = String.Empty
             End Try
+            Dim oldPreview As Image = Me.picPreview.Image
             If File.Exists(sThumbDir & tmpFNameNoEXT & ".bmp") Then
                 Try
                     Me.picPreview.Image = SafeImageFromFile(sThumbDir & tmpFNameNoEXT & ".bmp")
@@ -664,9 +681,10 @@ Public Class frmPlayListEdit
             Else
                 Me.picPreview.Image = Nothing
             End If
+            If oldPreview IsNot Nothing AndAlso oldPreview IsNot Me.picPreview.Image Then oldPreview.Dispose()
 
             'For DELAY ADJUSTMENT...........
-            If Me.PlayItems IsNot Nothing AndAlso (Me.PlayItems.Length >= CurrentIndex + 1 And Me.PlayItems(CurrentIndex) IsNot Nothing) Then
+            If Me.PlayItems IsNot Nothing AndAlso (Me.PlayItems.Length >= CurrentIndex + 1 AndAlso Me.PlayItems(CurrentIndex) IsNot Nothing) Then
                 ' The delay is not editable for video and audio items.
                 If Me.PlayItems(CurrentIndex).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Video Or
                         Me.PlayItems(CurrentIndex).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Audio Then
