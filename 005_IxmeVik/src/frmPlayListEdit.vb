@@ -983,6 +983,11 @@ noaddthis:
             Exit Sub
         End If
 
+        If arSafe Is Nothing Then
+            plDialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
+        End If
+
         PlayItems = arSafe
         arSafe = Nothing
 
@@ -1023,11 +1028,15 @@ noaddthis:
             PLmain.PlayFilePath = MediaDir & "PlayLists\" & PLPath
         End If
 
+        Dim sBackupPath As String = ""
         If glob_FileExists(PLmain.PlayFilePath) Then
             Try
-                ' The old file is deleted before the new one is written. A failed delete stops the
-                ' save with Cancel.
-                File.Delete(PLmain.PlayFilePath)
+                ' The old file is set aside before the new one is written and put back if writing
+                ' fails. A failure to set it aside stops the save with Cancel.
+                Dim sBak As String = PLmain.PlayFilePath & ".bak"
+                If File.Exists(sBak) Then File.Delete(sBak)
+                File.Move(PLmain.PlayFilePath, sBak)
+                sBackupPath = sBak
             Catch ex As Exception
                 ' if we are disposing this form or it is already disposed then
                 ' Do not display the error message below.
@@ -1053,6 +1062,14 @@ noaddthis:
         PLmain.TimingSrcChannel = cbox_TimeSynchTo.SelectedIndex
 
         If Not SerializeXmlData(PLmain.PlayFilePath, PLmain) Then
+            If sBackupPath <> "" Then
+                Try
+                    If File.Exists(PLmain.PlayFilePath) Then File.Delete(PLmain.PlayFilePath)
+                    File.Move(sBackupPath, PLmain.PlayFilePath)
+                Catch ex As Exception
+                    ' do nothing
+                End Try
+            End If
             Dim dia As New diaMsgBox("ERROR: Could not serialize data", "Save Error", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
             dia.ShowDialog(Me)
             If Not dia Is Nothing Then
@@ -1061,6 +1078,13 @@ noaddthis:
             Exit Sub
         Else
             ' Record the PlayListFile to the button data
+            If sBackupPath <> "" Then
+                Try
+                    File.Delete(sBackupPath)
+                Catch ex As Exception
+                    ' do nothing
+                End Try
+            End If
 
             Dim f As New FileInfo(PLmain.PlayFilePath)
 
@@ -1171,10 +1195,10 @@ noaddthis:
                 If Not String.IsNullOrEmpty(sMedia) Then
                     Dim sThumb As String = glob_FindThumbnailPath(sMedia)
                     If String.IsNullOrEmpty(sThumb) Then
-                        picPreview.Image = Nothing
+                        SetPreviewImage(Nothing)
                         Return
                     Else
-                        picPreview.Image = SafeImageFromFile(sThumb)
+                        SetPreviewImage(SafeImageFromFile(sThumb))
                     End If
                 End If
 
@@ -1251,16 +1275,16 @@ noaddthis:
 
         If String.IsNullOrEmpty(sThumbPath) Then
             ' no thumb to show
-            picPreview.Image = Nothing
+            SetPreviewImage(Nothing)
         Else
             If glob_FileExists(sThumbPath) Then
                 Try
-                    picPreview.Image = SafeImageFromFile(sThumbPath)
+                    SetPreviewImage(SafeImageFromFile(sThumbPath))
                 Catch ex As Exception
-                    picPreview.Image = Nothing
+                    SetPreviewImage(Nothing)
                 End Try
             Else
-                picPreview.Image = Nothing
+                SetPreviewImage(Nothing)
             End If
         End If
 
@@ -1523,15 +1547,13 @@ noaddthis:
         Dim iDelayMils As Double = iDelay * 1000
         Dim selectedIndices As List(Of Integer) = GetSelectedPlayItemIndices()
 
-        ' Apply All skips only video items, and every field below is written to the rest.
+        ' Apply All sets only the delay, and only on image and template items.
         If chkApplyAll.Checked Then
             For i As Integer = 0 To PlayItems.Length - 1
-                If PlayItems(i).SrcType <> clsPlayFile2XML.PlayListItem.SRCTypes.Video Then
-                    PlayItems(i).Scheduled = chk_Scheduled.Checked
+                If PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Image _
+                OrElse PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template Then
                     PlayItems(i).DelayInSeconds = iDelay
                     PlayItems(i).DelayInMilliSeconds = iDelayMils
-                    PlayItems(i).StartDateTime = dtp_Start.Value
-                    PlayItems(i).EndDateTime = dtp_End.Value
                 End If
             Next
             ' Apply All clears itself after one use, so the next Update touches only the
@@ -1615,6 +1637,14 @@ noaddthis:
         Return -1
     End Function
 
+    Private Sub SetPreviewImage(ByVal img As Image)
+        Dim old As Image = picPreview.Image
+        picPreview.Image = img
+        If old IsNot Nothing AndAlso old IsNot img Then
+            old.Dispose()
+        End If
+    End Sub
+
     Private Sub frmPlayListEdit_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim sExp As String = ""
         sExp = "Timing Roles control how the playlist will advance." & vbNewLine
@@ -1690,7 +1720,7 @@ noaddthis:
 
         ' Release the preview image
 
-        picPreview.Image = Nothing
+        SetPreviewImage(Nothing)
 
 
         If _thumbCache IsNot Nothing Then
