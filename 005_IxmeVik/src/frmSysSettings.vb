@@ -67,7 +67,7 @@ Public Class frmSysSettings
             rbtn_Style_Default.Checked = True
             rbtn_Style_Default.FlatAppearance.BorderColor = Color.LightYellow
             rbtn_Style_Alt.Checked = False
-            rbtn_Style_Default.FlatAppearance.BorderColor = Color.Black
+            rbtn_Style_Alt.FlatAppearance.BorderColor = Color.Black
         Else
             rbtn_Style_Alt.Checked = True
             rbtn_Style_Alt.FlatAppearance.BorderColor = Color.LightYellow
@@ -234,7 +234,7 @@ Public Class frmSysSettings
                                 ' still used.
                                 Try
 
-                                    File.Create(_szTmpstr & "_LaunchpadRoot.sys")
+                                    File.Create(_szTmpstr & "_LaunchpadRoot.sys").Close()
 
                                 Catch ex As Exception
 
