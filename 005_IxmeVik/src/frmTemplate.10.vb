@@ -207,7 +207,7 @@ Partial Public Class frmTemplate
                         mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
                         mySize.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
                         myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = mySize
-                    Else
+                    ElseIf IsNumeric(txtImgWidth.Text) And IsNumeric(txtImgHeight.Text) Then
                         ' The scrollbar value is a percentage of the typed size. A width of 400 at
                         ' 50 gives 200, rounded when stored in the Integer rectangle.
                         mySize.Width = CDbl(txtImgWidth.Text) * (hscrlImgSize.Value / 100)
@@ -721,8 +721,9 @@ Partial Public Class frmTemplate
     End Sub
 
     Private Sub btnData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnData.Click
-        Dim RTDForm As New diaTemplateRTD(Me)
-        RTDForm.ShowDialog(Me)
+        Using RTDForm As New diaTemplateRTD(Me)
+            RTDForm.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub AlignCentersToolStripMenuItem_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AlignCentersToolStripMenuItem.MouseDown
