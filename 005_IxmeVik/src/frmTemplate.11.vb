@@ -32,7 +32,11 @@ Partial Public Class frmTemplate
     ''' is held. Drawing to the locked window is held back until the lock is released by passing
     ''' zero.
     ''' </summary>
-    Friend Declare Function LockWindowUpdate Lib "user32.dll" (ByVal hWndLock As Long) As Boolean
+    Friend Shared Function LockWindowUpdate(ByVal hWndLock As Long) As Boolean
+        Return NativeLockWindowUpdate(New IntPtr(hWndLock))
+    End Function
+
+    Private Declare Function NativeLockWindowUpdate Lib "user32.dll" Alias "LockWindowUpdate" (ByVal hWndLock As IntPtr) As Boolean
 
     'user passed template that contains everything we need to know about the template to render it and save it for later.
     Public myTemplateName As String
