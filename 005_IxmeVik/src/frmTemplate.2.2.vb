@@ -264,7 +264,7 @@ Partial Public Class frmTemplate
             ' changes the shared MediaDir value itself.
             If MediaDir.EndsWith("\") = False Then MediaDir &= "\"
 
-            If System.IO.File.Exists(MediaDir & "Templates\" & sNewName & ".tmp") Then
+            If System.IO.File.Exists(MediaDir & "Templates\" & myTemplateName) Then
                 ' An existing file with that name is reported and False is returned before any
                 ' element is added.
                 Dim diaY As New diaMsgBox("A template by that name exists." & vbNewLine & "Please use a different name", "File Exists", True, False, False, True, False, 1, diaMsgBox.FontSize.Font_16)
