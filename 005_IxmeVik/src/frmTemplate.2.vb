@@ -393,9 +393,9 @@ Partial Public Class frmTemplate
                 ' Only image and dynamic image elements are checked. Such an element is dropped
                 ' when its media path is non-blank and the file does not exist; every other
                 ' element is kept in its original order.
-                If .GfxElements(tmpIndex) IsNot Nothing And _
-                   .GfxElements(tmpIndex).GraphicObjType = clsGFXElement.ObjTypes.ImageObj Or
-                   .GfxElements(tmpIndex).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Then
+                If .GfxElements(tmpIndex) IsNot Nothing AndAlso _
+                   (.GfxElements(tmpIndex).GraphicObjType = clsGFXElement.ObjTypes.ImageObj OrElse
+                   .GfxElements(tmpIndex).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg) Then
                     If Not String.IsNullOrWhiteSpace(.GfxElements(tmpIndex).GraphicObjMediaPath) Then
                         If Not glob_FileExists(.GfxElements(tmpIndex).GraphicObjMediaPath) Then bMatchFound = False
                     End If
@@ -420,8 +420,8 @@ Partial Public Class frmTemplate
             If tmpGFxElement IsNot Nothing Then
                 ' Only Animated_GIF elements whose existing file ends in ".apng" are loaded.
                 ' EndsWith is case-sensitive here, so ".APNG" is skipped.
-                If tmpGFxElement.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF And
-                    glob_FileExists(tmpGFxElement.GraphicObjMediaPath) And
+                If tmpGFxElement.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF AndAlso
+                    glob_FileExists(tmpGFxElement.GraphicObjMediaPath) AndAlso
                     tmpGFxElement.GraphicObjMediaPath.EndsWith(".apng") Then
                     If tmpGFxElement.Gif_Animatior Is Nothing Then tmpGFxElement.Gif_Animatior = New clsGifAnimator
                     ' Frames are reloaded only when the path has changed or no frames are loaded
