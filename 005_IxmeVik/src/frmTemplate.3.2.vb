@@ -65,7 +65,7 @@ Partial Public Class frmTemplate
         Dim y As Integer
 
         x = CInt(Me.Location.X + (Me.Width / 2))
-        y = CInt(Me.Height / 2)
+        y = CInt(Me.Location.Y + (Me.Height / 2))
 
         Dim tmpPt As New Point(x, y)
 
