@@ -31,6 +31,7 @@ Partial Public Class frmTemplate
                         'Replace selected Item?
                         Dim aMsgBox As diaMsgBox = New diaMsgBox("Replace selected Item?", "Replace Selected", True, True, False, False, False, 1, diaMsgBox.FontSize.Font_16)
                         Dim dRes As DialogResult = aMsgBox.ShowDialog(Me)
+                        aMsgBox.Dispose()
 
                         ' Either OK or Yes accepts the replacement. Any other result appends a new
                         ' element instead.
@@ -199,6 +200,7 @@ Partial Public Class frmTemplate
                         'Replace selected Item?
                         Dim aMsgBox As diaMsgBox = New diaMsgBox("Replace selected Item?", "Replace Selected", True, True, False, False, False, 1, diaMsgBox.FontSize.Font_16)
                         Dim dRes As DialogResult = aMsgBox.ShowDialog(Me)
+                        aMsgBox.Dispose()
 
                         If dRes = Windows.Forms.DialogResult.OK Or dRes = Windows.Forms.DialogResult.Yes Then
                             iInsert = lstGfxObjs.SelectedIndex 'insert over top of the current position
