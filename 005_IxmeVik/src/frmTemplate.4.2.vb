@@ -362,9 +362,9 @@ jumper:
             hsb_Pan.Visible = False
             pnl_Child.Left = CInt((gbox_parent.Width - pnl_Child.Width) / 2)
         Else
-            ' Maximum follows the current panel width. With LargeChange 50 the highest reachable
-            ' value is Maximum - 49.
-            hsb_Pan.Maximum = pnl_Child.Width
+            ' Maximum follows the hidden part of the panel width. With LargeChange 50 the highest
+            ' reachable value is Maximum - 49, which brings the panel's right edge into view.
+            hsb_Pan.Maximum = pnl_Child.Width - gbox_parent.Width + 50 - 1
             hsb_Pan.LargeChange = 50
             hsb_Pan.SmallChange = 10
             hsb_Pan.Visible = True
