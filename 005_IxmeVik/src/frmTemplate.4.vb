@@ -460,9 +460,9 @@ Partial Public Class frmTemplate
 
     End Sub
     ''' <summary>
-    ''' Spaces the selected elements evenly in Y, in the order SelectedIndices returns them. The
-    ''' first and last of that order keep their Y. The ones in between are placed at the first Y
-    ''' plus 1, 2, ... times the spacing.
+    ''' Spaces the selected elements evenly in Y, in top-to-bottom order. The topmost and
+    ''' bottommost keep their Y. The ones in between are placed at the top Y plus 1, 2, ... times
+    ''' the spacing.
     ''' </summary>
     Private Sub VerticalDistance_Average()
         'check that more than one objecet has been selected
@@ -491,8 +491,9 @@ Partial Public Class frmTemplate
 
             Next
 
-            ' The boxes are not sorted by Y. With only two boxes the spacing is 0 and both keep
+            ' The boxes are sorted by Y. With only two boxes the spacing is 0 and both keep
             ' their position.
+            myBoxes.Sort(Function(a, b) a._Rectangle.Y.CompareTo(b._Rectangle.Y))
             If myBoxes IsNot Nothing AndAlso myBoxes.Count > 1 Then
 
                 Dim spacingValue As Integer = -1
@@ -508,8 +509,8 @@ Partial Public Class frmTemplate
 
                 staticY += spacingValue
 
-                ' A negative spacing, which comes from CalcAverageSpacing when every Y is
-                ' negative, leaves the middle boxes where they are.
+                ' A negative spacing from CalcAverageSpacing leaves the middle boxes where
+                ' they are.
                 If spacingValue >= 0 Then
                     For i = 1 To myBoxes.Count - 2
                         If Not (i <= 0) Then
@@ -558,11 +559,7 @@ Partial Public Class frmTemplate
         Next
 
 
-        ' A negative lowest Y counts as 0. For example, Y values -20, 40 and 100 give (100 - 0) /
-        ' 2 = 50.
-        If lowest_Y < 0 Then lowest_Y = 0
-        ' Highest can be below lowest only when every Y is negative. The result is then a negative
-        ' spacing.
+        ' Highest can be below lowest only when no box was counted.
         If highest_Y < lowest_Y Then
             lowest_Y += 10
         End If
@@ -630,9 +627,9 @@ Partial Public Class frmTemplate
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
 
 
-        ' Only keys sent to the grid are handled here. Keys for any other window return False at
-        ' once.
-        If Not (msg.HWnd = dgvGfxObjs.Handle) Then Return False
+        ' Only keys sent to the grid are handled here. Keys for any other window go to the base
+        ' handling at once.
+        If Not (msg.HWnd = dgvGfxObjs.Handle) Then Return MyBase.ProcessCmdKey(msg, keyData)
 
         If keyData = Keys.Control + Keys.Up Then
             MoveGfxObj_UPList(-1)
@@ -648,10 +645,12 @@ Partial Public Class frmTemplate
             MoveObjectsRight()
         ElseIf keyData = Keys.Left Then
             MoveObjectsLeft()
+        Else
+            Return MyBase.ProcessCmdKey(msg, keyData)
         End If
 
-        ' Every key that reaches this point while the grid has focus is reported as handled. The
-        ' grid's own arrow-key row movement therefore does not run.
+        ' Every arrow key that reaches this point while the grid has focus is reported as handled.
+        ' The grid's own arrow-key row movement therefore does not run.
         ProcessCmdKey = True
 
     End Function
@@ -721,7 +720,8 @@ Partial Public Class frmTemplate
         intNewIdx = dgvGfxObjs.HitTest(clientPoint.X, clientPoint.Y).RowIndex
 
         If intNewIdx < 0 OrElse intNewIdx >= dgvGfxObjs.Rows.Count Then
-            If clientPoint.Y > dgvGfxObjs.Rows(dgvGfxObjs.Rows.Count - 1).Cells(0).ContentBounds.Bottom Then
+            Dim lastRowRect As Rectangle = dgvGfxObjs.GetRowDisplayRectangle(dgvGfxObjs.Rows.Count - 1, False)
+            If lastRowRect.Height > 0 AndAlso clientPoint.Y > lastRowRect.Bottom Then
                 intNewIdx = dgvGfxObjs.Rows.Count - 1
             Else
                 Exit Sub
