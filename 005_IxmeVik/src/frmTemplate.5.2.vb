@@ -101,10 +101,12 @@ Partial Public Class frmTemplate
 
                 If myGfxTemplate.GfxElements(r).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Then
                     Dim funcD As New clsGFXElement
-                    ' A row is added only when the stored selection is within the format table.
-                    ' Otherwise this element adds no row.
-                    If funcD.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(r).SystemDateTimeSelection + 1 Then
+                    ' The row shows the format only when the stored selection is within the format table.
+                    ' Otherwise the row shows no format.
+                    If myGfxTemplate.GfxElements(r).SystemDateTimeSelection >= 0 AndAlso funcD.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(r).SystemDateTimeSelection + 1 Then
                         lstGfxObjs.Items.Add("D/T:" & funcD.SystemDateTimeFormats(myGfxTemplate.GfxElements(r).SystemDateTimeSelection).ToString & OpID)
+                    Else
+                        lstGfxObjs.Items.Add("D/T:" & OpID)
                     End If
                     funcD = Nothing
                 End If
@@ -270,6 +272,7 @@ Partial Public Class frmTemplate
             If ReturnObjectPosition(ObjIdx, Objpos) Then
                 Objpos.Y = Objpos.Y + 1
                 SetObject_YPosition(ObjIdx, Objpos.Y)
+                ReturnObjectPosition(ObjIdx, Objpos)
                 If lstGfxObjs.SelectedIndices.Count = 1 Then lblPositionDesc.Text = "Position X=" & Objpos.X.ToString & " Y=" & Objpos.Y.ToString Else lblPositionDesc.Text = ""
             End If
         Next
@@ -542,8 +545,8 @@ Partial Public Class frmTemplate
 
     ''' <summary>
     ''' This only acts while the element list has focus. Ctrl+Space with Up or Down is compared as
-    ''' an exact combination, so it never matches the plain arrow keys. Every key that reaches this
-    ''' point for the list returns True, so the list's own arrow handling never runs.
+    ''' an exact combination, so it never matches the plain arrow keys. Every arrow key that reaches
+    ''' this point for the list returns True, so the list's own arrow handling never runs.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
 
@@ -565,17 +568,20 @@ Partial Public Class frmTemplate
 
             If keyData = Keys.Down Then
                 MoveObjectsDown()
+                Return (True)
             End If
 
             If keyData = Keys.Right Then
                 MoveObjectsRight()
+                Return (True)
             End If
 
             If keyData = Keys.Left Then
                 MoveObjectsLeft()
+                Return (True)
             End If
 
-            Return (True)
+            Return (False)
 
         End If
 
