@@ -438,9 +438,9 @@ Partial Public Class frmTemplate
         ' Moves the selected object in the graphic object array
         ' to the top of the list
         If Me.myGfxTemplate.GfxElements IsNot Nothing Then
-            ' Index 0 and -1 are refused, so the first slot never moves and nothing happens
+            ' Index 0, 1 and -1 are refused, so the first two slots never move and nothing happens
             ' without a selection.
-            If SelectedObjIndex <= Me.myGfxTemplate.GfxElements.Length - 1 AndAlso SelectedObjIndex <> 0 AndAlso SelectedObjIndex <> -1 Then
+            If SelectedObjIndex <= Me.myGfxTemplate.GfxElements.Length - 1 AndAlso SelectedObjIndex <> 0 AndAlso SelectedObjIndex <> 1 AndAlso SelectedObjIndex <> -1 Then
                 If Not (Me.myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Or Me.myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow) Then
 
                     Dim oTemp1(Me.myGfxTemplate.GfxElements.Length - 1) As clsGFXElement
