@@ -96,9 +96,9 @@ Partial Public Class frmTemplate
 
     End Sub
     ''' <summary>
-    ''' Left-click stores the list index in the form field SelectedObjIndex. The delete and
-    ''' move-to-top handlers read that field, not the list, so it must be set before either menu
-    ''' item is used.
+    ''' Left-click stores the list index in the form field SelectedObjIndex. The move-to-top
+    ''' handler reads that field, not the list, so it must be set before that menu item is used.
+    ''' The delete handler sets the field from the list selection itself.
     ''' </summary>
     Private Sub lstGfxObjs_LeftClick_Handler()
 
@@ -229,6 +229,7 @@ Partial Public Class frmTemplate
             Exit Sub
         End If
 
+        Me.btnUpdateGfxObj.Enabled = True
         lstGfxObjs_SelectedIndexChanged()
 
     End Sub
@@ -413,7 +414,7 @@ Partial Public Class frmTemplate
     End Sub
     ''' <summary>
     ''' Asks for confirmation first and accepts OK or Yes. It then builds an array one shorter that
-    ''' skips SelectedObjIndex, the form field set by left-click. Removing the same row from the
+    ''' skips SelectedObjIndex, the form field, set here from the list selection. Removing the same row from the
     ''' list keeps list rows and array indices aligned. When the last object goes, GfxElements
     ''' becomes Nothing rather than an empty array, and other handlers test for Nothing.
     ''' </summary>
@@ -426,6 +427,7 @@ Partial Public Class frmTemplate
 
 
         If myGfxTemplate.GfxElements IsNot Nothing AndAlso Me.lstGfxObjs.SelectedIndex <> -1 Then
+            Me.SelectedObjIndex = Me.lstGfxObjs.SelectedIndex
 
             'CONFIRM
             Dim MyMessageBox As New diaMsgBox("Delete Object?", "Confirm", True, True, False, False, False, 1, diaMsgBox.FontSize.Font_16)
@@ -480,8 +482,9 @@ Partial Public Class frmTemplate
         End If
     End Sub
     ''' <summary>
-    ''' Index 0 is the top of the list. Nothing happens when nothing is selected, when the top item
-    ''' is selected, when the index is past the array end, or for LiveWindow and BG_VideoLayer.
+    ''' Here "top" is index 2: the first two slots keep their elements. Nothing happens when
+    ''' nothing is selected, when index 0 or 1 is selected, when the index is past the array end,
+    ''' or for LiveWindow and BG_VideoLayer.
     ''' </summary>
     Private Sub MoveToTopToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles MoveToTopToolStripMenuItem.Click
         Dim NewArray() As clsGFXElement
@@ -498,6 +501,10 @@ Partial Public Class frmTemplate
 
         If Me.SelectedObjIndex = 0 Then
             Exit Sub 'DONT DO ANYTHING
+        End If
+
+        If Me.SelectedObjIndex = 1 Then
+            Exit Sub 'DONT DO ANYTHING, the first two slots keep their elements
         End If
 
         If Me.SelectedObjIndex = -1 Then
@@ -683,6 +690,9 @@ Partial Public Class frmTemplate
 
         'copy off one down in sequence (6-> 7)
         tmpSRC = myGfxTemplate.GfxElements(myItem + 1)
+        If tmpSRC.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Or tmpSRC.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Then
+            Exit Sub 'DONT DO ANYTHING
+        End If
 
         NewArray(myItem) = tmpSRC
         NewArray(myItem + 1) = tmpDest
@@ -784,19 +794,22 @@ Partial Public Class frmTemplate
             Else
 
                 'UPDATE BACK TO SINGLE OBJECT IN ARRAY
-                Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjText = txtTextValue.Text
+                Select Case Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjType
+                    Case clsGFXElement.ObjTypes.TextObj, clsGFXElement.ObjTypes.StatCrewObj, clsGFXElement.ObjTypes.RTD1, clsGFXElement.ObjTypes.WebVariable, clsGFXElement.ObjTypes.SystemDateTime, clsGFXElement.ObjTypes.StatCrewObj2, clsGFXElement.ObjTypes.RTD2
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjText = txtTextValue.Text
 
-                Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextColor = picTextColor.BackColor.ToArgb
-                Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb
-                Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextStrokeColor = picTextStrokeColor.BackColor.ToArgb
-                Me.myGfxTemplate.GfxElements(iSeleIndex).ShowDropShadow = Me.chkDropShadow.Checked
-                Me.myGfxTemplate.GfxElements(iSeleIndex).ShowAntiAlias = True
-                Me.myGfxTemplate.GfxElements(iSeleIndex).UseWordWrap = Me.chkWordWrap.Checked
-                If Me.cbox_TextAlign.SelectedIndex > -1 And Me.cbox_TextAlign.SelectedIndex <= 2 Then
-                    'USED TO BE 0-3
-                    Me.myGfxTemplate.GfxElements(iSeleIndex).TextAlignment = Me.cbox_TextAlign.SelectedIndex
-                End If
-                Me.myGfxTemplate.GfxElements(iSeleIndex).ForceUpperCase = Me.chkForceUpper.Checked
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextColor = picTextColor.BackColor.ToArgb
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).GraphicObjTextStrokeColor = picTextStrokeColor.BackColor.ToArgb
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).ShowDropShadow = Me.chkDropShadow.Checked
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).ShowAntiAlias = True
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).UseWordWrap = Me.chkWordWrap.Checked
+                        If Me.cbox_TextAlign.SelectedIndex > -1 And Me.cbox_TextAlign.SelectedIndex <= 2 Then
+                            'USED TO BE 0-3
+                            Me.myGfxTemplate.GfxElements(iSeleIndex).TextAlignment = Me.cbox_TextAlign.SelectedIndex
+                        End If
+                        Me.myGfxTemplate.GfxElements(iSeleIndex).ForceUpperCase = Me.chkForceUpper.Checked
+                End Select
             End If
 
             ReDraw()
