@@ -222,11 +222,11 @@ Public Class clsAnalogWay
 
 #Region "Chroma Key Toggle"
     ''' <summary>
-    ''' Turns chroma keying on or off. Returns False when the address or port is unset, when the
-    ''' address is neither dotted nor a COM name, or when sending throws.
+    ''' Turns chroma keying on or off. Returns False when the address, or a network address's port,
+    ''' is unset, when the address is neither dotted nor a COM name, or when sending throws.
     ''' </summary>
     Public Function ChromaOnOff(ByVal ChromaEnabled As Boolean) As Boolean
-        If IPAddress = "" Or IPPort = Nothing Then Return False
+        If IPAddress = "" OrElse (IPPort = Nothing And Me.IPAddress.Split(".").Length > 1) Then Return False
 
         Dim rtn As Boolean = False
         If Me.IPAddress.Split(".").Length > 1 Then
