@@ -39,7 +39,7 @@ Public Class clsTVOne
         End Set
     End Property
     ''' <summary>
-    ''' Zero counts as unset. With zero here, DoWork stops before sending anything.
+    ''' Zero counts as unset for a network address. With zero there, DoWork stops before sending anything.
     ''' </summary>
     Private myIP_Port As Integer
 
@@ -236,7 +236,7 @@ Public Class clsTVOne
         If NewSizeLoc.Y < 0 Then NewSizeLoc.Y = 0
 
         'Deal with invalid IP address data
-        If Me.IPAddress = "" Or Me.IPPort = Nothing Then
+        If Me.IPAddress = "" OrElse (Me.IPPort = Nothing And Me.IPAddress.Split(".").Length > 1) Then
             e.Result = LastError.IP_Error
             Exit Sub
         End If
