@@ -30,8 +30,8 @@ Public Class clsTVOne
   Private myIP_Port As Integer
   Private WithEvents bgWorker As BackgroundWorker = New BackgroundWorker
   ''' <summary>
-  ''' This is Shared, so every instance reads and writes the same rectangle. The worker rereads it
-  ''' for each command, so a call made during a run can change the commands still to be sent.
+  ''' This is Shared, so every instance writes the same rectangle. The worker sends the copy that
+  ''' SetParams hands it, so a call made during a run does not change the commands still to be sent.
   ''' </summary>
   Private Shared NewSizeLoc As Rectangle
 #End Region
@@ -71,11 +71,12 @@ Public Class clsTVOne
   ''' </summary>
   Function SetParams(ByVal rNewSizeLoc As Rectangle) As Boolean
     NewSizeLoc = rNewSizeLoc
+    Dim SizeLocArg As Rectangle = rNewSizeLoc
     rNewSizeLoc = Nothing
     bgWorker.WorkerReportsProgress = False
     bgWorker.WorkerSupportsCancellation = False
     If bgWorker.IsBusy = False And bgWorker.CancellationPending = False Then
-      bgWorker.RunWorkerAsync()
+      bgWorker.RunWorkerAsync(SizeLocArg)
     End If
   End Function
 
@@ -86,14 +87,14 @@ Public Class clsTVOne
   Private Sub bgWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
     ' This is code that runs on a seperate thread
     ' so any calls to controls must be done with invoke
+    Dim NewSizeLoc As Rectangle = DirectCast(e.Argument, Rectangle)
 
     If NewSizeLoc.X < 0 Then NewSizeLoc.X = 0
     ' Negative positions become 0 before either path builds frames, since Hex of a negative number
     ' gives eight digits and the frame holds six.
     If NewSizeLoc.Y < 0 Then NewSizeLoc.Y = 0
-    ' IPPort must be nonzero even for a serial port, because this check runs before the address
-    ' type is known.
-    If IPAddress = "" Or IPPort = 0 Then
+    ' IPPort must be nonzero for a network address; a serial port needs none.
+    If IPAddress = "" OrElse (IPPort = 0 And IPAddress.Split(".").Length > 1) Then
       e.Result = clsTVOne.LastError.IP_Error
       Exit Sub
     End If
