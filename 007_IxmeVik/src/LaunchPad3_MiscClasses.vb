@@ -37,24 +37,32 @@ Public Class clsAnalogWay
     Private WithEvents bgWorker As New System.ComponentModel.BackgroundWorker
     ''' <summary>
     ''' This field is Shared, so all instances share one pending rectangle. The last SetParams call
-    ''' from any instance decides what the worker sends.
+    ''' from any instance decides what the worker sends; the worker copies it once before sending.
     ''' </summary>
     Private Shared NewSizeLoc As Rectangle
+    Private Shared ReadOnly sizeLocLock As New Object
+    Private sizeLocPending As Boolean
     Private Sub bgWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
+        Dim NewSizeLoc As Rectangle
+        SyncLock sizeLocLock
+            NewSizeLoc = clsAnalogWay.NewSizeLoc
+            sizeLocPending = False
+        End SyncLock
         ' An all-zero Rectangle equals Nothing, so SetParams with an empty rectangle sends no
         ' commands.
         If NewSizeLoc = Nothing Then Exit Sub
         ' Negative positions are clamped to 0 before anything is sent, on both transports.
         If NewSizeLoc.X < 0 Then NewSizeLoc.X = 0
         If NewSizeLoc.Y < 0 Then NewSizeLoc.Y = 0
-        ' A blank address or port 0 ends the update without contacting the device.
-        If IPAddress = "" Or IPPort = 0 Then Exit Sub
+        ' A blank address, or port 0 with a network address, ends the update without contacting the device.
+        If IPAddress = "" OrElse (IPPort = 0 And IPAddress.Split("."c).Length > 1) Then Exit Sub
         ' A name like COM3 has no dot, so it falls through to the serial branch.
         Dim parts() As String = IPAddress.Split("."c)
         If parts.Length > 1 Then
             SetParamsNet(NewSizeLoc)
         Else
             If IPAddress.ToUpper.Contains("COM") Then
+                SyncLock myComPort
                 With myComPort
                     ' The serial link settings are fixed at 9600 baud, 8 data bits, no parity and
                     ' one stop bit.
@@ -105,19 +113,27 @@ Public Class clsAnalogWay
                 Catch ex As Exception
                     myComPort.Close()
                 End Try
+                End SyncLock
             End If
         End If
 
     End Sub
 
+    Private Sub bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
+        ' A rectangle stored while the worker was busy is sent by a further run.
+        If sizeLocPending And Not bgWorker.IsBusy Then bgWorker.RunWorkerAsync()
+    End Sub
+
     ''' <summary>
     ''' Queues a window update on the background worker and returns at once. If the worker is still
-    ''' busy with an earlier update, no new run starts. On the serial path the running worker reads
-    ''' the shared rectangle at each command, so new values can land partway through its sequence.
-    ''' On the TCP path it works from the copy taken when it began.
+    ''' busy with an earlier update, no new run starts at once; the rectangle is sent by a further
+    ''' run when the current one ends. Each run works from the copy taken when it began.
     ''' </summary>
     Public Function SetParams(ByVal rNewSizeLoc As Rectangle) As Boolean
-        NewSizeLoc = rNewSizeLoc
+        SyncLock sizeLocLock
+            NewSizeLoc = rNewSizeLoc
+            sizeLocPending = True
+        End SyncLock
         rNewSizeLoc = Nothing
         bgWorker.WorkerReportsProgress = False
         bgWorker.WorkerSupportsCancellation = False
@@ -217,6 +233,7 @@ Public Class clsAnalogWay
             ChromaByNet(ChromaEnabled)
         Else
             If IPAddress.ToUpper.Contains("COM") Then
+                SyncLock myComPort
                 With myComPort
                     .BaudRate = 9600
                     .DataBits = 8
@@ -229,8 +246,7 @@ Public Class clsAnalogWay
                     Dim StrCmd As String = ""
                     Dim byteSerialOutputArray() As Byte
                     If ChromaEnabled = True Then
-                        ' The serial form puts the value first ("8,2KT" for on, "8,0KT" for off).
-                        ' The TCP form in ChromaByNet puts "KT" first.
+                        ' The value goes first ("8,2KT" for on, "8,0KT" for off), as in ChromaByNet.
                         StrCmd = "8,2KT"
                     Else
                         StrCmd = "8,0KT"
@@ -246,6 +262,7 @@ Public Class clsAnalogWay
                     myComPort.Close()
                     Return False
                 End Try
+                End SyncLock
             End If
         End If
 
@@ -265,9 +282,9 @@ Public Class clsAnalogWay
                     ' Encode the data string into a byte array.    
                     Dim StrCmd As String = ""
                     If ChromaEnabled = True Then
-                        StrCmd = "KT8,2"
+                        StrCmd = "8,2KT"
                     Else
-                        StrCmd = "KT8,0"
+                        StrCmd = "8,0KT"
                     End If
 
                     Dim data() As Byte = StrToByteArray(StrCmd)
