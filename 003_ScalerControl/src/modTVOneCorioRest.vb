@@ -432,7 +432,7 @@ Module modTVOneCorioRest
                 'Clear Out the Buffer First
                 Threading.Thread.Sleep(100)
                 Dim timeout As Date = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
+                While stream.DataAvailable And Now() < timeout
                     numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
                     message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
                 End While
@@ -488,7 +488,7 @@ Module modTVOneCorioRest
                 'Clear Out the Buffer First
                 Threading.Thread.Sleep(100)
                 Dim timeout As Date = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
+                While stream.DataAvailable And Now() < timeout
                     numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
                     message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
                 End While
@@ -503,7 +503,7 @@ Module modTVOneCorioRest
                 'Get Response
                 Threading.Thread.Sleep(100)
                 timeout = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
+                While stream.DataAvailable And Now() < timeout
                     numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
                     message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
                 End While
@@ -545,7 +545,7 @@ Module modTVOneCorioRest
                 'Clear Out the Buffer First
                 Threading.Thread.Sleep(100)
                 Dim timeout As Date = Now().AddSeconds(2)
-                While stream.DataAvailable Or Now() > timeout
+                While stream.DataAvailable And Now() < timeout
                     numBytesRead = stream.Read(readBytes, 0, readBytes.Length)
                     message = System.Text.Encoding.ASCII.GetString(readBytes, 0, numBytesRead)
                 End While
