@@ -356,15 +356,18 @@ Private WithEvents client As System.Net.Sockets.TcpClient
 ''' </summary>
 Private Function CLI_OpenClient() As Boolean
     Try
-
+        If client Is Nothing Then
+            client = New Net.Sockets.TcpClient()
+            client.Connect(ArgValues.IP, TV1_IPPORT)
+        ElseIf client.Connected = False Then
+            client.Connect(ArgValues.IP, TV1_IPPORT)
+        End If
     Catch ex As Exception
-
+        Console.WriteLine(ex.Message)
+        LOG(ex.Message)
+        Return False
     End Try
-    If client Is Nothing Then
-        client = New Net.Sockets.TcpClient(ArgValues.IP, TV1_IPPORT)
-    ElseIf client.Connected = False Then
-        client.Connect(ArgValues.IP, TV1_IPPORT)
-    End If
+    Return True
 End Function
 Private Function CLI_CloseClient() As Boolean
     If client IsNot Nothing Then
@@ -388,7 +391,7 @@ Private Function CLI_LogIn() As Boolean
             Thread.Sleep(100)
             Dim myTME As DateTime = Now.AddSeconds(2)
             Dim numberOfBytesRead As Integer
-            While (stream.DataAvailable() Or Now > myTME)
+            While (stream.DataAvailable() And Now < myTME)
 
                 numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
                 ' Turn the bytes received into a message
@@ -404,16 +407,20 @@ Private Function CLI_LogIn() As Boolean
             stream.Write(Bytes, 0, Bytes.Length)
             Thread.Sleep(100)
             myTME = Now.AddSeconds(2)
-            Do While (stream.DataAvailable() Or Now > myTME)
-                ' Read the data stream from the device
+            Do While (Now < myTME And Not myCompleteMessage.Contains("!"))
+                If stream.DataAvailable() Then
+                    ' Read the data stream from the device
 
-                numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
-                ' Turn the bytes received into a message
-                myCompleteMessage = Encoding.ASCII.GetString(myReadBuffer, 0, numberOfBytesRead)
-                Debug.Print("CLI: " & myCompleteMessage)
+                    numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
+                    ' Turn the bytes received into a message
+                    myCompleteMessage = myCompleteMessage & Encoding.ASCII.GetString(myReadBuffer, 0, numberOfBytesRead)
+                    Debug.Print("CLI: " & myCompleteMessage)
+                Else
+                    Thread.Sleep(10)
+                End If
             Loop
 
-            ' Each read overwrites myCompleteMessage, so the "!" has to be in the last chunk read.
+            ' The reply is read until its "!" comes or the two seconds are past.
             If myCompleteMessage.Contains("!") Then
                 Return True
             Else
@@ -440,7 +447,7 @@ Private Function CLI_LogOut() As Boolean
             Thread.Sleep(100)
             Dim myTME As DateTime = Now.AddSeconds(2)
             Dim numberOfBytesRead As Integer
-            While (stream.DataAvailable() Or Now > myTME)
+            While (stream.DataAvailable() And Now < myTME)
 
                 numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
                 ' Turn the bytes received into a message
@@ -455,7 +462,7 @@ Private Function CLI_LogOut() As Boolean
             stream.Write(Bytes, 0, Bytes.Length)
             Thread.Sleep(100)
             myTME = Now.AddSeconds(2)
-            Do While (stream.DataAvailable() Or Now > myTME)
+            Do While (stream.DataAvailable() And Now < myTME)
                 ' Read the data stream from the device
 
                 numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
@@ -490,7 +497,7 @@ Private Function CLI_GET_WindowStatus(ByRef CLI_Rsp As String) As Boolean
             Thread.Sleep(100)
             Dim myTME As DateTime = Now.AddSeconds(2)
             Dim numberOfBytesRead As Integer
-            While (stream.DataAvailable() Or Now > myTME)
+            While (stream.DataAvailable() And Now < myTME)
 
                 numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
                 ' Turn the bytes received into a message
@@ -501,18 +508,18 @@ Private Function CLI_GET_WindowStatus(ByRef CLI_Rsp As String) As Boolean
 
             myCompleteMessage = ""
             numberOfBytesRead = 0
-            ' Sending the bare window name returns its property lines. Only the final read chunk
-            ' is returned, so the four Can* lines must be in it.
+            ' Sending the bare window name returns its property lines. Every chunk read is kept,
+            ' so the four Can* lines may come in several.
             Dim Bytes() As Byte = Encoding.ASCII.GetBytes(ArgValues.WindowName & Chr(13))
             stream.Write(Bytes, 0, Bytes.Length)
             Thread.Sleep(100)
             myTME = Now.AddSeconds(2)
-            Do While (stream.DataAvailable() Or Now > myTME)
+            Do While (stream.DataAvailable() And Now < myTME)
                 ' Read the data stream from the device
 
                 numberOfBytesRead = stream.Read(myReadBuffer, 0, myReadBuffer.Length)
                 ' Turn the bytes received into a message
-                myCompleteMessage = Encoding.ASCII.GetString(myReadBuffer, 0, numberOfBytesRead)
+                myCompleteMessage = myCompleteMessage & Encoding.ASCII.GetString(myReadBuffer, 0, numberOfBytesRead)
                 Debug.Print("CLI: " & myCompleteMessage)
             Loop
 
@@ -711,7 +718,7 @@ Private Function PUT_WindowUpdate2(ByRef JSON_CMDs As List(Of String)) As Boolea
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
 
         Dim sendBytes As Byte()
-        sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+        sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
         Dim request As System.Net.HttpWebRequest = DirectCast(WebRequest.Create(sURL), HttpWebRequest)
         request.Headers.Add("Authorization", "Basic " & GetEncodeHeader())
@@ -724,7 +731,7 @@ Private Function PUT_WindowUpdate2(ByRef JSON_CMDs As List(Of String)) As Boolea
         Try
             Dim SendStream As IO.Stream = request.GetRequestStream
             Console.WriteLine("Send: " & JSON_CMDs(0))
-            sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0).Length)
+            sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
             SendStream.Write(sendBytes, 0, sendBytes.Length)
             SendStream.Flush()
             Dim ssName As String = ""
@@ -773,6 +780,11 @@ Private Function PUT_WindowUpdate(ByRef JSON_Rsp As String) As Boolean
             SendStream.Close()
             SendStream.Dispose()
             Debug.Print("StreamWritten&Closed: " & sw.ElapsedMilliseconds)
+            Dim HTTPResponse As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+            If HTTPResponse.StatusCode = HttpStatusCode.OK Then
+                PUT_Success = True
+            End If
+            HTTPResponse.Close()
             request = Nothing
             Return PUT_Success
         Catch ex As Exception
