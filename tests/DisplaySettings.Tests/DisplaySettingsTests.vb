@@ -79,6 +79,32 @@ Public Class DisplaySettingsTests
     End Sub
 
     <Fact>
+    Public Sub ReportsTheRefusalInItsResult()
+        Using Settings As New Display_Settings.Display_Settings()
+            Settings.Displays(If(Settings.PrimaryDisplayID = 0, 1, 0)).Size = New Size(1234, 567)
+
+            Assert.Equal(WinAPI.DisplaySetting_Results.DISP_CHANGE_BADMODE, Settings.UpdateSettings())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AppliesTheDisplaysPassed()
+        Using Settings As New Display_Settings.Display_Settings()
+            ' The monitor that displays.runsettings names, never the primary nor the first display.
+            Dim Index As Integer = Settings.Displays.Length - 1
+            Dim Disp As Display = Settings.Displays(Index)
+            Dim NewMode As Mode = Disp.Modes.First(Function(M) M.Size <> Disp.Size)
+            Disp.Size = NewMode.Size
+            Disp.BitsPerPixel = NewMode.BitsPerPixel
+            Disp.Frequency = NewMode.Frequency
+
+            Settings.UpdateSettings(New Display() {Disp})
+
+            Assert.Equal(NewMode.Size, Settings.Displays(Index).Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheDepthBoxFollowsTheDisplayChosen()
         Using Settings As New Display_Settings.Display_Settings(), Selection As New ComboBox(), Bpp As New ComboBox()
             ' The Xvfb screen at its own size lists 24 bit, which the second monitor lacks.
