@@ -66,6 +66,12 @@ Public Class ScalerControlTests
     End Sub
 
     <Fact>
+    Public Sub EndsWhenTheScalerIsOffline()
+        Dim sOut As String = RunScalerControl("{'IP':'127.0.0.1','WindowName':'Window1','sUsername':'admin','sPassword':'adminpw','sX':'100','sY':'0','sWidth':'320','sHeight':'180'}")
+        Assert.Contains("END", sOut)
+    End Sub
+
+    <Fact>
     Public Sub PrintsItsUsageForAnArgumentWithoutJson()
         Dim sOut As String = RunScalerControl("Window1")
         Assert.Contains("Missing or improperly formatted arguments", sOut)
