@@ -715,6 +715,10 @@ Public Class clsGfxRules
                             Else
                                 If frmUI.UcStatCrew2.StatCrew_Data_Field_Values.Count > _ParamB_Idx Then
                                     'EXTRACT VALUES
+                                    If frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx) Is Nothing Then
+                                        retBool = False
+                                        Exit Select
+                                    End If
                                     sParamBValue = frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
                                     retBool = True
                                 Else
