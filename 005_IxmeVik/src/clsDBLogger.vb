@@ -339,7 +339,6 @@ Public Class clsDBLogger
             Exit Sub
         End If
 
-        TableName = CleanseData(TableName)
         ChannelName = CleanseData(ChannelName)
         ClipName = CleanseData(ClipName)
 
