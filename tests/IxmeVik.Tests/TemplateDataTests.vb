@@ -31,6 +31,34 @@ Public Class TemplateDataTests
     End Function
 
     <Fact>
+    Public Sub EmptyText_DrawnInTheEditor_KeepsItsEmptyText()
+        Dim el As New clsGFXElement With {.GraphicObjType = clsGFXElement.ObjTypes.TextObj, .GraphicObjText = "",
+                                          .GraphicObjRectangle = New Rectangle(0, 0, 200, 50)}
+        Using bmp As New Bitmap(200, 50), g As Graphics = Graphics.FromImage(bmp)
+            el.GraphicObj_GoDraw(g, False, 0, 0, 1D, False, False)
+        End Using
+        Assert.Equal("", el.GraphicObjText) ' "[ ]" is only drawn, not kept for the save
+    End Sub
+
+    <Fact>
+    Public Sub Rule_WithAnEmptyStatsFieldAsParamB_GivesItsErrorResult()
+        Dim ui As frmUI = TemplateTests.UpWithOneChannel()
+        Dim sc As ucStatCrew = Member(ui, "UcStatCrew1")
+        Dim old As ArrayList = sc.StatCrew_Data_Field_Values
+        sc.StatCrew_Data_Field_Values = New ArrayList From {Nothing} ' a field with no default, before the file is read
+        Try
+            Dim rule As New clsGfxRules With {.ParamA_SRC = clsGfxRules.ParamATypes.DateTime, .ParamA_Index = 4, .ParamB_SRC = clsGfxRules.ParamBTypes.XML,
+                                              .ParamB_Index = 0, .Param_Operator = "EQUALTO", .ThenResult = clsGfxRules.ResultActions.SHOW,
+                                              .ElseResult = clsGfxRules.ResultActions.SHOW, .ErrorResult = clsGfxRules.ResultActions.HIDE}
+            Dim ra As clsGfxRules.ResultActions
+            rule.GetRuleResult(ra)
+            Assert.Equal(clsGfxRules.ResultActions.HIDE, ra)
+        Finally
+            sc.StatCrew_Data_Field_Values = old
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ManualOverride_FromTheDataSourcePanel_ReplacesTheLiveFieldInTheBoundText()
         TemplateTests.UpWithOneChannel()
         Dim src As ucExternalData = TemplateTests.DataSource1()
