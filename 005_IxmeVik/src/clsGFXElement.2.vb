@@ -969,18 +969,19 @@ Imports System.IO
                 ' Returning here also skips the alignment markers and resize handles, so a hidden
                 ' element shows none in the editor.
                 If RA = ResultActions.HIDE Then Return True ' Done
-                ' myText here is the field itself, passed ByRef, so the looked-up value, any
-                ' upper-casing and the "[ ]" placeholder below are all written back into
+                ' myText here is the field itself, passed ByRef, so the looked-up value and any
+                ' upper-casing are written back into
                 ' GraphicObjText. A TextObj matches no lookup branch and keeps the text it already
                 ' holds.
                 myGFXObjTyp_ReturnTextValue(myGFXObjTyp, myText)
                 If myText Is Nothing = True Then myText = ""
+                Dim sDrawText As String = myText
                 If uc_playerCntrl_Calling = False Then
                     ' Only the editor shows "[ ]" for blank text, so an empty element can still be
                     ' seen and picked there.
-                    If myText.Trim = "" Then myText = "[ ]"
+                    If sDrawText.Trim = "" Then sDrawText = "[ ]"
                 End If
-                GraphicObj_GoDraw_Text(refGFX, myText)
+                GraphicObj_GoDraw_Text(refGFX, sDrawText)
             Case ObjTypes.ImageObj
                 If RA = ResultActions.HIDE Then Return True ' Done
                 myGFXObjTyp_Image_ReturnPath()
@@ -1695,7 +1696,7 @@ Imports System.IO
         If raTMP = ResultActions.HIDE Then Exit Sub
         ' Frames are drawn only under the SHOW_FRAME_NUMBER operator; any other operator draws
         ' nothing.
-        If _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
+        If _myRule.Param_Operator IsNot Nothing AndAlso _myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
             If Not Me.myGifAnimator Is Nothing AndAlso _
                  Not Me.myGifAnimator.bPNGFramesVertFilmStrip Is Nothing AndAlso _
                  Me.myGifAnimator.NumberOfFrames > 0 Then
