@@ -1876,7 +1876,7 @@ Imports System.IO
         If raTMP = clsGfxRules.ResultActions.HIDE Then Exit Sub
         ' Only the operator SHOW_FRAME_NUMBER, matched case-insensitively and without trimming,
         ' draws anything.
-        If Me._myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
+        If Me._myRule.Param_Operator IsNot Nothing AndAlso Me._myRule.Param_Operator.ToUpper = "SHOW_FRAME_NUMBER" Then
             If myGifAnimator IsNot Nothing Then
                 If myGifAnimator.bPNGFramesVertFilmStrip IsNot Nothing Then
                     If myGifAnimator.NumberOfFrames > 0 Then
