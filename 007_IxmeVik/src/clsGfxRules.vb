@@ -607,7 +607,7 @@ Imports System.IO
                 Case ParamBTypes.XML
                     If frmUI.UcStatCrew1 IsNot Nothing Then
                         If frmUI.UcStatCrew1.StatCrew_Data_Field_Values IsNot Nothing Then
-                            If frmUI.UcStatCrew1.StatCrew_Data_Field_Values.Count > _ParamB_Idx Then
+                            If frmUI.UcStatCrew1.StatCrew_Data_Field_Values.Count > _ParamB_Idx AndAlso frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx) IsNot Nothing Then
                                 sParamBValue = frmUI.UcStatCrew1.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
                                 Return True
                             End If
@@ -621,7 +621,7 @@ Imports System.IO
                 Case ParamBTypes.XML2
                     If frmUI.UcStatCrew2 IsNot Nothing Then
                         If frmUI.UcStatCrew2.StatCrew_Data_Field_Values IsNot Nothing Then
-                            If frmUI.UcStatCrew2.StatCrew_Data_Field_Values.Count > _ParamB_Idx Then
+                            If frmUI.UcStatCrew2.StatCrew_Data_Field_Values.Count > _ParamB_Idx AndAlso frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx) IsNot Nothing Then
                                 sParamBValue = frmUI.UcStatCrew2.StatCrew_Data_Field_Values(_ParamB_Idx).ToString
                                 Return True
                             End If
