@@ -935,13 +935,13 @@ Partial Public Class clsGFXElement
                 '==================================================================================================
                 myGFXObjTyp_ReturnTextValue(myGFXObjTyp, myText)
                 If myText Is Nothing = True Then myText = ""
+                Dim sDrawText As String = myText
                 If uc_playerCntrl_Calling = False Then
                     ' The editor shows "[ ]" for blank text so the element still has something to
-                    ' draw. Because myText is the field behind GraphicObjText, a blank TextObj
-                    ' keeps "[ ]" as its text after an editor draw.
-                    If myText.Trim = "" Then myText = "[ ]"
+                    ' draw. Only the drawn text gets it, so a blank TextObj keeps its blank text.
+                    If sDrawText.Trim = "" Then sDrawText = "[ ]"
                 End If
-                GraphicObj_GoDraw_Text(refGFX, myText)
+                GraphicObj_GoDraw_Text(refGFX, sDrawText)
                 '==================================================================================================
             Case ObjTypes.ImageObj
                 '==================================================================================================
