@@ -186,6 +186,7 @@ Public Class clsDBLogger
             Catch ex As Exception
                 Dim msg = ex.Message
                 issue = True
+                MySQL_Conn.Close()
             End Try
 
             If issue Then Return TableNames
@@ -235,7 +236,7 @@ Public Class clsDBLogger
 
         Dim SQL_Stmt As String = ""
         If CREATE Then SQL_Stmt = "CREATE TABLE `launchpad`.`" & safeTableName & "` (`ID` INTEGER UNSIGNED NOT NULL AUTO_INCREMENT,`Date` VARCHAR(45) NOT NULL,`Channel` VARCHAR(45) NOT NULL,`ClipName` VARCHAR(45) NOT NULL,`RunTime` DECIMAL(10,1) UNSIGNED NOT NULL,  PRIMARY KEY (`ID`))"
-        If DROP Then SQL_Stmt = "DROP TABLE IF EXISTS `" & safeTableName & "`"
+        If DROP Then SQL_Stmt = "DROP TABLE IF EXISTS `launchpad`.`" & safeTableName & "`"
 
 
         If SQL_Stmt = "" Then Return
@@ -257,6 +258,7 @@ Public Class clsDBLogger
             recCNT = SQLC.ExecuteNonQuery()
         Catch ex As Exception
             Dim msg = ex.Message
+            LOG.AddMSG("clsDBLogger->TableMGMNT " & msg, True)
             issue = True
         End Try
 
@@ -281,7 +283,7 @@ Public Class clsDBLogger
 
         If TableName = "" Or ChannelName = "" Or ClipName = "" Or RunTime = 0 Then Exit Sub
 
-        TableName = CleanseData(TableName)
+        TableName = TableName.Replace("`", "``")
         ChannelName = CleanseData(ChannelName)
         ClipName = CleanseData(ClipName)
 
@@ -323,6 +325,7 @@ Public Class clsDBLogger
             Catch ex As Exception
                 If Not ex Is Nothing Then
                     Dim msg = ex.Message
+                    LOG.AddMSG("clsDBLogger->AddRecord " & msg, True)
                 End If
             End Try
 
@@ -346,6 +349,7 @@ Public Class clsDBLogger
             removeChars += ChrW(i)
         Next
         For i As Integer = 91 To 96
+            If i = 92 Or i = 93 Then removeChars += "\"
             removeChars += ChrW(i)
         Next
         For i As Integer = 123 To 127
