@@ -79,7 +79,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ' The bytes are decoded back as ASCII, so every UTF-8 byte above 127 becomes "?". A
         ' non-ASCII character in a path or name therefore turns into two or more "?" characters in
         ' the returned string.
-        Return System.Text.Encoding.ASCII.GetString(tmpARR)
+        Return System.Text.Encoding.UTF8.GetString(tmpARR)
 
     End Function
 
@@ -182,7 +182,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             Return ""
         End If
@@ -220,7 +220,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             Return ""
         End If
@@ -272,7 +272,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             ' Returns Nothing, not "", for an empty path, unlike the other play builders.
             Return Nothing
@@ -317,7 +317,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             Return ""
         End If
@@ -348,7 +348,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             cur_bound_index = tmpARR.GetUpperBound(0)
             Array.Resize(tmpARR, cur_bound_index + 1 + 1)
             tmpARR(cur_bound_index + 1) = 93
-            Return System.Text.Encoding.ASCII.GetString(tmpARR)
+            Return System.Text.Encoding.UTF8.GetString(tmpARR)
         Else
             Return ""
         End If
@@ -376,7 +376,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         cur_bound_index = tmpARR.GetUpperBound(0)
         Array.Resize(tmpARR, cur_bound_index + 1 + 1)
         tmpARR(cur_bound_index + 1) = 93
-        Return System.Text.Encoding.ASCII.GetString(tmpARR)
+        Return System.Text.Encoding.UTF8.GetString(tmpARR)
 
     End Function
 
@@ -407,7 +407,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         cur_bound_index = tmpARR.GetUpperBound(0)
         Array.Resize(tmpARR, cur_bound_index + 1 + 1)
         tmpARR(cur_bound_index + 1) = 93
-        Return System.Text.Encoding.ASCII.GetString(tmpARR)
+        Return System.Text.Encoding.UTF8.GetString(tmpARR)
 
     End Function
 
@@ -439,7 +439,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         cur_bound_index = tmpARR.GetUpperBound(0)
         Array.Resize(tmpARR, cur_bound_index + 1 + 1)
         tmpARR(cur_bound_index + 1) = 93
-        Return System.Text.Encoding.ASCII.GetString(tmpARR)
+        Return System.Text.Encoding.UTF8.GetString(tmpARR)
     End Function
 
     ''' <summary>

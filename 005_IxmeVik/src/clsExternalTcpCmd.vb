@@ -68,9 +68,7 @@ Public Class clsExternalControlProtocolCommandBuilder
 
         Dim myByte() As Byte = {91, 57}
         Dim ubCMD As Integer = myByte.GetUpperBound(0)
-        ' The UTF-8 bytes are read back with ASCII.GetString, which turns every byte above 127
-        ' into '?'. A path holding "é" (two UTF-8 bytes) goes out as "??", so non-ASCII text
-        ' in any field does not reach the server unchanged.
+        ' The UTF-8 bytes are read back as UTF-8, so a name holding "é" comes back unchanged.
         Dim spSetVBL As Byte() = System.Text.Encoding.UTF8.GetBytes(sbCMD.ToString)
         ' ubCMD is the upper bound, which is 1 for the two-byte prefix. The new upper bound of
         ' 1 + n leaves room for n payload bytes starting at index 2, and the closing ']' takes
@@ -81,7 +79,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ubCMD = myByte.GetUpperBound(0)
         ReDim Preserve myByte(ubCMD + 1)
         myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-        Return System.Text.Encoding.ASCII.GetString(myByte)
+        Return System.Text.Encoding.UTF8.GetString(myByte)
     End Function
 
     Public Function BuildPlayClipCMD(clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
@@ -156,7 +154,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             sCMD = ""
         End If
@@ -180,7 +178,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             sCMD = ""
         End If
@@ -206,7 +204,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         End If
         Return sCMD
     End Function
@@ -242,7 +240,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             ' This also returns Nothing, where most other builders return "".
             sCMD = Nothing
@@ -273,7 +271,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             sCMD = ""
         End If
@@ -296,7 +294,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-            sCMD = System.Text.Encoding.ASCII.GetString(myByte)
+            sCMD = System.Text.Encoding.UTF8.GetString(myByte)
         Else
             sCMD = ""
         End If
@@ -323,7 +321,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ubCMD = myByte.GetUpperBound(0)
         ReDim Preserve myByte(ubCMD + 1)
         myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-        Return System.Text.Encoding.ASCII.GetString(myByte)
+        Return System.Text.Encoding.UTF8.GetString(myByte)
     End Function
 
     Public Function BuildStopVideoCMD(clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
@@ -344,7 +342,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ubCMD = myByte.GetUpperBound(0)
         ReDim Preserve myByte(ubCMD + 1)
         myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-        Return System.Text.Encoding.ASCII.GetString(myByte)
+        Return System.Text.Encoding.UTF8.GetString(myByte)
     End Function
 
     Public Function BuildStopBugCMD(clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
@@ -366,7 +364,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ubCMD = myByte.GetUpperBound(0)
         ReDim Preserve myByte(ubCMD + 1)
         myByte(ubCMD + 1) = 93  ' ASCII CODE ]
-        Return System.Text.Encoding.ASCII.GetString(myByte)
+        Return System.Text.Encoding.UTF8.GetString(myByte)
     End Function
 
     Public Function BuildStopAudioCommand() As String
