@@ -380,20 +380,19 @@ Public Class clsExternalControlProtocolCommandBuilder
         ' And evaluates both sides. IsNumeric("") is already False, so an empty or Nothing
         ' variable yields "" rather than a command.
         If clsClip.TargetVariable <> "" And IsNumeric(clsClip.TargetVariable) Then
-            ' Asc reads only the first character, so "12" and "1" send the same byte and the
-            ' rest of the number is dropped. IsNumeric also accepts strings such as " 5" or
-            ' "-1", whose first byte is then a space or a minus sign.
-            Dim bVBL As Byte = CByte(Asc(clsClip.TargetVariable.ToString))
+            ' The number is sent as its digit characters, so "12" gives two bytes. IsNumeric
+            ' also accepts strings such as " 5" or "-1", which are sent as they are.
+            Dim bVBL As Byte() = System.Text.Encoding.ASCII.GetBytes(clsClip.TargetVariable.ToString)
             Dim spVBLname As Byte() = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableDescription.Trim)
             Dim spVBLvalue As Byte() = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableValue.Trim)
             Dim myByte() As Byte = {91, 80}
             Dim ubCMD As Integer = myByte.GetUpperBound(0)
-            ReDim Preserve myByte(ubCMD + 1)
-            myByte(ubCMD + 1) = bVBL
+            ReDim Preserve myByte(ubCMD + bVBL.Length)
+            bVBL.CopyTo(myByte, ubCMD + 1)
             ubCMD = myByte.GetUpperBound(0)
             ReDim Preserve myByte(ubCMD + 1)
             ' 42 is the same '*' separator the other builders append as text. The fields have
-            ' no names, so this order is the format: variable byte, value, description, each
+            ' no names, so this order is the format: variable number, value, description, each
             ' followed by '*', then ']'.
             myByte(ubCMD + 1) = 42
             ubCMD = myByte.GetUpperBound(0)
@@ -420,8 +419,8 @@ Public Class clsExternalControlProtocolCommandBuilder
     Public Function BuildSetBrightnessCMD(clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
         Dim sCMD As String
         If clsClip.TargetVariable <> "" And IsNumeric(clsClip.TargetVariable) Then
-            ' This has the same layout as BuildSetVBLCMD and differs only in the second prefix
-            ' byte.
+            ' This has the layout of BuildSetVBLCMD for a one-digit number and differs only in
+            ' the second prefix byte.
             Dim bVBL As Byte = CByte(Asc(clsClip.TargetVariable.ToString))
             Dim spVBLname As Byte() = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableDescription.Trim)
             Dim spVBLvalue As Byte() = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableValue.Trim)
