@@ -96,8 +96,9 @@ Public Class clsWebVBLs
             If Not (KeyVBL Is Nothing) Then
                 Try
                     KeyVBL.SetValue("VBLType", clsVBL.myType.ToString)
-                    KeyVBL.SetValue("VBLValue", clsVBL.myValue.ToString)
+                    KeyVBL.SetValue("VBLValue", If(clsVBL.myValue, ""))
                     KeyVBL.SetValue("MaxChars", clsVBL.myMaxChr.ToString)
+                    KeyVBL.SetValue("Justify", CInt(clsVBL.myJustify).ToString)
                     If clsVBL.myDesc = "" Then
                         clsVBL.myDesc = "Variable" & VBLNumber
                     End If
@@ -173,6 +174,8 @@ Public Class clsWebVBLs
                                     RetVal = RetVal.PadRight(clsVBL.MaxChar, " "c)
                                 Case Justification.Right
                                     RetVal = RetVal.PadLeft(clsVBL.MaxChar, " "c)
+                                Case Justification.Center
+                                    RetVal = RetVal.PadLeft(RetVal.Length + (clsVBL.MaxChar - RetVal.Length) \ 2).PadRight(clsVBL.MaxChar)
                             End Select
 
                     End Select

@@ -10,7 +10,7 @@ Public Class clsWebVBLs
     End Enum
 
     ''' <summary>
-    ''' Center has no branch in Justify, so a centred value is only truncated, never padded.
+    ''' Center pads both sides in Justify, the odd space going to the right.
     ''' </summary>
     Public Enum Justification
         NotSet = 0
@@ -112,10 +112,11 @@ Public Class clsWebVBLs
             If Not VBLReg Is Nothing Then
                 Try
                     ' The type is stored as its enum name, such as "TextMSG". A Nothing value
-                    ' throws on the next line; the empty Catch then leaves only VBLType written.
+                    ' is stored as an empty string.
                     VBLReg.SetValue("VBLType", clsVBL.myType.ToString)
-                    VBLReg.SetValue("VBLValue", clsVBL.myValue.ToString)
+                    VBLReg.SetValue("VBLValue", If(clsVBL.myValue, ""))
                     VBLReg.SetValue("MaxChars", clsVBL.myMaxChr.ToString)
+                    VBLReg.SetValue("Justify", CInt(clsVBL.myJustify).ToString)
                     ' An empty description is stored as "Variable" plus the number, such as
                     ' "Variable3". This also changes the caller's object.
                     If clsVBL.myDesc = "" Then
@@ -211,6 +212,8 @@ Public Class clsWebVBLs
                                     sJustified = sJustified.PadRight(clsVBL.MaxChar, " "c)
                                 Case Justification.Right
                                     sJustified = sJustified.PadLeft(clsVBL.MaxChar, " "c)
+                                Case Justification.Center
+                                    sJustified = sJustified.PadLeft(sJustified.Length + (clsVBL.MaxChar - sJustified.Length) \ 2).PadRight(clsVBL.MaxChar)
                             End Select
                     End Select
                 End If
