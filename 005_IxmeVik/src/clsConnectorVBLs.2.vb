@@ -92,7 +92,7 @@ Public Class clsConnectorVBLs
                 regConnVBL = regMotionRoc.CreateSubKey("Connector")
                 regVBLNameRoot = regConnVBL.CreateSubKey("Variable" & VBLNumber.ToString())
                 regVBLNameRoot.SetValue("VBLType", clsVBL.myType.ToString())
-                regVBLNameRoot.SetValue("VBLValue", clsVBL.myValue.ToString())
+                regVBLNameRoot.SetValue("VBLValue", If(clsVBL.myValue, ""))
                 regVBLNameRoot.SetValue("MaxChars", clsVBL.myMaxChr.ToString())
                 regVBLNameRoot.SetValue("Justify", CInt(clsVBL.myJustify).ToString())
                 ' In VB a Nothing description also compares equal to "", so both become e.g.

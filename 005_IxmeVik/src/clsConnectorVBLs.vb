@@ -86,7 +86,7 @@ Public Class clsConnectorVBLs
                 key4 = key3.CreateSubKey("Variable" & VBLNumber.ToString)
 
                 key4.SetValue("VBLType", clsVBL.myType.ToString)
-                key4.SetValue("VBLValue", clsVBL.myValue.ToString)
+                key4.SetValue("VBLValue", If(clsVBL.myValue, ""))
                 key4.SetValue("MaxChars", clsVBL.myMaxChr.ToString)
                 key4.SetValue("Justify", CInt(clsVBL.myJustify))
                 ' An empty description becomes "Variable" plus the number, both in the registry

@@ -71,18 +71,19 @@ Public Class clsConnectorVBLs
             Dim regConnector As RegistryKey = regCompany.CreateSubKey("Connector")
             Dim regVariable As RegistryKey = regConnector.CreateSubKey("Variable" & VBLNumber.ToString())
             regVariable.SetValue("VBLType", clsVBL.myType.ToString())
-            regVariable.SetValue("VBLValue", clsVBL.myValue.ToString())
+            regVariable.SetValue("VBLValue", If(clsVBL.myValue, ""))
             regVariable.SetValue("MaxChars", clsVBL.myMaxChr.ToString())
+            regVariable.SetValue("Justify", CInt(clsVBL.myJustify).ToString())
             ' An empty description is replaced with "VariableN" on the passed object as well as in
             ' the registry.
             If clsVBL.myDesc = "" Then
                 clsVBL.myDesc = "Variable" & VBLNumber
             End If
             regVariable.SetValue("VBLDesc", clsVBL.myDesc.ToString())
-            regSoftware = Nothing
-            regCompany = Nothing
-            regConnector = Nothing
-            regVariable = Nothing
+            regVariable.Close()
+            regConnector.Close()
+            regCompany.Close()
+            regSoftware.Close()
         End Sub
 
         ''' <summary>
@@ -109,6 +110,7 @@ Public Class clsConnectorVBLs
                 ' NotSet.
                 newVBL.myMaxChr = CInt(regKey.GetValue("MaxChars"))
                 newVBL.myJustify = CType(CInt(regKey.GetValue("Justify")), Justification)
+                regKey.Close()
             End If
             newVBL.VBLValue = Justify(newVBL)
             Return newVBL
@@ -121,7 +123,7 @@ Public Class clsConnectorVBLs
         ''' </summary>
         Private Function Justify(ByVal clsVBL As clsConnectorVBLs.classVBL) As String
             Dim strValue As String = clsVBL.myValue
-            If clsVBL.myMaxChr > 0 Then
+            If clsVBL.myMaxChr > 0 AndAlso strValue IsNot Nothing Then
                 If strValue.Length > clsVBL.myMaxChr Then
                     strValue = strValue.Remove(clsVBL.myMaxChr, strValue.Length - clsVBL.MaxChar)
                 Else
