@@ -129,11 +129,10 @@ Public Class clsMediaButton
     ''' <param name="Path"></param>
     ''' <remarks></remarks>
     Public Sub AddPlayListItem(ByVal Path As String)
-        ' Grows the array by one on each call. When it is empty, ReDim (0) makes one slot.
-        ' Otherwise ReDim Preserve to the old Length raises the upper bound by one, so 3 items
-        ' become 4 and Path lands at index 3. The array must already be assigned, even if empty,
-        ' because Length is read before any ReDim.
-        If Me.myPlayItems.Length = 0 Then
+        ' Grows the array by one on each call. When it is unassigned or empty, ReDim (0) makes
+        ' one slot. Otherwise ReDim Preserve to the old Length raises the upper bound by one, so
+        ' 3 items become 4 and Path lands at index 3.
+        If Me.myPlayItems Is Nothing OrElse Me.myPlayItems.Length = 0 Then
             ReDim Me.myPlayItems(0)
             Me.myPlayItems(0) = Path
         Else
