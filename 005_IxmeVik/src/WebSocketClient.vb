@@ -23,8 +23,8 @@ Public Class WebSocketClient
 
     Public Sub New()
         tmrConnectionCheck = New Timers.Timer()
-        ' The interval is 10000 ms, which is 10 seconds. The timer stays off until OnOpen enables
-        ' it.
+        ' The interval is 10000 ms, which is 10 seconds. The timer stays off until OnOpen, or a
+        ' refused connect, enables it.
         tmrConnectionCheck.Interval = 10000
         tmrConnectionCheck.Enabled = False
     End Sub
@@ -88,6 +88,12 @@ Public Class WebSocketClient
 
         If ErrorOccured Then
             RaiseEvent StatusMessage(ErrMsg, True)
+            Exit Sub
+        End If
+        ' A refused connect does not throw; the connection check then retries it.
+        If socket.ReadyState <> WebSocketState.Open Then
+            RaiseEvent StatusMessage("WebSocket connection failed", True)
+            tmrConnectionCheck.Enabled = True
             Exit Sub
         End If
         RaiseEvent StatusMessage("Connected to WebSocket", False)
