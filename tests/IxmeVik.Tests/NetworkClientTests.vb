@@ -129,4 +129,33 @@ Public Class NetworkClientTests
         Assert.False(bConnected)
         Assert.NotEmpty(errors)
     End Sub
+
+    <Fact>
+    Public Sub RobustWebSocketClientClosedBeforeItEverConnectedClosesQuietly()
+        Dim ws As New RobustWebSocketClient(New Uri("ws://127.0.0.1:" & FreePort().ToString & "/data"), Nothing, 5000)
+        Dim tClose As Task = ws.CloseAsync()
+        Pump(tClose)
+        Assert.True(tClose.IsCompleted)
+        Assert.Null(tClose.Exception)
+    End Sub
+
+    <Fact>
+    Public Sub RobustWebSocketClientStartedBeforeItsServerConnectsOnceTheServerIsUp()
+        Dim iPort As Integer = FreePort()
+        Dim connected As New ManualResetEventSlim
+        Dim ws As New RobustWebSocketClient(New Uri("ws://127.0.0.1:" & iPort.ToString & "/data"), Nothing, 5000)
+        AddHandler ws.Connected, Sub(s, e) connected.Set()
+        Pump(ws.ConnectAsync())
+        Assert.False(connected.IsSet)
+        Dim server As New WebSocketSharp.Server.WebSocketServer("ws://127.0.0.1:" & iPort.ToString)
+        server.AddWebSocketService(Of EchoBehavior)("/data")
+        server.Start()
+        Try
+            ' The connection check runs every 10 s.
+            Assert.True(connected.Wait(25000))
+        Finally
+            Pump(ws.CloseAsync())
+            server.Stop()
+        End Try
+    End Sub
 End Class
