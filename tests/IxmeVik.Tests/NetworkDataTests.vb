@@ -315,6 +315,28 @@ Public Class NetworkDataTests
     End Sub
 
     <Fact>
+    Public Sub LiveDataUdpListener_StoppedRightAfterADatagram_ReportsNoError()
+        Dim udpListener As New clsUDPListener With {.UDPListeningPort = 19421}
+        Dim got As New ManualResetEventSlim, stopped As New ManualResetEventSlim
+        Dim errors As New List(Of String)
+        AddHandler udpListener.DataReceived, Sub(d, ep) got.Set()
+        AddHandler udpListener.ErrorOccurred, Sub(m, ex) errors.Add(m)
+        AddHandler udpListener.ListenerStopped, Sub() stopped.Set()
+        udpListener.StartListener()
+        Using udp As New UdpClient()
+            WaitFor(Function()
+                        udp.Send({1}, 1, "127.0.0.1", 19421)
+                        Return got.Wait(100)
+                    End Function)
+        End Using
+        ' Stopped within the 100 ms pause that follows each datagram.
+        Thread.Sleep(30)
+        udpListener.StopListener()
+        Assert.True(stopped.Wait(5000))
+        Assert.Empty(errors)
+    End Sub
+
+    <Fact>
     Public Sub LiveDataTcpSource_SendsItsGreetingAndFeedsTheDataFields()
         Dim tcp As New TcpListener(IPAddress.Loopback, 18100)
         tcp.Start()
@@ -430,6 +452,18 @@ Public Class NetworkDataTests
         w.SetVariable("63", "Home 3", "Score")
         Assert.Equal(3, iReady)
         Assert.Equal("Home 3", New clsWebVBLs.classVBL().GetVBL(63).VBLValue)
+    End Sub
+
+    <Fact>
+    Public Sub RegistryVariable_KeepsItsJustification_AlsoWhenAnotherProgramWritesItsValue()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\ObraVia\Launchpad\Variable62", False)
+        Dim v As New clsWebVBLs.classVBL With {.VBLType = clsWebVBLs.VblType.TextMSG, .MaxChar = 6, .TextJustification = clsWebVBLs.Justification.Center, .VBLValue = "ab"}
+        v.SaveVBL(62, v)
+        Assert.Equal("  ab  ", New clsWebVBLs.classVBL().GetVBL(62).VBLValue)
+        Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\ObraVia\Launchpad\Variable62")
+            k.SetValue("VBLValue", "abcd")
+        End Using
+        Assert.Equal(" abcd ", New clsWebVBLs.classVBL().GetVBL(62).VBLValue)
     End Sub
 
     ' Starts stats parser #1 from the settings, as the main window does, on a definition that reads the home score.
