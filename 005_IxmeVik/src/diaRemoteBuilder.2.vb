@@ -116,7 +116,7 @@ Public Class diaRemoteBuilder
                 If lstBackupServers.Items.Count > 0 Then
                     Dim bFoundServer As Boolean = False
                     For iIndx = 0 To lstBackupServers.Items.Count - 1
-                        If lstBackupServers.Items(iIndx).ToString.Contains(btn.Remote_BackupIP) Then
+                        If lstBackupServers.Items(iIndx).ToString.EndsWith(" : " & btn.Remote_BackupIP, StringComparison.Ordinal) Then
                             bFoundServer = True
                             Exit For
                         End If

@@ -113,7 +113,7 @@ Public Class diaRemoteBuilder
             Dim found As Boolean = False
             If btn.Remote_PrimaryIP <> "" AndAlso Me.lstPrimaryServers.Items.Count > 0 Then
                 For idx = 0 To Me.lstPrimaryServers.Items.Count - 1
-                    If Me.lstPrimaryServers.Items(idx).ToString.Contains(btn.Remote_PrimaryIP) Then
+                    If Me.lstPrimaryServers.Items(idx).ToString.StartsWith(btn.Remote_PrimaryIP & " : ") OrElse Me.lstPrimaryServers.Items(idx).ToString.EndsWith(" : " & btn.Remote_PrimaryIP) Then
                         found = True
                         Exit For
                     End If
@@ -130,7 +130,7 @@ Public Class diaRemoteBuilder
             found = False
             If btn.Remote_BackupIP <> "" AndAlso Me.lstBackupServers.Items.Count > 0 Then
                 For idx = 0 To Me.lstBackupServers.Items.Count - 1
-                    If Me.lstBackupServers.Items(idx).ToString.Contains(btn.Remote_BackupIP) Then
+                    If Me.lstBackupServers.Items(idx).ToString.StartsWith(btn.Remote_BackupIP & " : ") OrElse Me.lstBackupServers.Items(idx).ToString.EndsWith(" : " & btn.Remote_BackupIP) Then
                         found = True
                         Exit For
                     End If
@@ -749,9 +749,11 @@ Public Class diaRemoteBuilder
         '
         If Me.lstSURFACES.SelectedIndex >= 0 Or Me.rbtn_AUDIO.Checked Or Me.rbtn_AudioPL.Checked Or Me.rbtn_LinkItems.Checked Then
             Me.PostNewButton(rco)
+            Me.DialogResult = DialogResult.OK
+        Else
+            Me.DialogResult = DialogResult.Cancel
         End If
         '
-        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 

@@ -78,10 +78,10 @@ Public Class diaRemoteBuilder
             If btn.Remote_PrimaryIP <> "" Then
                 If lstPrimaryServers.Items.Count > 0 Then
                     For idx = 0 To lstPrimaryServers.Items.Count - 1
-                        ' Matches by substring of the "Name : IP" row text, so the first row
-                        ' containing the saved IP wins. Selecting it fires SelectedIndexChanged,
+                        ' Matches the IP at the end of the "Name : IP" row text, so the first row
+                        ' ending in the saved IP wins. Selecting it fires SelectedIndexChanged,
                         ' which records the IP and enables the request and test buttons.
-                        If lstPrimaryServers.Items(idx).ToString.Contains(btn.Remote_PrimaryIP) Then
+                        If lstPrimaryServers.Items(idx).ToString.EndsWith(" : " & btn.Remote_PrimaryIP) Then
                             found = True
                             Exit For
                         End If
@@ -101,7 +101,7 @@ Public Class diaRemoteBuilder
             If btn.Remote_BackupIP <> "" Then
                 If lstBackupServers.Items.Count > 0 Then
                     For idx = 0 To lstBackupServers.Items.Count - 1
-                        If lstBackupServers.Items(idx).ToString.Contains(btn.Remote_BackupIP) Then
+                        If lstBackupServers.Items(idx).ToString.EndsWith(" : " & btn.Remote_BackupIP) Then
                             found = True
                             Exit For
                         End If
@@ -197,13 +197,14 @@ Public Class diaRemoteBuilder
 
                             ' Expected format is "TCP:port", e.g. "tcp:5250" becomes
                             ' {"TCP","5250"} and then port 5250. Any other shape falls back to
-                            ' 1001. A non-numeric part after the colon makes CInt throw.
+                            ' 1001, as does a non-numeric part after the colon.
                             If glob_ProgramSettings.RemoteTCPPort <> "" And glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Contains("TCP") Then
                                 Dim pieces() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":"c)
                                 If pieces IsNot Nothing Then
                                     If pieces.Length = 2 Then
-                                        If pieces(1) IsNot Nothing Then
-                                            _Rem.RemotePort = CInt(pieces(1))
+                                        Dim iPort As Integer
+                                        If pieces(1) IsNot Nothing AndAlso Integer.TryParse(pieces(1), iPort) Then
+                                            _Rem.RemotePort = iPort
                                         Else
                                             _Rem.RemotePort = 1001
                                         End If
@@ -270,9 +271,10 @@ Public Class diaRemoteBuilder
 
     Private Sub lstPrimaryServers_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles lstPrimaryServers.SelectedIndexChanged
         If lstPrimaryServers.SelectedIndex > -1 Then
-            ' The list row index is used directly as the Servers index, so this relies on
-            ' LoadRemoteServers having added every Servers entry in order, with none skipped.
-            _SelectedPrimaryServerIP = glob_RemoteServersCollection.Servers(lstPrimaryServers.SelectedIndex).ServerIPAddress
+            ' The IP is read back from the "Name : IP" row text, so skipped Servers entries do not
+            ' shift it.
+            Dim sRow As String = lstPrimaryServers.Items(lstPrimaryServers.SelectedIndex).ToString
+            _SelectedPrimaryServerIP = sRow.Substring(sRow.LastIndexOf(" : ") + 3)
             btnRequestMedia.Enabled = True
             btnRequestSurfaces.Enabled = True
             btnTestRemoteCommand.Enabled = True
@@ -290,8 +292,9 @@ Public Class diaRemoteBuilder
 
     Private Sub lstBackupServers_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles lstBackupServers.SelectedIndexChanged
         If lstBackupServers.SelectedIndex > -1 Then
-            ' Same index rule as the primary list: row N must be Servers(N).
-            _SelectedBackupServerIP = glob_RemoteServersCollection.Servers(lstBackupServers.SelectedIndex).ServerIPAddress
+            ' Same rule as the primary list: the IP is read back from the row text.
+            Dim sRow As String = lstBackupServers.Items(lstBackupServers.SelectedIndex).ToString
+            _SelectedBackupServerIP = sRow.Substring(sRow.LastIndexOf(" : ") + 3)
         End If
 
         ' A backup equal to the primary is dropped. Resetting to -1 re-enters this handler once,
@@ -743,7 +746,7 @@ Public Class diaRemoteBuilder
         End If
 
         'ADD HOT KEY SUPPORT
-        btn.HotKeyChar = cbox_HotKeyValue.Items(cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim
+        If cbox_HotKeyValue.SelectedIndex >= 0 Then btn.HotKeyChar = cbox_HotKeyValue.Items(cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim Else btn.HotKeyChar = "NONE"
         ' Adds the completed button to the chosen slot, with the hotkey text in upper case.
         glob_ButtonAvailable(btn, True)
 
@@ -765,12 +768,14 @@ Public Class diaRemoteBuilder
 
         ' A zone is always selected after setupRemoteClipOptions when the zone list has any item.
         ' The button is saved when zones exist or the type is audio. Otherwise nothing is saved,
-        ' but the dialog still returns OK.
+        ' and the dialog returns Cancel.
         If lstSURFACES.SelectedIndex >= 0 Or rbtn_AUDIO.Checked = True Or rbtn_AudioPL.Checked = True Then
             Call PostNewButton(rco)
+            DialogResult = Windows.Forms.DialogResult.OK
+        Else
+            DialogResult = Windows.Forms.DialogResult.Cancel
         End If
 
-        DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 
