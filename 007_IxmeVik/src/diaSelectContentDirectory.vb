@@ -35,8 +35,11 @@ Public Class diaSelectContentDirectory
             If sLastUsedFolder.EndsWith("\") Then
                 sLastUsedFolder = sLastUsedFolder.TrimEnd("\")
             End If
-            ' FindString matches the first item that begins with this text, ignoring case.
-            Dim iNdx As Integer = lstbxAvailFolders.FindString(sLastUsedFolder)
+            ' An exact item (with or without a trailing backslash) is preferred, ignoring case;
+            ' otherwise FindString matches the first item that begins with this text.
+            Dim iNdx As Integer = lstbxAvailFolders.FindStringExact(sLastUsedFolder)
+            If iNdx = -1 Then iNdx = lstbxAvailFolders.FindStringExact(sLastUsedFolder & "\")
+            If iNdx = -1 Then iNdx = lstbxAvailFolders.FindString(sLastUsedFolder)
 
             If Not iNdx = -1 Then
                 lstbxAvailFolders.SetSelected(iNdx, True)
