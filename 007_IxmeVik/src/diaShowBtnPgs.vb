@@ -73,6 +73,7 @@ Public Class diaShowBtnPgs
                     My.Computer.FileSystem.DeleteFile(SelectedItem, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                 End If
             End If
+            If Not IO.File.Exists(SelectedItem) Then SelectedItem = ""
             ' The list is reloaded from disk even if the file was missing or the delete was
             ' declined.
             lstButtonPages.Items.Clear()
@@ -164,6 +165,7 @@ Public Class diaShowBtnPgs
                     lstButtonPages.SetSelected(iItem, False)
                 End If
             Next
+            If SelectedItem <> "" AndAlso Not IO.File.Exists(SelectedItem) Then SelectedItem = ""
             lstButtonPages.TopIndex = 0
             lstButtonPages.Items.Clear()
             lstButtonPages.Update()
