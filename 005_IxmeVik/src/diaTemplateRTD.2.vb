@@ -82,6 +82,8 @@ Public Class diaTemplateRTD
                 For Each it In frmUI.UcExternalData1.Supported_Data_Fields
                     If it IsNot Nothing Then
                         cbox_Data1.Items.Add(it)  'Add to detected data combo of Add Dynamic Text Form
+                    Else
+                        cbox_Data1.Items.Add(String.Empty)
                     End If
                 Next
             End If
@@ -94,6 +96,8 @@ Public Class diaTemplateRTD
                 For Each it In frmUI.UcExternalData2.Supported_Data_Fields
                     If it IsNot Nothing Then
                         cbox_Data2.Items.Add(it)  'Add to detected data combo of Add Dynamic Text Form
+                    Else
+                        cbox_Data2.Items.Add(String.Empty)
                     End If
                 Next
             End If
@@ -114,6 +118,8 @@ Public Class diaTemplateRTD
             For Each dat In frmUI.UcStatCrew1.StatCrew_Data_Field_Desc
                 If dat IsNot Nothing Then
                     cbox_SCFields.Items.Add(dat)
+                Else
+                    cbox_SCFields.Items.Add(String.Empty)
                 End If
             Next
             dat = Nothing
@@ -129,6 +135,8 @@ Public Class diaTemplateRTD
             For Each dat In frmUI.UcStatCrew2.StatCrew_Data_Field_Desc
                 If dat IsNot Nothing Then
                     cbox_SCFields2.Items.Add(dat)
+                Else
+                    cbox_SCFields2.Items.Add(String.Empty)
                 End If
             Next
             dat = Nothing
@@ -142,14 +150,14 @@ Public Class diaTemplateRTD
     Private Sub showWebVBLs()
         Dim vbl As New clsWebVBLs.classVBL             'Get Other Sources  
         cbox_UsrVbls.Visible = True
-        ' Slots 0 through 32 are tried, 33 in all. Slots with no description are skipped, so the
-        ' index later passed to AddWebVBLText is the combo position.
+        ' Slots 0 through 32 are tried, 33 in all. Slots with no description are kept as blank
+        ' entries, so the index later passed to AddWebVBLText is the VBL number.
         For i = 0 To 32                                        'doesn't really matter how many we load in
             vbl = vbl.GetVBL(i)
-            If vbl IsNot Nothing Then
-                If vbl.VBLDesc IsNot Nothing Then           'If a valid formula then add to list
-                    cbox_UsrVbls.Items.Add(vbl.VBLDesc)
-                End If
+            If vbl IsNot Nothing AndAlso vbl.VBLDesc IsNot Nothing Then           'If a valid formula then add to list
+                cbox_UsrVbls.Items.Add(vbl.VBLDesc)
+            Else
+                cbox_UsrVbls.Items.Add(String.Empty)
             End If
         Next
         vbl = Nothing
