@@ -774,6 +774,7 @@ Public Class frm3DSurfaces
         Dim outRec As New Rectangle(opx, opy, owx, owy)
         eni.InRec = inRec
         eni.OutRect = outRec
+        eni.SectionName = txtSectionName.Text
 
         inRec = Nothing
         outRec = Nothing
@@ -829,6 +830,7 @@ Public Class frm3DSurfaces
 
         sn.Name = txtSectionName.Text
         sn.Text = txtSectionName.Text
+        eni.SectionName = txtSectionName.Text
 
         'Passed Checks
         Dim ipx As Integer = 0
@@ -877,6 +879,7 @@ Public Class frm3DSurfaces
     ''' </summary>
     Private Sub btnSaveFile_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveFile.Click
         ParseNodesInto3DDisplayLayout()
+        If Me.IsDisposed Then Exit Sub
 
         Dim d As New diaMsgBox("Settings have been saved. Please restart LaunchPad to apply changes", "Restart Required", True, False, False, True, False, 1, diaMsgBox.FontSize.Font_16)
         d.ShowDialog(Me)
@@ -943,11 +946,11 @@ Public Class frm3DSurfaces
 
         If bCreateBackUp Then
             Dim sd As String = ""
-            ' Month and day are not zero-padded and there is no time part, so every backup made on
+            ' Month and day are zero-padded and there is no time part, so every backup made on
             ' one day gets the same name.
             sd = Now.Year.ToString.Trim
-            sd &= Now.Month.ToString.Trim
-            sd &= Now.Day.ToString.Trim
+            sd &= Now.Month.ToString("00")
+            sd &= Now.Day.ToString("00")
 
             FILENAME = "3DLayout_" & sd & ".dlt"
         Else
@@ -969,6 +972,7 @@ Public Class frm3DSurfaces
             If SerializeXmlData(fn, myLayoutCntnr) = False Then
                 Dim d As New diaMsgBox("Error saving Layout File", "Error", False, False, False, False, False, 1, diaMsgBox.FontSize.Font_16)
                 d.ShowDialog(Me)
+                d.Dispose()
                 Me.Close()
                 Me.Dispose()
             Else

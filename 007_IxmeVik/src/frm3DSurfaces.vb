@@ -338,6 +338,7 @@ Public Class frm3DSurfaces
                 'extra node info
                 exNodeInfo.InRec = updatedRectInput
                 exNodeInfo.OutRect = updatedRectOutput
+                exNodeInfo.SectionName = txtSectionName.Text
 
                 updatedRectInput = Nothing
                 updatedRectOutput = Nothing
@@ -390,6 +391,7 @@ Public Class frm3DSurfaces
                 exNodeInfoOutput.InRec = updatedRectInput
                 exNodeInfoOutput.OutRect = updatedRectOutput
                 exNodeInfoOutput.TypeOfNode = ExtraNodeInfo.NodeType.SectionNode
+                exNodeInfoOutput.SectionName = txtSectionName.Text
 
                 eventualNode.Tag = exNodeInfoOutput
 
@@ -412,6 +414,7 @@ Public Class frm3DSurfaces
 
     Private Sub btnSaveFile_Click(sender As Object, e As EventArgs) Handles btnSaveFile.Click
         ParseNodesInto3DDisplayLayout()
+        If Me.IsDisposed Then Exit Sub
         Dim diaRestart As New diaMsgBox("Settings have been saved. Please restart LaunchPad to apply changes", "Restart Required", True, False, False, True, False, 1)
         diaRestart.ShowDialog(Me)
         If (diaRestart IsNot Nothing) Then
@@ -488,9 +491,9 @@ Public Class frm3DSurfaces
             'Grab current date
             Dim gDate As String = ""
             gDate = Now.Year.ToString.Trim
-            gDate = gDate + Now.Month.ToString.Trim
-            gDate = gDate + Now.Day.ToString.Trim
-            ' Month and day are not zero-padded, and a second backup on the same day maps to the
+            gDate = gDate + Now.Month.ToString("00")
+            gDate = gDate + Now.Day.ToString("00")
+            ' Month and day are zero-padded, and a second backup on the same day maps to the
             ' same file name.
             sfnFN = "3DLayout_" + gDate + ".dlt"
         Else
@@ -512,6 +515,7 @@ Public Class frm3DSurfaces
             If Not (SerializeXmlData(sfn, myLayoutCntnr)) Then
                 Dim diaCleanLayout As New diaMsgBox("Error saving Layout File", "Error", False, False, False, False, False, 1)
                 diaCleanLayout.ShowDialog(Me)
+                diaCleanLayout.Dispose()
                 Me.Close()
                 Me.Dispose()
             End If
