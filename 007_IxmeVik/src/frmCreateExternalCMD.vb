@@ -39,6 +39,7 @@ Public Class frmCreateExternalCMD
             If bDone = True Then
                 dia = New diaMsgBox(sMsg, "Could not save.", True, False, False, False, False, 1D)
                 dia.ShowDialog(Me)
+                dia.Dispose()
                 Exit Sub
             End If
 
@@ -171,7 +172,7 @@ Public Class frmCreateExternalCMD
                 sPath = sExistingFileLoaded
             End If
 
-            ' Any exception here ends the save without a message and leaves the dialog open.
+            ' Any exception here ends the save with a message and leaves the dialog open.
             Try
                 SerializeXmlData(sPath, extCMD)
 
@@ -189,6 +190,9 @@ Public Class frmCreateExternalCMD
 
                 Me.Close()
             Catch ex As Exception
+                Dim diaErr As New diaMsgBox("Could not save." & vbCrLf & ex.Message, "Could not save.", True, False, False, False, False, 1D)
+                diaErr.ShowDialog(Me)
+                diaErr.Dispose()
             End Try
         End If
     End Sub
@@ -236,8 +240,8 @@ Public Class frmCreateExternalCMD
 
     ''' <summary>
     ''' Parses space-separated hex bytes. For example, "10 ff 0d" gives {&amp;H10, &amp;HFF,
-    ''' &amp;H0D}. It returns False for a single token, for any token above FF, and for an empty
-    ''' token from a doubled space. Only a True result is used by the caller.
+    ''' &amp;H0D}. It returns False for any token above FF and for an empty token from a doubled
+    ''' space. Only a True result is used by the caller.
     ''' </summary>
     Private Function ConvertToHEXBytes(Text As String, ByRef CMDBytes() As Byte) As Boolean
         Dim bError As Boolean = False
@@ -250,7 +254,7 @@ Public Class frmCreateExternalCMD
         Dim sBytes As String() = Text.Split(" "c)
 
         If sBytes Is Nothing Then Return False
-        If sBytes.Length <= 1 Then Return False
+        If sBytes.Length < 1 Then Return False
 
 
         For Each val As String In sBytes
