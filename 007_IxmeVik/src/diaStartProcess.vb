@@ -11,7 +11,9 @@ Public Class diaStartProcess
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim extCmd As New clsStartProcess
         BuildClass(extCmd)
+        bSaveFailed = False
         SaveCMDtoXML(extCmd)
+        If bSaveFailed Then Exit Sub
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -35,6 +37,7 @@ Public Class diaStartProcess
         End If
     End Sub
 
+    Private bSaveFailed As Boolean = False
     Private Sub SaveCMDtoXML(ByRef extCMD As clsStartProcess)
         Dim sFileName As String = sExistingFileLoaded.Trim
         ' A blank name, including a cancelled InputBox, skips saving entirely, yet btnOK still
@@ -56,8 +59,8 @@ Public Class diaStartProcess
             Else
                 sSaveAs = sExistingFileLoaded
             End If
-            ' A failure here shows nothing: no success box appears and no button is published,
-            ' while btnOK still closes with OK.
+            ' A failure here shows its message: no success box appears, no button is published
+            ' and the dialog stays open.
             Try
                 SerializeXmlData(sSaveAs, extCMD)
 
@@ -71,6 +74,7 @@ Public Class diaStartProcess
                 Me.Close()
 
             Catch ex As Exception
+                bSaveFailed = True : MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Save failed")
             End Try
         End If
     End Sub
