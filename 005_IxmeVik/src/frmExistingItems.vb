@@ -354,12 +354,14 @@ Public Class frmExistingItems
     End Function
 
     Private Sub btnDone_Click(sender As Object, e As EventArgs) Handles btnDone.Click
-        ' Done is re-enabled only after a button has been added. Every early Exit Sub below leaves
-        ' it disabled.
+        ' Done is re-enabled after a button has been added, when no free button is found and when
+        ' the display dialog is cancelled; other early Exit Sub paths leave it disabled.
         btnDone.Enabled = False
         ' The target becomes the slot actually used. The next Done searches from there, finds that
         ' slot filled, and moves on to the next free one.
-        myTargetBtn = CInt(GetNextAvailableButtonIndex(myTargetBtn))
+        Dim iNextBtn As Integer = CInt(GetNextAvailableButtonIndex(myTargetBtn))
+        If iNextBtn < 0 Then btnDone.Enabled = True : Exit Sub
+        myTargetBtn = iNextBtn
 
         If myTargetBtn >= 0 Then
             If sSelectedButton_SourceMediaPath <> "" AndAlso glob_FileExists(sSelectedButton_SourceMediaPath) Then
@@ -428,6 +430,7 @@ Public Class frmExistingItems
                             Dim frmResult As DialogResult = frmBtnText.ShowDialog(Me)
                             If frmResult = Windows.Forms.DialogResult.Cancel Then
                                 frmBtnText.Dispose()
+                                btnDone.Enabled = True
                                 Exit Sub
                             End If
                             ' The display name is trimmed and upper-cased before being stored. An
@@ -490,6 +493,7 @@ Public Class frmExistingItems
                         Dim result As DialogResult = frmBtnImage.ShowDialog(Me)
                         If result = Windows.Forms.DialogResult.Cancel Then
                             frmBtnImage.Dispose()
+                            btnDone.Enabled = True
                             Exit Sub
                         End If
                         Dim Destination As String = frmBtnImage.lstbx_Displays.Text.Trim.ToUpper

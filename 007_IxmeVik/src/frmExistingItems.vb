@@ -254,8 +254,9 @@ Public Class frmExistingItems
     Private Sub btnDone_Click(sender As Object, e As EventArgs) Handles btnDone.Click
         btnDone.Enabled = False
         ' The result replaces myTargetBtn, so the next Done searches from the slot chosen last.
-        myTargetBtn = GetNextAvailableButtonIndex(myTargetBtn)
-        If myTargetBtn < 0 Then Exit Sub
+        Dim iNextBtn As Integer = GetNextAvailableButtonIndex(myTargetBtn)
+        If iNextBtn < 0 Then btnDone.Enabled = True : Exit Sub
+        myTargetBtn = iNextBtn
         If sSelectedButton_SourceMediaPath = "" Then Exit Sub
         If File.Exists(sSelectedButton_SourceMediaPath) = False Then Exit Sub
         Dim NewMediaButton As New clsMediaButton
@@ -307,7 +308,7 @@ Public Class frmExistingItems
                 dD.Close()
                 dD.Dispose()
                 dD = Nothing
-                If MonitorClass.Trim = "" Then Exit Sub
+                If MonitorClass.Trim = "" Then btnDone.Enabled = True : Exit Sub
                 NewMediaButton.VideoDestination = MonitorClass
                 ' Images always loop here, whatever the clip behaviour setting says. Videos keep
                 ' the setting.
@@ -337,7 +338,7 @@ Public Class frmExistingItems
                 dD.Close()
                 dD.Dispose()
                 dD = Nothing
-                If MonitorClass.Trim = "" Then Exit Sub
+                If MonitorClass.Trim = "" Then btnDone.Enabled = True : Exit Sub
                 NewMediaButton.VideoDestination = MonitorClass
 
                 Call glob_ButtonAvailable(NewMediaButton, True)
@@ -356,7 +357,7 @@ Public Class frmExistingItems
         ' ThumbZoom multiplies DefaultThumbSize; 2 turns a 100×75 default into 200×150. The
         ' directory is read again, so files added or removed in the meantime also show up.
         ThumbZoom = 2
-        For Each c As Control In Me.flpExisting.Controls
+        For Each c As Control In New System.Collections.ArrayList(Me.flpExisting.Controls)
             c.Dispose()
             c = Nothing
         Next
@@ -372,9 +373,16 @@ Public Class frmExistingItems
         End If
     End Sub
 
+    Private Sub DisposeThumbs()
+        For Each c As Control In New System.Collections.ArrayList(Me.flpExisting.Controls)
+            c.Dispose()
+        Next
+    End Sub
+
     Private Sub btnPageBack_Click(sender As Object, e As EventArgs) Handles btnPageBack.Click
         ' Page 0 is the first page; going back stops there.
         If iPageNumber <= 0 Then Exit Sub
+        DisposeThumbs()
         Me.flpExisting.Controls.Clear()
         Me.Refresh()
         iPageNumber -= 1
@@ -382,6 +390,7 @@ Public Class frmExistingItems
     End Sub
 
     Private Sub btnPageForward_Click(sender As Object, e As EventArgs) Handles btnPageForward.Click
+        DisposeThumbs()
         Me.flpExisting.Controls.Clear()
         Me.flpExisting.Update()
         ' There is no upper limit on the page number; a page past the end draws nothing.
@@ -391,6 +400,7 @@ Public Class frmExistingItems
 
     Private Sub lstAlphabet_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstAlphabet.SelectedIndexChanged
         If lstAlphabet.SelectedIndex >= 0 Then
+            DisposeThumbs()
             flpExisting.Controls.Clear()
             flpExisting.Update()
             ' The filtered list length changes with the letter, so paging restarts at the first
@@ -403,7 +413,7 @@ Public Class frmExistingItems
     Private Sub btnZoomOut_Click(sender As Object, e As EventArgs) Handles btnZoomOut.Click
         ' A factor of 1 restores DefaultThumbSize.
         ThumbZoom = 1
-        For Each c As Control In Me.flpExisting.Controls
+        For Each c As Control In New System.Collections.ArrayList(Me.flpExisting.Controls)
             c.Dispose()
             c = Nothing
         Next
@@ -468,7 +478,7 @@ Public Class frmExistingItems
                     End If
                 End If
 
-                For Each c As Control In Me.flpExisting.Controls
+                For Each c As Control In New System.Collections.ArrayList(Me.flpExisting.Controls)
                     c.Dispose()
                     c = Nothing
                 Next
