@@ -162,6 +162,7 @@ Public Class frmHotKeys
                                 rslt_ = New DialogResult
                                 Dim _msgbox As diaMsgBox = New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1)
                                 rslt_ = _msgbox.ShowDialog(Me)
+                                _msgbox.Dispose()
                                 ' Either OK or Yes counts as confirmation.
                                 If rslt_ = DialogResult.OK Or rslt_ = DialogResult.Yes Then
                                     If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(lngSelectedBtn) IsNot Nothing Then
@@ -172,6 +173,7 @@ Public Class frmHotKeys
                                 rslt_ = New DialogResult
                                 Dim _msgbox As diaMsgBox = New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1)
                                 rslt_ = _msgbox.ShowDialog(Me)
+                                _msgbox.Dispose()
                                 If rslt_ = DialogResult.OK Or rslt_ = DialogResult.Yes Then
                                     If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(lngSelectedBtn) IsNot Nothing Then
                                         glob_ButtonPage.MediaButtons(lngSelectedBtn).RTD2_Subscription = ""
