@@ -106,6 +106,7 @@ Partial Public Class frmExternalDataSettings
         Next
 
         _statCrewPathSrcType = glob_RTDSettings.StatCrewXMLSrcType
+        _statCrew2PathSrcType = glob_RTDSettings.StatCrew2XMLSrcType
         ShowXMLGroupbox_1_BasedOnType()
         ShowXMLGroupbox_2_BasedOnType()
 
@@ -120,6 +121,7 @@ Partial Public Class frmExternalDataSettings
 
     ' Source type that the stored StatCrewXMLPath belongs to.
     Private _statCrewPathSrcType As clsRTDSettings.XMLSrcType
+    Private _statCrew2PathSrcType As clsRTDSettings.XMLSrcType
 
     ''' <summary>
     ''' One path field holds the mapped-drive path, the FTP host name or the URL, depending on the
@@ -167,7 +169,7 @@ Partial Public Class frmExternalDataSettings
                 rbtn_FTPSource1.Checked = True
                 rbtn_URLSource1.Checked = False
                 rbtn_NOSource1.Checked = False
-                txtFTP_HostName1.Text = glob_RTDSettings.StatCrewXMLPath
+                txtFTP_HostName1.Text = If(_statCrewPathSrcType = clsRTDSettings.XMLSrcType.FTPServer, glob_RTDSettings.StatCrewXMLPath, "")
                 txtFTP_Password1.Text = glob_RTDSettings.StatCrewFTP_PWD
                 txtFTP_Username1.Text = glob_RTDSettings.StatCrewFTP_UN
                 txt_XMLURLPath1.Text = ""
@@ -224,7 +226,7 @@ Partial Public Class frmExternalDataSettings
                 txtFTP_Password2.Text = ""
                 txtFTP_Username2.Text = ""
                 txt_XMLURLPath2.Text = ""
-                txt_XMLMapPath2.Text = glob_RTDSettings.StatCrew2XMLPath
+                txt_XMLMapPath2.Text = If(_statCrew2PathSrcType = clsRTDSettings.XMLSrcType.MappedDrive, glob_RTDSettings.StatCrew2XMLPath, "")
                 gbox_Map_Info2.Location = gbox_loc
                 gbox_Map_Info2.Visible = True
 
@@ -233,7 +235,7 @@ Partial Public Class frmExternalDataSettings
                 rbtn_FTPSource2.Checked = True
                 rbtn_URLSource2.Checked = False
                 rbtn_NOSource2.Checked = False
-                txtFTP_HostName2.Text = glob_RTDSettings.StatCrew2XMLPath
+                txtFTP_HostName2.Text = If(_statCrew2PathSrcType = clsRTDSettings.XMLSrcType.FTPServer, glob_RTDSettings.StatCrew2XMLPath, "")
                 txtFTP_Password2.Text = glob_RTDSettings.StatCrew2FTP_PWD
                 txtFTP_Username2.Text = glob_RTDSettings.StatCrew2FTP_UN
                 txt_XMLURLPath2.Text = ""
@@ -249,7 +251,7 @@ Partial Public Class frmExternalDataSettings
                 txtFTP_HostName2.Text = ""
                 txtFTP_Password2.Text = ""
                 txtFTP_Username2.Text = ""
-                txt_XMLURLPath2.Text = glob_RTDSettings.StatCrew2XMLPath
+                txt_XMLURLPath2.Text = If(_statCrew2PathSrcType = clsRTDSettings.XMLSrcType.URL, glob_RTDSettings.StatCrew2XMLPath, "")
                 txt_XMLMapPath2.Text = ""
                 gbox_URL_Info2.Location = gbox_loc
                 gbox_URL_Info2.Visible = True
