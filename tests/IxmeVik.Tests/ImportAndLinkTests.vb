@@ -184,6 +184,53 @@ Public Class ImportAndLinkTests
         Assert.Equal("MAIN", b.VideoDestination)
     End Sub
 
+    ' The surface choice (of two surfaces) cancelled adds nothing; Done pressed again asks again
+    ' and adds the image.
+    <Fact>
+    Public Sub ExistingImage_SurfaceCancelledThenDoneAgain_IsPutOnTheButton()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "ex" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        ButtonPageTests.BlankImage(sName & ".png")
+        ButtonPageTests.BlankImage("Thumbs/" & sName & ".jpg")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 25}, False)
+        SelectButton(ui, 25)
+        Run(ui, "CreateDisplayClasses", New cls3DLayoutContainer With {.Layouts = {New cls3DDisplayLayout With {.SurfaceName = "Main", .SurfaceSize = New Size(1920, 1080)},
+                                                                                   New cls3DDisplayLayout With {.SurfaceName = "Ribbon", .SurfaceSize = New Size(1280, 96)}}})
+        Dim iStep As Integer = 0
+        Dim iWait As Integer = 0
+        Dim answered As New HashSet(Of Form)
+        Try
+            ButtonPageTests.Answered(Sub() Run(ui, "tsExistImage_Click", Nothing, EventArgs.Empty),
+                Sub(f)
+                    If TypeOf f Is diaSelectDisplay Then
+                        If Not answered.Add(f) Then Return
+                        f.DialogResult = If(iStep = 1, DialogResult.Cancel, DialogResult.OK)
+                        f.Close()
+                        iStep += 1
+                    ElseIf iStep = 0 Then
+                        Dim pb As clsExtItmPicBox = ButtonPageTests.AllControls(f).OfType(Of clsExtItmPicBox).First(Function(x) x._SRCFileName = sName)
+                        Run(f, "IMG_Click", pb, EventArgs.Empty)
+                        iStep = 1
+                        f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnDone"), Button).PerformClick))
+                    ElseIf iStep = 2 Then
+                        iStep = 3
+                        f.BeginInvoke(New Action(AddressOf CType(Member(f, "btnDone"), Button).PerformClick))
+                    ElseIf iStep > 3 OrElse iWait > 10 Then
+                        f.Close()
+                    ElseIf iStep = 3 Then
+                        iWait += 1
+                    End If
+                End Sub)
+        Finally
+            Run(ui, "CreateDisplayClasses", Glob("tmpLOCntnr"))
+        End Try
+
+        Assert.Equal(2, answered.Count)
+        Dim b As clsMediaButton = ButtonPageTests.Page().MediaButtons(25)
+        Assert.Equal(clsMediaButton.SRCTypes.Image, b.SRC_Type)
+        Assert.Equal("MAIN", b.VideoDestination)
+    End Sub
+
     ' An audio clip in the content folder's Audio folder, picked in the audio list.
     <Fact>
     Public Sub ExistingAudio_PickedInTheList_IsPutOnTheButton()

@@ -130,6 +130,24 @@ Public Class SettingsDialogsTests
         Assert.Equal("NONE", ReadPage(sFile).MediaButtons(22).HotKeyChar)
     End Sub
 
+    ' Every mode's button switches the lists: from the third data source's events to the
+    ' scheduled buttons, the scheduled button is listed.
+    <Fact>
+    Public Sub HotKeys_FromDataSource3ToScheduled_ListsTheScheduledButton()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ImageButton(23, "NONE")
+        glob_ButtonPage.MediaButtons(23).ButtonSchedule.IsScheduled = True
+        Dim listed As New List(Of String)
+        Answered(Sub() Run(ui, "tsHotKeysViewer_Click", Nothing, EventArgs.Empty), New Dictionary(Of String, Action(Of Form)) From {
+            {"frmHotKeys", Sub(f)
+                               Ctl(Of RadioButton)(f, "rbRTD3_Events").Checked = True
+                               Ctl(Of RadioButton)(f, "rbScheduled").Checked = True
+                               listed.AddRange(Ctl(Of ListBox)(f, "lstCurrentButtons").Items.Cast(Of String))
+                               Ctl(Of Button)(f, "OK_Button").PerformClick()
+                           End Sub}})
+        Assert.Contains(listed, Function(s) s.StartsWith("Item[23] SourceFile: dlg23_"))
+    End Sub
+
     ' The work splash covers the clearing of every button of a new page (and the start of a
     ' linked button's group); it is hidden again when the work is done.
     <Fact>
