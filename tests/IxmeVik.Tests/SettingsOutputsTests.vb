@@ -185,6 +185,43 @@ Public Class SettingsOutputsTests
     End Sub
 
     <Fact>
+    Public Sub PlayoutZones_NewSectionIsSavedWithItsName()
+        Directory.Delete(Path.Combine(NewContentDir(), "DisplayLayouts"))
+        Run(MainWindow(), "setMediaDir")
+        Run(MainWindow(), "BuildSubFolders", Glob("MediaDir"))
+        glob_OutputSettings = New clsOutputs
+        ' No signs left by an earlier test for the setup to stop.
+        Dim keep As clsDisplaySurface() = Displays
+        Displays = Nothing
+        Try
+            RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+                {"frm3DSurfaces", Sub(f)
+                                      Ctl(Of TextBox)(f, "txtSurfaceName").Text = "Ribbon"
+                                      Ctl(Of TextBox)(f, "txtSurfaceWidth").Text = "1280"
+                                      Ctl(Of TextBox)(f, "txtSurfaceHeight").Text = "96"
+                                      Ctl(Of Button)(f, "btnAddNewSurface").PerformClick()
+                                      For Each s As String In {"txtInRecPosX", "txtInRecPosY", "txtOutRecPosX", "txtOutRecPosY"}
+                                          Ctl(Of TextBox)(f, s).Text = "0"
+                                      Next
+                                      For Each s As String In {"txtInRecWidth", "txtOutRecWidth"}
+                                          Ctl(Of TextBox)(f, s).Text = "640"
+                                      Next
+                                      For Each s As String In {"txtInRecHeight", "txtOutRecHeight"}
+                                          Ctl(Of TextBox)(f, s).Text = "96"
+                                      Next
+                                      Ctl(Of TextBox)(f, "txtSectionName").Text = "Left"
+                                      Ctl(Of Button)(f, "btnAddNewSection").PerformClick()
+                                      Ctl(Of Button)(f, "btnSaveFile").PerformClick()
+                                  End Sub}})
+        Finally
+            Displays = keep
+        End Try
+        Assert.True(CBool(Run(MainWindow(), "ReadLayoutToLayoutContainer", "")))
+        Dim lay As cls3DDisplayLayout = CType(Glob("tmpLOCntnr"), cls3DLayoutContainer).Layouts.Single(Function(l) l.SurfaceName = "Ribbon")
+        Assert.Contains(lay.arSections, Function(s) s.SectionName = "Left")
+    End Sub
+
+    <Fact>
     Public Sub PlayoutZones_OffersTheNDIOutputThatIsOn()
         NewContentDir()
         Run(MainWindow(), "setMediaDir")
