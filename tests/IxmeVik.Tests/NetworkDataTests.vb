@@ -386,6 +386,26 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    ' A plug-in file that carries no file description still lets the dialog come up.
+    <Fact>
+    Public Sub ExternalDataSettings_PluginWithoutADescription_Opens()
+        Dim ui As frmUI = MainWindowWithHandle()
+        NewContentDir()
+        Dim sDll As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".dll")
+        File.WriteAllText(sDll, "no version information")
+        Dim sKeep As String = Glob("glob_RTDSettings").RTD_DLLPath(1)
+        Glob("glob_RTDSettings").RTD_DLLPath(1) = sDll
+        Dim seen As New List(Of String)
+        Dim tmr As Windows.Forms.Timer = AnswerDialogs(Nothing, seen)
+        Try
+            Run(ui, "ExternalDataToolStripMenuItem_Click", ui, EventArgs.Empty)
+        Finally
+            tmr.Stop()
+            Glob("glob_RTDSettings").RTD_DLLPath(1) = sKeep
+        End Try
+        Assert.Equal({"frmExternalDataSettings"}, seen.ToArray)
+    End Sub
+
     <Fact>
     Public Sub ExternalDataSettings_SavesASourceThatIsReadBackAndFeedsTheLiveDataControl()
         Dim ui As frmUI = MainWindowWithHandle()
