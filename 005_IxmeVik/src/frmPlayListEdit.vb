@@ -809,7 +809,7 @@ Public Class frmPlayListEdit
                 lblTimingSRC.Visible = True
                 ' TimingSrcChannel is a position in cbox_TimeSynchTo, which
                 ' PopulateCBOX_TimeSRCNames has just filled and which skips Nothing displays.
-                cbox_TimeSynchTo.SelectedIndex = PLTemp.TimingSrcChannel
+                cbox_TimeSynchTo.SelectedIndex = If(PLTemp.TimingSrcChannel < cbox_TimeSynchTo.Items.Count, PLTemp.TimingSrcChannel, -1)
                 cbox_TimeSynchTo.Refresh()
             Else
                 cbox_TimeSynchTo.SelectedIndex = -1
