@@ -443,7 +443,7 @@ Partial Public Class frmTemplate
             pnl_Child.Left = CInt((gbox_parent.Width - pnl_Child.Width) / 2)
         Else
             ' These settings override the SmallChange of 1 set in Set_child.
-            hsb_Pan.Maximum = pnl_Child.Width
+            hsb_Pan.Maximum = pnl_Child.Width - gbox_parent.Width + 50 - 1
             hsb_Pan.LargeChange = 50
             hsb_Pan.SmallChange = 10
             hsb_Pan.Visible = True
