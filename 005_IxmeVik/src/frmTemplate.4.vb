@@ -91,10 +91,12 @@ Partial Public Class frmTemplate
                 ' A new element is created only to read its SystemDateTimeFormats list.
                 Dim tmpDateTimeGfx As New clsGFXElement
                 ' Only a selection below the length of the format list is shown. For example, with
-                ' 5 formats, selections 0 to 4 get a "D/T:" label. Any other selection leaves the
-                ' description empty, so the element gets no row.
-                If tmpDateTimeGfx.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(i).SystemDateTimeSelection + 1 Then
+                ' 5 formats, selections 0 to 4 get a "D/T:" label with the format. Any other selection
+                ' gets "D/T:" alone, so the element still gets its row.
+                If myGfxTemplate.GfxElements(i).SystemDateTimeSelection >= 0 AndAlso tmpDateTimeGfx.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(i).SystemDateTimeSelection + 1 Then
                     elementDescription = "D/T:" & tmpDateTimeGfx.SystemDateTimeFormats(myGfxTemplate.GfxElements(i).SystemDateTimeSelection).ToString
+                Else
+                    elementDescription = "D/T:"
                 End If
                 tmpDateTimeGfx = Nothing
             ElseIf myGfxTemplate.GfxElements(i).GraphicObjType = clsGFXElement.ObjTypes.PieChart Then
