@@ -206,6 +206,7 @@ Partial Public Class frmTemplate
             Call ReDraw()
             Return
         Else
+            Me.btnUpdateGfxObj.Enabled = True
             Call lstGfxObjs_SelectedIndexChanged()
         End If
     End Sub
