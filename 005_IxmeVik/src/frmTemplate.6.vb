@@ -45,6 +45,7 @@ Partial Public Class frmTemplate
         If tmpObj.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Then Exit Sub
         'Move the object down in the list
         Dim tmpObjBelow As clsGFXElement = myGfxTemplate.GfxElements(iObjIdx + 1)
+        If tmpObjBelow.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Or tmpObjBelow.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Then Exit Sub
         tmpGfxElemName(iObjIdx) = tmpObjBelow
         tmpGfxElemName(iObjIdx + 1) = tmpObj
         myGfxTemplate.GfxElements = tmpGfxElemName
