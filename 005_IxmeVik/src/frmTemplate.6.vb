@@ -115,8 +115,9 @@ Partial Public Class frmTemplate
                     myGfxTemplate.GfxElements(iElemIdx).GraphicObjFont = tmpFont
                 End If
             Next iElemIdx
-        Else
-            ' The single-element path writes the text value but not the font.
+        ElseIf (myGfxTemplate.GfxElements(iObjIdx).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iObjIdx).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iObjIdx).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iObjIdx).GraphicObjType) Or myGfxTemplate.GfxElements(iObjIdx).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iObjIdx).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime) Then
+            ' The single-element path writes the text value but not the font, and only to a
+            ' text-bearing element.
             myGfxTemplate.GfxElements(iObjIdx).GraphicObjText = txtTextValue.Text
             myGfxTemplate.GfxElements(iObjIdx).GraphicObjTextColor = picTextColor.BackColor.ToArgb()
             myGfxTemplate.GfxElements(iObjIdx).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb()
