@@ -110,6 +110,7 @@ Partial Public Class frmTemplate
         Dim frm As frmTemplate = Me
         Dim dia As New diaTemplateRTD(frm)
         dia.ShowDialog(Me)
+        dia.Dispose()
     End Sub
 
     Private Sub AlignCentersToolStripMenuItem_MouseDown(sender As Object, e As MouseEventArgs) Handles AlignCentersToolStripMenuItem.MouseDown
