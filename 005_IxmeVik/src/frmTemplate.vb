@@ -56,6 +56,6 @@ Partial Public Class frmTemplate
     ''' user32, only one window can be locked at a time, and passing zero releases the lock. Every
     ''' lock needs a matching release, or the locked window stops repainting.
     ''' </summary>
-    Friend Declare Function LockWindowUpdate Lib "user32.dll" (ByVal hWndLock As Long) As Boolean
+    Friend Declare Function LockWindowUpdate Lib "user32.dll" (ByVal hWndLock As IntPtr) As Boolean
 
 End Class
