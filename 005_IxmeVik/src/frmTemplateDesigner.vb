@@ -88,9 +88,9 @@ Partial Public Class frmTemplate
 
         Dim textLoc As Point
         ' The prompt is placed at the form's horizontal centre in screen terms, for example left
-        ' 100 and width 800 give 500. Y is half the form height with no top offset.
+        ' 100 and width 800 give 500. Y is the form's vertical centre in screen terms.
         Dim useX As Integer = CInt((Me.Location.X + (Me.Width / 2)))
-        Dim useY As Integer = CInt(Me.Height / 2)
+        Dim useY As Integer = CInt(Me.Location.Y + (Me.Height / 2))
         textLoc = New System.Drawing.Point(useX, useY)
         Dim objName As String = InputBox("Enter a name for this field", "New Text Object", , textLoc.X, textLoc.Y)
         ' InputBox returns an empty string both for Cancel and for a blank entry. In either case
