@@ -149,6 +149,50 @@ Public Class ImportAndLinkTests
         Assert.Equal(sPlaylist, ButtonPageTests.Page().MediaButtons(40).SRC_Path)
     End Sub
 
+    ' Apply All on a video playlist sets the delay of its images and leaves the schedule of
+    ' each item as it was.
+    <Fact>
+    Public Sub PlaylistEditor_ApplyAll_SetsTheDelayAndKeepsEachItemsSchedule()
+        Dim ui As frmUI = Up()
+        For Each i As Integer In {44, 45}
+            Dim sPic As String = ButtonPageTests.BlankImage("aa" & i & "_" & Guid.NewGuid.ToString("N").Substring(0, 4) & ".png")
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = i, .SRC_Type = clsMediaButton.SRCTypes.Image, .SRC_Path = sPic, .ThumbnailPath = sPic, .VideoDestination = "MAIN"}, False)
+        Next
+        SelectButton(ui, 46)
+        Dim items As clsPlayFile2XML.PlayListItem() = Nothing
+        ButtonPageTests.Answered(Sub() Run(ui, "tsCreateVidImgPlaylist_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmPlayListEdit Then
+                    If items IsNot Nothing Then Return
+                    CType(Member(f, "dgv_Avail"), DataGridView).SelectAll()
+                    CType(Member(f, "btnAdd"), Button).PerformClick()
+                    items = CType(Member(f, "PlayItems"), clsPlayFile2XML.PlayListItem())
+                    items(0).Scheduled = True
+                    items(0).StartDateTime = New Date(2030, 1, 1)
+                    items(0).EndDateTime = New Date(2030, 1, 2)
+                    ' (checked without its note, a message box)
+                    Dim chk As CheckBox = CType(Member(f, "chkApplyAll"), CheckBox)
+                    f.GetType().GetProperty("chkApplyAll", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(f, Nothing)
+                    chk.Checked = True
+                    f.GetType().GetProperty("chkApplyAll", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(f, chk)
+                    CType(Member(f, "cbox_Delay"), ComboBox).Text = "7"
+                    CType(Member(f, "btnUpdate"), Button).PerformClick()
+                    f.Close()
+                ElseIf TypeOf f Is diaSelectDisplay Then
+                    f.DialogResult = DialogResult.OK
+                    f.Close()
+                Else
+                    ButtonPageTests.TypeAndOK(f, "aa" & Guid.NewGuid.ToString("N").Substring(0, 6))
+                End If
+            End Sub)
+
+        Assert.Equal(2, items.Length)
+        Assert.All(items, Sub(x) Assert.Equal(7.0, x.DelayInSeconds))
+        Assert.True(items(0).Scheduled)
+        Assert.Equal(New Date(2030, 1, 1), items(0).StartDateTime)
+        Assert.False(items(1).Scheduled)
+    End Sub
+
     ' An image already in the content folder (with its thumbnail) picked in the existing-media
     ' browser lands on the first free button from the selected one.
     <Fact>

@@ -548,4 +548,39 @@ Public Class TemplateTests
         Run(ui, "DestroyHandle")
     End Sub
 
+    ' A saved template of three texts opened in the editor, button 4.
+    Private Shared Function ThreeTextsInEditor(ByVal ui As frmUI, ByRef tmr As Timer) As frmTemplate
+        Dim sTpl As String = Glob("MediaDir").ToString.Replace("\", "/") & "three" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".tmp"
+        Dim tpl As New clsGFXTemplate
+        tpl.GfxElements = {"A", "B", "C"}.Select(Function(s, i) New clsGFXElement With {.GraphicObjName = s, .GraphicObjText = s, .GraphicObjType = clsGFXElement.ObjTypes.TextObj,
+                                                   .GraphicObjFont = New clsGFXElement.clsFont With {.FontFamilyName = "Times New Roman", .FontSize = 14},
+                                                   .GraphicObjRectangle = New Rectangle(10, 10 + 60 * i, 200, 50), .GraphicObjLocation = New Point(10, 10 + 60 * i)}).ToArray
+        Assert.True(CBool(Glob("SerializeXmlData", sTpl, tpl)))
+        Dim btn As clsMediaButton = Glob("glob_ButtonPage").MediaButtons(4)
+        btn.SRC_Type = clsMediaButton.SRCTypes.Template : btn.SRC_Path = sTpl : btn.VideoDestination = "MAIN"
+        SetField(ui, "iSelectedButtonTagNumber", 4)
+        tmr = AnswerDialogs(Sub(f) Answer(f, ""))
+        Run(ui, "EditTemplateToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Return CType(Member(ui, "myTemplateEditor"), frmTemplate)
+    End Function
+
+    ' After two elements were selected together, selecting one again lets its properties be updated.
+    <Fact>
+    Public Sub UpdateButton_AfterAMultipleSelection_IsOnAgainForOneElement()
+        Dim tmr As Timer = Nothing
+        Dim ed As frmTemplate = ThreeTextsInEditor(UpWithOneChannel(), tmr)
+        Try
+            Dim dgv As DataGridView = CType(Member(ed, "dgvGfxObjs"), DataGridView)
+            dgv.Rows(0).Selected = True
+            dgv.Rows(1).Selected = True
+            Assert.False(CType(Member(ed, "btnUpdateGfxObj"), Button).Enabled)
+            dgv.ClearSelection()
+            dgv.Rows(1).Selected = True
+            Assert.True(CType(Member(ed, "btnUpdateGfxObj"), Button).Enabled)
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
 End Class
