@@ -816,14 +816,10 @@ Public Class frmPlayListEdit
 
         If Me.chkApplyAll.Checked Then
             Dim i As Integer = 0
-            ' Every non-video item, audio included, gets the delay together with the current
-            ' schedule checkbox and picker values.
+            ' Image and template items get the delay. Their schedules are left as they are.
             For i = 0 To PlayItems.Length - 1
-                If Me.PlayItems(i).SrcType <> clsPlayFile2XML.PlayListItem.SRCTypes.Video Then
-                    Me.PlayItems(i).Scheduled = Me.chk_Scheduled.Checked
+                If Me.PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Image Or Me.PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template Then
                     Me.PlayItems(i).DelayInSeconds = CDbl(Me.cbox_Delay.Text.Trim)
-                    Me.PlayItems(i).StartDateTime = Me.dtp_Start.Value
-                    Me.PlayItems(i).EndDateTime = Me.dtp_End.Value
                 End If
             Next
             ' Cleared so the next Update touches only the selected item.

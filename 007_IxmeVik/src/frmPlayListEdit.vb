@@ -823,13 +823,9 @@ Public Class frmPlayListEdit
             'apply the delay Value to all the PlayItems
             Dim z As Integer = 0
             For z = 0 To PlayItems.Length - 1
-                ' Every non-video item, audio included, receives the delay, the scheduled flag and
-                ' both picker dates.
-                If PlayItems(z).SrcType <> clsPlayFile2XML.PlayListItem.SRCTypes.Video Then
-                    PlayItems(z).Scheduled = chk_Scheduled.Checked
+                ' Image and template items receive the delay. Their schedules are left as they are.
+                If PlayItems(z).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Image Or PlayItems(z).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template Then
                     PlayItems(z).DelayInSeconds = cbox_Delay.Text.Trim
-                    PlayItems(z).StartDateTime = dtp_Start.Value
-                    PlayItems(z).EndDateTime = dtp_End.Value
                 End If
             Next
             ' Cleared after one use, so applying to all needs the box checked again each time.
