@@ -367,6 +367,8 @@ Public Class frmPlayListEdit
                 End If
             End If
         Next
+        ' Only the listed items are kept, so list rows and PlayItems indices match.
+        PlayItems = Array.FindAll(PlayItems, Function(x) Not x.SrcPath.Trim = "" AndAlso IO.File.Exists(x.SrcPath.Trim))
         ' Must run before the saved sync channel is applied below, since TimingSrcChannel is an
         ' index into these names. It also disables and hides the sync controls, which the
         ' ListenToLocalMaster branch then turns back on.
@@ -384,7 +386,7 @@ Public Class frmPlayListEdit
                 ' TimingSrcChannel is a position in cbox_TimeSynchTo, which lists Displays in
                 ' order and skips Nothing entries. Reordering Displays therefore changes which
                 ' display a saved playlist follows.
-                Me.cbox_TimeSynchTo.SelectedIndex = XmlPF.TimingSrcChannel
+                Me.cbox_TimeSynchTo.SelectedIndex = If(XmlPF.TimingSrcChannel < Me.cbox_TimeSynchTo.Items.Count, XmlPF.TimingSrcChannel, -1)
                 Me.cbox_TimeSynchTo.Refresh()
             Else
                 Me.cbox_TimeSynchTo.SelectedIndex = -1
@@ -487,6 +489,10 @@ Public Class frmPlayListEdit
             Exit Sub
         End If
 
+        If PlayItemArray Is Nothing Then
+            plDialogResult = Windows.Forms.DialogResult.Cancel
+            Exit Sub
+        End If
         PlayItems = PlayItemArray
         PlayItemArray = Nothing
 
@@ -522,9 +528,12 @@ Public Class frmPlayListEdit
             newPf.PlayFilePath = MediaDir & "PlayLists\" & PLPath
         End If
         ' The existing file is deleted before the new one is written. If the delete fails, the
-        ' save stops with plDialogResult set to Cancel and the form stays open.
+        ' save stops with plDialogResult set to Cancel and the form stays open. If serialisation
+        ' then fails, the old contents are written back.
+        Dim oldPlayFile() As Byte = Nothing
         If System.IO.File.Exists(newPf.PlayFilePath) = True Then
             Try
+                oldPlayFile = System.IO.File.ReadAllBytes(newPf.PlayFilePath)
                 System.IO.File.Delete(newPf.PlayFilePath)
             Catch ex As Exception
                 If Not Me Is Nothing And Me.IsDisposed = False Then
@@ -550,6 +559,12 @@ Public Class frmPlayListEdit
         Dim result As Boolean = SerializeXmlData(newPf.PlayFilePath, newPf)
 
         If result = False Then
+            If oldPlayFile IsNot Nothing Then
+                Try
+                    System.IO.File.WriteAllBytes(newPf.PlayFilePath, oldPlayFile)
+                Catch ex As Exception
+                End Try
+            End If
             Dim msg As New diaMsgBox("ERROR: Could not serialize data", "Save Error", True, True, False, True, False, 1)
             msg.ShowDialog(Me)
             If Not msg Is Nothing Then
@@ -617,6 +632,7 @@ Public Class frmPlayListEdit
         If lst_Avail.SelectedIndex > -1 Then
             Dim fx As New System.IO.FileInfo(lst_Avail.Items(lst_Avail.SelectedIndex).ToString)
             Dim sPath As String = IO.Path.GetFileNameWithoutExtension(fx.FullName)
+            Dim oldPreview As System.Drawing.Image = picPreview.Image
             If System.IO.File.Exists(ThumbPath & sPath & ".bmp") Then
                 picPreview.Image = System.Drawing.Image.FromFile(ThumbPath & sPath & ".bmp")
             ElseIf System.IO.File.Exists(ThumbPath & sPath & ".jpg") Then
@@ -624,6 +640,7 @@ Public Class frmPlayListEdit
             Else
                 picPreview.Image = Nothing
             End If
+            If oldPreview IsNot Nothing AndAlso oldPreview IsNot picPreview.Image Then oldPreview.Dispose()
         End If
 
 
@@ -678,6 +695,7 @@ Public Class frmPlayListEdit
         If i > -1 Then
             Dim fi As New System.IO.FileInfo(lst_Playlist.Items(lst_Playlist.SelectedIndex).ToString)
             Dim sPath As String = IO.Path.GetFileNameWithoutExtension(fi.FullName)
+            Dim oldPreview As System.Drawing.Image = picPreview.Image
             If System.IO.File.Exists(ThumbPath & sPath & ".bmp") Then
                 Try
                     picPreview.Image = System.Drawing.Image.FromFile(ThumbPath & sPath & ".bmp")
@@ -694,10 +712,11 @@ Public Class frmPlayListEdit
             Else
                 picPreview.Image = Nothing
             End If
+            If oldPreview IsNot Nothing AndAlso oldPreview IsNot picPreview.Image Then oldPreview.Dispose()
 
 
             ' The length check protects against a row that has no matching PlayItems entry.
-            If (Not PlayItems Is Nothing) AndAlso ((PlayItems.Length >= i + 1) And (Not PlayItems(i) Is Nothing)) Then
+            If (Not PlayItems Is Nothing) AndAlso ((PlayItems.Length >= i + 1) AndAlso (Not PlayItems(i) Is Nothing)) Then
                 If PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Video Or PlayItems(i).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Audio Then
                     cbox_Delay.Enabled = False
                     chkApplyAll.Visible = False
