@@ -777,7 +777,7 @@ Public Class frmImport
 
         ' This is a plain string comparison, so "d:\clips\a.mp4" does not match "D:\Clips\a.mp4"
         ' and is not caught here.
-        If MediaDir & FI.Name = SRC_Media_Orig Then
+        If String.Equals(MediaDir & FI.Name, SRC_Media_Orig, StringComparison.OrdinalIgnoreCase) Then
             Call Add2_lstStatus("Source file and destination are the same!", True)
             Call Add2_lstStatus("Use the option 'Use Exiting' rather than 'Import New'")
             Me.Update()
