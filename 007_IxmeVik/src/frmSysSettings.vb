@@ -241,7 +241,7 @@ Public Class frmSysSettings
                 If xMsgResult = MsgBoxResult.Ok Or _
                     xMsgResult = MsgBoxResult.Yes Then
                     'Create that file in this folder and assign this as the Media Folder
-                    IO.File.Create(sDirectoryPath & "_LaunchpadRoot.sys")
+                    IO.File.Create(sDirectoryPath & "_LaunchpadRoot.sys").Close()
                     txtClipDir.Text = sDirectoryPath
                 End If
 
