@@ -401,7 +401,7 @@ Partial Public Class frmTemplate
                     For Each gfxEle In tmpGFX.GfxElements
                         If gfxEle IsNot Nothing Then
                             'Load GifAnimator elements into memory
-                            If gfxEle.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF And System.IO.File.Exists(gfxEle.GraphicObjMediaPath) And gfxEle.GraphicObjMediaPath.EndsWith(".apng") Then
+                            If gfxEle.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF AndAlso System.IO.File.Exists(gfxEle.GraphicObjMediaPath) AndAlso gfxEle.GraphicObjMediaPath.EndsWith(".apng") Then
                                 If gfxEle.Gif_Animatior Is Nothing Then gfxEle.Gif_Animatior = New clsGifAnimator
 
                                 If gfxEle.Gif_Animatior.GIFPath <> gfxEle.GraphicObjMediaPath Or gfxEle.Gif_Animatior.bPNGFramesVertFilmStrip Is Nothing Then
