@@ -260,7 +260,7 @@ Partial Public Class frmTemplate
 
         'set the default location to be in the middle of the screen
         intX = CInt(Me.Location.X + (Me.Width / 2))
-        intY = CInt(Me.Height / 2)
+        intY = CInt(Me.Location.Y + (Me.Height / 2))
 
         GraphicObjDefaultLoc = New Point(intX, intY)
 
