@@ -34,6 +34,7 @@ Partial Public Class frmTemplate
                                         'we can reset the required variables to "new object" values
                                         ipt = myGfxTemplate.GfxElements.Length
                                 End Select
+                                frm_replaceR.Dispose()
                             Else 'there cant be a dynamic object as the selected item, as it is at the bottom of the stack.
                                 ipt = myGfxTemplate.GfxElements.Length
                             End If
@@ -174,6 +175,7 @@ Partial Public Class frmTemplate
                                         'we can reset the required variables to "new object" values
                                         ipt = myGfxTemplate.GfxElements.Length
                                 End Select
+                                frm_replaceR.Dispose()
                             Else 'there cant be a dynamic object as the selected item, as it is at the bottom of the stack.
                                 ipt = myGfxTemplate.GfxElements.Length
                             End If

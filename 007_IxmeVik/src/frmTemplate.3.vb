@@ -202,6 +202,7 @@ Partial Public Class frmTemplate
                         If lstGfxObjs.Items.Count - lstGfxObjs.SelectedIndex >= 2 Then
                             Dim myDialog As New diaMsgBox("Replace selected Item?", "Replace Selected", True, True, False, False, False, 1.0)
                             Dim myResult As DialogResult = myDialog.ShowDialog(Me)
+                            myDialog.Dispose()
                             If myResult = Windows.Forms.DialogResult.OK Or myResult = Windows.Forms.DialogResult.Yes Then
                                 iArrayindex = lstGfxObjs.SelectedIndex
                                 ft_Replace = True
@@ -346,6 +347,7 @@ Partial Public Class frmTemplate
                         If lstGfxObjs.Items.Count - lstGfxObjs.SelectedIndex >= 2 Then
                             Dim myDialog As New diaMsgBox("Replace selected Item?", "Replace Selected", True, True, False, False, False, 1.0)
                             Dim myResult As DialogResult = myDialog.ShowDialog(Me)
+                            myDialog.Dispose()
                             If myResult = Windows.Forms.DialogResult.OK Or myResult = Windows.Forms.DialogResult.Yes Then
                                 iArrayindex = lstGfxObjs.SelectedIndex
                                 ft_Replace = True
