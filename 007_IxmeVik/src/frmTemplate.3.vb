@@ -561,10 +561,10 @@ Partial Public Class frmTemplate
             myLeft = (gbox_parent.Width - pnl_Child.Width) / 2
             pnl_Child.Left = myLeft
         Else
-            ' The bar range follows the panel width and overrides the values from Set_child. A
-            ' WinForms scroll bar reaches at most Maximum - LargeChange + 1, so with width 1920
-            ' Left goes from 0 to -1871.
-            hsb_Pan.Maximum = pnl_Child.Width
+            ' The bar range follows the hidden part of the panel width and overrides the values
+            ' from Set_child. A WinForms scroll bar reaches at most Maximum - LargeChange + 1, so
+            ' the panel's right edge comes into view at the end.
+            hsb_Pan.Maximum = pnl_Child.Width - gbox_parent.Width + 50 - 1
             hsb_Pan.LargeChange = 50
             hsb_Pan.SmallChange = 10
             hsb_Pan.Visible = True
