@@ -119,9 +119,11 @@ Partial Public Class frmTemplate
                 Dim myTmpGfxElement As clsGFXElement
                 myTmpGfxElement = New clsGFXElement
                 ' The stored selection is a zero-based index into the format list. For example,
-                ' selection 2 needs at least 3 formats. A selection outside the list adds no item.
-                If myTmpGfxElement.SystemDateTimeFormats.Length >= CInt(myGfxTemplate.GfxElements(h).SystemDateTimeSelection + 1) Then
+                ' selection 2 needs at least 3 formats. A selection outside the list adds "D/T:" alone.
+                If myGfxTemplate.GfxElements(h).SystemDateTimeSelection >= 0 AndAlso myTmpGfxElement.SystemDateTimeFormats.Length >= CInt(myGfxTemplate.GfxElements(h).SystemDateTimeSelection + 1) Then
                     lstGfxObjs.Items.Add("D/T:" & myTmpGfxElement.SystemDateTimeFormats(myGfxTemplate.GfxElements(h).SystemDateTimeSelection).ToString & myStarPadding)
+                Else
+                    lstGfxObjs.Items.Add("D/T:" & myStarPadding)
                 End If
                 myTmpGfxElement = Nothing
             End If
