@@ -213,6 +213,7 @@ Partial Public Class frmTemplate
         Else
 
             ' A single selection, or an empty one, uses the full property loader.
+            btnUpdateGfxObj.Enabled = True
             lstGfxObjs_SelectedIndexChanged()
 
         End If
@@ -595,6 +596,7 @@ Partial Public Class frmTemplate
         End If
 
         Dim nextObject As clsGFXElement = myGfxTemplate.GfxElements(SelectedObjIndex + 1)
+        If nextObject.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Or nextObject.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Then Exit Sub
         myGfxTemplateTEMP(SelectedObjIndex) = nextObject
         myGfxTemplateTEMP(SelectedObjIndex + 1) = selectedObject
 
@@ -677,10 +679,10 @@ Partial Public Class frmTemplate
 
                     End If
                 Next i
-            Else
-                ' The single-element path writes the text box contents as well as the style. For
-                ' types where the text box is disabled, it writes back the text that was loaded
-                ' into it.
+            ElseIf myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.RTD1 Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjType = clsGFXElement.ObjTypes.RTD2 Then
+                ' The single-element path writes the text box contents as well as the style, and
+                ' only to a text-bearing element. For types where the text box is disabled, it
+                ' writes back the text that was loaded into it.
                 myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjText = txtTextValue.Text
 
                 myGfxTemplate.GfxElements(ListBoxSelection).GraphicObjTextColor = picTextColor.BackColor.ToArgb
