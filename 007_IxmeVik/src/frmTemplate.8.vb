@@ -364,7 +364,7 @@ Partial Public Class frmTemplate
                 If txtImgWidth.Text = "0" Then
                     myRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
                     myRect.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
-                Else
+                ElseIf IsNumeric(txtImgWidth.Text) And IsNumeric(txtImgHeight.Text) Then
                     ' In Zoom Original the scroll value is a percentage of the typed size. 400 at
                     ' a value of 50 gives 200.
                     myRect.Width = CDbl(txtImgWidth.Text) * (hscrlImgSize.Value / 100)
