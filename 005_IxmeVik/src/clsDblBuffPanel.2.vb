@@ -158,7 +158,7 @@ TryDrawMainVideo:
                     elemIndex = 1
                 End If
             End If
-            If myGfxTemplate.GfxElements.Length > 1 AndAlso myGfxTemplate.GfxElements(1) IsNot Nothing Then
+            If myGfxTemplate.GfxElements.Length > 1 AndAlso myGfxTemplate.GfxElements(1) IsNot Nothing AndAlso (elemIndex = 1 OrElse myGfxTemplate.GfxElements(0) Is Nothing) Then
                 If myGfxTemplate.GfxElements(1).GraphicObjType = IxmeVik.clsGFXElement.ObjTypes.LiveWindow Or myGfxTemplate.GfxElements(1).GraphicObjType = IxmeVik.clsGFXElement.ObjTypes.BG_VideoLayer Then
                     myGfxTemplate.GfxElements(1).GraphicObj_GoDraw(e.Graphics, False, 0, 0, 1D, myDrawRuler, myShowRuleResult, "")
                     elemIndex = 2

@@ -81,9 +81,7 @@ ByVal dwRop As TernaryRasterOperations) As Boolean
         End Get
         Set(ByVal val As Integer)
             myGrid = val
-            ' Update only processes an already pending repaint. It does not invalidate, so a new
-            ' grid shows on the next paint.
-            If val > 0 Then Update()
+            If val > 0 Then Invalidate()
         End Set
     End Property
     Public Property ShowGrid() As Boolean
@@ -128,9 +126,11 @@ ByVal dwRop As TernaryRasterOperations) As Boolean
 
 
         ' Tiles BackgroundImage under everything, so the wallpaper and layers cover it.
-        Dim _tb As New TextureBrush(Me.BackgroundImage)
-        e.Graphics.FillRectangle(_tb, New Rectangle(0, 0, DisplaySize.Width, DisplaySize.Height))
-        _tb.Dispose() : _tb = Nothing
+        If Not Me.BackgroundImage Is Nothing Then
+            Dim _tb As New TextureBrush(Me.BackgroundImage)
+            e.Graphics.FillRectangle(_tb, New Rectangle(0, 0, DisplaySize.Width, DisplaySize.Height))
+            _tb.Dispose() : _tb = Nothing
+        End If
 
 
         If Not myGfxTemplate Is Nothing Then
@@ -179,7 +179,7 @@ ByVal dwRop As TernaryRasterOperations) As Boolean
                     End If
                 End If
 
-                If myGfxTemplate.GfxElements.Length > 1 AndAlso Not myGfxTemplate.GfxElements(1) Is Nothing Then
+                If myGfxTemplate.GfxElements.Length > 1 AndAlso Not myGfxTemplate.GfxElements(1) Is Nothing AndAlso (GI = 1 OrElse myGfxTemplate.GfxElements(0) Is Nothing) Then
                     If myGfxTemplate.GfxElements(1).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Or
                       myGfxTemplate.GfxElements(1).GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Then
                         myGfxTemplate.GfxElements(1).GraphicObj_GoDraw(e.Graphics, False, 0, 0, Decimal.One, myDrawRuler, myShowRuleResult, "")
