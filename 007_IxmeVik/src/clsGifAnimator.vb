@@ -68,7 +68,7 @@ Public Class clsGifAnimator
             Return _AutoStart
         End Get
         Set(ByVal value As Boolean)
-            _AutoStart = True
+            _AutoStart = value
             Ok2Run = value
         End Set
     End Property
@@ -363,14 +363,10 @@ Public Class clsGifAnimator
             _GifState = GifPlayingStates.NotInitialized
             Return False
         Else  '' If iCurrentFrame < Me.myPNG.NumEmbeddedPNG - 1 Then
-            ' With looping on, the play control wraps to frame 0; other callers stay on the last
-            ' frame.
+            ' With looping on, the last frame is drawn; the play control then wraps to frame 0,
+            ' while other callers stay on the last frame.
             If _LoopGif Then
-                If CalledByucPlayCntrl = False Then
-                    iCurrentFrame = myPNG.NumEmbeddedPNG - 1
-                Else
-                    iCurrentFrame = 0
-                End If
+                iCurrentFrame = myPNG.NumEmbeddedPNG - 1
                 Dim bError As Boolean = False
 
                 Dim bmpgfx As System.Drawing.Graphics
@@ -396,6 +392,7 @@ Public Class clsGifAnimator
                 Catch ex As Exception
                     bError = True
                 End Try
+                If CalledByucPlayCntrl = True Then iCurrentFrame = 0
                 If Not bError Then
                     _GifState = GifPlayingStates.Playing
                     Return True
