@@ -21,6 +21,7 @@ Public Class clsPieChart
             g.DrawPie(Pens.Transparent, rect, StartAngle, Sweep)
             Dim sb As New SolidBrush(Slices(i).SliceColor)
             g.FillPie(sb, PieChartRec.ChartSize, StartAngle, Sweep)
+            sb.Dispose()
             StartAngle = StartAngle + Sweep
             Sweep = Sweep
         Next
@@ -32,6 +33,7 @@ Public Class clsPieChart
             g.DrawPie(Pens.Transparent, rect, StartAngle, leftOver)
             g.FillPie(Brushes.Black, PieChartRec.ChartSize, StartAngle, leftOver)
         End If
+        g.Dispose()
         Return b
 
     End Function
