@@ -92,19 +92,20 @@ Public Class clsVirScrBrd_Soccer
         If CurClkVal.Contains(":") = False Then
             Return "Error"
         End If
-        NewClock = Date.Parse("00:" & CurClkVal)
+        Dim ClkParts() As String = CurClkVal.Split(":"c)
+        NewClock = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
         If ClkRunning Then
             If ClkIncrease Then
                 NewClock = NewClock.AddSeconds(1)
             Else
-                If NewClock.Minute = 0 And NewClock.Second = 0 Then
+                If NewClock = Date.MinValue Then
                     Return NewClock.ToString("mm:ss")
                 Else
                     NewClock = NewClock.AddSeconds(-1)
                 End If
             End If
         End If
-        Return NewClock.ToString("mm:ss")
+        Return Format(Int((NewClock - Date.MinValue).TotalMinutes), "00") & ":" & NewClock.ToString("ss")
 
 
     End Function

@@ -23,7 +23,7 @@ Public Class clsVirScrBrd_Soccer
     Public Sub GetScoreboardData()
         Dim ScoreBoardReg As RegistryKey
         ' Creating the key first means the read-only open below finds it even on first run.
-        Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer")
+        Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer").Close()
         ScoreBoardReg = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", False)
         ' Values that are missing read as "00".
         Data_Fields(0) = ScoreBoardReg.GetValue("H_Score", "00")
@@ -37,6 +37,7 @@ Public Class clsVirScrBrd_Soccer
         Data_Fields(8) = ScoreBoardReg.GetValue("G_CK", "00")
         Data_Fields(9) = ScoreBoardReg.GetValue("G_Fouls", "00")
         Data_Fields(10) = ScoreBoardReg.GetValue("Half", "0") 'This is a string, not int
+        ScoreBoardReg.Close()
     End Sub
 
     ''' <summary>
@@ -90,35 +91,37 @@ Public Class clsVirScrBrd_Soccer
             sNewClkVal = CalculateNewClockValue(sNewClkVal, bRunning, bIncrease)
             Data_Fields(11) = sNewClkVal
             'write the value back to the registry
+            ClkReg.Close()
             ClkReg = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", True)
             ClkReg.SetValue("ClockValue", sNewClkVal)
         End If
+        ClkReg.Close()
     End Sub
 
     ''' <summary>
-    ''' The text is read as minutes:seconds under a zero hour, so "05:00" counting down gives
-    ''' "04:59". Counting up from "59:59" gives "00:00", because the hour is dropped by the "mm:ss"
-    ''' format. Text without a colon gives "Error", which is then stored and keeps returning "Error"
-    ''' until the value is reset.
+    ''' The text is read as minutes:seconds, so "05:00" counting down gives "04:59", and counting
+    ''' up from "59:59" gives "60:00". Text without a colon gives "Error", which is then stored and
+    ''' keeps returning "Error" until the value is reset.
     ''' </summary>
     Private Function CalculateNewClockValue(ByVal CurClkVal As String, ByVal ClkRunning As Boolean, ByVal ClkIncrease As Boolean) As String
         If CurClkVal.Contains(":") = False Then
             Return "Error"
         End If
-        Dim dCurrClockVAl As Date = Date.Parse("00:" & CurClkVal)
+        Dim ClkParts() As String = CurClkVal.Split(":"c)
+        Dim dCurrClockVAl As Date = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
 
         If ClkRunning = True Then
             If ClkIncrease = True Then 'We need to add a second
                 dCurrClockVAl = dCurrClockVAl.AddSeconds(1)
             Else 'we need to subtract a second
                 ' Counting down holds at 00:00 instead of going back a second to "59:59".
-                If dCurrClockVAl.Minute = 0 And dCurrClockVAl.Second = 0 Then
+                If dCurrClockVAl = Date.MinValue Then
                     Return dCurrClockVAl.ToString("mm:ss")
                 End If
                 dCurrClockVAl = dCurrClockVAl.AddSeconds(-1)
             End If
         End If
-        Return dCurrClockVAl.ToString("mm:ss")
+        Return Format(Int((dCurrClockVAl - Date.MinValue).TotalMinutes), "00") & ":" & dCurrClockVAl.ToString("ss")
     End Function
 
 End Class
