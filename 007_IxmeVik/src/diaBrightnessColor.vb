@@ -245,16 +245,16 @@ Public Class diaBrightnessColor
 
                         If sC.B > -1 And sC.B <= 255 Then sbBlue.Value = CInt(sC.B)
 
-                        ' The stored value is rounded to one decimal and converted to text. It is
+                        ' The stored value is rounded to two decimals and converted to text. It is
                         ' selected only if it matches a list item exactly, such as "50".
-                        cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sDayBrightnessPercentage, 1).ToString
+                        cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sDayBrightnessPercentage, 2).ToString
 
                     Else
                         Dim sC As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(i).clrNightColorCorrection_ARGB)
                         If sC.R > -1 And sC.R <= 255 Then sbRed.Value = CInt(sC.R)
                         If sC.G > -1 And sC.G <= 255 Then sbGreen.Value = CInt(sC.G)
                         If sC.B > -1 And sC.B <= 255 Then sbBlue.Value = CInt(sC.B)
-                        cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sNightBrightnessPercentage, 1).ToString
+                        cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sNightBrightnessPercentage, 2).ToString
 
                     End If
 
@@ -303,8 +303,7 @@ Public Class diaBrightnessColor
 
     ''' <summary>
     ''' Only the red channel is replaced. Green and blue come from the stored value and alpha is
-    ''' forced to 255. Exceptions, including a settings array shorter than the list, are dropped
-    ''' silently.
+    ''' forced to 255. Exceptions, including a settings array shorter than the list, are logged.
     ''' </summary>
     Private Sub txtRGB_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRed.TextChanged
         If IsNumeric(txtRed.Text) Then
@@ -334,7 +333,7 @@ Public Class diaBrightnessColor
                 End If
 
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyRed->" & ex.Message, True)
             End Try
         End If
     End Sub
@@ -370,7 +369,7 @@ Public Class diaBrightnessColor
                 End If
 
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyGreen->" & ex.Message, True)
             End Try
         End If
     End Sub
@@ -406,7 +405,7 @@ Public Class diaBrightnessColor
                 End If
 
             Catch ex As Exception
-
+                LOG.AddMSG("diaBrightnessColor->ApplyBlue->" & ex.Message, True)
             End Try
         End If
     End Sub
