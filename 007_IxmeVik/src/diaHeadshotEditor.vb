@@ -40,8 +40,7 @@ Public Class diaHeadshotEditor
 
         Dim strFullName As String = ""
         For Each strFullName In RosterNames
-            ' Empty or Nothing names are skipped here, but the filter in FindMyString lists
-            ' lFullRoster without this check.
+            ' Empty or Nothing names are skipped here; the filter in FindMyString skips Nothing too.
             If Not String.IsNullOrEmpty(strFullName) Then
                 Me.lstRoster.Items.Add(strFullName)
             End If
@@ -58,7 +57,9 @@ Public Class diaHeadshotEditor
         Dim strImageFileName As String = ""
         ' Cleared first so a player with no usable image never shows the previous player's
         ' headshot.
+        Dim oldPreview As System.Drawing.Image = Me.pbxHeadshotPreview.BackgroundImage
         Me.pbxHeadshotPreview.BackgroundImage = Nothing
+        If Not oldPreview Is Nothing Then oldPreview.Dispose()
 
         If Me.lstRoster.SelectedIndex > -1 Then
             Me.btnChangeHeadshotImage.Enabled = True
@@ -188,7 +189,7 @@ Public Class diaHeadshotEditor
 
         If (strImageQualifiedName <> "") And File.Exists(strImageQualifiedName) = True Then
 
-            If strImageQualifiedName.StartsWith("._") Then Exit Sub
+            If Path.GetFileName(strImageQualifiedName).StartsWith("._") Then Exit Sub
         Else
             Return
         End If
@@ -296,7 +297,7 @@ Public Class diaHeadshotEditor
         ' The query is deferred and runs in the loop below. Its match is case-insensitive, and an
         ' empty filter matches every name.
         Dim found = From it In lFullRoster
-                    Where it.ToString.IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0
+                    Where it IsNot Nothing AndAlso it.ToString.IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0
 
         Me.lstRoster.BeginUpdate()
         Me.lstRoster.Items.Clear()
