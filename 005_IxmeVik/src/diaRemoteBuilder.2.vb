@@ -183,7 +183,7 @@ Public Class diaRemoteBuilder
             End If
 
             Dim iCboxIndx As Integer = -1
-            iCboxIndx = cbox_HotKeyValue.FindString(btn.HotKeyChar.Trim.ToUpper)
+            iCboxIndx = cbox_HotKeyValue.FindStringExact(btn.HotKeyChar.Trim.ToUpper)
             If iCboxIndx >= 0 Then
                 cbox_HotKeyValue.SelectedIndex = iCboxIndx
             End If

@@ -204,9 +204,8 @@ Public Class diaRemoteBuilder
             'Load the HotKey:
             If btn.HotKeyChar = "" Then btn.HotKeyChar = "NONE"
             Dim idxHotKey As Integer = -1
-            ' FindString matches by prefix, ignoring case, and returns the first item that starts
-            ' with the text.
-            idxHotKey = Me.cbox_HotKeyValue.FindString(btn.HotKeyChar.Trim.ToUpper)
+            ' FindStringExact matches a whole item, ignoring case.
+            idxHotKey = Me.cbox_HotKeyValue.FindStringExact(btn.HotKeyChar.Trim.ToUpper)
             If idxHotKey >= 0 Then Me.cbox_HotKeyValue.SelectedIndex = idxHotKey
         End If
     End Sub

@@ -167,11 +167,11 @@ Public Class diaRemoteBuilder
             lstSURFACES.Items.Add(btn.Remote_SurfaceName.ToString)
             btnRequestSurfaces.Enabled = True
 
-            ' This writes "NONE" back into the caller's button object. FindString matches by
-            ' prefix, ignoring case, and returns the first item that starts with the text.
+            ' This writes "NONE" back into the caller's button object. FindStringExact matches a
+            ' whole item, ignoring case.
             If btn.HotKeyChar = "" Then btn.HotKeyChar = "NONE"
             Dim hotIDX As Integer = -1
-            hotIDX = cbox_HotKeyValue.FindString(btn.HotKeyChar.Trim.ToUpper)
+            hotIDX = cbox_HotKeyValue.FindStringExact(btn.HotKeyChar.Trim.ToUpper)
             If hotIDX >= 0 Then cbox_HotKeyValue.SelectedIndex = hotIDX
 
         End If
