@@ -279,7 +279,7 @@ Public Class diaMediaBtnOptions
                     If Me.tmpMdaBtn.HotKeyChar = "" Then Me.tmpMdaBtn.HotKeyChar = "NONE"
 
                     i = -1
-                    i = Me.cbox_HotKeyValue.FindString(Me.tmpMdaBtn.HotKeyChar.Trim.ToUpper)
+                    i = Me.cbox_HotKeyValue.FindStringExact(Me.tmpMdaBtn.HotKeyChar.Trim.ToUpper)
                     If i >= 0 Then
                         Me.cbox_HotKeyValue.SelectedIndex = i
                     End If
