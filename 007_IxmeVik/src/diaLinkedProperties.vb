@@ -134,7 +134,7 @@ Public Class diaLinkedProperties
                 End If
 
                 Dim ndx As Integer = -1
-                ndx = cbox_HotKeyValue.FindString((glob_ButtonPage.MediaButtons(iParentButtonIndex).HotKeyChar).Trim.ToUpper)
+                ndx = cbox_HotKeyValue.FindStringExact((glob_ButtonPage.MediaButtons(iParentButtonIndex).HotKeyChar).Trim.ToUpper)
                 If ndx >= 0 Then
                     cbox_HotKeyValue.SelectedIndex = ndx
                 End If
