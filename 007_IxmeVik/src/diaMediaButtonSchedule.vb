@@ -41,6 +41,7 @@ Public Class diaMediaButtonSchedule
         If chkItemIsScheduled.Checked Then
             Dim msg As New diaMsgBox("Are you sure you want to schedule this button to run automatically?", "Confirm", True, True, False, True, False, 1.0)
             Dim dr As DialogResult = msg.ShowDialog(Me)
+            msg.Dispose()
             ' Either OK or Yes counts as confirmation. Any other answer leaves this dialog open.
             If dr = Windows.Forms.DialogResult.OK Or dr = Windows.Forms.DialogResult.Yes Then
 
@@ -51,6 +52,7 @@ Public Class diaMediaButtonSchedule
         Else 'unscheduling
             Dim msg As New diaMsgBox("Remove item schedule?", "Confirm", True, True, False, True, False, 1.0)
             Dim dr As DialogResult = msg.ShowDialog(Me)
+            msg.Dispose()
             If dr = Windows.Forms.DialogResult.OK Or dr = Windows.Forms.DialogResult.Yes Then
                 ' Removing collects nothing, so the date, time and recurrence fields keep their
                 ' earlier values.
@@ -130,10 +132,13 @@ Public Class diaMediaButtonSchedule
 
     Private Sub chkItemIsScheduled_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkItemIsScheduled.CheckedChanged
         ' Both groups start disabled. Setting Checked in the constructor raises this event and
-        ' enables them. Unchecking does not disable them again.
+        ' enables them. Unchecking disables them again.
         If chkItemIsScheduled.Checked Then
             myGbxRecur.Enabled = True
             myGbxScheduleOptions.Enabled = True
+        Else
+            myGbxRecur.Enabled = False
+            myGbxScheduleOptions.Enabled = False
         End If
     End Sub
 
