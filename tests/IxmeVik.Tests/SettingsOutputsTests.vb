@@ -147,6 +147,19 @@ Public Class SettingsOutputsTests
     End Sub
 
     <Fact>
+    Public Sub NDIOutputs_RemovedThenCancelled_StaysOn()
+        NewContentDir()
+        glob_OutputSettings = New clsOutputs With {.NDI_2_Enabled = True, .NDI_2_CurrentFormat = 3}
+        RunHandler("NDIOutputsToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+            {"diaNDIOutputSettings", Sub(f)
+                                         Ctl(Of Button)(f, "btnRemoveNDI_2").PerformClick()
+                                         Ctl(Of Button)(f, "Button1").PerformClick()
+                                     End Sub}})
+        Assert.True(glob_OutputSettings.NDI_2_Enabled)
+        Assert.Equal(3, glob_OutputSettings.NDI_2_CurrentFormat)
+    End Sub
+
+    <Fact>
     Public Sub SDIOutputs_ChosenModeIsWrittenToTheOutputSettingsFile()
         NewContentDir()
         glob_OutputSettings = New clsOutputs
