@@ -333,6 +333,17 @@ Public Class ImportAndLinkTests
         Assert.Equal("W", ButtonPageTests.Page().MediaButtons(26).HotKeyChar)
     End Sub
 
+    <Fact>
+    Public Sub LinkedButton_PropertiesOKWithoutChanges_KeepsItsThumbnail()
+        Dim ui As frmUI = Up()
+        Dim sThumb As String = ButtonPageTests.BlankImage("lt" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".bmp")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 33, .SRC_Type = clsMediaButton.SRCTypes.Linked, .SRC_Path = "lt.lnk", .ThumbnailPath = sThumb, .LinkedGUIDList = New List(Of String)}, False)
+        SelectButton(ui, 33)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsEditLinkProp_Click", Nothing, EventArgs.Empty), Sub(f) CType(Member(f, "OK_Button"), Button).PerformClick())
+
+        Assert.Equal(sThumb, ButtonPageTests.Page().MediaButtons(33).ThumbnailPath)
+    End Sub
+
     ' Runs an import handler of the main window as a user would: the format help (where asked) is
     ' read and closed, the surface chosen, the file (or several, each quoted) named in the file
     ' dialog and opened; once the button holds its media, Next and Capture Thumbnail end the import

@@ -83,6 +83,17 @@ Public Class MediaButtonTests
     End Sub
 
     <Fact>
+    Public Sub Properties_OKWithoutChanges_KeepsTheHotKeyN()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ButtonPageTests.SavedAs(ui)
+        ImageButton(10).HotKeyChar = "N"
+        SelectButton(ui, 10)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsProperties_Click", Nothing, EventArgs.Empty), Sub(f) CType(Member(f, "OK_Button"), Button).PerformClick())
+
+        Assert.Equal("N", Page().MediaButtons(10).HotKeyChar)
+    End Sub
+
+    <Fact>
     Public Sub Schedule_ConfirmedInTheDialog_IsStoredOnTheButtonAndSaved()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
         Dim sFile As String = ButtonPageTests.SavedAs(ui)
