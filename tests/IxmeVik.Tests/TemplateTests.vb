@@ -379,6 +379,17 @@ Public Class TemplateTests
     End Sub
 
     <Fact>
+    Public Sub SoccerClock_InTheSecondHalf_CountsOnPastAnHour()
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer")
+        key.SetValue("ClockRunning", "TRUE") : key.SetValue("ClockIncrease", "TRUE") : key.SetValue("ClockValue", "75:30")
+        Dim board As New clsVirScrBrd_Soccer
+        Dim fields As String() = Nothing
+        AddHandler board.DataReady, Sub(f As String()) fields = f
+        board._Tick()
+        Assert.Equal("75:31", fields(11))
+    End Sub
+
+    <Fact>
     Public Sub PieChart_DrawsEachSliceItsShareOfTheCircle_AndTheRestBlack()
         Dim chart As New clsPieChart.PieChart With {.ChartSize = New Rectangle(0, 0, 100, 100)}
         Dim slices As clsPieChart.Slice() = {New clsPieChart.Slice With {.SliceValuePercentage = 25, .SliceColor = Color.Red},
