@@ -1,8 +1,5 @@
 Public Class diaNDIOutputSettings
 
-    ' Enabled flags as they were when the dialog opened, put back if it closes without OK.
-    Private bOrigEnabled As Boolean() = Nothing
-
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
 
         ' Save before writing so the file holds the new choices.
@@ -32,21 +29,6 @@ Public Class diaNDIOutputSettings
         ' already added.
         PopulateCaptureCapabilities()
         SynchWithCurrentSettings()
-
-        If Not glob_OutputSettings Is Nothing Then
-            bOrigEnabled = {glob_OutputSettings.NDI_1_Enabled, glob_OutputSettings.NDI_2_Enabled, glob_OutputSettings.NDI_3_Enabled, glob_OutputSettings.NDI_4_Enabled}
-        End If
-
-    End Sub
-
-    Private Sub diaNDIOutputSettings_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-
-        If Me.DialogResult <> System.Windows.Forms.DialogResult.OK AndAlso bOrigEnabled IsNot Nothing AndAlso Not glob_OutputSettings Is Nothing Then
-            glob_OutputSettings.NDI_1_Enabled = bOrigEnabled(0)
-            glob_OutputSettings.NDI_2_Enabled = bOrigEnabled(1)
-            glob_OutputSettings.NDI_3_Enabled = bOrigEnabled(2)
-            glob_OutputSettings.NDI_4_Enabled = bOrigEnabled(3)
-        End If
 
     End Sub
 
@@ -167,21 +149,15 @@ Public Class diaNDIOutputSettings
             Case "btnRemoveNDI_1"
                 cbx_NDI_1_CapID.SelectedIndex = -1
                 cbx_NDI_1_CapID.Text = "Not Set"
-                ' This clears Enabled in memory at once; closing without OK puts it back,
-                ' and only OK writes the file.
-                If Not glob_OutputSettings Is Nothing Then glob_OutputSettings.NDI_1_Enabled = False
             Case "btnRemoveNDI_2"
                 cbx_NDI_2_CapID.SelectedIndex = -1
                 cbx_NDI_2_CapID.Text = "Not Set"
-                If Not glob_OutputSettings Is Nothing Then glob_OutputSettings.NDI_2_Enabled = False
             Case "btnRemoveNDI_3"
                 cbx_NDI_3_CapID.SelectedIndex = -1
                 cbx_NDI_3_CapID.Text = "Not Set"
-                If Not glob_OutputSettings Is Nothing Then glob_OutputSettings.NDI_3_Enabled = False
             Case "btnRemoveNDI_4"
                 cbx_NDI_4_CapID.SelectedIndex = -1
                 cbx_NDI_4_CapID.Text = "Not Set"
-                If Not glob_OutputSettings Is Nothing Then glob_OutputSettings.NDI_4_Enabled = False
         End Select
 
     End Sub
