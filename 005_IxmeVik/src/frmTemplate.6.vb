@@ -11,6 +11,9 @@ Partial Public Class frmTemplate
 
 #Region "Global Variables"
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+    Private hFrameIcon As IntPtr = IntPtr.Zero
+
 #End Region
 
 #Region "Delegates, Events, and Handlers"
@@ -277,7 +280,7 @@ Partial Public Class frmTemplate
             bThumbnailCaptureMode = True
             Dim cCursor As System.Windows.Forms.Cursor = Nothing
             Try
-                cCursor = New System.Windows.Forms.Cursor(CreateFrame.GetHicon)
+                cCursor = CreateFrameCursor()
             Catch ex As Exception
                 cCursor = Nothing
             End Try
@@ -298,7 +301,7 @@ Partial Public Class frmTemplate
             bThumbnailCaptureMode = True
             Dim cCursor As System.Windows.Forms.Cursor = Nothing
             Try
-                cCursor = New System.Windows.Forms.Cursor(CreateFrame.GetHicon)
+                cCursor = CreateFrameCursor()
             Catch ex As Exception
                 cCursor = Nothing
             End Try
@@ -362,6 +365,22 @@ Partial Public Class frmTemplate
             'fail safe
         End Try
         Return bImgTmp
+    End Function
+
+    Private Function CreateFrameCursor() As System.Windows.Forms.Cursor
+        Using bmpFrame As Bitmap = CreateFrame()
+            Dim hNew As IntPtr = bmpFrame.GetHicon
+            Dim cNew As New System.Windows.Forms.Cursor(hNew)
+            If hFrameIcon <> IntPtr.Zero Then
+                Try
+                    DestroyIcon(hFrameIcon)
+                Catch ex As Exception
+                    'fail safe (no user32 under Mono)
+                End Try
+            End If
+            hFrameIcon = hNew
+            Return cNew
+        End Using
     End Function
 
     ''' <summary>
@@ -471,6 +490,7 @@ Partial Public Class frmTemplate
         ' 32000 starts X and Y above any expected position, so the first element always sets them.
         ' Width and Height hold the right and bottom edges (X + width, Y + height), not sizes.
         Dim bbox As New Rectangle(32000, 32000, 0, 0)
+        Dim bFound As Boolean = False
         Dim iMultiSelectCount As Integer = 0
         For iMultiSelectCount = 0 To (lstGfxObjs.SelectedIndices.Count - 1)
             Dim idx As Integer = lstGfxObjs.SelectedIndices.Item(iMultiSelectCount)
@@ -483,10 +503,11 @@ Partial Public Class frmTemplate
                     If posPoint.Y < bbox.Y Then bbox.Y = posPoint.Y
                     If (posPoint.X + iObjWidth) > bbox.Width Then bbox.Width = (posPoint.X + iObjWidth)
                     If (posPoint.Y + iObjHeight) > bbox.Height Then bbox.Height = (posPoint.Y + iObjHeight)
-                    Return bbox
+                    bFound = True
                 End If
             End If
         Next iMultiSelectCount
+        If bFound Then Return bbox
         ' Rectangle is a structure, so Nothing returns an all-zero rectangle when no selected
         ' element has a positive size.
         Return Nothing
