@@ -2,6 +2,9 @@ Imports IxmeVik.clsGFXElement
 Partial Public Class frmTemplate
     Inherits System.Windows.Forms.Form
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+    Private myFrameCursorHandle As IntPtr = IntPtr.Zero
+
     Private Sub pnl_Child_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnl_Child.MouseDown
         If bThumbnailCaptureMode Then
             CaptureThumbnailImage()
@@ -184,7 +187,9 @@ Partial Public Class frmTemplate
 
             End Try
             ' A clone goes to the PictureBox so the capture bitmap can be disposed here.
+            Dim oldThumb As Image = Me.pbxThumbNail.Image
             Me.pbxThumbNail.Image = DirectCast(bmpCapture.Clone, Image)
+            If oldThumb IsNot Nothing Then oldThumb.Dispose()
             bmpCapture.Dispose()
             bmpCapture = Nothing
             ' Capture mode only ends once a bitmap was created. If creation throws, for example
@@ -205,7 +210,7 @@ Partial Public Class frmTemplate
                 ' The cursor is the red frame at capture size, so the user sees the area that will
                 ' be taken. If CreateFrame returns Nothing the call throws, and capture mode stays
                 ' on with the old cursor.
-                myRedFrameCursor = New System.Windows.Forms.Cursor(CreateFrame.GetHicon)
+                myRedFrameCursor = CreateFrameCursor()
             Catch ex As Exception
                 myRedFrameCursor = Nothing
             End Try
@@ -224,7 +229,7 @@ Partial Public Class frmTemplate
             bThumbnailCaptureMode = True
             Dim myRedFrameCursor As Cursor = Nothing
             Try
-                myRedFrameCursor = New System.Windows.Forms.Cursor(CreateFrame.GetHicon)
+                myRedFrameCursor = CreateFrameCursor()
             Catch ex As Exception
                 myRedFrameCursor = Nothing
             End Try
@@ -260,11 +265,28 @@ Partial Public Class frmTemplate
             Catch ex As Exception
 
             End Try
+            Dim oldThumb As Image = Me.pbxThumbNail.Image
             Me.pbxThumbNail.Image = DirectCast(bmpCapture.Clone, Image)
+            If oldThumb IsNot Nothing Then oldThumb.Dispose()
             bmpCapture.Dispose()
             bmpCapture = Nothing
         End If
     End Sub
+
+    Private Function CreateFrameCursor() As Cursor
+        If myFrameCursorHandle <> IntPtr.Zero Then
+            Try
+                DestroyIcon(myFrameCursorHandle)
+            Catch ex As Exception
+                ' No user32 under Mono: the new cursor is still made.
+            End Try
+            myFrameCursorHandle = IntPtr.Zero
+        End If
+        Using bmpFrame As Bitmap = CreateFrame()
+            myFrameCursorHandle = bmpFrame.GetHicon
+        End Using
+        Return New System.Windows.Forms.Cursor(myFrameCursorHandle)
+    End Function
 
     ''' <summary>
     ''' Returns Nothing if the bitmap cannot be created, for example when CursorSize has a zero
@@ -330,7 +352,7 @@ Partial Public Class frmTemplate
                         bmpThumbnail.Save(ThumbNailPath, Imaging.ImageFormat.Bmp)
                     End Using
                 Catch ex As Exception
-                    LOG.AddMSG("frmTemplate : Could not save thumbnail @ path " & ThumbNailPath & FileName, True)
+                    LOG.AddMSG("frmTemplate : Could not save thumbnail @ path " & ThumbNailPath, True)
                     If Not ex.Message Is Nothing Then LOG.AddMSG("  " & ex.Message, False)
                 End Try
             End If
