@@ -244,7 +244,10 @@ Partial Public Class frmTemplate
         Catch ex As Exception
             bCroppingBitmap = Nothing
         End Try
-        If bCroppingBitmap Is Nothing Then Return False
+        If bCroppingBitmap Is Nothing Then
+            bSourceBitmap.Dispose()
+            Return False
+        End If
 
         Try
             Using g As Graphics = Graphics.FromImage(bCroppingBitmap)
