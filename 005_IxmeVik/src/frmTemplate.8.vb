@@ -111,13 +111,19 @@ BugAlphaSetting:
             NewMediaBtn.ThumbnailPath = ThumbnailDestPath
             NewMediaBtn.VideoDestination = sTargetDisplay
             NewMediaBtn.SRC_Path = FilePath
-            NewMediaBtn.TransitionName = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionName
-            NewMediaBtn.TransitionCurve = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionCurve
-            NewMediaBtn.TransitionDuration = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionDuration
-            NewMediaBtn.ButtonGUID = glob_ButtonPage.MediaButtons(Me.iButtonTag).ButtonGUID
+            Dim HasStoredBtn As Boolean = Me.iButtonTag >= 0 _
+                AndAlso glob_ButtonPage.MediaButtons IsNot Nothing _
+                AndAlso glob_ButtonPage.MediaButtons.Length > Me.iButtonTag _
+                AndAlso glob_ButtonPage.MediaButtons(Me.iButtonTag) IsNot Nothing
+            If HasStoredBtn Then
+                NewMediaBtn.TransitionName = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionName
+                NewMediaBtn.TransitionCurve = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionCurve
+                NewMediaBtn.TransitionDuration = glob_ButtonPage.MediaButtons(Me.iButtonTag).TransitionDuration
+                NewMediaBtn.ButtonGUID = glob_ButtonPage.MediaButtons(Me.iButtonTag).ButtonGUID
+            End If
             ' This comes from the on-screen control, not from the stored button record.
             NewMediaBtn.ShowOnBackgroundLayer = FoundBtn_ucMB.ShowBug
-            NewMediaBtn.UserSelectedColorSwatch = glob_ButtonPage.MediaButtons(Me.iButtonTag).UserSelectedColorSwatch
+            If HasStoredBtn Then NewMediaBtn.UserSelectedColorSwatch = glob_ButtonPage.MediaButtons(Me.iButtonTag).UserSelectedColorSwatch
 SaveTheButtonObject:
             ' Save As always mints a new GUID, so the copy gets its own button identity. A plain
             ' Save keeps the existing GUID unless it is empty.
