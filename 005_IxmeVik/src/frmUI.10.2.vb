@@ -194,8 +194,7 @@ Partial Public Class frmUI
     End Function
 
     ''' <summary>
-    ''' Returns True for the first button whose trimmed, lower-cased GUID equals sGUID exactly.
-    ''' sGUID is not normalised here, so it must arrive trimmed and lower-case to match.
+    ''' Returns True for the first button whose GUID equals sGUID, both trimmed and in any case.
     ''' iButtonIndex receives ButtonItemNumber, not the array position, and is left untouched when
     ''' nothing matches.
     ''' </summary>
@@ -208,7 +207,7 @@ Partial Public Class frmUI
             'It can be used to clean our list of any missing ID's
             For Each btn In glob_ButtonPage.MediaButtons
                 If Not btn Is Nothing Then
-                    If sGUID = btn.ButtonGUID.Trim.ToLower Then
+                    If sGUID.Trim.ToLower = btn.ButtonGUID.Trim.ToLower Then
                         iButtonIndex = btn.ButtonItemNumber
                         Return True
                     End If
@@ -512,6 +511,7 @@ Partial Public Class frmUI
                 objRequest = Nothing
                 Return bRet
             Catch e As Exception
+                If Not objResponse Is Nothing Then objResponse.Close()
                 Return False
             End Try
         End If
@@ -525,8 +525,8 @@ Partial Public Class frmUI
     Private Sub UDP_Send(ByVal IP As String, ByVal Port As Integer, ByRef lB As List(Of Byte()), Optional ByVal iPause As Integer = 50)
         Dim bError As Boolean = False
         Dim udpC As New Net.Sockets.UdpClient
-        If bgNetSend.CancellationPending Then : Exit Sub : End If
-        If aborting() Then : Exit Sub : End If
+        If bgNetSend.CancellationPending Then : udpC.Close() : Exit Sub : End If
+        If aborting() Then : udpC.Close() : Exit Sub : End If
 
         Try
             udpC.Connect(IP.Trim, Port)
@@ -567,8 +567,9 @@ Partial Public Class frmUI
     ''' and surfaces as the worker's Error result.
     ''' </summary>
     Private Sub TCP_Send(ByVal IP As String, ByVal Port As Integer, ByRef lB As List(Of Byte()), Optional ByVal iPause As Integer = 50)
+        Dim clientSocket As Net.Sockets.TcpClient = Nothing
         Try
-            Dim clientSocket As Net.Sockets.TcpClient = New System.Net.Sockets.TcpClient(IP.Trim, Port)
+            clientSocket = New System.Net.Sockets.TcpClient(IP.Trim, Port)
             Dim netStream As Net.Sockets.NetworkStream
             netStream = clientSocket.GetStream
             If netStream.CanWrite Then
@@ -590,6 +591,8 @@ Partial Public Class frmUI
             Dim ex_TCP As String = e.Message
         Catch e As ArgumentNullException
             Dim ex_TCP As String = e.Message
+        Finally
+            If Not clientSocket Is Nothing Then clientSocket.Close()
         End Try
     End Sub
 
