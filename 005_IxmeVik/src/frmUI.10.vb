@@ -67,7 +67,8 @@ Partial Public Class frmUI
                     ' while B is still listed and is removed. B is then checked alone and stays.
                     ' This Contains test skips entries that an earlier pass has already removed.
                     If glob_ButtonPage.MediaButtons(ibtnIndex).LinkedGUIDList.Contains(sTemp, StringComparer.OrdinalIgnoreCase) Then
-                        If CleanLinkListRemoveMediaConflicts_IsConflicted(glob_ButtonPage.MediaButtons(iMBC_ButtonIndex), glob_ButtonPage.MediaButtons(ibtnIndex).LinkedGUIDList) Then
+                        Dim mbMatch As clsMediaButton = Nothing
+                        If LINKBUTTON_GUIDMatchFound(sTemp, mbMatch, iMBC_ButtonIndex) AndAlso CleanLinkListRemoveMediaConflicts_IsConflicted(mbMatch, glob_ButtonPage.MediaButtons(ibtnIndex).LinkedGUIDList) Then
                             LOG.AddMSG("CleanLinkListRemoveMediaConflicts: Conflicted GUID Found. Remove " & sTemp, True)
                             glob_ButtonPage.MediaButtons(ibtnIndex).LinkedGUIDList.Remove(sTemp)
                         End If
@@ -539,6 +540,7 @@ Partial Public Class frmUI
 
                 Return bSuccessful
             Catch ex As Exception
+                If objResponse IsNot Nothing Then objResponse.Close()
                 Return False
             End Try
         End If
@@ -579,11 +581,12 @@ Partial Public Class frmUI
 
             End If
 
-            Try
-                ucUDP.Close()
-            Catch ex As Exception
-            End Try
         End If
+
+        Try
+            ucUDP.Close()
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub TCP_Send(ByVal IP As String, ByVal Port As Integer, ByRef lB As List(Of Byte()), Optional ByVal iPause As Integer = 50)
