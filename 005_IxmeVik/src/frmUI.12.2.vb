@@ -26,12 +26,14 @@ Partial Public Class frmUI
             Dim lLocOfColon As Integer = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.IndexOf(":") + 1
             If lLocOfColon > 0 Then
                 Dim sPortNumber As String = ""
+                Dim iPortNumber As Integer = 0
                 Dim bErr As Boolean = False
                 Try
                     Dim ibyteDiff As Integer = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Length
                     ' This takes everything after the first colon: length 8 minus 4 gives
                     ' Substring(4, 4) = "5000". Upper-casing does not change digits.
                     sPortNumber = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Substring(lLocOfColon, ibyteDiff - lLocOfColon)
+                    If Not sPortNumber = "" Then iPortNumber = CInt(sPortNumber)
 
                 Catch ex As Exception
                     LOG.AddMSG("Error setting port number for RemoteTCPPort", True)
@@ -41,7 +43,7 @@ Partial Public Class frmUI
                 If Not bErr Then
                     If Not sPortNumber = "" Then
                         ' The port text goes straight to CInt, so it must be a whole number.
-                        UcExternalCntrl_TCP1.TCPPort = CInt(sPortNumber)
+                        UcExternalCntrl_TCP1.TCPPort = iPortNumber
                         LOG.AddMSG("tcp port = " & sPortNumber)
                         ' The port and media folder are set before ServerListening is switched on.
                         UcExternalCntrl_TCP1.MediaDir = MediaDir
@@ -176,6 +178,7 @@ Partial Public Class frmUI
             bErr = True
         End Try
 
+        Try
         If Not bErr Then
             If Not reg Is Nothing Then
                 Dim CurrSetting As String = reg.GetValue("Shell").ToString
@@ -241,6 +244,9 @@ Partial Public Class frmUI
                 End If
             End If
         End If
+        Finally
+            If Not reg Is Nothing Then reg.Close()
+        End Try
 
     End Sub
 
@@ -485,7 +491,7 @@ Partial Public Class frmUI
                                 Dim iTagButNumber As Integer = -1
 
                                 If Not glob_ButtonPage Is Nothing Then
-                                    If Not glob_ButtonPage.MediaButtons Is Nothing Then
+                                    If Not glob_ButtonPage.MediaButtons Is Nothing And iSelectedButtonTagNumber <> -1 Then
                                         Dim oTmpMediaButton As clsMediaButton
                                         ' The search restarts at the selected button for every
                                         ' file. Each file lands on the first button from there
