@@ -23,11 +23,15 @@ Partial Public Class frmUI
                         If mvp.InvokeRequired Then
                             If Displays IsNot Nothing Then
                                 If Displays.Length > iz Then
-                                    Dim sDN As String = Displays(iz).DisplayName
-                                    cls.sTargetSurfaceName = sDN
-                                    Dim Update_Dele As New PauseMedia_Delegate(AddressOf PauseMedia_Sub)
                                     Try
-                                        Me.BeginInvoke(Update_Dele, New Object() {cls})
+                                        Dim iD As Integer = iz
+                                        Me.BeginInvoke(Sub()
+                                                           If cls.BGLayer Then
+                                                               ucPlayCntrl(iD).PauseBGV()
+                                                           Else
+                                                               ucPlayCntrl(iD).PauseFGV()
+                                                           End If
+                                                       End Sub)
                                     Catch ex As Exception
                                         If ex IsNot Nothing Then
                                             Dim ststus As String = ex.Message
@@ -87,11 +91,15 @@ Partial Public Class frmUI
                             If mvp.InvokeRequired Then
                                 If Displays IsNot Nothing Then
                                     If Displays.Length > iz Then
-                                        Dim sDN As String = Displays(iz).DisplayName
-                                        Dim Update_Dele As New StopMedia_Delegate(AddressOf StopMedia_Sub)
-                                        cls.sTargetSurfaceName = sDN
                                         Try
-                                            Me.BeginInvoke(Update_Dele, New Object() {cls})
+                                            Dim iD As Integer = iz
+                                            Me.BeginInvoke(Sub()
+                                                               If cls.BGLayer Then
+                                                                   ucPlayCntrl(iD).StopBGV(False)
+                                                               Else
+                                                                   ucPlayCntrl(iD).StopFGV(False)
+                                                               End If
+                                                           End Sub)
                                         Catch ex As Exception
                                             If ex IsNot Nothing Then
                                                 Dim sstatus = ex.Message
@@ -149,11 +157,15 @@ Partial Public Class frmUI
                                 If mvp.InvokeRequired Then
                                     If Displays IsNot Nothing Then
                                         If Displays.Length > iz Then
-                                            Dim sDN As String = Displays(iz).DisplayName
-                                            cls.sTargetSurfaceName = sDN
-                                            Dim Update_Dele As New StopBug_Delegate(AddressOf StopBug_Sub)
                                             Try
-                                                Me.BeginInvoke(Update_Dele, New Object() {cls})
+                                                Dim iD As Integer = iz
+                                                Me.BeginInvoke(Sub()
+                                                                   If cls.BGLayer Then
+                                                                       ucPlayCntrl(iD).Hide_BGBug(False)
+                                                                   Else
+                                                                       ucPlayCntrl(iD).Hide_FGBug(False)
+                                                                   End If
+                                                               End Sub)
                                             Catch ex As Exception
                                                 If ex IsNot Nothing Then
                                                     Dim ststus As String = ex.Message
@@ -467,6 +479,7 @@ Partial Public Class frmUI
             failed = True
         End Try
         If failed = False Then
+            Using COREkey
             If COREkey IsNot Nothing Then
                 Dim sval As String = COREkey.GetValue("Shell").ToString
                 If String.IsNullOrEmpty(sval.Trim) = False Then
@@ -512,6 +525,7 @@ Partial Public Class frmUI
                     End If
                 End If
             End If
+            End Using
         End If
 
     End Sub
