@@ -63,7 +63,10 @@ Partial Public Class frmUI
         If strSelectedTemplate.Trim.ToLower.EndsWith(".plb") Then
             objSelectDisplay = New diaSelectDisplay
             ' Cancel here throws away the new button, and the grid is not changed.
-            If objSelectDisplay.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
+            If objSelectDisplay.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
+                objSelectDisplay.Dispose()
+                Exit Sub
+            End If
             Dim strSelectedDisplay As String = objSelectDisplay.lstbx_Displays.Text.Trim.ToUpper
             objSelectDisplay.Close()
             objSelectDisplay.Dispose()
@@ -422,7 +425,7 @@ Partial Public Class frmUI
 
         If glob_ButtonPage Is Nothing Then Exit Sub
         If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
-        If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
+        If iSelectedButtonTagNumber = -1 OrElse glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
         bMouseDown = False 'to prevent moving
         Dim iDispNumber As Integer
 
@@ -491,7 +494,7 @@ Partial Public Class frmUI
 
         If glob_ButtonPage Is Nothing Then Exit Sub
         If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
-        If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
+        If iSelectedButtonTagNumber = -1 OrElse glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
         bMouseDown = False 'to prevent moving
         If iSelectedButtonTagNumber = -1 Then Exit Sub
 
@@ -509,7 +512,7 @@ Partial Public Class frmUI
     Private Sub CutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles tsEditCut.Click
         If glob_ButtonPage Is Nothing Then Exit Sub
         If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
-        If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
+        If iSelectedButtonTagNumber = -1 OrElse glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Exit Sub
         bMouseDown = False 'to prevent moving
         If iSelectedButtonTagNumber = -1 Then Exit Sub
 
