@@ -35,6 +35,7 @@ Partial Public Class frmUI
     Private Sub tsImportAudio_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsImportAudio.Click
         If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
         bMouseDown = False
+        If iSelectedButtonTagNumber = -1 Then Exit Sub
         _OpenFileDialog.Filter = "Audio Files|*.wav;*.mp3"
         _OpenFileDialog.ShowHelp = True
         _OpenFileDialog.Multiselect = True
@@ -375,7 +376,7 @@ Partial Public Class frmUI
                 ' assigns nothing.
                 If sPlayfilePath.Trim.ToLower.EndsWith(".plb") = True Then
                     Dim diaDest As New diaSelectDisplay
-                    If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
+                    If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then diaDest.Dispose() : Exit Sub
                     Dim sDestination As String = diaDest.lstbx_Displays.Text.Trim.ToUpper
                     diaDest.Close()
                     diaDest.Dispose()
@@ -424,7 +425,7 @@ Partial Public Class frmUI
                 ' comparison is lower-cased.
                 If sPlayfilePath.Trim.ToLower.EndsWith(".plv") = True Then
                     Dim diaDest As New diaSelectDisplay
-                    If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
+                    If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then diaDest.Dispose() : Exit Sub
                     Dim sDestination As String = diaDest.lstbx_Displays.Text.Trim.ToUpper
                     diaDest.Close()
                     diaDest.Dispose()
@@ -458,7 +459,7 @@ Partial Public Class frmUI
         bMouseDown = False
         If iSelectedButtonTagNumber = -1 Then Exit Sub
         Dim diaDest As New diaSelectDisplay
-        If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Exit Sub
+        If diaDest.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then diaDest.Dispose() : Exit Sub
         Dim sDestination As String = diaDest.lstbx_Displays.Text.Trim.ToUpper
         diaDest.Close()
         diaDest.Dispose()
@@ -517,6 +518,7 @@ Partial Public Class frmUI
                 Dim nuMsg As New diaMsgBox("A playlist by that name exists." & vbNewLine & _
                                                         "Please use a different name", "File Exists", True, False, False, True, False, 1.0, diaMsgBox.FontSize.Font_16)
                 nuMsg.ShowDialog(Me)
+                nuMsg.Dispose()
                 Exit Sub 'FILE ALREADY EXISTS
             End If
             Dim sxDestination As String = ""
@@ -554,6 +556,7 @@ Partial Public Class frmUI
                 Dim nuMsg As New diaMsgBox("A playlist by that name exists." & vbNewLine & _
                                                         "Please use a different name", "File Exists", True, False, False, True, False, 1.0, diaMsgBox.FontSize.Font_16)
                 nuMsg.ShowDialog(Me)
+                nuMsg.Dispose()
                 Exit Sub 'FILE ALREADY EXISTS
             End If
             Using promptPlayFile As New frmPlayListEdit
@@ -606,6 +609,7 @@ Partial Public Class frmUI
             If bExists = True Then
                 Dim nuMsg As New diaMsgBox("There is an existing Link using that name.", "Link Exists", False, True, False, False, False, 1.0, diaMsgBox.FontSize.Font_16)
                 nuMsg.ShowDialog(Me)
+                nuMsg.Dispose()
                 Exit Sub
             Else
                 glob_MediaButton_ApplyDefaultProperties(tmpButton)
