@@ -224,7 +224,7 @@ Partial Public Class frmUI
             If Not Directory.Exists(sNewLPContentRoot) Then Exit Sub
             If Not File.Exists(sNewLPContentRoot & "\" & "_LaunchpadRoot.sys") Then
                 Try
-                    IO.File.Create(sNewLPContentRoot & "\" & "_LaunchpadRoot.sys")
+                    IO.File.Create(sNewLPContentRoot & "\" & "_LaunchpadRoot.sys").Close()
                 Catch ex As Exception
                 End Try
             End If
@@ -239,10 +239,11 @@ Partial Public Class frmUI
                 If Directory.Exists(MediaDir & "\DisplayLayouts") Then
                     Try
                         ' The third argument is True, so files already in the new DisplayLayouts
-                        ' folder are overwritten. Copy errors are swallowed, and success is still
-                        ' reported afterwards.
+                        ' folder are overwritten. A copy error ends the handler without reporting
+                        ' success.
                         My.Computer.FileSystem.CopyDirectory(MediaDir & "\DisplayLayouts", sNewLPContentRoot & "\DisplayLayouts", True)
                     Catch ex As Exception
+                        Exit Sub
                     End Try
                 End If
                 bSuccess = True
