@@ -62,6 +62,7 @@ Partial Public Class frmUI
 #End Region
 
    Private Sub EditTemplateToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles tsEditOverlay.Click
+      If iSelectedButtonTagNumber = -1 Then Return
       If glob_ButtonPage Is Nothing Then Return
       If glob_ButtonPage.MediaButtons Is Nothing Then Return
       If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Return
@@ -127,6 +128,7 @@ Partial Public Class frmUI
    End Sub
 
    Private Sub CopyToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles tsEditCopy.Click
+      If iSelectedButtonTagNumber = -1 Then Return
       If glob_ButtonPage Is Nothing Then Return
       If glob_ButtonPage.MediaButtons Is Nothing Then Return
       If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Return
@@ -143,6 +145,7 @@ Partial Public Class frmUI
    End Sub
 
    Private Sub CutToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles tsEditCut.Click
+      If iSelectedButtonTagNumber = -1 Then Return
       If glob_ButtonPage Is Nothing Then Return
       If glob_ButtonPage.MediaButtons Is Nothing Then Return
       If glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then Return
@@ -262,9 +265,9 @@ Partial Public Class frmUI
          ' The file is gone for every button that points at it, so all of those buttons are
          ' collected. Matching uses the trimmed path, compared case-insensitively.
          IsFileInButtonPage(sPath, lstIdxButtonNumbers)
-         If lstIdxButtonNumbers Is Nothing Then Return
-         If lstIdxButtonNumbers.Count <= 0 Then Return
-         ClearBtn(-1, lstIdxButtonNumbers)
+         If bFailedtoDelete = False AndAlso lstIdxButtonNumbers IsNot Nothing AndAlso lstIdxButtonNumbers.Count > 0 Then
+            ClearBtn(-1, lstIdxButtonNumbers)
+         End If
       End If
 
       ' When recycling failed, the button keeps its source so it still points at the media that
@@ -516,6 +519,7 @@ Partial Public Class frmUI
          Dim dia1 As New diaMsgBox("A playlist by that name exists." & vbCrLf &
                              "Please use a different name", "File Exists", True, False, False, True, False, 1.0R, diaMsgBox.FontSize.Font_16)
          dia1.ShowDialog(Me)
+         dia1.Dispose()
          Return
       End If
       If Me Is Nothing = True Or Me.IsDisposed = True Then Return
