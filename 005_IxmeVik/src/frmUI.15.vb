@@ -171,7 +171,7 @@ Partial Public Class frmUI
                                     If glob_FileExists(cFolderPath & "\_LaunchpadRoot.sys") = False Then
                                         Try
                                             ' This creates an empty marker file in the new folder.
-                                            File.Create(cFolderPath & "\_LaunchpadRoot.sys")
+                                            File.Create(cFolderPath & "\_LaunchpadRoot.sys").Dispose()
                                         Catch ex As Exception
                                         End Try
                                     End If
