@@ -29,6 +29,7 @@ Partial Public Class frmUI
                 If MyGUID = "" Then Continue For
                 Dim iIdx As Int32 = -1
                 Dim UseIdx As Boolean = False
+                If glob_ButtonPage Is Nothing OrElse glob_ButtonPage.MediaButtons Is Nothing Then Exit For
                 For iIdx = 0 To glob_ButtonPage.MediaButtons.Length - 1
                     If Not glob_ButtonPage.MediaButtons Is Nothing AndAlso glob_ButtonPage.MediaButtons.Length > 0 AndAlso Not glob_ButtonPage.MediaButtons(iIdx) Is Nothing AndAlso glob_ButtonPage.MediaButtons(iIdx).ButtonGUID.Trim.ToUpper = MyGUID.Trim.ToUpper Then
                         UseIdx = True
@@ -339,6 +340,8 @@ Partial Public Class frmUI
                             ' part is compared only when the third does not decide it.
                             If releaseNo > instNo Then
                                 bUpdateAvailable = True
+                                Exit Sub
+                            ElseIf releaseNo < instNo Then
                                 Exit Sub
                             End If
                         End If
