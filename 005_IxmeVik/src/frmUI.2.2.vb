@@ -826,6 +826,7 @@ Partial Public Class frmUI
                                           "Graphics Output Error", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
             mdia.ShowDialog(Me)
             mdia.Close()
+            mdia.Dispose()
             _DVI_Form.Hide()
         End If
     End Sub
