@@ -807,6 +807,7 @@ Partial Public Class frmUI
             Dim dia As New diaMsgBox("Your layout has displays rendered on the graphics card, yet a second monitor was not found. Please connect and restart Launchpad.", "Graphics Output Error", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
             dia.ShowDialog(Me)
             dia.Close()
+            dia.Dispose()
 
             _DVI_Form.Hide()
         End If
