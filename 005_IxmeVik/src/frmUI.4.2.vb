@@ -123,7 +123,7 @@ Partial Public Class frmUI
             UcPerformance1.Location = New Point(flpDataAndAudio.Location.X, 0)
             UcStopAll1.Location = New Point(0, HorizontalMargin)
             flpUcPlayControls.Location = New Point(UcStopAll1.Location.X + UcStopAll1.Width, HorizontalMargin)
-            flpUcPlayControls.Width = flpDataAndAudio.Location.X
+            flpUcPlayControls.Width = flpDataAndAudio.Location.X - flpUcPlayControls.Location.X
 
             'Switcher Stuff
             pnlSwitcher_PreviewWindows.Location = pnlSwitcher_LogoBackground.Location
@@ -321,8 +321,6 @@ Partial Public Class frmUI
                 'set the base content directory under the partition
                 '       if not set in the program settings DB
                 MediaDir = GetPartition() & "LaunchpadContent\" & glob_ProgramSettings.SystemName & "\" & sFileName & "\"
-                'set program setting
-                glob_ProgramSettings.ClipDirectory = MediaDir
                 'if the dir doesn't exists, create it
                 If Not Directory.Exists(MediaDir) Then
                     Try
@@ -333,12 +331,15 @@ Partial Public Class frmUI
                 End If
 
 
+                'set program setting
+                If Directory.Exists(MediaDir) Then glob_ProgramSettings.ClipDirectory = MediaDir
+
                 ' every CONTENT Directory needs to contain a _LaunchpadRoot.sys file (0kb) or will not show up
                 '       when browsing for a content directory
                 Try
                     ' The marker file must exist before the partition search below, or the folder
                     ' just created would not be found as a content root.
-                    System.IO.File.Create(MediaDir & "_LaunchpadRoot.sys")
+                    System.IO.File.Create(MediaDir & "_LaunchpadRoot.sys").Dispose()
                 Catch ex As Exception
 
                 End Try
