@@ -417,16 +417,17 @@ Partial Public Class frmUI
             ' D:\LaunchpadContent\Arena1\Football\.
             MediaDir = GetPartition() & "LaunchpadContent\" & glob_ProgramSettings.SystemName & "\" & sFolder & "\"
             If Not MediaDir.EndsWith("\") Then MediaDir = MediaDir & "\"
-            glob_ProgramSettings.ClipDirectory = MediaDir
             If Not IO.Directory.Exists(MediaDir) Then
                 Try
                     IO.Directory.CreateDirectory(MediaDir)
                 Catch ex As Exception
+                    LOG.AddMSG(ex.Message, True)
                 End Try
             End If
+            If IO.Directory.Exists(MediaDir) Then glob_ProgramSettings.ClipDirectory = MediaDir
             Try
                 ' The marker file is what lets the search below find this new folder.
-                IO.File.Create(MediaDir & "_LaunchpadRoot.sys")
+                IO.File.Create(MediaDir & "_LaunchpadRoot.sys").Dispose()
             Catch ex As Exception
             End Try
         End If
