@@ -554,7 +554,7 @@ Partial Public Class frmUI
         If defSize.Width <= 0 Then Exit Sub
 
 
-        Dim ButtonsPerX As Integer = CInt(Math.Floor(((Panel1.Width - SystemInformation.VerticalScrollBarWidth) / defSize.Width)))
+        Dim ButtonsPerX As Integer = Math.Max(1, CInt(Math.Floor(((Panel1.Width - SystemInformation.VerticalScrollBarWidth) / defSize.Width))))
         Dim btnPages As Integer = CInt(Math.Floor(150 / ButtonsPerX))
 
         Dim iButtonsThatFit As Integer = (ButtonsPerX * defSize.Width)
