@@ -141,9 +141,14 @@ Partial Public Class frmUI
                     ' The stamp replaces the .btn extension, giving <name>.<stamp> in the same
                     ' folder. RecoverCorruptButtonPage finds these with the pattern <name>.*.
                     Dim sCopyFileName As String = sBtnPageFolder & sFileNameOnly & "." & sDtimeStr
+                    Dim iSuffix As Integer = 1
+                    While File.Exists(sCopyFileName)
+                        sCopyFileName = sBtnPageFolder & sFileNameOnly & "." & sDtimeStr & "." & iSuffix.ToString
+                        iSuffix += 1
+                    End While
 
                     Try
-                        ' Overwrite is off, so a copy whose stamp already exists fails. The
+                        ' Overwrite is off; a stamp already in use gets a numbered suffix. Any
                         ' failure is only logged and the save that follows still runs.
                         File.Copy(sFullPath, sCopyFileName, False)
                     Catch ex As Exception
@@ -483,11 +488,13 @@ Partial Public Class frmUI
 
 
                 ' Compares the page's upper bound with iMaxButtonIndex. A larger page first drops
-                ' empty buttons and is then resized; a smaller one is only padded. A page of equal
-                ' size is shown as loaded.
+                ' empty buttons and is then resized only if it now fits; a smaller one is only
+                ' padded. A page of equal size is shown as loaded.
                 If (glob_ButtonPage.MediaButtons.Length) - 1 > iMaxButtonIndex Then
                     RemoveUnusedMediaButtonsFromButtonPage()
-                    AddMediaButtonsToButtonPage()
+                    If (glob_ButtonPage.MediaButtons.Length) - 1 <= iMaxButtonIndex Then
+                        AddMediaButtonsToButtonPage()
+                    End If
 
                 ElseIf (glob_ButtonPage.MediaButtons.Length) - 1 < iMaxButtonIndex Then
                     'ButtonPage has less buttons than Allowed Max Button Layout
