@@ -127,7 +127,7 @@ Partial Public Class frmUI
                 If Not glob_ButtonPage Is Nothing AndAlso
                         Not glob_ButtonPage.MediaButtons Is Nothing AndAlso
                         glob_ButtonPage.MediaButtons.Length > 0 AndAlso
-                        glob_ButtonPage.MediaButtons.Length >= iSelectedButtonTagNumber AndAlso
+                        glob_ButtonPage.MediaButtons.Length > iSelectedButtonTagNumber AndAlso
                         Not glob_ButtonPage.MediaButtons(iSelectedButtonTagNumber) Is Nothing Then
                     ' Only the in-memory page changes here. Nothing is saved until the next page
                     ' save.
@@ -148,7 +148,7 @@ Partial Public Class frmUI
             Dim newBtn As clsMediaButton = glob_ButtonPage.MediaButtons(iSrcBtnID)
             newBtn.ButtonItemNumber = iDstBtnID
             glob_ButtonAvailable(newBtn, True)
-            ClearBtn(iSrcBtnID)
+            If iSrcBtnID <> iDstBtnID Then ClearBtn(iSrcBtnID)
             ' A move is saved at once, unlike a relabel or a paste, which only change memory.
             SaveButtonPage(False, True)
             Me.RefreshCurrentTabOnly()
@@ -447,12 +447,12 @@ Partial Public Class frmUI
                                     If pLocation.X >= 0 And pLocation.Y >= 0 And pSize.Height > 0 And pSize.Width > 0 Then
                                         Dim mySRC_Rect As New Rectangle(pLocation, pSize)
                                         Dim menuSize As Size = Me.ContextMenuStrip1.Size
-                                        Dim MenuX As Integer = Me.Panel1.Location.X + mySRC_Rect.Location.X
+                                        Dim pScreen As System.Drawing.Point = Me.Controls.Find("Button" & iSelectedButtonTagNumber, True)(0).Parent.PointToScreen(mySRC_Rect.Location)
+                                        Dim MenuX As Integer = pScreen.X
                                         ' The menu is lifted so that its bottom edge sits 50 px
-                                        ' below the button's top. Example: panel Y 40, button Y
-                                        ' 200 and menu height 300 give MenuY = 40 + 200 - 250 =
-                                        ' -10.
-                                        Dim MenuY As Integer = Me.Panel1.Location.Y + mySRC_Rect.Location.Y - (menuSize.Height - 50)
+                                        ' below the button's top. Example: button screen Y 240
+                                        ' and menu height 300 give MenuY = 240 - 250 = -10.
+                                        Dim MenuY As Integer = pScreen.Y - (menuSize.Height - 50)
                                         ' Keeps the menu inside the primary screen's working width
                                         ' with a 10 px margin. Example: width 1920, menu 250 and
                                         ' MenuX 1800 move the menu to 1660.
