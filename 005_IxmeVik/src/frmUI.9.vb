@@ -447,21 +447,24 @@ Partial Public Class frmUI
             Exit Sub
         End If
 
+        Dim sPrimaryIP As String = Btn.Remote_PrimaryIP
+        Dim sBackupIP As String = Btn.Remote_BackupIP
+
         ' convert primary ip from name to IP Address
-        If Btn.Remote_PrimaryIP.Count(Function(c As Char) c = "."c) <> 3 Then
-            Btn.Remote_PrimaryIP = Me.GetRemoteIPByName(Btn.Remote_PrimaryIP)
+        If sPrimaryIP.Count(Function(c As Char) c = "."c) <> 3 Then
+            sPrimaryIP = Me.GetRemoteIPByName(sPrimaryIP)
         End If
 
         ' convert backup ip from name to IP Address
-        If Btn.Remote_BackupIP.Count(Function(c As Char) c = "."c) <> 3 Then
-            Btn.Remote_BackupIP = Me.GetRemoteIPByName(Btn.Remote_BackupIP)
+        If sBackupIP.Count(Function(c As Char) c = "."c) <> 3 Then
+            sBackupIP = Me.GetRemoteIPByName(sBackupIP)
         End If
 
         Dim sIPToMatch As New List(Of String)
         ' Empty results from name resolution are left out, so an unresolved name cannot match a
         ' client.
-        If Btn.Remote_PrimaryIP <> "" Then sIPToMatch.Add(Btn.Remote_PrimaryIP.Trim)
-        If Btn.Remote_BackupIP <> "" Then sIPToMatch.Add(Btn.Remote_BackupIP.Trim)
+        If sPrimaryIP <> "" Then sIPToMatch.Add(sPrimaryIP.Trim)
+        If sBackupIP <> "" Then sIPToMatch.Add(sBackupIP.Trim)
 
         If (sIPToMatch Is Nothing OrElse sIPToMatch.Count <= 0) Then Exit Sub
         'at least one IP address is in the button def. Try to send the media to remote server
