@@ -58,7 +58,7 @@ Public NotInheritable Class splsh_Launchpad
                     ' treat as not newer.
                     If Not Integer.TryParse(aProdAppVerSplit(2), nAppBNum) Then nAppBNum = -1
                     Dim nReleaseBNum As Integer = -1
-                    If Not Integer.TryParse(aCurRelVerSplit(2), nReleaseBNum) Then nAppBNum = -1
+                    If Not Integer.TryParse(aCurRelVerSplit(2), nReleaseBNum) Then nReleaseBNum = -1
                     If nAppBNum >= 0 And nReleaseBNum >= 0 AndAlso nReleaseBNum > nAppBNum Then
                         'Release Build Number is newer than App Build Number
                         bNewer_Avail = True
