@@ -1,5 +1,7 @@
 Public Class ucButtonScheduler
 
+    Private dictLastExecutionDate As New Dictionary(Of String, DateTime)
+
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrMain.Tick
         lblTime.Text = Format(Now(), "H:mm")
@@ -128,9 +130,10 @@ Public Class ucButtonScheduler
                             HasThisScheduleAlreadyBeenRanToday(glob_ButtonPage.MediaButtons(SlideCounter)) = False Then
 
                             lstIDs.Add(glob_ButtonPage.MediaButtons(SlideCounter).ButtonGUID.ToString)
-                            ' Only the day of the month is kept, so 14 stands for any 14th. That
-                            ' is what the once-a-day check compares against.
+                            ' Only the day of the month is kept, so 14 stands for any 14th. The
+                            ' full date is also kept here for the once-a-day check.
                             glob_ButtonPage.MediaButtons(SlideCounter).ButtonSchedule.DayOfLastExecution = DateTime.Today.Day
+                            dictLastExecutionDate(glob_ButtonPage.MediaButtons(SlideCounter).ButtonGUID.ToString) = DateTime.Today
                         End If
 
                     End If
@@ -207,6 +210,8 @@ Public Class ucButtonScheduler
     End Function
 
     Private Function HasThisScheduleAlreadyBeenRanToday(ByVal btn As clsMediaButton) As Boolean
+        Dim dtLast As DateTime
+        If dictLastExecutionDate.TryGetValue(btn.ButtonGUID.ToString, dtLast) AndAlso dtLast.Day = btn.ButtonSchedule.DayOfLastExecution Then Return dtLast = DateTime.Today
         Dim iToday As Integer = DateTime.Today.Day
         If btn.ButtonSchedule.DayOfLastExecution <> iToday Then
             Return False
