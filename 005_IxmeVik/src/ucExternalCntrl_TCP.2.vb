@@ -91,7 +91,9 @@ Public Class ucExternalCntrl_TCP
             Try
                 If serverSocket.Pending() Then
                     Dim client As TcpClient = serverSocket.AcceptTcpClient()
-                    clients.Add(client)
+                    SyncLock clients
+                        clients.Add(client)
+                    End SyncLock
 
                     Dim bgClientHandler As New BackgroundWorker()
                     AddHandler bgClientHandler.DoWork, AddressOf HandleClientCommunication
@@ -104,9 +106,11 @@ Public Class ucExternalCntrl_TCP
         End While
 
         Try
-            For Each client As TcpClient In clients
-                client.Close()
-            Next
+            SyncLock clients
+                For Each client As TcpClient In clients
+                    client.Close()
+                Next
+            End SyncLock
         Catch ex As Exception
         End Try
     End Sub
@@ -130,6 +134,10 @@ Public Class ucExternalCntrl_TCP
             Try
                 bytesRead = networkStream.Read(buffer, 0, client.ReceiveBufferSize)
                 'bytesRead can be 0 when the remote has initiated a shutdown.
+                If bytesRead = 0 Then
+                    bDisconnected = True
+                    Exit Try
+                End If
                 Dim message As String = Encoding.ASCII.GetString(buffer, 0, bytesRead)
                 If Not message.ToLower.Contains("heartbeat") Then
                     LOG.AddMSG("TCP Message " & message, False)
@@ -148,7 +156,9 @@ Public Class ucExternalCntrl_TCP
 
         Try
             client.Close()
-            clients.Remove(client)
+            SyncLock clients
+                clients.Remove(client)
+            End SyncLock
         Catch ex As Exception
         End Try
     End Sub
@@ -844,7 +854,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -984,7 +994,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1119,7 +1129,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1452,7 +1462,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1620,7 +1630,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1665,7 +1675,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1675,7 +1685,7 @@ Public Class ucExternalCntrl_TCP
         If QueryDeets.Length >= 2 Then
             If QueryDeets(0) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
+                cls.sTargetSurfaceName = QueryDeets(0).Trim
                 Select Case QueryDeets(1).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
@@ -1710,7 +1720,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
@@ -1773,7 +1783,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
