@@ -988,7 +988,7 @@ Public Class ucExternalCntrl_TCP
 
         If di Is Nothing Then
             Return False
-        ElseIf Directory.Exists(MediaDir) Then
+        ElseIf Directory.Exists(MediaDir & "Audio\") Then
             Dim sFileTypes() As String = {"*.mp3", "*.wav"}
             Dim sPattern As String = String.Empty
             Dim lstFiles As New List(Of String)
@@ -1336,7 +1336,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -1763,7 +1763,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2406,7 +2406,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2540,7 +2540,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2608,7 +2608,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2683,7 +2683,7 @@ Public Class ucExternalCntrl_TCP
             ' Ok we have a proper message from the tcplistener
 
             Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 1 Then
+            If sArrClose.Length >= 2 Then
                 If sArrClose(0) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
                     'sArrClose(0) will be the surface to STOP
