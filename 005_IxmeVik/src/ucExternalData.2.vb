@@ -302,11 +302,11 @@ Public Class ucExternalData
                         'Save the text after 5 bytes
                         Dim sAsByte() As Byte = System.Text.Encoding.UTF8.GetBytes(PublishJSON)
 
-                        ' The region holds a 5-byte header before the text, so the payload must
-                        ' stay below the map size. An oversized text is not stored as
+                        ' The region holds a 5-byte header before the text, so header and payload
+                        ' together must fit within the map size. An oversized text is not stored as
                         ' PublishJSON_Last and no event is set, so readers keep the previous
                         ' content and the same text is tried again on the next publish.
-                        If sAsByte.Length >= Me.MemoryMappedFile_MaxSize Then
+                        If sAsByte.Length > Me.MemoryMappedFile_MaxSize - 5 Then
                             'too big for the memory space
                             Exit Sub
                         End If
@@ -553,7 +553,7 @@ Public Class ucExternalData
             ' The "COM" test ignores case, so a WebSocket URL containing "com" (for example in its
             ' host name) would match. The ws:/wss: exclusions keep such URLs out of the serial
             ' branch. The order of these branches decides the transport.
-            If sConnection.Trim.ToUpper.Contains("COM") And sConnection.Trim.ToUpper.Contains("WS:") = False And sConnection.Trim.ToUpper.Contains("WSS:") = False Then
+            If sConnection.Trim.ToUpper.Contains("COM") And sConnection.Trim.ToUpper.Contains("WS:") = False And sConnection.Trim.ToUpper.Contains("WSS:") = False And sConnection.ToUpper.Contains("TCP[") = False And sConnection.ToUpper.Contains("UDP[") = False Then
                 LOG.AddMSG("RTD Connection: SERIAL", False)
                 _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
@@ -597,7 +597,7 @@ Public Class ucExternalData
                 'Example: TCP[192.168.1.77:6000]
                 LOG.AddMSG("RTD Connection: TCP", False)
 
-                sConnection = sConnection.Replace("TCP[", "")
+                sConnection = Strings.Replace(sConnection, "TCP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
 
@@ -644,7 +644,7 @@ Public Class ucExternalData
 
                 LOG.AddMSG("RTD Connection: UDP", False)
 
-                sConnection = sConnection.Replace("UDP[", "")
+                sConnection = Strings.Replace(sConnection, "UDP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 '6000
