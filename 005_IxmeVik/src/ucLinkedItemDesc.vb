@@ -29,7 +29,7 @@ Public Class ucLinkedItemDesc
     End Property
 
     Private Sub ucLinkedItemDesc_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
-        Dim mybutton As Button = sender
+        Dim mybutton As Button = TryCast(sender, Button)
         Dim i As Integer
         If sender.gettype.Name = "Button" Then
             ' Only a button whose Tag equals TargetDisplayIndex gets a drop effect; any other
