@@ -122,7 +122,9 @@ Public Class ucMediaBtn
                             End If
                             ' A clone is assigned because dBitmap is disposed when its Using block
                             ' ends.
+                            Dim oldImage As Image = picbox_ThumbNail.BackgroundImage
                             picbox_ThumbNail.BackgroundImage = DirectCast(dBitmap.Clone, Image)
+                            If oldImage IsNot Nothing Then oldImage.Dispose()
                             picbox_ThumbNail.BackgroundImageLayout = ImageLayout.Stretch
                             picbox_ThumbNail.Invalidate()
                             GraphicsObj.Dispose()
@@ -473,11 +475,17 @@ Public Class ucMediaBtn
                 'if the current mediatype is "none", then move/copy a clip into this slot
                 If myMediaType = SRCTypes.None Then
                     Dim DragValue As Integer = -1
-                    DragValue = e.Data.GetData(DataFormats.Text)
+                    Try
+                        DragValue = e.Data.GetData(DataFormats.Text)
+                    Catch ex As OverflowException
+                    End Try
                     If DragValue >= 0 Then frmUI.MoveButton(DragValue, Me.Tag)
                 ElseIf myMediaType = SRCTypes.Linked Then
                     Dim DragValue As Integer = -1
-                    DragValue = e.Data.GetData(DataFormats.Text)
+                    Try
+                        DragValue = e.Data.GetData(DataFormats.Text)
+                    Catch ex As OverflowException
+                    End Try
                     If DragValue >= 0 Then frmUI.AddItemToLinkButton(DragValue, Me.Tag)
                 End If
             End If
