@@ -487,7 +487,9 @@ Public Class ucMediaBtn
                                 End If
 
                                 ' Set the combined image with both thumbnail and overlay as the background image
+                                Dim oldBackground As Image = picbox_ThumbNail.BackgroundImage
                                 picbox_ThumbNail.BackgroundImage = b.Clone
+                                If oldBackground IsNot Nothing Then oldBackground.Dispose()
                                 picbox_ThumbNail.BackgroundImageLayout = ImageLayout.Stretch
                                 g.Dispose()
                             End Using
@@ -591,16 +593,18 @@ Public Class ucMediaBtn
         ' thumbnail-sized bitmap if it is Nothing, return Nothing on any exception.
         Try
             ' Try to create a link icon from resources
-            If My.Resources.Link IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.Link)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using linkRes As Image = My.Resources.Link
+                If linkRes IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(linkRes)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
