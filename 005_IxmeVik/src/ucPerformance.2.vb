@@ -14,6 +14,7 @@ Public Class ucPerformance
 
     Dim glob_CPU As New PerformanceCounter
     Dim glob_RAM As New PerformanceCounter
+    Dim glob_bPollFailed As Boolean = False
 
     ''' <summary>
     ''' Reads "Available MBytes". Below 500 the marker turns yellow, below 100 it turns red, and
@@ -52,6 +53,7 @@ Public Class ucPerformance
             ' Any failed counter read stops polling and hides the indicators. Polling resumes only
             ' when Running is set True again.
             LOG.AddMSG("Performance> Disable Performace Polling", False)
+            glob_bPollFailed = True
             tmrPollCPU.Enabled = False
             lblCpu_Desc.Visible = False
             lblMemoryWarning.Visible = False
@@ -97,6 +99,7 @@ Public Class ucPerformance
             End If
         Else
             LOG.AddMSG("Performance> Disable Performace Polling", False)
+            glob_bPollFailed = True
             tmrPollCPU.Enabled = False
             lblCpu_Desc.Visible = False
             lblMemoryWarning.Visible = False
@@ -141,9 +144,12 @@ Public Class ucPerformance
     Private Sub tmrPollCPU_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPollCPU.Tick
         tmrPollCPU.Enabled = False
         tmrPollCPU.Interval = 2000
+        glob_bPollFailed = False
         readCPU_PercentTime()
         readMEM_Usage()
-        tmrPollCPU.Enabled = True
+        If Not glob_bPollFailed Then
+            tmrPollCPU.Enabled = True
+        End If
     End Sub
 
     Public Sub New()
