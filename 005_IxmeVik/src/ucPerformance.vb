@@ -10,6 +10,7 @@ Public Class ucPerformance
     ''' alternation carries on.
     ''' </summary>
     Private bGetCPUInfo As Boolean = True
+    Private bReadFailed As Boolean = False
 
     Public Sub New()
         ' This call is required by the designer.
@@ -83,6 +84,7 @@ Public Class ucPerformance
         Else
             ' On a read error the text and light are hidden and the timer is turned off.
             If LOG IsNot Nothing Then LOG.AddMSG("Performance> Disable Performace Polling", False)
+            bReadFailed = True
             tmrPollCPU.Enabled = False
             lblUI_Desc.Visible = False
             lblWarning.Visible = False
@@ -147,6 +149,7 @@ Public Class ucPerformance
         Else
 
             If LOG IsNot Nothing Then LOG.AddMSG("Performance> Disable Performace Polling", False)
+            bReadFailed = True
             tmrPollCPU.Enabled = False
             lblUI_Desc.Visible = False
             lblWarning.Visible = False
@@ -201,6 +204,7 @@ Public Class ucPerformance
         ' Stopped while reading so the next interval counts from the end of this read.
         tmrPollCPU.Enabled = False
         tmrPollCPU.Interval = 3000
+        bReadFailed = False
         If bGetCPUInfo = True Then
             readCPU_PercentTime()
         Else
@@ -208,6 +212,11 @@ Public Class ucPerformance
         End If
         ' Flips the turn, so each tick reads only one counter.
         bGetCPUInfo = Not bGetCPUInfo
-        tmrPollCPU.Enabled = True
+        If Not bReadFailed Then tmrPollCPU.Enabled = True
+    End Sub
+
+    Private Sub ucPerformance_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        glob_CPU.Dispose()
+        glob_RAM.Dispose()
     End Sub
 End Class
