@@ -115,7 +115,7 @@ Public Class ucRegKeyWatcher
                 ' tick.
                 Me.tmrReadKeys.Stop()
                 ReadKeysAndPublish()
-                tmrReadKeys.Start()
+                If _Running Then tmrReadKeys.Start()
             End If
         End If
     End Sub
