@@ -133,6 +133,7 @@ Public Class ucVolumeSlider
         If e.Button = MouseButtons.Left Then
             _isMouseDown = False
             Me.Capture = False
+            Me.Invalidate()
         End If
     End Sub
 
@@ -189,7 +190,7 @@ Public Class ucVolumeSlider
         End If
 
         ' Repaints are limited to about 30 per second while dragging.
-        If (now - _lastPaintTime) > PAINT_THROTTLE_MS Then
+        If (now - _lastPaintTime) > PAINT_THROTTLE_MS OrElse now < _lastPaintTime Then
             _lastPaintTime = now
             Me.Invalidate()
         End If
