@@ -136,7 +136,7 @@ Public Class uc_Audio
         '-- NOTE:  NOTHING IN THE PREVIEW USE CASE
         If String.IsNullOrEmpty(_previewClip) Then
             _previewClip = audioPath
-            Call SetLabelText_ThreadSafe(Me.lblProgDec, System.IO.Path.GetFileNameWithoutExtension(_previewClip))
+            Call SetLabelText_ThreadSafe(Me.lblPrevDec, System.IO.Path.GetFileNameWithoutExtension(_previewClip))
             Exit Sub
         End If
 
@@ -150,14 +150,14 @@ Public Class uc_Audio
             _programClip = audioPath
             If IO.File.Exists(_programClip) Then
                 '-- START playing
-                Call PlayClip(_programClip, looping)
                 Call SetLabelText_ThreadSafe(Me.lblProgDec, System.IO.Path.GetFileNameWithoutExtension(_programClip))
+                Call PlayClip(_programClip, looping)
             End If
 
         Else
             '-- NEW FILE in Preview;  Store in PREVIEW and WAIT
             _previewClip = audioPath
-            Call SetLabelText_ThreadSafe(Me.lblProgDec, System.IO.Path.GetFileNameWithoutExtension(_previewClip))
+            Call SetLabelText_ThreadSafe(Me.lblPrevDec, System.IO.Path.GetFileNameWithoutExtension(_previewClip))
 
         End If
     End Sub
@@ -312,6 +312,7 @@ Public Class uc_Audio
             ' new instance assigned to this WithEvents field gets the media handlers wired
             ' automatically.
             If _mediaPlayer IsNot Nothing Then
+                Call ControlTimer_ThreadSafe(_fadeOutTimer, False)
                 _mediaPlayer.Stop()
                 _mediaPlayer.Close()
                 _mediaState = uc_Audio.MediaState.Stopped
@@ -423,6 +424,7 @@ Public Class uc_Audio
 
             ' If delay is less than ## seconds, assume number is in seconds instead of millisec
             If delayMS < 1000 Then delayMS = delayMS * 1000
+            If delayMS > 0 Then _playlistTimer.Interval = delayMS Else _playlistTimer.Interval = 100
 
             '-- Cancel any current player events
             If Not _playlistCancelled Then
