@@ -117,10 +117,10 @@ Public Class uc_Audio
 
             ' A clip is staged on the first call and plays only when the same path is passed
             ' again; a different path replaces the staged clip. The staged name is shown in
-            ' lblProgDec.
+            ' lblPrevDec.
             If String.IsNullOrEmpty(_previewClip) Then
                 _previewClip = audioPath
-                SetLabelText_ThreadSafe(lblProgDec, Path.GetFileNameWithoutExtension(_previewClip))
+                SetLabelText_ThreadSafe(lblPrevDec, Path.GetFileNameWithoutExtension(_previewClip))
             ElseIf (audioPath = _previewClip) Then
                 _previewClip = String.Empty
                 SetLabelText_ThreadSafe(lblPrevDec, String.Empty)
@@ -133,7 +133,7 @@ Public Class uc_Audio
                 End If
             Else
                 _previewClip = audioPath
-                SetLabelText_ThreadSafe(lblProgDec, Path.GetFileNameWithoutExtension(_previewClip))
+                SetLabelText_ThreadSafe(lblPrevDec, Path.GetFileNameWithoutExtension(_previewClip))
             End If
         End If
     End Sub
@@ -359,6 +359,7 @@ Public Class uc_Audio
                 If delayMilliSeconds < 1000 Then
                     delayMilliSeconds = delayMilliSeconds * 1000
                 End If
+                _playlistTimer.Interval = Math.Max(1, delayMilliSeconds)
                 If Not _playlistCancelled Then
                     ' looping is False so that MediaEnded advances the list. force2Program makes
                     ' PassMedia play at once rather than stage.
