@@ -561,18 +561,18 @@ Partial Public Class uc_PlayCntrl
 
         End Try
         If Args Is Nothing Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS() were passed NULL"
             Exit Sub
         End If
         ' The argument must be exactly two non-null items: the clip source, then the duration.
         If Args.Length <> 2 Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS() were not length = 2"
             Exit Sub
         End If
         If Args(0) Is Nothing OrElse Args(1) Is Nothing Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS(0 or 1) were NOTHING"
             Exit Sub
         End If
@@ -583,7 +583,7 @@ Partial Public Class uc_PlayCntrl
         Try
             ClipSRC = CType(Args(0), String)
         Catch ex As Exception
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS(0) Could not be converted to STRING"
             Skip_This = True
         End Try
@@ -592,7 +592,7 @@ Partial Public Class uc_PlayCntrl
             Try
                 Arg_Dur = CType(Args(1), Double)
             Catch ex As Exception
-                e.Cancel = True
+                e.Cancel = False
                 e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS() were not length"
                 Skip_This = True
             End Try
@@ -609,7 +609,7 @@ Partial Public Class uc_PlayCntrl
                     e.Cancel = False
                     e.Result = "OK:ucPlayCntrl->db_BG_bgWorker COMPLETE for " & _3DIndex.ToString
                 Else
-                    e.Cancel = True
+                    e.Cancel = False
                     e.Result = "ERROR:db_BG_bgworker->Dowork-> ARGS(0) was either NULL or Arg_Dur was < 0"
                 End If
             End If
@@ -630,17 +630,17 @@ Partial Public Class uc_PlayCntrl
 
         End Try
         If Args Is Nothing Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS() were passed NULL"
             Exit Sub
         End If
         If Args.Length <> 2 Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS() were not length = 2"
             Exit Sub
         End If
         If Args(0) Is Nothing OrElse Args(1) Is Nothing Then
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS(0 or 1) were NOTHING"
             Exit Sub
         End If
@@ -651,7 +651,7 @@ Partial Public Class uc_PlayCntrl
         Try
             ClipSRC = CType(Args(0), String)
         Catch ex As Exception
-            e.Cancel = True
+            e.Cancel = False
             e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS(0) Could not be converted to STRING"
             Skip_This = True
         End Try
@@ -660,7 +660,7 @@ Partial Public Class uc_PlayCntrl
             Try
                 Arg_Dur = CType(Args(1), Double)
             Catch ex As Exception
-                e.Cancel = True
+                e.Cancel = False
                 e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS(0) Could not be converted to DBL"
                 Skip_This = True
             End Try
@@ -674,7 +674,7 @@ Partial Public Class uc_PlayCntrl
                     e.Cancel = False
                     e.Result = "OK:ucPlayCntrl->db_FG_bgworker COMPLETE for " & _3DIndex.ToString
                 Else
-                    e.Cancel = True
+                    e.Cancel = False
                     e.Result = "ERROR:db_FG_bgworker->Dowork-> ARGS(0) was either NULL or Arg_Dur was < 0"
                 End If
             End If
