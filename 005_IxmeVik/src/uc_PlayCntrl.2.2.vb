@@ -14,20 +14,19 @@ Partial Public Class uc_PlayCntrl
                 ' mode.
                 If glob_OutputSettings.IsCardInstalled = True And glob_OutputSettings.AreAnyDevicesIn_InLineMode = True Then
                     Dim bShownAny As Boolean = False
-                    ' Each inline output overwrites bShownAny, so whether the PGM button appears
-                    ' depends on the last inline output checked. Buttons already visible are never
-                    ' hidden on this path.
+                    ' The PGM button appears if any inline output showed a button. Buttons already
+                    ' visible are never hidden on this path.
                     If glob_OutputSettings.SDI_1.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_1.Input_DeviceName)
+                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_1.Input_DeviceName) Or bShownAny
                     End If
                     If glob_OutputSettings.SDI_2.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName)
+                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName) Or bShownAny
                     End If
                     If glob_OutputSettings.SDI_3.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName)
+                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName) Or bShownAny
                     End If
                     If glob_OutputSettings.SDI_4.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName)
+                        bShownAny = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName) Or bShownAny
                     End If
                     If bShownAny = True Then
                         picLive_PGM.Visible = True
@@ -162,6 +161,7 @@ Partial Public Class uc_PlayCntrl
                         End If
 
                     Case Live_Sources.PGM
+                        LEDLive.On = True
                         If Not glob_BlackmagicSetings.Switcher_SelectedInput = "" Then
 
                             ' Select Case takes the first equal name, so if two SDI outputs share
@@ -498,10 +498,9 @@ Partial Public Class uc_PlayCntrl
                 End If
             End If
         End If
-        ' When nothing matches, sItemx still holds the last name from the loop, so that name is
-        ' returned instead of an empty string. The result is empty only when the list is missing
-        ' or has no entries.
-        Return sItemx
+        ' When nothing matches, or the list is missing or has no entries, an empty string is
+        ' returned.
+        Return ""
     End Function
 
     ''' <summary>
