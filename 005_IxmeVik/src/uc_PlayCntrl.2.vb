@@ -46,12 +46,14 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(value As Boolean)
             myLocked = value
+            Dim oldImage As Image = Me.picLock.BackgroundImage
             If myLocked Then
                 ' Clone gives picLock its own copy of the resource image for each lock change.
                 Me.picLock.BackgroundImage = My.Resources.lock.Clone
             Else
                 Me.picLock.BackgroundImage = My.Resources.lock_off_disabled.Clone
             End If
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End Set
     End Property
     Public Property DisplayName As String
@@ -62,7 +64,7 @@ Partial Public Class uc_PlayCntrl
             ' lblDisplayName paints my_Display_Name itself in its Paint handler, so the field must
             ' be set before the label redraws.
             my_Display_Name = value
-            Me.lblDisplayName.Update()
+            Me.lblDisplayName.Invalidate()
         End Set
     End Property
     Public Property ID_Color As Integer
@@ -71,7 +73,7 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(value As Integer)
             myID_Color = value
-            Me.lblDisplayName.Update()
+            Me.lblDisplayName.Invalidate()
         End Set
     End Property
     Private Sub lblDisplayName_Paint(sender As Object, e As PaintEventArgs) Handles lblDisplayName.Paint
