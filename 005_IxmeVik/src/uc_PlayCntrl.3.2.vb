@@ -125,8 +125,8 @@ Partial Public Class uc_PlayCntrl
 
     ''' <summary>
     ''' Only direct calls cancel a playlist; a playlist loading its own next item keeps running.
-    ''' Layer 2 maps to the BG video playlist, 7 to the FG video playlist, and 6 to BG_BugPlaylist.
-    ''' Layer 4 cancels nothing.
+    ''' Layer 2 maps to the BG video playlist, 7 to the FG video playlist, and 4 to BG_BugPlaylist.
+    ''' Layer 6 cancels nothing.
     ''' </summary>
     Private Sub SetupClipOption_PlaylistStop(ByRef myCO As glob_mvPlay2_ClipOption, ByVal bCalledByPlayList As Boolean)
         If bCalledByPlayList Then Exit Sub
@@ -145,7 +145,7 @@ Partial Public Class uc_PlayCntrl
             Exit Sub
         End If
 
-        If myCO.Layer = 6 Then
+        If myCO.Layer = 4 Then
             BG_BugPlaylist.PlayList_Cancel = True
             BG_BugPlaylist.RunningPlaylistMode = False
             BG_BugPlaylist.PlaylistItems = Nothing
