@@ -64,15 +64,15 @@ Partial Public Class uc_PlayCntrl
                     bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_1.Input_DeviceName)
                 End If
                 If glob_OutputSettings.SDI_2.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName)
+                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName) Or bShown
                 End If
                 If glob_OutputSettings.SDI_3.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName)
+                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName) Or bShown
                 End If
                 If glob_OutputSettings.SDI_4.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName)
+                    bShown = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName) Or bShown
                 End If
-                ' bShown is overwritten by each inline SDI in turn. PGM appears only when the last
+                ' bShown collects the result of each inline SDI in turn. PGM appears when any
                 ' inline SDI checked matched a button.
                 If bShown Then
                     picLive_PGM.Visible = True
@@ -200,6 +200,7 @@ Partial Public Class uc_PlayCntrl
                         If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.PGM
+                        LEDLive.On = True
 
                         ' The stored selection is tried against SDI 1 to 4 in order and then BLK
                         ' and CLR. The first equal case wins, and an input counts only while its
@@ -330,7 +331,6 @@ Partial Public Class uc_PlayCntrl
                                             bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, 1, layerptr.ToInt64)
                                         Catch ex As Exception
                                             bTopIsPicture = False
-                                            layerptr = IntPtr.Zero
                                         End Try
                                     End If
                                     CleanupBitmapPointer(layerptr)
@@ -379,7 +379,6 @@ Partial Public Class uc_PlayCntrl
                                             bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, 1, layerptr.ToInt64)
                                         Catch ex As Exception
                                             bTopIsPicture = False
-                                            layerptr = IntPtr.Zero
                                         End Try
                                     End If
                                     CleanupBitmapPointer(layerptr)
@@ -520,8 +519,16 @@ Partial Public Class uc_PlayCntrl
         ' opened.
         _LiveSource = Live_Sources.PGM
         If frmUI.aborting Then Exit Sub
-        ' The stored switcher selection is passed directly as the device name.
-        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_SelectedInput, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        ' A stored device name is opened directly. BLK, CLR or no selection go through
+        ' SwitchLiveInput.
+        Dim sSel As String = glob_BlackmagicSetings.Switcher_SelectedInput
+        If sSel = "" Then
+            SwitchLiveInput("1", "Cut")
+        ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
+            SwitchLiveInput(sSel, "Crossfade")
+        Else
+            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        End If
         SetpicLiveBGImages("PGM")
     End Sub
 
