@@ -811,7 +811,7 @@ Partial Class uc_PlayCntrl
                             End If
                             ' Each skip goes back through ProcessPlayList, so the cancel and
                             ' stop-or-loop checks run again before the next item is tried.
-                            ProcessPlayList(MWLibrary.eLayerTarget.ltBackgroundMovie)
+                            Me.BeginInvoke(New Action(Of Int16)(AddressOf ProcessPlayList), CShort(MWLibrary.eLayerTarget.ltBackgroundMovie))
                         End If
                         Exit Sub
                     End If
@@ -873,7 +873,7 @@ Partial Class uc_PlayCntrl
                             Else
                                 BGVPlaylist.CurrentPlayListItem = 0
                             End If
-                            ProcessPlayList(_Layers.enmBGVid)
+                            Me.BeginInvoke(New Action(Of Int16)(AddressOf ProcessPlayList), CShort(_Layers.enmBGVid))
                             Exit Sub
                         End If
 
