@@ -301,7 +301,7 @@ Partial Public Class uc_PlayCntrl
             failedToLoad = True
         End Try
 
-        If failedToLoad = False Then
+        If failedToLoad = False And returnVal = True Then
             Return True
         Else
             Return False
