@@ -512,7 +512,7 @@ Partial Public Class uc_PlayCntrl
 
         ' A bitmap marker in any letter case makes this code stop and close the clip on this
         ' layer.
-        If sClipName.ToUpper = "__BITMAP__" Then
+        If sClipName IsNot Nothing AndAlso sClipName.ToUpper = "__BITMAP__" Then
             My.Forms.frmUI.mvp.stopClip(_3DIndex, 2)
             My.Forms.frmUI.mvp.closeClip(_3DIndex, 2)
         End If
@@ -555,12 +555,12 @@ Partial Public Class uc_PlayCntrl
         Dim iSeconds As Integer
         Dim bNegative As Boolean = False
 
-        iMinutes = CInt(iTotalSeconds \ 60)
+        iMinutes = CInt(Math.Truncate(CDbl(iTotalSeconds)) \ 60)
         If iMinutes < 0 Then
             bNegative = True
             iMinutes = iMinutes * -1
         End If
-        iSeconds = CInt(iTotalSeconds Mod 60)
+        iSeconds = CInt(Math.Truncate(CDbl(iTotalSeconds)) Mod 60)
         If iSeconds < 0 Then
             bNegative = True
             iSeconds = iSeconds * -1
@@ -646,12 +646,12 @@ Partial Public Class uc_PlayCntrl
             If iLoops <> -255 Then
                 If iLoops = 0 Then
                     Try
-                        lblLoopBV.Image = CType(My.Resources.mobius32.Clone(), Image)
+                        SetLoopBVImage(My.Resources.mobius32)
                     Catch ex As Exception
                     End Try
                 Else
                     Try
-                        lblLoopBV.Image = CType(My.Resources.x1_32.Clone(), Image)
+                        SetLoopBVImage(My.Resources.x1_32)
                     Catch ex As Exception
                     End Try
                 End If
@@ -687,12 +687,12 @@ Partial Public Class uc_PlayCntrl
             If iLoops <> -255 Then
                 If iLoops = 0 Then
                     Try
-                        lblLoopBV.Image = CType(My.Resources.mobius32.Clone(), Image)
+                        SetLoopBVImage(My.Resources.mobius32)
                     Catch ex As Exception
                     End Try
                 Else
                     Try
-                        lblLoopBV.Image = CType(My.Resources.x1_32.Clone(), Image)
+                        SetLoopBVImage(My.Resources.x1_32)
                     Catch ex As Exception
                     End Try
                 End If
@@ -714,6 +714,14 @@ Partial Public Class uc_PlayCntrl
         lblClipNameBV.Invalidate()
         lblLoopBV.Image = Nothing
         lblLoopBV.Visible = False
+    End Sub
+
+    Private Sub SetLoopBVImage(ByVal res As Image)
+        Dim oldImage As Image = lblLoopBV.Image
+        Using res
+            lblLoopBV.Image = CType(res.Clone(), Image)
+        End Using
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
 #End Region
