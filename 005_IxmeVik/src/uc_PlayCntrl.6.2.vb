@@ -173,7 +173,7 @@ Partial Public Class uc_PlayCntrl
                 If bErr = False Then
                     'Workaround for the [RadPlay] blowing up.
                     'since it's never Stop(ed), and yet MVPlay wants to Playe it
-                    If sClipFileName.ToUpper = "__BITMAP__" Then
+                    If sClipFileName IsNot Nothing AndAlso sClipFileName.ToUpper = "__BITMAP__" Then
                         ' Runs on every tick while the layer reports __BITMAP__ in any case.
                         frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
                         frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
@@ -560,7 +560,9 @@ Partial Public Class uc_PlayCntrl
                             pnl_BVprogram.BackgroundImageLayout = ImageLayout.Stretch
                             ' The panel gets its own copy so the loaded image can be disposed
                             ' below.
+                            Dim oldBGImg As Image = pnl_BVprogram.BackgroundImage
                             pnl_BVprogram.BackgroundImage = ImgBMP.Clone
+                            If oldBGImg IsNot Nothing Then oldBGImg.Dispose()
                             pnl_BVprogram.BackgroundImageSRC = ClipName
 
                             pnl_BVprogram.Update()
@@ -568,7 +570,9 @@ Partial Public Class uc_PlayCntrl
                         ElseIf Layer = _3DLayers.FG_ClipLayer Then
 
                             pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Stretch
+                            Dim oldFGImg As Image = pnl_NBVprogram.BackgroundImage
                             pnl_NBVprogram.BackgroundImage = ImgBMP.Clone
+                            If oldFGImg IsNot Nothing Then oldFGImg.Dispose()
                             pnl_NBVprogram.BackgroundImageSRC = ClipName
 
                             pnl_NBVprogram.Update()
