@@ -513,7 +513,7 @@ EndProc:
         If _Playlist IsNot Nothing AndAlso _Playlist.PlaylistItems IsNot Nothing AndAlso _Playlist.PlaylistItems.Length > 0 AndAlso _Playlist.PlaylistItems.Length > _Playlist.CurrentPlayListItem AndAlso _Playlist.PlaylistItems(_Playlist.CurrentPlayListItem) IsNot Nothing Then
             'compare accumulated settings with the relevant layer's settings
             Dim dDelayInMilliseconds As Double = _Playlist.PlaylistItems(_Playlist.CurrentPlayListItem).DelayInSeconds
-            If dDelayInMilliseconds <= 0 Then dDelayInMilliseconds = 1000
+            If dDelayInMilliseconds <= 0 Then dDelayInMilliseconds = 1
             dDelayInMilliseconds = dDelayInMilliseconds * 1000 'number is in seconds..convert to ms
 
             Select Case layer
