@@ -33,12 +33,16 @@ Partial Public Class uc_PlayCntrl
             Draw_FG_BMP(sbmp)
             Dim aptr As IntPtr = IntPtr.Zero
             If GetPointerFromBMP(aptr, sbmp) = False Then
+                If sbmp IsNot Nothing Then sbmp.Dispose()
                 bBusyDrawingFG = False
                 Exit Sub
             End If
             Dim bErr As Boolean = False
             Try
                 If (frmUI.aborting()) Then
+                    If aptr <> IntPtr.Zero Then DeleteObject(aptr)
+                    If sbmp IsNot Nothing Then sbmp.Dispose()
+                    bBusyDrawingFG = False
                     Return
                 End If
                 ' A new bug is queued with setNextBitmap; later redraws of the same bug use
@@ -139,7 +143,7 @@ Partial Public Class uc_PlayCntrl
 
         If BMP Is Nothing Then
             If CreateOverlayBMP(BMP) = False Then
-                bBusyDrawingFG = False
+                bBusyDrawingBG = False
                 Return
             End If
         End If
@@ -148,7 +152,7 @@ Partial Public Class uc_PlayCntrl
         Dim g As Graphics = Nothing
 
         If CreateGFX_BMP(BMP, g) = False Then
-            bBusyDrawingFG = False
+            bBusyDrawingBG = False
             Return
         End If
 
@@ -191,7 +195,7 @@ Partial Public Class uc_PlayCntrl
         ' content.
         If (bThisIsANewBGBug = True) OrElse (TemplateHasDynamicVariables(_BackgroundGfxTemplate) = True) Then
 
-            If frmUI.aborting() Then Exit Sub
+            If frmUI.aborting() Then bBusyDrawingBG = False : Exit Sub
 
             ' Unlike the foreground, clip options for layer 4 are set only when the bug is new.
             If bThisIsANewBGBug = True Then
@@ -203,6 +207,7 @@ Partial Public Class uc_PlayCntrl
 
             Dim aptr As IntPtr = IntPtr.Zero
             If GetPointerFromBMP(aptr, sbmp) = False Then
+                If sbmp IsNot Nothing Then sbmp.Dispose()
                 bBusyDrawingBG = False
                 Exit Sub
             End If
@@ -212,6 +217,9 @@ Partial Public Class uc_PlayCntrl
 
             Try
                 If (frmUI.aborting()) Then
+                    If aptr <> IntPtr.Zero Then DeleteObject(aptr)
+                    If sbmp IsNot Nothing Then sbmp.Dispose()
+                    bBusyDrawingBG = False
                     Return
                 End If
                 If (bThisIsANewBGBug = True) Then
