@@ -277,13 +277,13 @@ Partial Public Class uc_PlayCntrl
             If iloops = 0 Then
                 Try
                     ' Clone gives the label its own Image instance.
-                    lblLoopBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
             Else
                 Try
-                    lblLoopBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
@@ -291,6 +291,13 @@ Partial Public Class uc_PlayCntrl
 
         End If
 
+    End Sub
+
+    Private Sub SetLoopImage(ByVal lbl As Label, ByVal res As Image)
+        Dim oldImage As Image = lbl.Image
+        lbl.Image = CType(res.Clone, Image)
+        res.Dispose()
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub SetBGButtons_Paused(sFilePath As String)
