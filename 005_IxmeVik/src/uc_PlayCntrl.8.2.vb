@@ -562,7 +562,10 @@ Partial Public Class uc_PlayCntrl
 
     End Sub
     Private Sub db_bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles db_FG_bgWorker.RunWorkerCompleted, db_BG_bgWorker.RunWorkerCompleted
-        If e Is Nothing = True OrElse e.Result Is Nothing = True Then Exit Sub
+        If e Is Nothing = True Then Exit Sub
+        If e.Error Is Nothing = False Then LOG.AddMSG("ucPlayCntrl->db_bgWorker failed " & e.Error.Message, True) : Exit Sub
+        If e.Cancelled = True Then LOG.AddMSG("ucPlayCntrl->db_bgWorker cancelled, record was not added", True) : Exit Sub
+        If e.Result Is Nothing = True Then Exit Sub
         Dim sResult As String = Nothing
         Try
             sResult = TryCast(e.Result, String)
