@@ -146,17 +146,19 @@ Partial Public Class uc_PlayCntrl
                             tmpThumb = Nothing
 
                         Else
-                            ' On a failed load the panel is blanked, but BackgroundImageSRC keeps
-                            ' its previous value.
+                            ' On a failed load the panel is blanked and BackgroundImageSRC is
+                            ' cleared.
                             LOG.AddMSG("GrabThumb4Panel Attempt to Create Thumbnail for ucPlayControl Failed [" + ThumbPaths + "]", True)
 
                             If Layer = _3DLayers.BG_ClipLayer Then
                                 pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
                                 pnl_BVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+                                pnl_BVprogram.BackgroundImageSRC = ""
                                 pnl_BVprogram.Update()
                             ElseIf Layer = _3DLayers.FG_ClipLayer Then
                                 pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Tile
                                 pnl_NBVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+                                pnl_NBVprogram.BackgroundImageSRC = ""
                                 pnl_NBVprogram.Update()
                             End If
 
@@ -287,7 +289,7 @@ Partial Public Class uc_PlayCntrl
                     For iLoopIt = 0 To .GfxElements.Length - 1
 
                         Dim bAddElem As Boolean = True
-                        If Not .GfxElements(iLoopIt) Is Nothing And .GfxElements(iLoopIt).GraphicObjType = clsGFXElement.ObjTypes.ImageObj Or .GfxElements(iLoopIt).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Then
+                        If Not .GfxElements(iLoopIt) Is Nothing AndAlso (.GfxElements(iLoopIt).GraphicObjType = clsGFXElement.ObjTypes.ImageObj OrElse .GfxElements(iLoopIt).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg) Then
                             ' Only image elements whose path is non-blank but missing on disk are
                             ' dropped. Elements with a blank path are kept.
                             If Not String.IsNullOrWhiteSpace(.GfxElements(iLoopIt).GraphicObjMediaPath) Then
