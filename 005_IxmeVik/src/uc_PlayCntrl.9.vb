@@ -267,10 +267,10 @@ Partial Public Class uc_PlayCntrl
             For Each ItemElement In tmpGFX.GfxElements
                 If ItemElement Is Nothing = False Then
 
-                    ' A missing media file on any element stops loading for every element after
-                    ' it, unlike the foreground loader, which skips only that element.
+                    ' An element whose media file is missing is skipped, as in the foreground
+                    ' loader; later elements are still loaded.
                     If modGlobals.glob_FileExists(ItemElement.GraphicObjMediaPath) = False Then
-                        Exit For
+                        Continue For
                     Else
                         If ItemElement.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF And ItemElement.GraphicObjMediaPath.EndsWith(".apng") Then
                             'Will Attempt to Load The ANimated PNG
@@ -391,7 +391,7 @@ Partial Public Class uc_PlayCntrl
             Try
                 ' GetHbitmap makes a new GDI bitmap on each call; the caller owns the handle and
                 ' must release it with DeleteObject.
-                iPTR = BMP.GetHbitmap()
+                iPTR = BMP.GetHbitmap(Color.FromArgb(0, 0, 0, 0))
                 If iPTR = IntPtr.Zero Then
                     Return False
                 Else
