@@ -47,10 +47,12 @@ Partial Public Class uc_PlayCntrl_2
                 ' A new background bug is queued as the next bitmap on layer 4. Later redraws of
                 ' the same bug replace the bitmap in place through setBitmap.
                 If bThisIsANewBGBug Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 4, _3DImageBufferPtr.ToInt64)
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, _3DImageBufferPtr.ToInt64) Then ExceptionOccurred = True
                 Else
                     frmUI.mvp.setBitmap(_3DIndex, 4, _3DImageBufferPtr.ToInt64)
                 End If
+            Else
+                ExceptionOccurred = True
             End If
 
         Catch ex As Exception
@@ -373,14 +375,14 @@ Partial Public Class uc_PlayCntrl_2
                             ' The rectangle is reset to all zeros, so a failed read in the next
                             ' pass cannot reuse the previous section's values.
                             CurrentRect = Nothing
-
-                            If frmUI.aborting Then Exit Sub
-                            ' This stop and close of clip 0 sits inside the loop, so it runs once
-                            ' for every section.
-                            frmUI.mvp.stopClip(_3DIndex, 0)
-                            If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.closeClip(_3DIndex, 0)
                         Next
+
+                        If frmUI.aborting Then Exit Sub
+                        ' This stop and close of clip 0 runs once, after every section has
+                        ' been realigned.
+                        frmUI.mvp.stopClip(_3DIndex, 0)
+                        If frmUI.aborting Then Exit Sub
+                        frmUI.mvp.closeClip(_3DIndex, 0)
                     Else
                         If frmUI.aborting Then Exit Sub
                         frmUI.mvp.stopClip(_3DIndex, 0)
