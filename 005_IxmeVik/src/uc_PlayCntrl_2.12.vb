@@ -179,7 +179,6 @@ Partial Public Class uc_PlayCntrl_2
             If ct.IsCancellationRequested Then
                 Return
             Else
-                bThisIsANewFGBug = True
                 Draw_FGOverlay()
             End If
         Catch ex As OperationCanceledException
@@ -474,6 +473,14 @@ DO_LOOP_INTRO:
     ''' </summary>
     Private Sub db_bgWorker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles db_BG_bgWorker.RunWorkerCompleted, db_FG_bgWorker.RunWorkerCompleted
         If e Is Nothing Then Exit Sub
+        If e.Error IsNot Nothing Then
+            If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->db_bgWorker FAILED for " & Me._3DIndex.ToString & " " & e.Error.Message, True)
+            Exit Sub
+        End If
+        If e.Cancelled Then
+            If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->db_bgWorker CANCELLED for " & Me._3DIndex.ToString, True)
+            Exit Sub
+        End If
         If e.Result Is Nothing Then Exit Sub
         Dim Result As String
         Try : Result = TryCast(e.Result, String)
