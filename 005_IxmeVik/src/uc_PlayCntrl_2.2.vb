@@ -57,11 +57,13 @@ Partial Public Class uc_PlayCntrl_2
         End Get
         Set(value As Boolean)
             myLocked = value
+            Dim oldImage As System.Drawing.Image = Me.picLock.BackgroundImage
             If myLocked Then
-                Me.picLock.BackgroundImage = My.Resources.lock.Clone
+                Me.picLock.BackgroundImage = My.Resources.lock
             Else
-                Me.picLock.BackgroundImage = My.Resources.lock_off_disabled.Clone
+                Me.picLock.BackgroundImage = My.Resources.lock_off_disabled
             End If
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End Set
     End Property
 
@@ -71,7 +73,7 @@ Partial Public Class uc_PlayCntrl_2
         End Get
         Set(value As String)
             my_Display_Name = value
-            lblDisplayName.Update()
+            lblDisplayName.Invalidate()
         End Set
     End Property
 
@@ -82,7 +84,7 @@ Partial Public Class uc_PlayCntrl_2
         End Get
         Set(value As Integer)
             myID_Color = value
-            lblDisplayName.Update()
+            lblDisplayName.Invalidate()
         End Set
     End Property
 
