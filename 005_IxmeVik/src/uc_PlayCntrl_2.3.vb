@@ -15,19 +15,19 @@ Partial Public Class uc_PlayCntrl_2
 
                 'Added Logs, JIRA: LPTEST-9, 11/10/2017
                 If glob_OutputSettings.SDI_1.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_1.Input_DeviceName)
+                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_1.Input_DeviceName) Or bSomethingMadeVisible
                     If LOG IsNot Nothing Then LOG.AddMSG("getPicLiveInputButtonsVisible: SDI 1 (Inline) : " & glob_OutputSettings.SDI_1.Input_DeviceName & " Returned " & bSomethingMadeVisible, False)
                 End If
                 If glob_OutputSettings.SDI_2.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName)
+                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_2.Input_DeviceName) Or bSomethingMadeVisible
                     If LOG IsNot Nothing Then LOG.AddMSG("getPicLiveInputButtonsVisible: SDI 2 (Inline) : " & glob_OutputSettings.SDI_2.Input_DeviceName & " Returned " & bSomethingMadeVisible, False)
                 End If
                 If glob_OutputSettings.SDI_3.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName)
+                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_3.Input_DeviceName) Or bSomethingMadeVisible
                     If LOG IsNot Nothing Then LOG.AddMSG("getPicLiveInputButtonsVisible: SDI 3 (Inline) : " & glob_OutputSettings.SDI_3.Input_DeviceName & " Returned " & bSomethingMadeVisible, False)
                 End If
                 If glob_OutputSettings.SDI_4.Current_MODE = clsOutputs.SDIOutput.SDI_Modes.Inline Then
-                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName)
+                    bSomethingMadeVisible = picLive_ShowByDeviceName(glob_OutputSettings.SDI_4.Input_DeviceName) Or bSomethingMadeVisible
                     If LOG IsNot Nothing Then LOG.AddMSG("getPicLiveInputButtonsVisible: SDI 4 (Inline) : " & glob_OutputSettings.SDI_4.Input_DeviceName & " Returned " & bSomethingMadeVisible, False)
                 End If
 
@@ -351,11 +351,11 @@ Partial Public Class uc_PlayCntrl_2
                                     Try
                                         frmUI.mvp.setNextBitmap(Me._3DIndex, 1, pPointer.ToInt64())  'Issuing "setBitmap" 
                                     Catch ex As Exception
-                                        pPointer = IntPtr.Zero
+                                        If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextBitmap: " & ex.Message, True)
                                     End Try
                                 End If
-                                ' This runs on every branch. The Catch blocks reset pPointer to
-                                ' Zero when getting or passing the pointer fails.
+                                ' This runs on every branch. The Catch block resets pPointer to
+                                ' Zero when getting the pointer fails.
                                 CleanupBitmapPointer(pPointer)
                                 bBitmap.Dispose()
                                 bBitmap = Nothing
@@ -413,7 +413,7 @@ Partial Public Class uc_PlayCntrl_2
                                     Try
                                         frmUI.mvp.setNextBitmap(Me._3DIndex, 1, pPointer.ToInt64())  'Issuing "setBitmap" 
                                     Catch ex As Exception
-                                        pPointer = IntPtr.Zero
+                                        If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextBitmap: " & ex.Message, True)
                                     End Try
                                 End If
                                 CleanupBitmapPointer(pPointer)
@@ -548,7 +548,15 @@ Partial Public Class uc_PlayCntrl_2
         If frmUI.aborting Then Exit Sub
 
         Dim sDevice As String = glob_BlackmagicSetings.Switcher_SelectedInput
-        frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        ' BLK, CLR or no selection go through SwitchLiveInput, as in ToggleLiveOnOff's PGM branch;
+        ' a device name is opened only while live is on.
+        If sDevice = "" Then
+            SwitchLiveInput("1", "Cut")
+        ElseIf sDevice = "BLK" OrElse sDevice = "CLR" Then
+            SwitchLiveInput(sDevice, "Crossfade")
+        ElseIf LEDLive.On Then
+            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        End If
         SetpicLiveBGImages("PGM")
     End Sub
 
