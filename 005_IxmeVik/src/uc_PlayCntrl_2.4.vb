@@ -302,12 +302,12 @@ Partial Public Class uc_PlayCntrl_2
             Return False ' Dont update the label text
         End Try
 
-        ' Unlike Process_Video, this returns True whenever no exception occurred, even if the open
-        ' call returned False and was logged above.
+        ' Like Process_Video, this returns True only when no exception occurred and the open
+        ' call succeeded.
         If bError Then
             Return False
         Else
-            Return True
+            Return bValue
         End If
 
     End Function
