@@ -498,6 +498,10 @@ Partial Public Class uc_PlayCntrl_2
                                     pl.DelayInMilliSeconds = _DefaultPauseTimeMS
                                 End If
                             Catch ex As Exception
+                                If LOG IsNot Nothing Then _
+                                    LOG.AddMSG("_ProcessPlaylist_GetDurations: " & pl.SrcPath & _
+                                               " Failed: Assign Default " & _DefaultPauseTimeMS.ToString, False)
+                                pl.DelayInMilliSeconds = _DefaultPauseTimeMS
                             End Try
                         Else
                             'File path is bad
@@ -511,8 +515,9 @@ Partial Public Class uc_PlayCntrl_2
             End If
             ' The threshold is TimeOnTargetDelay plus 1000. Example: a delay of 2000 gives 3000
             ' ms.
-            If pl.DelayInMilliSeconds < (glob_ProgramSettings.TimeOnTargetDelay + 1000) Then
+            If pl IsNot Nothing AndAlso pl.DelayInMilliSeconds < (glob_ProgramSettings.TimeOnTargetDelay + 1000) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("_ProcessPlaylist_GetDurations: " & pl.SrcPath & " Duration is to small. Assign " & CStr((glob_ProgramSettings.TimeOnTargetDelay + 1000)), False)
+                pl.DelayInMilliSeconds = glob_ProgramSettings.TimeOnTargetDelay + 1000
             End If
         Next 'Playlist Item GETDURATION Loop
 
@@ -659,6 +664,7 @@ Partial Public Class uc_PlayCntrl_2
                                 ' an updated TimeOnTarget to be DISTRIBUTED.
                                 'We want the NEXT Master Clock Source Playlist ITEm to be processed, and this is the most
                                 'reasonable and 'eaisest to use' method of doing it.
+                                If Not _AnyItemInSchedule(Playlist) Then Exit Sub
                                 _ProcessNextPlayListItem_AllLayers(layer, False, 0)
 
                                 Exit Sub
@@ -852,6 +858,15 @@ Partial Public Class uc_PlayCntrl_2
         End If
         Return False
 
+    End Function
+
+    Private Function _AnyItemInSchedule(ByVal Playlist As clsPlaylist) As Boolean
+        Dim tNow As DateTime = Date.Now
+        For Each item As clsPlayFile2XML.PlayListItem In Playlist.PlaylistItems
+            If item Is Nothing OrElse Not item.Scheduled OrElse _
+                (tNow > item.StartDateTime And tNow < item.EndDateTime) Then Return True
+        Next
+        Return False
     End Function
 
     ''' <summary>
