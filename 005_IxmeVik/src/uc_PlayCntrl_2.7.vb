@@ -95,6 +95,14 @@ Partial Public Class uc_PlayCntrl_2
 
         Return False
     End Function
+
+    Private Sub SetLoopImage(ByVal lbl As System.Windows.Forms.Label, ByVal res As Image)
+        Using res
+            Dim oldImage As Image = lbl.Image
+            lbl.Image = CType(res.Clone(), Image)
+            If oldImage IsNot Nothing Then oldImage.Dispose()
+        End Using
+    End Sub
 #End Region
 
     Public Sub New()
@@ -232,7 +240,7 @@ Partial Public Class uc_PlayCntrl_2
         End Try
         If bError Then Exit Sub
 
-        If _BackgroundRunningName.ToUpper = "__BITMAP__" Then
+        If _BackgroundRunningName IsNot Nothing AndAlso _BackgroundRunningName.ToUpper = "__BITMAP__" Then
             My.Forms.frmUI.mvp.stopClip(_3DIndex, _3DLayers.BG_ClipLayer)
             My.Forms.frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_ClipLayer)
         End If
@@ -364,12 +372,12 @@ Partial Public Class uc_PlayCntrl_2
         ' x1_32.
         If iLoops = 0 Then
             Try
-                lblLoopBV.Image = CType(My.Resources.mobius32.Clone(), Image)
+                SetLoopImage(lblLoopBV, My.Resources.mobius32)
             Catch ex As Exception
             End Try
         Else
             Try
-                lblLoopBV.Image = CType(My.Resources.x1_32.Clone(), Image)
+                SetLoopImage(lblLoopBV, My.Resources.x1_32)
             Catch ex As Exception
             End Try
         End If
@@ -401,12 +409,12 @@ Partial Public Class uc_PlayCntrl_2
 
         If iLoops = 0 Then
             Try
-                lblLoopBV.Image = CType(My.Resources.mobius32.Clone(), Image)
+                SetLoopImage(lblLoopBV, My.Resources.mobius32)
             Catch ex As Exception
             End Try
         Else
             Try
-                lblLoopBV.Image = CType(My.Resources.x1_32.Clone(), Image)
+                SetLoopImage(lblLoopBV, My.Resources.x1_32)
             Catch ex As Exception
             End Try
         End If
@@ -431,9 +439,7 @@ Partial Public Class uc_PlayCntrl_2
     ''' <summary>
     ''' This tracks one open run-time record per layer, comparing names trimmed and
     ''' case-insensitively. An empty name closes any open record. A different name closes the open
-    ''' record but does not start the new one yet. On the next tick the tracked source is "", so it
-    ''' still differs, and the new record starts then. A new clip's start time is therefore one tick
-    ''' late. The same name does nothing.
+    ''' record and starts the new one at once. The same name does nothing.
     ''' </summary>
     Private Sub UpdateDB_BGV(ByVal RunningName As String)
         If RunningName.Trim = "" Then
@@ -445,8 +451,8 @@ Partial Public Class uc_PlayCntrl_2
         ElseIf POP_BGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower Then
             If POP_BGVMedia_Start <> DateTime.MinValue And POP_BGVMedia_Src <> "" Then
                 POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src)
-                POP_BGVMedia_Start = DateTime.MinValue
-                POP_BGVMedia_Src = ""
+                POP_BGVMedia_Start = Now
+                POP_BGVMedia_Src = RunningName
             Else
                 POP_BGVMedia_Src = RunningName
                 POP_BGVMedia_Start = Now
@@ -543,7 +549,7 @@ Partial Public Class uc_PlayCntrl_2
 
         ' "__BITMAP__" as the clip name makes the layer stop and close its clip, and it is then
         ' treated as no clip.
-        If _ForegroundRunningName.ToUpper = "__BITMAP__" Then
+        If _ForegroundRunningName IsNot Nothing AndAlso _ForegroundRunningName.ToUpper = "__BITMAP__" Then
             My.Forms.frmUI.mvp.stopClip(_3DIndex, _3DLayers.FG_ClipLayer)
             My.Forms.frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_ClipLayer)
         End If
@@ -635,12 +641,12 @@ Partial Public Class uc_PlayCntrl_2
         ' A loop count of 0 shows mobius32. Any other value shows x1_32.
         If iLoops = 0 Then
             Try
-                lblLoopNBV.Image = CType(My.Resources.mobius32.Clone(), Image)
+                SetLoopImage(lblLoopNBV, My.Resources.mobius32)
             Catch ex As Exception
             End Try
         Else
             Try
-                lblLoopNBV.Image = CType(My.Resources.x1_32.Clone(), Image)
+                SetLoopImage(lblLoopNBV, My.Resources.x1_32)
             Catch ex As Exception
             End Try
         End If
