@@ -51,13 +51,17 @@ Partial Public Class uc_PlayCntrl_2
         If iNumLoops <> -255 Then
             If iNumLoops = 0 Then
                 Try
+                    Dim oldLoopImg As Image = lblLoopNBV.Image
                     lblLoopNBV.Image = My.Resources.Resources.mobius32.Clone
+                    If oldLoopImg IsNot Nothing Then oldLoopImg.Dispose()
                 Catch ex As Exception
                     Dim sMSG As String = ex.Message
                 End Try
             Else
                 Try
+                    Dim oldLoopImg As Image = lblLoopNBV.Image
                     lblLoopNBV.Image = My.Resources.Resources.x1_32.Clone
+                    If oldLoopImg IsNot Nothing Then oldLoopImg.Dispose()
                 Catch ex As Exception
                     Dim sMSG As String = ex.Message
                 End Try
@@ -91,8 +95,8 @@ Partial Public Class uc_PlayCntrl_2
         ElseIf (POP_FGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower) Then
             If (POP_FGVMedia_Start <> Nothing And POP_FGVMedia_Src <> "") Then
                 POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src)
-                POP_FGVMedia_Start = Nothing
-                POP_FGVMedia_Src = ""
+                POP_FGVMedia_Src = RunningName
+                POP_FGVMedia_Start = Now
             Else
                 POP_FGVMedia_Src = RunningName
                 POP_FGVMedia_Start = Now
@@ -198,9 +202,11 @@ Partial Public Class uc_PlayCntrl_2
                             pnl_BVprogram.BackgroundImageLayout = ImageLayout.Stretch
                             ' The panel gets its own clone so the loaded image can be disposed
                             ' right after.
+                            Dim oldBGImg As Image = pnl_BVprogram.BackgroundImage
                             pnl_BVprogram.BackgroundImage = objImage.Clone
                             pnl_BVprogram.BackgroundImageSRC = ClipName
                             pnl_BVprogram.Update()
+                            If oldBGImg IsNot Nothing Then oldBGImg.Dispose()
                         ElseIf Layer = _3DLayers.FG_ClipLayer Then
                             pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Stretch
                             pnl_NBVprogram.BackgroundImage = objImage.Clone
