@@ -152,7 +152,7 @@ Partial Public Class uc_PlayCntrl_2
             Dim CurElem As New clsGFXElement
             For Each CurElem In tmpGFX.GfxElements
                 If CurElem Is Nothing = False Then
-                    If glob_FileExists(CurElem.GraphicObjMediaPath) = False Then Exit For
+                    If glob_FileExists(CurElem.GraphicObjMediaPath) = False Then Continue For
                     If CurElem.GraphicObjType = clsGFXElement.ObjTypes.Animated_GIF And CurElem.GraphicObjMediaPath.EndsWith(".apng") Then
                         If CurElem.Gif_Animatior Is Nothing = True Then CurElem.Gif_Animatior = New clsGifAnimator
                         CurElem.Gif_Animatior.GIFPath = CurElem.GraphicObjMediaPath
