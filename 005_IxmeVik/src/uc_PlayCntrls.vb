@@ -76,7 +76,7 @@ Partial Public Class uc_PlayCntrl
             my_Display_Name = value
             ' The name is drawn only by lblDisplayName_Paint from the stored field, not from the
             ' label's Text.
-            lblDisplayName.Update()
+            lblDisplayName.Refresh()
         End Set
     End Property
 
@@ -87,7 +87,7 @@ Partial Public Class uc_PlayCntrl
         Set(value As Integer)
             ' This value feeds the label's background fill in lblDisplayName_Paint.
             myID_Color = value
-            lblDisplayName.Update()
+            lblDisplayName.Refresh()
         End Set
     End Property
 
