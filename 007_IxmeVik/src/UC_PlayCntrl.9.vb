@@ -505,6 +505,10 @@ Partial Public Class uc_PlayCntrl
 
     Private Sub db_BG_bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles db_BG_bgWorker.RunWorkerCompleted
         If e Is Nothing Then Exit Sub
+        If e.Cancelled Then
+            LOG.AddMSG("ucPlayCntrl->db_BG_bgWorker record was not written for " & Me._3DIndex.ToString, True)
+            Exit Sub
+        End If
 
         Dim strResult As String = TryCast(e.Result, String)
 
@@ -605,6 +609,10 @@ Partial Public Class uc_PlayCntrl
 
     Private Sub db_FG_bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles db_FG_bgWorker.RunWorkerCompleted
         If e Is Nothing Then Exit Sub
+        If e.Cancelled Then
+            LOG.AddMSG("ucPlayCntrl->db_FG_bgWorker record was not written for " & Me._3DIndex.ToString, True)
+            Exit Sub
+        End If
 
         Dim strResult As String = TryCast(e.Result, String)
 
