@@ -531,7 +531,14 @@ Partial Public Class clsGFXElement
         If g Is Nothing = True Then Return False
         Dim DestRect As Rectangle = New Rectangle(0, 0, iDesiredWidth, iDesiredHeight)
         Dim SrcRect As Rectangle
-        Dim BmpIn As Bitmap = New Bitmap(sImgSrc)
+        Dim BmpIn As Bitmap
+        Try
+            BmpIn = New Bitmap(sImgSrc)
+        Catch ex As Exception
+            g.Dispose() : g = Nothing
+            ScaledBMP.Dispose() : ScaledBMP = Nothing
+            Return False
+        End Try
         If BmpIn Is Nothing = True Then Return False
         SrcRect = New Rectangle(0, 0, BmpIn.Width, BmpIn.Height)
         With g
@@ -653,7 +660,7 @@ Partial Public Class clsGFXElement
         '===================================================================
         If myForceUpperCase = True Then myText = myText.ToUpper
         If myText.ToLower.Contains("<br>") = True Then
-            myText = myText.Replace("<br>", vbNewLine)
+            myText = System.Text.RegularExpressions.Regex.Replace(myText, "<br>", vbNewLine, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
         If myText Is Nothing Then
             myText = ""
@@ -717,7 +724,10 @@ Partial Public Class clsGFXElement
                     'SEE IF WE CAN GRAB IT FROM THE LOCAL STATCREW DOWNLOAD DIR
                     '======================================================================================================================
                     Dim sLocalStatCrewDownloadDirectory As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\tmpStatCrew\"
-                    Dim sSFileNames() As String = System.IO.Directory.GetFiles(sLocalStatCrewDownloadDirectory, SearchFileName & ".*")
+                    Dim sSFileNames() As String = Nothing
+                    If System.IO.Directory.Exists(sLocalStatCrewDownloadDirectory) = True Then
+                        sSFileNames = System.IO.Directory.GetFiles(sLocalStatCrewDownloadDirectory, SearchFileName & ".*")
+                    End If
                     If sSFileNames Is Nothing = False AndAlso _
                     sSFileNames.Length > 0 AndAlso _
                     sSFileNames(0) Is Nothing = False AndAlso _
@@ -780,7 +790,8 @@ Partial Public Class clsGFXElement
             If ScaledBMP.Width = myRectangle.Width And ScaledBMP.Height = myRectangle.Height Then
             Else
                 If CreateScaledBitmap(myMediaPath, myRectangle.Width, myRectangle.Height) = False Then
-                    ScaledBMP.Dispose() : ScaledBMP = Nothing
+                    If ScaledBMP Is Nothing = False Then ScaledBMP.Dispose()
+                    ScaledBMP = Nothing
                 End If
             End If
         End If
@@ -1333,7 +1344,9 @@ Partial Public Class clsGFXElement
         End If
         '============================================================================================================================
         If System.IO.File.Exists(sTmpPath) Then
-            tImg = New Bitmap(CType(System.Drawing.Image.FromFile(sTmpPath).Clone, Bitmap))
+            Using srcImg As System.Drawing.Image = System.Drawing.Image.FromFile(sTmpPath), srcClone As Bitmap = CType(srcImg.Clone, Bitmap)
+                tImg = New Bitmap(srcClone)
+            End Using
             bmp = New Bitmap(tImg.Width, tImg.Height, Imaging.PixelFormat.Format32bppArgb)
             bmp.SetResolution(tImg.HorizontalResolution, tImg.VerticalResolution)
         ElseIf uc_playerCntrl_Calling = False Then
@@ -1670,6 +1683,8 @@ Skip:
                         End If
                         bmp.Dispose() : bmp = Nothing
                     End If
+                ElseIf bmp Is Nothing = False Then
+                    bmp.Dispose() : bmp = Nothing
                 End If
             End If
         End If
