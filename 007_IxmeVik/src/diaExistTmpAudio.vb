@@ -125,7 +125,11 @@ Public Class diaExistTmpAudio
 
         ' The filter text goes straight into the search pattern. An empty filter gives "**.tmp",
         ' which matches every template.
-        SystemTemplates = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.tmp")
+        Try
+            SystemTemplates = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.tmp")
+        Catch ex As ArgumentException
+            SystemTemplates = New String() {}
+        End Try
 
         If SystemTemplates IsNot Nothing Then
             Dim i As Integer = 0
