@@ -20,20 +20,19 @@ Public Class diaPieChart
             Select Case i
                 Case 1
                     'issue slice 1
-                    If chk_Enable1.Checked Then
+                    If chk_Enable1.Checked AndAlso cbox_UsrVbls1.SelectedIndex >= 0 Then
                         Slices(0) = New Slice
                         With Slices(0)
                             .SliceColor = picColor1.BackColor
-                            ' SelectedIndex is -1 when no variable was picked. It is a position in
-                            ' the list, which matches the GetVBL index only while every earlier
-                            ' index returned a variable.
+                            ' A slice with no variable picked is not built. The list position is
+                            ' the GetVBL index, as GetVBL returns a variable for every index.
                             .SliceWebVBLSrc = cbox_UsrVbls1.SelectedIndex
                         End With
                     End If
 
                 Case 2
                     'issue slice 2
-                    If chk_Enable2.Checked Then
+                    If chk_Enable2.Checked AndAlso cbox_UsrVbls2.SelectedIndex >= 0 Then
                         Slices(1) = New Slice
                         With Slices(1)
                             .SliceColor = picColor2.BackColor
@@ -44,7 +43,7 @@ Public Class diaPieChart
 
                 Case 3
                     'issue slice 3
-                    If chk_Enable3.Checked Then
+                    If chk_Enable3.Checked AndAlso cbox_UsrVbls3.SelectedIndex >= 0 Then
                         Slices(2) = New Slice
                         With Slices(2)
                             .SliceColor = picColor3.BackColor
@@ -55,7 +54,7 @@ Public Class diaPieChart
 
                 Case 4
                     'issue slice 4
-                    If chk_Enable4.Checked Then
+                    If chk_Enable4.Checked AndAlso cbox_UsrVbls4.SelectedIndex >= 0 Then
                         Slices(3) = New Slice
                         With Slices(3)
                             .SliceColor = picColor4.BackColor
@@ -66,7 +65,7 @@ Public Class diaPieChart
 
                 Case 5
                     'issue slice 5
-                    If chk_Enable5.Checked Then
+                    If chk_Enable5.Checked AndAlso cbox_UsrVbls5.SelectedIndex >= 0 Then
                         Slices(4) = New Slice
                         With Slices(4)
                             .SliceColor = picColor5.BackColor
