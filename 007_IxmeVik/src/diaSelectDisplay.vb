@@ -34,7 +34,7 @@ Public Class diaSelectDisplay
         lstbx_Displays.Focus()
         ' A single display needs no choice, so the dialog closes at once.
         If lstbx_Displays.Items.Count = 1 Then
-            Me.DialogResult = lstbx_Displays.SelectedIndex
+            Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
     End Sub
