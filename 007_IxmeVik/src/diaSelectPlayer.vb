@@ -29,7 +29,7 @@ Public Class diaSelectPlayer
         If Roster.Count <= 0 Then Return False
         ' This keeps the caller's list itself, not a copy; the filter reads it on every keystroke.
         lFullRoster = Roster
-        Dim bAns As Boolean
+        Dim bAns As Boolean = True
         For Each sString As String In lFullRoster
             lstRosterNames.Items.Add(sString)
         Next
@@ -119,6 +119,7 @@ Public Class diaSelectPlayer
         Next
 
         lstRosterNames.EndUpdate()
+        If lstRosterNames.Items.Count = 0 Then result = -1
 
         Return result
     End Function
