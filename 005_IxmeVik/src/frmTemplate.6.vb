@@ -259,7 +259,9 @@ Partial Public Class frmTemplate
             End Try
             ' The picture box gets a clone and the temporary bitmap is disposed. If a drawing step
             ' failed, the partly drawn bitmap is still shown and capture mode ends.
+            Dim imgOld As Image = pbxThumbNail.Image
             pbxThumbNail.Image = bImgTmp.Clone
+            If Not imgOld Is Nothing Then imgOld.Dispose()
             bImgTmp.Dispose()
             bImgTmp = Nothing
             bThumbnailCaptureMode = False
@@ -334,7 +336,9 @@ Partial Public Class frmTemplate
             Catch ex As Exception
                 'fail safe
             End Try
+            Dim imgOld As Image = pbxThumbNail.Image
             pbxThumbNail.Image = bImgTmp.Clone
+            If Not imgOld Is Nothing Then imgOld.Dispose()
             bImgTmp.Dispose()
             bImgTmp = Nothing
         End If
