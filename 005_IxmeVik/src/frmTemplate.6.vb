@@ -421,7 +421,7 @@ Partial Public Class frmTemplate
                 bmTmp.Save(ThumbNailPath, System.Drawing.Imaging.ImageFormat.Bmp)
             End Using
         Catch ex As Exception
-            LOG.AddMSG("frmTemplate : Could not save thumbnail @ path " & ThumbNailPath & sTemplateNameOnly, True)
+            LOG.AddMSG("frmTemplate : Could not save thumbnail @ path " & ThumbNailPath, True)
             If ex.Message Is Nothing = False Then LOG.AddMSG("  " & ex.Message, False)
             ThumbNailPath = "TEMPLATE"
         End Try
