@@ -442,9 +442,7 @@ Partial Public Class frmTemplate
                     If TopLeft.X + Width > WidestRect.Width Then WidestRect.Width = TopLeft.X + Width
                     If TopLeft.Y + Height > WidestRect.Height Then WidestRect.Height = TopLeft.Y + Height
                     rectTotalObjExtent = WidestRect
-                    ' Only the first selected object with a positive size is counted. If none
-                    ' qualify, an all-zero Rectangle is returned.
-                    Exit For
+                    ' If no selected object has a positive size, an all-zero Rectangle is returned.
                 End If
             End If
         Next
