@@ -140,6 +140,7 @@ Partial Public Class frmTemplate
         ' X and Y start at 32000 so that the first object's position replaces them. Width and
         ' Height hold the far right and bottom coordinates (X+W, Y+H), not sizes.
         Dim TotalBounds As New Rectangle(32000, 32000, 0, 0)
+        Dim bFound As Boolean = False
         For idx As Integer = 0 To lstGfxObjs.SelectedIndices.Count - 1 Step 1
             Dim NdxObject As Integer = lstGfxObjs.SelectedIndices(idx)
 
@@ -156,11 +157,12 @@ Partial Public Class frmTemplate
                     If CurrentSelectionPoint.Y < TotalBounds.Y Then TotalBounds.Y = CurrentSelectionPoint.Y
                     If CurrentSelectionPoint.X + CurWidth > TotalBounds.Width Then TotalBounds.Width = CurrentSelectionPoint.X + CurWidth
                     If CurrentSelectionPoint.Y + CurHeight > TotalBounds.Height Then TotalBounds.Height = CurrentSelectionPoint.Y + CurHeight
-                    Return TotalBounds
+                    bFound = True
                 End If
             End If
 
         Next
+        If bFound Then Return TotalBounds
         ' Nothing for a structure is its default value, so callers get an all-zero Rectangle when
         ' no selected object has a usable size.
         Return Nothing
