@@ -199,9 +199,10 @@ SaveTheButtonObject:
     ''' when the file exists. Sets it to "" when the user declines both.
     ''' </summary>
     Private Sub DetermineFilePath2Save(ByRef myXML2Save As String, ByRef bOverwritingExistingFile As Boolean)
-        ' The existence check uses myTemplateName before any ".tmp" is appended. "Score" is
-        ' checked as Templates\Score but saved as Templates\Score.tmp.
-        If File.Exists(myXML2Save & "\" & myTemplateName) = True Then
+        ' The existence check covers myTemplateName as given and, when it has no extension, the
+        ' ".tmp" file it is saved as. "Score" is saved as Templates\Score.tmp.
+        If File.Exists(myXML2Save & "\" & myTemplateName) = True OrElse
+                (Path.GetExtension(myTemplateName) = "" AndAlso File.Exists(myXML2Save & "\" & myTemplateName & ".tmp") = True) Then
             'Check for overWrite
             Dim Result As MsgBoxResult = MsgBox("File Exisits. Overwrite File?", MsgBoxStyle.YesNo, "File Exists")
             If Result = MsgBoxResult.No Then
