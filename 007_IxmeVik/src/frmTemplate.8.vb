@@ -37,8 +37,9 @@ Partial Public Class frmTemplate
 
         Dim FileNameIsNew As Boolean = False
 
-        ' The name is checked as given, before the ".tmp" suffix below is added.
-        If System.IO.File.Exists(TempDir & "\" & myTemplateName) Then
+        ' The name is checked as given and, when it has no extension, with the ".tmp" suffix
+        ' below that it is saved under.
+        If System.IO.File.Exists(TempDir & "\" & myTemplateName) OrElse (System.IO.Path.GetExtension(myTemplateName) = "" AndAlso System.IO.File.Exists(TempDir & "\" & myTemplateName & ".tmp")) Then
             ' Yes keeps the name and overwrites. No offers a rename, and declining the rename
             ' cancels the save.
             Select Case MsgBox("File Exisits. Overwrite File?", MsgBoxStyle.YesNo, "File Exists")
