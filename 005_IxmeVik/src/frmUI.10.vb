@@ -98,10 +98,8 @@ Partial Public Class frmUI
 
         For Each sTemp In CleanGUIDS
             Dim iMBC_ButtonIndex As Integer = -1
-            If DoesGUIDExist(sTemp, iMBC_ButtonIndex) Then
-                ' A negative index ends the scan and reports no conflict, even if later GUIDs
-                ' would conflict.
-                If iMBC_ButtonIndex < 0 Then Return False
+            Dim mbMatch As clsMediaButton = Nothing
+            If LINKBUTTON_GUIDMatchFound(sTemp, mbMatch, iMBC_ButtonIndex) Then
                 If Not sTemp.Trim.ToLower = mbCurrentButton.ButtonGUID.Trim.ToLower Then 'not me
                     ' VideoDestination must not be Nothing on either button, because Trim runs
                     ' before the empty test. An empty destination never conflicts.
