@@ -190,6 +190,7 @@ Partial Public Class frmUI
                                                 ' already in the target.
                                                 My.Computer.FileSystem.CopyDirectory(MediaDir & "\DisplayLayouts", cFolderPath & "\DisplayLayouts", True)
                                             Catch ex As Exception
+                                                Exit Sub
                                             End Try
                                         End If
 
