@@ -213,7 +213,7 @@ Partial Public Class frmUI
         UcPerformance1.Location = New Point(flpDataAndAudio.Location.X, 0)
         UcStopAll1.Location = New Point(0, H)
         flpUcPlayControls.Location = New Point(UcStopAll1.Location.X + UcStopAll1.Width, H)
-        flpUcPlayControls.Width = flpDataAndAudio.Location.X
+        flpUcPlayControls.Width = flpDataAndAudio.Location.X - flpUcPlayControls.Location.X
 
         pnlSwitcher_PreviewWindows.Location = pnlSwitcher_LogoBackground.Location
         pnlSwitcher_PreviewWindows.Visible = False
