@@ -278,7 +278,7 @@ Partial Public Class frmUI
             ''  Set the Spot to the new destination
             glob_ButtonAvailable(clsMover, True)
             '' Clear the old spot
-            ClearBtn(iSrcBtnID, lstBtnNums:=Nothing)
+            If iSrcBtnID <> iDstBtnID Then ClearBtn(iSrcBtnID, lstBtnNums:=Nothing)
 
             '' Save the changes
             Call SaveButtonPage(False, True)
