@@ -704,9 +704,8 @@ Partial Public Class frmUI
                     '' get the buttons offset location WITHIN the Panel
                     '' its "position 0, 0" is this panels upper left point
                     If Integer.TryParse(CStr(DirectCast(Controls.Find("Button" & CStr(iSelectedButtonTagNumber), True)(0), ucMediaBtn).Location.X), gButtonXY.X) Then
-                        ' The location is relative to the button's parent panel, so Panel1's
-                        ' location is added below. ContextMenuStrip.Show(x, y) takes screen
-                        ' coordinates.
+                        ' The location is relative to the button's parent panel, so it is turned
+                        ' into screen coordinates below, which ContextMenuStrip.Show(x, y) takes.
                         If Integer.TryParse(CStr(DirectCast(Controls.Find("Button" & CStr(iSelectedButtonTagNumber), True)(0), ucMediaBtn).Location.Y), gButtonXY.Y) Then
                             '' Y - keep the menu inside the application form
                             If gButtonXY.Y < 0 Then gButtonXY.Y = 0
@@ -732,16 +731,18 @@ Partial Public Class frmUI
                                         '' get the menu height & width
                                         Dim gMenuSize As Size = ContextMenuStrip1.Size
 
+                                        '' the button's place on the screen
+                                        Dim gScreen_XY As Point = Controls.Find("Button" & CStr(iSelectedButtonTagNumber), True)(0).Parent.PointToScreen(gBtnRect.Location)
+
                                         '' set the X
-                                        gMenu_XY.X = (Panel1.Location.X + gBtnRect.Location.X) + 0
+                                        gMenu_XY.X = gScreen_XY.X
 
                                         '' set the Y
-                                        gMenu_XY.Y = (Panel1.Location.Y + gBtnRect.Location.Y) - (gMenuSize.Height - 50)
+                                        gMenu_XY.Y = gScreen_XY.Y - (gMenuSize.Height - 50)
 
                                         ' The menu's bottom sits 50 px below the button's top. For
-                                        ' example, a button at (120, 300) with Panel1 at (10, 40)
-                                        ' and a 400 px tall menu gives X = 130, Y = 340 - 350 =
-                                        ' -10.
+                                        ' example, a button at (130, 340) on the screen and a 400
+                                        ' px tall menu gives X = 130, Y = 340 - 350 = -10.
                                         If (gMenu_XY.X + gMenuSize.Width) > Screen.PrimaryScreen.WorkingArea.Width Then
                                             ' Pulls the menu back inside the primary screen's
                                             ' working area with a 10 px margin. For example, X =
