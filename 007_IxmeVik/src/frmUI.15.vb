@@ -626,7 +626,7 @@ Partial Public Class frmUI
                                     If Not (File.Exists(tmpFoldername & "\_LaunchpadRoot.sys")) Then
                                         ' Marker file placed at the root of the new content
                                         ' folder.
-                                        File.Create(tmpFoldername & "\_LaunchpadRoot.sys")
+                                        File.Create(tmpFoldername & "\_LaunchpadRoot.sys").Dispose()
                                     End If
 
                                     If System.IO.Directory.Exists(MediaDir & "DisplayLayouts") Then
