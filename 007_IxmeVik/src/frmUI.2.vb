@@ -612,7 +612,7 @@ Partial Public Class frmUI
 
                 ' The marker file is what lets the drive scan below recognise this folder as a
                 ' content root.
-                File.Create(MediaDir & "_LaunchpadRoot.sys")
+                File.Create(MediaDir & "_LaunchpadRoot.sys").Dispose()
 
             End If
 
