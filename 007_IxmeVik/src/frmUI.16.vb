@@ -434,6 +434,7 @@ Partial Public Class frmUI
     Private Sub UcButtonScheduler1_CallTheseButtonGUIDs(ByVal lstGUIDS As List(Of String)) Handles UcButtonScheduler1.CallTheseButtonGUIDs
         If lstGUIDS Is Nothing Then Exit Sub
         If lstGUIDS.Count <= 0 Then Exit Sub
+        If glob_ButtonPage Is Nothing OrElse glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
 
         Dim sGUID As String = ""
         Dim bFound As Boolean
