@@ -254,6 +254,7 @@ Partial Public Class frmUI
         If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
 
         bMouseDown = False
+        If iSelectedButtonTagNumber = -1 Then Exit Sub
 
         'Aquire file here THEN proceed
         _OpenFileDialog.Filter = "Audio Files|*.wav;*.mp3"
