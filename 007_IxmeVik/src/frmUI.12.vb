@@ -193,12 +193,13 @@ Partial Public Class frmUI
             Dim responseStream As Stream
             oHttpRequest.Method = "GET"
             Dim bReturnVal As Boolean = False
+            Dim myHttpWebResponse As HttpWebResponse = Nothing
 
             Try
 
                 ' GetResponse throws for error status codes, so those end in the Catch and return
                 ' False. Only 200 OK returns True. The body is read and discarded.
-                Dim myHttpWebResponse As HttpWebResponse = DirectCast(oHttpRequest.GetResponse(), HttpWebResponse)
+                myHttpWebResponse = DirectCast(oHttpRequest.GetResponse(), HttpWebResponse)
                 ' Get the response stream into a reader.
                 Dim sData As String = ""
                 If myHttpWebResponse.StatusCode = HttpStatusCode.OK Then
@@ -220,6 +221,7 @@ Partial Public Class frmUI
                 oHttpRequest = Nothing
                 Return bReturnVal
             Catch ex As Exception
+                If myHttpWebResponse IsNot Nothing Then myHttpWebResponse.Close()
                 Return False
             End Try
         Catch Except As Exception
@@ -237,8 +239,8 @@ Partial Public Class frmUI
         Dim bError As Boolean = False
 
         Dim tSender As New UdpClient
-        If bgNetSend.CancellationPending = True Then Exit Function
-        If aborting() Then Exit Function
+        If bgNetSend.CancellationPending = True Then tSender.Close() : Exit Function
+        If aborting() Then tSender.Close() : Exit Function
         Try
             tSender.Connect(IP.Trim(), Port)
         Catch ex As Exception
@@ -270,9 +272,10 @@ Partial Public Class frmUI
     ''' BackgroundWorker.
     ''' </summary>
     Private Function TCP_Send(ByVal IP As String, ByVal Port As Integer, ByRef lB As List(Of Byte()), Optional iPause As Integer = 50) As Boolean
+        Dim cClient As TcpClient = Nothing
         Try
             ' Create a TCP Client Connection to the Remote Device
-            Dim cClient As New TcpClient(IP.Trim(), Port)
+            cClient = New TcpClient(IP.Trim(), Port)
             Dim nsCl As NetworkStream = cClient.GetStream()
             ' Check to see if the stream is legit to write
             If nsCl.CanWrite Then
@@ -299,6 +302,8 @@ Partial Public Class frmUI
             Dim sMsg As String = ex1.Message
         Catch ex2 As ArgumentNullException
             Dim sMsg As String = ex2.Message
+        Finally
+            If cClient IsNot Nothing Then cClient.Close()
         End Try
 
     End Function
