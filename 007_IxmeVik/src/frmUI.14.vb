@@ -111,6 +111,7 @@ Partial Public Class frmUI
         If bErr = True Then Exit Sub
 
         ' OpenSubKey returns Nothing when the key does not exist, and then nothing is done.
+        Using regKey
         If regKey IsNot Nothing Then
             Dim sVal = regKey.GetValue("Shell").ToString
             If String.IsNullOrEmpty(sVal.Trim) Then Exit Sub
@@ -172,6 +173,7 @@ Partial Public Class frmUI
                 System.Diagnostics.Process.Start("Shutdown.exe", "-r -t 5")
             End If
         End If
+        End Using
     End Sub
 
     Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
