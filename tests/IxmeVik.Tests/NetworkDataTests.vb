@@ -663,6 +663,44 @@ Public Class NetworkDataTests
         Assert.Equal("Main", played.sTargetSurfaceName)
     End Sub
 
+    ' A remote button that names its server, pressed before the program is connected to it, plays
+    ' there once it is.
+    <Fact>
+    Public Sub RemoteButton_PressedBeforeItsServerIsConnected_PlaysThereOnceItIs()
+        Dim ui As frmUI = MainWindowWithButtons()
+        Dim sPeerMedia As String = Path.Combine(Path.GetTempPath(), "peer_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sPeerMedia)
+        File.WriteAllBytes(Path.Combine(sPeerMedia, "clip.png"), {0})
+        Dim played As ucExternalCntrl_TCP.clsRemoteClipOption = Nothing
+        Using peer As New ucExternalCntrl_TCP
+            Dim hWnd As IntPtr = peer.Handle
+            AddHandler peer.PlayVideoCommand, Sub(c) played = c
+            peer.MediaDir = sPeerMedia
+            peer.TCPPort = 18106
+            peer.ServerListening = True
+            Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:18106"
+            Glob("glob_RemoteServersCollection").Servers = {New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Peer", .ServerIPAddress = "127.0.0.1"}}
+            Dim clients As List(Of clsPersistantTCPClient) = CType(Glob("glob_lstRemoteServerTCPClients"), List(Of clsPersistantTCPClient))
+            clients.Clear()
+            Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 9, .SRC_Type = clsMediaButton.SRCTypes.RemoteClip, .Remote_Command = "PLAY", .Remote_PrimaryIP = "Peer", .SRC_Path = "clip.png", .Remote_SurfaceName = "Main"}, False)
+            Try
+                Run(ui, "PassButtonClick2Preview", 9, 0L)
+                Run(ui, "TCPClientList_Create")
+                Run(ui, "TCPClientList_Connect")
+                Run(ui, "PassButtonClick2Preview", 9, 0L)
+                WaitFor(Function() played IsNot Nothing)
+            Finally
+                For Each c As clsPersistantTCPClient In clients
+                    c.DisconnectFromServer(False, 2000)
+                Next
+                clients.Clear()
+                peer.ServerListening = False
+            End Try
+        End Using
+        Assert.NotNull(played)
+        Assert.Equal("Main", played.sTargetSurfaceName)
+    End Sub
+
     <Fact>
     Public Sub RemoteServerThatIsNotThere_ReportsAConnectError()
         Dim errors As New List(Of String)
