@@ -52,6 +52,23 @@ Public Class MediaButtonTests
         Assert.DoesNotContain(Path.GetFileName(src.SRC_Path), File.ReadAllText(sFile))
     End Sub
 
+    ' A link button has no media file of its own: clearing it with its media deleted still empties it.
+    <Fact>
+    Public Sub Clear_WithMediaDeleted_OnALinkButton_EmptiesTheButtonAndSavesThePage()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 18, .SRC_Type = clsMediaButton.SRCTypes.Linked, .ButtonDescription = "link18"}, False)
+        Dim sFile As String = ButtonPageTests.SavedAs(ui)
+        SelectButton(ui, 18)
+        ButtonPageTests.Answered(Sub() Run(ui, "ClearButtonToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                CType(Member(f, "chkDeleteSRCMedia"), CheckBox).Checked = True
+                OK(f)
+            End Sub)
+
+        Assert.Equal(clsMediaButton.SRCTypes.None, Page().MediaButtons(18).SRC_Type)
+        Assert.DoesNotContain("link18", File.ReadAllText(sFile))
+    End Sub
+
     <Fact>
     Public Sub Description_TypedInTheNameBox_LabelsTheButton()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
