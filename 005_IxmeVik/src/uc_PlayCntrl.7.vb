@@ -101,7 +101,7 @@ Partial Public Class uc_PlayCntrl
 
                     'Dealing with a bitmap
 
-                    If sClip.ToUpper = "__BITMAP__" Then
+                    If sClip IsNot Nothing AndAlso sClip.ToUpper = "__BITMAP__" Then
 
                         frmUI.mvp.stopClip(_3DIndex, 2)
 
@@ -486,7 +486,7 @@ Partial Public Class uc_PlayCntrl
                     'Dealing with a bitmap
 
 
-                    If sClip.ToUpper = "__BITMAP__" Then
+                    If sClip IsNot Nothing AndAlso sClip.ToUpper = "__BITMAP__" Then
 
                         frmUI.mvp.stopClip(_3DIndex, 7)
 
