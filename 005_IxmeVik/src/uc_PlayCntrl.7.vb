@@ -326,13 +326,13 @@ Partial Public Class uc_PlayCntrl
         If iloops <> -255 Then
             If iloops = 0 Then
                 Try
-                    lblLoopBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
             Else
                 Try
-                    lblLoopBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
@@ -608,13 +608,13 @@ Partial Public Class uc_PlayCntrl
         If iloops <> -255 Then
             If iloops = 0 Then
                 Try
-                    lblLoopNBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
             Else
                 Try
-                    lblLoopNBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
@@ -650,13 +650,13 @@ Partial Public Class uc_PlayCntrl
         If iloops <> -255 Then
             If iloops = 0 Then
                 Try
-                    lblLoopNBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
             Else
                 Try
-                    lblLoopNBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim serr As String = ex.Message
                 End Try
