@@ -68,7 +68,7 @@ Partial Public Class uc_PlayCntrl
 
     ''' <summary>
     ''' Only a manual call reaches the playlist objects. The BG video playlist is on layer 2, the FG
-    ''' video playlist on 7 and the BG bug playlist on 6.
+    ''' video playlist on 7 and the BG bug playlist on 4.
     ''' </summary>
     Private Sub SetupClipOption_PlaylistStop(ByRef myCO As glob_mvPlay2_ClipOption, ByVal bCalledByPlayList As Boolean)
         If Not bCalledByPlayList Then
@@ -80,7 +80,7 @@ Partial Public Class uc_PlayCntrl
                 Me.FGVPlaylist.PlayList_Cancel = True
                 Me.FGVPlaylist.RunningPlaylistMode = False
                 Me.FGVPlaylist.PlaylistItems = Nothing
-            ElseIf myCO.Layer = 6 Then
+            ElseIf myCO.Layer = 4 Then
                 Me.BG_BugPlaylist.PlayList_Cancel = True
                 Me.BG_BugPlaylist.RunningPlaylistMode = False
                 Me.BG_BugPlaylist.PlaylistItems = Nothing
