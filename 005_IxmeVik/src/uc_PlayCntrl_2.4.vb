@@ -47,7 +47,7 @@ Partial Public Class uc_PlayCntrl_2
     End Sub
 
     Private Sub SetupClipOption_PlaylistStop(ByRef myCO As glob_mvPlay2_ClipOption, ByVal bCalledByPlayList As Boolean)
-        ' A direct play cancels only the playlist tied to layer 2, 7 or 6 and drops its queued
+        ' A direct play cancels only the playlist tied to layer 2, 7 or 4 and drops its queued
         ' items. Any other layer leaves every playlist running.
         If bCalledByPlayList = False Then ' If cancelflag is set then a single clip play has been requested.  
             ' The active playlist needs to be cancelled else it may try to process another clip with in the PL array which will in turn trigger the single clip to stop.
@@ -59,7 +59,7 @@ Partial Public Class uc_PlayCntrl_2
                 FGVPlaylist.PlayList_Cancel = True
                 FGVPlaylist.RunningPlaylistMode = False
                 FGVPlaylist.PlaylistItems = Nothing
-            ElseIf myCO.Layer = 6 Then
+            ElseIf myCO.Layer = 4 Then
                 BG_BugPlaylist.PlayList_Cancel = True
                 BG_BugPlaylist.RunningPlaylistMode = False
                 BG_BugPlaylist.PlaylistItems = Nothing
