@@ -219,15 +219,17 @@ Partial Public Class uc_PlayCntrl_2
                     Else
                         If LOG IsNot Nothing Then LOG.AddMSG("GrabThumb4Panel Attempt to Create Thumbnail for ucPlayControl Failed [" & sThumbPath & "]", True)
 
-                        ' BackgroundImageSRC keeps its old value, so a later call for this clip
-                        ' tries the thumbnail again.
+                        ' BackgroundImageSRC is cleared with the panel, so a later call for this
+                        ' clip, or for the clip shown before, loads its thumbnail again.
                         If Layer = _3DLayers.BG_ClipLayer Then
                             pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
                             pnl_BVprogram.BackgroundImage = My.Resources.Resources.TransparentBG.Clone
+                            pnl_BVprogram.BackgroundImageSRC = ""
                             pnl_BVprogram.Update()
                         ElseIf Layer = _3DLayers.FG_ClipLayer Then
                             pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Tile
                             pnl_NBVprogram.BackgroundImage = My.Resources.Resources.TransparentBG.Clone
+                            pnl_NBVprogram.BackgroundImageSRC = ""
                             pnl_NBVprogram.Update()
                         End If
                     End If
