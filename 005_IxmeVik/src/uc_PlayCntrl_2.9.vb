@@ -229,7 +229,7 @@ Partial Public Class uc_PlayCntrl_2
     Private Function GetPointerFromBMP(ByRef iPTR As IntPtr, ByRef BMP As Drawing.Bitmap) As Boolean
         If BMP Is Nothing Then iPTR = IntPtr.Zero : Return False
         Try
-            iPTR = BMP.GetHbitmap()
+            iPTR = BMP.GetHbitmap(Color.FromArgb(0, 0, 0, 0))
             If iPTR = IntPtr.Zero Then Return False
 
             Return True
