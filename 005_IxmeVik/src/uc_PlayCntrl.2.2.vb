@@ -504,8 +504,8 @@ Partial Public Class uc_PlayCntrl
     End Function
 
     ''' <summary>
-    ''' Opens whatever name Switcher_SelectedInput currently holds as the live device: a full device
-    ''' name from SwitchLiveInput, or BLK/CLR.
+    ''' Opens the live device that Switcher_SelectedInput names, or shows black or colour bars for
+    ''' BLK/CLR and input 1 when nothing is selected yet.
     ''' </summary>
     Private Sub picLive_PGM_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picLive_PGM.MouseUp
 
@@ -514,7 +514,16 @@ Partial Public Class uc_PlayCntrl
         '-----------------------------------------
 
         If frmUI.aborting Then Exit Sub
-        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_SelectedInput, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        ' A stored device name is opened directly. BLK, CLR or no selection go through
+        ' SwitchLiveInput.
+        Dim sSel As String = glob_BlackmagicSetings.Switcher_SelectedInput
+        If sSel = "" Then
+            SwitchLiveInput("1")
+        ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
+            SwitchLiveInput(sSel, "Crossfade")
+        Else
+            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        End If
         SetpicLiveBGImages("PGM")
 
     End Sub
