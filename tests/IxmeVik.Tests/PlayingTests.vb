@@ -333,4 +333,50 @@ Public Class PlayingTests
         End Try
     End Sub
 
+    ' A template button played on the foreground while a background bug playlist runs leaves
+    ' that playlist running: at its countdown it goes on to its next template.
+    <Fact>
+    Public Sub ForegroundTemplate_LeavesTheBackgroundBugPlaylistRunning()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        Dim pc As uc_PlayCntrl_2 = ui.ucPlayCntrl(0)
+        Dim sNames() As String = {"bgA", "bgB", "fg"}.Select(Function(s) s & Guid.NewGuid.ToString("N").Substring(0, 6)).ToArray
+        Dim sTpls() As String = sNames.Select(Function(s) Glob("MediaDir").ToString.Replace("\", "/") & s & ".tmp").ToArray
+        For Each sTpl As String In sTpls
+            Dim tpl As New clsGFXTemplate
+            tpl.GfxElements = {New clsGFXElement With {.GraphicObjName = "t", .GraphicObjText = "T", .GraphicObjType = clsGFXElement.ObjTypes.TextObj,
+                                                       .GraphicObjFont = New clsGFXElement.clsFont With {.FontFamilyName = "Times New Roman", .FontSize = 14},
+                                                       .GraphicObjRectangle = New Rectangle(10, 10, 200, 50), .GraphicObjLocation = New Point(10, 10)}}
+            Assert.True(CBool(Glob("SerializeXmlData", sTpl, tpl)))
+        Next
+        Dim pl As New clsPlayFile2XML
+        pl.arPlayListItems = {New clsPlayFile2XML.PlayListItem With {.SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template, .SrcPath = sTpls(0), .DelayInSeconds = 5},
+                              New clsPlayFile2XML.PlayListItem With {.SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template, .SrcPath = sTpls(1), .DelayInSeconds = 5}}
+        Dim sPlb As String = Path.ChangeExtension(sTpls(0), ".plb")
+        Assert.True(CBool(Glob("SerializeXmlData", sPlb, pl)))
+        Dim cd As clsCountdownTimer = CType(Member(pc, "_PlayListCountdown_BGBug"), clsCountdownTimer)
+        Try
+            With SetButton(14, sPlb, clsMediaButton.SRCTypes.BugPlaylist)
+                .ShowOnBackgroundLayer = True
+                .LoopMedia = True
+            End With
+            Run(ui, "myMouseUp", Pic(14), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+            Assert.True(CBool(Member(Member(pc, "BG_BugPlaylist"), "RunningPlaylistMode")))
+
+            SetButton(15, sTpls(2), clsMediaButton.SRCTypes.Template)
+            Run(ui, "myMouseUp", Pic(15), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+            Run(pc, "_PlayListCountdown_BGBug_TimeElapsed", cd, EventArgs.Empty)
+
+            Dim t0 As Date = Now
+            While Member(pc, "_BackgroundGfxTemplate")?.TemplateName <> sNames(1) AndAlso Now < t0.AddSeconds(5)
+                Application.DoEvents()
+            End While
+            Assert.Equal(sNames(1), Member(pc, "_BackgroundGfxTemplate")?.TemplateName)
+        Finally
+            cd.Stop()
+            pc.Hide_BGBug(True)
+            pc.Hide_FGBug(True)
+        End Try
+    End Sub
+
 End Class
