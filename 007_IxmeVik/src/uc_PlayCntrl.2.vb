@@ -558,8 +558,8 @@ Partial Public Class uc_PlayCntrl
     End Sub
 
     Private Sub SetupClipOption_PlaylistStop(ByRef myCO As glob_mvPlay2_ClipOption, ByVal bCalledByPlayList As Boolean)
-        ' A direct play cancels the running playlist on its layer: 2 is BGV, 7 is FGV and 6 is
-        ' BG_Bug. Layer 4 has no playlist here, and myCO.Layer must already be set by
+        ' A direct play cancels the running playlist on its layer: 2 is BGV, 7 is FGV and 4 is
+        ' BG_Bug. Layer 6 has no playlist here, and myCO.Layer must already be set by
         ' SetupClipOption_Layer.
         If Not bCalledByPlayList = True Then
             If myCO.Layer = 2 Then
@@ -570,7 +570,7 @@ Partial Public Class uc_PlayCntrl
                 FGVPlaylist.PlayList_Cancel = True
                 FGVPlaylist.RunningPlaylistMode = False
                 FGVPlaylist.PlaylistItems = Nothing
-            ElseIf myCO.Layer = 6 Then
+            ElseIf myCO.Layer = 4 Then
                 BG_BugPlaylist.PlayList_Cancel = True
                 BG_BugPlaylist.RunningPlaylistMode = False
                 BG_BugPlaylist.PlaylistItems = Nothing
