@@ -105,11 +105,13 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(ByVal value As Boolean)
             myLocked = value
+            Dim oldImage As Image = picLock.BackgroundImage
             If myLocked = True Then
                 picLock.BackgroundImage = My.Resources.lock.Clone
             Else
                 picLock.BackgroundImage = My.Resources.lock_off_disabled.Clone
             End If
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End Set
     End Property
 
@@ -119,7 +121,7 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(ByVal Value As String)
             my_Display_Name = Value
-            lblDisplayName.Update()
+            lblDisplayName.Invalidate()
         End Set
     End Property
 
@@ -129,7 +131,7 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(ByVal Value As Integer)
             myID_Color = Value
-            lblDisplayName.Update()
+            lblDisplayName.Invalidate()
         End Set
     End Property
 
