@@ -225,7 +225,7 @@ Partial Public Class uc_PlayCntrl
         If BMP.PixelFormat = Imaging.PixelFormat.Format32bppArgb Then
         End If
         Try
-            iPTR = BMP.GetHbitmap()
+            iPTR = BMP.GetHbitmap(Color.FromArgb(0, 0, 0, 0))
         Catch ex As Exception
             IsError = True
         End Try
