@@ -292,7 +292,7 @@ Partial Public Class uc_PlayCntrl
                 Try
                     ' If loading the image fails, the exception is dropped and the label keeps its
                     ' old image.
-                    lblLoopBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -300,12 +300,19 @@ Partial Public Class uc_PlayCntrl
                 ' Numerical Loop number
                 ' 02/04/2013 clone it to avoid errors when object is disposed()
                 Try
-                    lblLoopBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
             End If
         End If
+    End Sub
+
+    Private Sub SetLoopImage(ByVal lbl As Label, ByVal res As Image)
+        Dim oldImage As Image = lbl.Image
+        lbl.Image = CType(res.Clone, Image)
+        res.Dispose()
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     ''' <summary>
@@ -348,7 +355,7 @@ Partial Public Class uc_PlayCntrl
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
-                    lblLoopBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -356,7 +363,7 @@ Partial Public Class uc_PlayCntrl
                 ' Numerical Loop number
                 ' 02/04/2013 clone it to avoid errors when object is disposed()
                 Try
-                    lblLoopBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -657,7 +664,7 @@ Partial Public Class uc_PlayCntrl
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
-                    lblLoopNBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -665,7 +672,7 @@ Partial Public Class uc_PlayCntrl
                 ' Numerical Loop number
                 ' 02/04/2013 clone it to avoid errors when object is disposed()
                 Try
-                    lblLoopNBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -714,7 +721,7 @@ Partial Public Class uc_PlayCntrl
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
-                    lblLoopNBV.Image = My.Resources.mobius32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.mobius32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
@@ -722,7 +729,7 @@ Partial Public Class uc_PlayCntrl
                 ' Numerical Loop number
                 ' 02/04/2013 clone it to avoid errors when object is disposed()
                 Try
-                    lblLoopNBV.Image = My.Resources.x1_32.Clone
+                    SetLoopImage(lblLoopNBV, My.Resources.x1_32)
                 Catch ex As Exception
                     Dim sEx As String = ex.Message
                 End Try
