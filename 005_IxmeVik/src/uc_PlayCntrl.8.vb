@@ -132,12 +132,16 @@ Partial Public Class uc_PlayCntrl
                                 pnl_BVprogram.BackgroundImageLayout = ImageLayout.Stretch
                                 ' The panel keeps a clone, so the loaded image can be disposed
                                 ' below.
+                                Dim oldBGImg As Image = pnl_BVprogram.BackgroundImage
                                 pnl_BVprogram.BackgroundImage = tmpThumb.Clone
+                                If oldBGImg IsNot Nothing Then oldBGImg.Dispose()
                                 pnl_BVprogram.BackgroundImageSRC = ClipName
                                 pnl_BVprogram.Update()
                             ElseIf Layer = _3DLayers.FG_ClipLayer Then
                                 pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Stretch
+                                Dim oldFGImg As Image = pnl_NBVprogram.BackgroundImage
                                 pnl_NBVprogram.BackgroundImage = tmpThumb.Clone
+                                If oldFGImg IsNot Nothing Then oldFGImg.Dispose()
                                 pnl_NBVprogram.BackgroundImageSRC = ClipName
                                 pnl_NBVprogram.Update()
                             End If
