@@ -84,12 +84,16 @@ Partial Public Class uc_PlayCntrl
                 If Not bmpTemp Is Nothing Then
                     If Layer = _3DLayers.BG_ClipLayer Then
                         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Stretch
+                        Dim oldBGImg As Image = pnl_BVprogram.BackgroundImage
                         pnl_BVprogram.BackgroundImage = bmpTemp.Clone
+                        If oldBGImg IsNot Nothing Then oldBGImg.Dispose()
                         pnl_BVprogram.BackgroundImageSRC = ClipName
                         pnl_BVprogram.Update()
                     ElseIf Layer = _3DLayers.FG_ClipLayer Then
                         pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Stretch
+                        Dim oldFGImg As Image = pnl_NBVprogram.BackgroundImage
                         pnl_NBVprogram.BackgroundImage = bmpTemp.Clone
+                        If oldFGImg IsNot Nothing Then oldFGImg.Dispose()
                         pnl_NBVprogram.BackgroundImageSRC = ClipName
                         pnl_NBVprogram.Update()
                     End If
