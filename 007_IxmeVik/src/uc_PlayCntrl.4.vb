@@ -325,10 +325,10 @@ Partial Public Class uc_PlayCntrl
                             Else
                                 BGVPlaylist.CurrentPlayListItem = 0
                             End If
-                            ' Each skipped item adds one recursion level. The walk wraps to item 0
-                            ' and goes on until it reaches an item whose window contains now, or
+                            ' Each skipped item is queued as a new message. The walk wraps to item
+                            ' 0 and goes on until it reaches an item whose window contains now, or
                             ' one that is not scheduled.
-                            ProcessPlayList(Layer)
+                            Me.BeginInvoke(New Action(Of Short)(AddressOf ProcessPlayList), Layer)
                             Exit Sub
                         End If
 
@@ -404,7 +404,7 @@ Partial Public Class uc_PlayCntrl
                             Else
                                 FGVPlaylist.CurrentPlayListItem = 0
                             End If
-                            ProcessPlayList(Layer)
+                            Me.BeginInvoke(New Action(Of Short)(AddressOf ProcessPlayList), Layer)
                             Exit Sub
                         End If
 
@@ -475,7 +475,7 @@ Partial Public Class uc_PlayCntrl
                             Else
                                 BG_BugPlaylist.CurrentPlayListItem = 0
                             End If
-                            ProcessPlayList(Layer)
+                            Me.BeginInvoke(New Action(Of Short)(AddressOf ProcessPlayList), Layer)
                             Exit Sub
                         End If
 
@@ -551,7 +551,7 @@ Partial Public Class uc_PlayCntrl
                             Else
                                 FG_BugPlaylist.CurrentPlayListItem = 0
                             End If
-                            ProcessPlayList(Layer)
+                            Me.BeginInvoke(New Action(Of Short)(AddressOf ProcessPlayList), Layer)
                             Exit Sub
                         End If
 
