@@ -161,7 +161,7 @@ Partial Public Class uc_PlayCntrl
                                             ' Exit Sub is needed so this call does not also play
                                             ' the expired item after the next one has been
                                             ' handled.
-                                            _ProcessNextPlayListItem_AllLayers(layer, False)
+                                            Me.BeginInvoke(New Action(Of Int16, Boolean)(AddressOf _ProcessNextPlayListItem_AllLayers), CShort(layer), False)
                                             Exit Sub
 
                                         End If 'end of inner if for timing roles
