@@ -310,8 +310,16 @@ Partial Public Class uc_PlayCntrl
         Dim bolSuccess As Boolean = False
 
         If frmUI.aborting() Then Exit Sub
-        ' Opens whatever name SwitchLiveInput last stored in Switcher_SelectedInput.
-        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_SelectedInput, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        ' Opens the device name SwitchLiveInput last stored in Switcher_SelectedInput. BLK, CLR or
+        ' no selection go through SwitchLiveInput.
+        Dim sSel As String = glob_BlackmagicSetings.Switcher_SelectedInput
+        If sSel = "" Then
+            SwitchLiveInput("1", "Cut")
+        ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
+            SwitchLiveInput(sSel, "Crossfade")
+        Else
+            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        End If
 
         SetpicLiveBGImages("PGM")
 
