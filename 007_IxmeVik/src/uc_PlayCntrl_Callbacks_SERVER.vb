@@ -22,9 +22,9 @@ Partial Public Class uc_PlayCntrl
 showme_again:
         Dim iCurrent As Double = BGVPlaylist.PlaylistItems(BGVPlaylist.CurrentPlayListItem).DelayInSeconds
         If iCurrent <= 0 Then
-            ' A zero or negative delay becomes 1000 seconds, which is 1,000,000 ms after the
-            ' multiply below, so such an item holds for about 16.7 minutes.
-            iCurrent = 1000
+            ' A zero or negative delay becomes 1 second, which is 1000 ms after the multiply
+            ' below.
+            iCurrent = 1
         Else
         End If
         ' This converts to milliseconds to match the counter. A DelayInSeconds of 5 gives 5000 ms,
@@ -292,9 +292,9 @@ showme_again:
 showme_again:
         Dim iCurrent As Double = FGVPlaylist.PlaylistItems(FGVPlaylist.CurrentPlayListItem).DelayInSeconds
         If iCurrent <= 0 Then
-            ' A zero or negative delay becomes 1000 seconds, which is 1,000,000 ms after the
-            ' multiply below.
-            iCurrent = 1000
+            ' A zero or negative delay becomes 1 second, which is 1000 ms after the multiply
+            ' below.
+            iCurrent = 1
         Else
         End If
         iCurrent = iCurrent * 1000  '1000 milliseconds per second
@@ -501,9 +501,9 @@ showme_again:
 
                 Dim iCurrent As Double = BG_BugPlaylist.PlaylistItems(BG_BugPlaylist.CurrentPlayListItem).DelayInSeconds
                 If iCurrent <= 0 Then
-                    ' A zero or negative delay becomes 1000 seconds, which is 1,000,000 ms once
+                    ' A zero or negative delay becomes 1 second, which is 1000 ms once
                     ' multiplied.
-                    iCurrent = 1000
+                    iCurrent = 1
                 Else
                 End If
                 iCurrent = iCurrent * 1000  '1000 milliseconds per second
@@ -630,9 +630,9 @@ showme_again:
             If FG_BugPlaylist.PlaylistItems(FG_BugPlaylist.CurrentPlayListItem).SrcType = clsPlayFile2XML.PlayListItem.SRCTypes.Template Then
                 Dim iCurrent As Double = FG_BugPlaylist.PlaylistItems(FG_BugPlaylist.CurrentPlayListItem).DelayInSeconds
                 If iCurrent <= 0 Then
-                    ' A zero or negative delay becomes 1000 seconds, which is 1,000,000 ms once
+                    ' A zero or negative delay becomes 1 second, which is 1000 ms once
                     ' multiplied.
-                    iCurrent = 1000
+                    iCurrent = 1
                 Else
                 End If
                 iCurrent = iCurrent * 1000  '1000 milliseconds per second
