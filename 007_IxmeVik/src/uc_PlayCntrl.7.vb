@@ -300,12 +300,18 @@ Partial Public Class uc_PlayCntrl
         Draw_FG_BMP(BMP)
         Dim BMP_Pointer As IntPtr = Nothing
         If Not GetPointerFromBMP(BMP_Pointer, BMP) Then
+            If BMP IsNot Nothing Then BMP.Dispose()
             Me.bBusyDrawingFG = False
             Exit Sub
         End If
         Dim IsBugError As Boolean = False
         Try
-            If frmUI.aborting Then Exit Sub
+            If frmUI.aborting Then
+                If BMP_Pointer <> IntPtr.Zero Then DeleteObject(BMP_Pointer)
+                BMP.Dispose()
+                Me.bBusyDrawingFG = False
+                Exit Sub
+            End If
             ' A new template is sent with setNextBitmap. A redraw of the same template replaces
             ' the current bitmap with setBitmap.
             If bThisIsANewFGBug = True Then
@@ -394,12 +400,12 @@ Partial Public Class uc_PlayCntrl
         Dim GFX As Graphics = Nothing
         If BMP Is Nothing Then
             If CreateOverlayBMP(BMP) = False Then
-                Me.bBusyDrawingFG = False
+                Me.bBusyDrawingBG = False
                 Exit Sub
             End If
         End If
         If CreateGFX_BMP(BMP, GFX) = False Then
-            Me.bBusyDrawingFG = False
+            Me.bBusyDrawingBG = False
             Exit Sub
         End If
         Dim oEl As clsGFXElement
@@ -439,7 +445,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
 
-        If frmUI.aborting Then Exit Sub
+        If frmUI.aborting Then Me.bBusyDrawingBG = False : Exit Sub
         ' Clip options for layer 4 are set only for a new template, not on redraws.
         If bThisIsANewBGBug Then
             frmUI.mvp.setClipOptions(Me._3DIndex, 4, True, 0, True, False, False)
@@ -448,12 +454,18 @@ Partial Public Class uc_PlayCntrl
         Draw_BG_BMP(BMP)
         Dim BMP_Pointer As IntPtr = Nothing
         If Not GetPointerFromBMP(BMP_Pointer, BMP) Then
+            If BMP IsNot Nothing Then BMP.Dispose()
             Me.bBusyDrawingBG = False
             Exit Sub
         End If
         Dim IsBugError As Boolean = False
         Try
-            If frmUI.aborting Then Exit Sub
+            If frmUI.aborting Then
+                If BMP_Pointer <> IntPtr.Zero Then DeleteObject(BMP_Pointer)
+                BMP.Dispose()
+                Me.bBusyDrawingBG = False
+                Exit Sub
+            End If
             ' As with the foreground, a new template goes through setNextBitmap and a redraw
             ' through setBitmap.
             If bThisIsANewBGBug = True Then
