@@ -204,7 +204,6 @@ LOAD_BG:
             If ct.IsCancellationRequested Then
                 Return
             Else
-                bThisIsANewBGBug = True
                 Draw_BGOverlay()
             End If
         Catch ex As OperationCanceledException
