@@ -271,10 +271,12 @@ Partial Public Class uc_PlayCntrl_2
                 ' A new bug goes through setNextBitmap so it gets a transition. Later redraws of
                 ' the same bug replace it in place with setBitmap.
                 If Me.bThisIsANewFGBug Then
-                    frmUI.mvp.setNextBitmap(Me._3DIndex, 6, bmp.ToInt64)
+                    If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 6, bmp.ToInt64) Then [error] = True
                 Else
                     frmUI.mvp.setBitmap(Me._3DIndex, 6, bmp.ToInt64)
                 End If
+            Else
+                [error] = True
             End If
         Catch ex As Exception
             [error] = True
