@@ -468,10 +468,12 @@ Partial Public Class uc_PlayCntrl
                 ' The first frame of a newly loaded bug goes through setNextBitmap; later frames
                 ' replace it in place with setBitmap.
                 If bThisIsANewFGBug = True Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 6, zIntPtr.ToInt64)
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, zIntPtr.ToInt64) Then bFailed = True
                 Else
                     frmUI.mvp.setBitmap(_3DIndex, 6, zIntPtr.ToInt64)
                 End If
+            Else
+                bFailed = True
             End If
         Catch ex As Exception
             bFailed = True 'Allow it to cycle again - don't permit a bad draw to "stick"
@@ -873,10 +875,12 @@ Partial Public Class uc_PlayCntrl
 
             If zIntPtr = IntPtr.Zero = False Then
                 If bThisIsANewBGBug = True Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 4, zIntPtr.ToInt64)
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, zIntPtr.ToInt64) Then bFailed = True
                 Else
                     frmUI.mvp.setBitmap(_3DIndex, 4, zIntPtr.ToInt64)
                 End If
+            Else
+                bFailed = True
             End If
         Catch ex As Exception
             bFailed = True 'Allow it to cycle again - don't permit a bad draw to "stick"
