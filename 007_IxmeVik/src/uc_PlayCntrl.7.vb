@@ -315,7 +315,7 @@ Partial Public Class uc_PlayCntrl
             ' A new template is sent with setNextBitmap. A redraw of the same template replaces
             ' the current bitmap with setBitmap.
             If bThisIsANewFGBug = True Then
-                frmUI.mvp.setNextBitmap(Me._3DIndex, 6, BMP_Pointer.ToInt64)
+                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 6, BMP_Pointer.ToInt64) Then IsBugError = True
             Else
                 frmUI.mvp.setBitmap(Me._3DIndex, 6, BMP_Pointer.ToInt64)
             End If
@@ -469,7 +469,7 @@ Partial Public Class uc_PlayCntrl
             ' As with the foreground, a new template goes through setNextBitmap and a redraw
             ' through setBitmap.
             If bThisIsANewBGBug = True Then
-                frmUI.mvp.setNextBitmap(Me._3DIndex, 4, BMP_Pointer.ToInt64)
+                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 4, BMP_Pointer.ToInt64) Then IsBugError = True
             Else
                 frmUI.mvp.setBitmap(Me._3DIndex, 4, BMP_Pointer.ToInt64)
             End If
