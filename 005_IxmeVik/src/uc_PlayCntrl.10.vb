@@ -315,9 +315,8 @@ Partial Public Class uc_PlayCntrl
                                         End If
                                         If frmUI.aborting Then Exit Sub
                                         ' A failed read or an out-of-range rect ends the sub
-                                        ' part-way through the loop. Sections already handled have
-                                        ' had layer 0 stopped and closed; later sections are
-                                        ' skipped.
+                                        ' part-way through the loop, before layer 0 is stopped and
+                                        ' closed; later sections are skipped.
                                         If Not frmUI.mvp.getSectionOutRect(_3DIndex, 7, ii, r.X, r.Y, r.Width, r.Height) Then
                                             LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True)
                                             Exit Sub
@@ -365,14 +364,13 @@ Partial Public Class uc_PlayCntrl
                                         ' A fresh rect for the next section, so no value carries
                                         ' over between getSectionOutRect calls.
                                         r = New System.Drawing.Rectangle
-                                        If frmUI.aborting Then Exit Sub
-                                        frmUI.mvp.stopClip(_3DIndex, 0)
-                                        If frmUI.aborting Then Exit Sub
-                                        ' stopClip and closeClip on layer 0 sit inside the section
-                                        ' loop. They run once per section, so with three sections
-                                        ' each is called three times.
-                                        frmUI.mvp.closeClip(_3DIndex, 0)
                                     Next
+                                    ' stopClip and closeClip on layer 0 run once, after every
+                                    ' section has been moved.
+                                    If frmUI.aborting Then Exit Sub
+                                    frmUI.mvp.stopClip(_3DIndex, 0)
+                                    If frmUI.aborting Then Exit Sub
+                                    frmUI.mvp.closeClip(_3DIndex, 0)
 
                                 Else
                                     If frmUI.aborting Then Exit Sub
