@@ -505,18 +505,17 @@ Partial Public Class uc_PlayCntrl
                                         End If
 
                                         r = Nothing
-                                        If (frmUI.aborting()) Then
-                                            Return
-                                        End If
-                                        ' This stop and close of layer 0 sits inside the section
-                                        ' loop, so it runs once per section; with 3 sections layer
-                                        ' 0 is stopped and closed three times.
-                                        frmUI.mvp.stopClip(_3DIndex, 0)
-                                        If (frmUI.aborting()) Then
-                                            Return
-                                        End If
-                                        frmUI.mvp.closeClip(_3DIndex, 0)
                                     Next
+                                    ' Layer 0 is stopped and closed once, after every section
+                                    ' has been moved.
+                                    If (frmUI.aborting()) Then
+                                        Return
+                                    End If
+                                    frmUI.mvp.stopClip(_3DIndex, 0)
+                                    If (frmUI.aborting()) Then
+                                        Return
+                                    End If
+                                    frmUI.mvp.closeClip(_3DIndex, 0)
 
                                 Else
                                     If (frmUI.aborting()) Then
