@@ -160,13 +160,13 @@ Partial Public Class uc_PlayCntrl
                                     Exit Sub
                                 End If
                                 rcSourceSect = Nothing
-                                If frmUI.aborting Then Exit Sub
-                                ' This sits inside the section loop, so layer 0 is stopped and
-                                ' closed once for every section.
-                                frmUI.mvp.stopClip(_3DIndex, 0)
-                                If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.closeClip(_3DIndex, 0)
                             Next
+                            ' Layer 0 is stopped and closed once, after every section has been
+                            ' moved.
+                            If frmUI.aborting Then Exit Sub
+                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            If frmUI.aborting Then Exit Sub
+                            frmUI.mvp.closeClip(_3DIndex, 0)
                         Else
                             ' When resizing is bypassed, section geometry is left untouched and
                             ' only layer 0 is stopped and closed.
