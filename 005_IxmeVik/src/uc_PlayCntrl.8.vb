@@ -242,9 +242,6 @@ Partial Public Class uc_PlayCntrl
             ' The file name without its extension becomes the template name that is shown on the
             ' stop button.
             Load_ForegroundBugs(tmpGFX, IO.Path.GetFileNameWithoutExtension(FilePath))
-            ' This overwrites the value Load_ForegroundBugs just set from the button text, so
-            ' Draw_FGOverlay always sees True here.
-            bThisIsANewFGBug = True
             Draw_FGOverlay()
 
         Else
@@ -269,7 +266,6 @@ Partial Public Class uc_PlayCntrl
             End If
 
             Load_BackgroundBugs(tmpGFX, IO.Path.GetFileNameWithoutExtension(FilePath))
-            bThisIsANewBGBug = True
             Draw_BGOverlay()
 
         End If
