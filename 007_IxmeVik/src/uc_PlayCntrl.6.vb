@@ -177,7 +177,6 @@ Partial Public Class uc_PlayCntrl
                 ' on the stop button.
                 Load_ForegroundBugs(tmpGFX, Path.GetFileNameWithoutExtension(FilePath))
 
-                bThisIsANewFGBug = True
                 Draw_FGOverlay()
             Else
                 ' Same rule as the foreground: a manual load cancels the BG playlist, but a
@@ -193,7 +192,6 @@ Partial Public Class uc_PlayCntrl
                 End If
 
                 Load_BackgroundBugs(tmpGFX, Path.GetFileNameWithoutExtension(FilePath))
-                bThisIsANewBGBug = True
                 Draw_BGOverlay()
             End If
         End If
