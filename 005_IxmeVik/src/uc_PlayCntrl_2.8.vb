@@ -209,9 +209,11 @@ Partial Public Class uc_PlayCntrl_2
                             If oldBGImg IsNot Nothing Then oldBGImg.Dispose()
                         ElseIf Layer = _3DLayers.FG_ClipLayer Then
                             pnl_NBVprogram.BackgroundImageLayout = ImageLayout.Stretch
+                            Dim oldFGImg As Image = pnl_NBVprogram.BackgroundImage
                             pnl_NBVprogram.BackgroundImage = objImage.Clone
                             pnl_NBVprogram.BackgroundImageSRC = ClipName
                             pnl_NBVprogram.Update()
+                            If oldFGImg IsNot Nothing Then oldFGImg.Dispose()
                         End If
 
                         objImage.Dispose()
