@@ -58,6 +58,7 @@ Partial Public Class uc_PlayCntrl
         End Get
         Set(value As Boolean)
             myLocked = value
+            Dim oldImage As System.Drawing.Image = picLock.BackgroundImage
             If myLocked = True Then
                 ' Clone gives the picture box its own image object, separate from the one the
                 ' resource returned.
@@ -65,6 +66,7 @@ Partial Public Class uc_PlayCntrl
             Else
                 picLock.BackgroundImage = My.Resources.lock_off_disabled.Clone
             End If
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End Set
     End Property
 
