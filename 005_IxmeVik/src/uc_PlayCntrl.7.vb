@@ -373,16 +373,15 @@ Partial Public Class uc_PlayCntrl
             End If
         Else
             ' Comparison is trimmed and case-insensitive. When a different clip replaces a tracked
-            ' one, this pass only records and clears the old run; the new clip's start time is set
-            ' on the next tick, when the tracked name is empty.
+            ' one, this pass records the old run and starts tracking the new clip at once.
             If POP_BGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower Then
 
 
                 'Mark End last Template
                 If (POP_BGVMedia_Start <> Date.MinValue And POP_BGVMedia_Src <> "") Then
                     POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src)
-                    POP_BGVMedia_Start = Date.MinValue
-                    POP_BGVMedia_Src = ""
+                    POP_BGVMedia_Start = Now
+                    POP_BGVMedia_Src = RunningName
                 Else
                     'Record new start time.... will record this in the DB once finished
                     POP_BGVMedia_Src = RunningName
@@ -698,15 +697,15 @@ Partial Public Class uc_PlayCntrl
             End If
         Else
             ' Same rules as the background layer: trimmed, case-insensitive comparison, and the
-            ' new clip's start time is only set on the tick after the old run is recorded.
+            ' new clip's start time is set as soon as the old run is recorded.
             If POP_FGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower Then
 
 
                 'Mark End last Template
                 If (POP_FGVMedia_Start <> Date.MinValue And POP_FGVMedia_Src <> "") Then
                     POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src)
-                    POP_FGVMedia_Start = Date.MinValue
-                    POP_FGVMedia_Src = ""
+                    POP_FGVMedia_Start = Now
+                    POP_FGVMedia_Src = RunningName
                 Else
                     'Record new start time.... will record this in the DB once finished
                     POP_FGVMedia_Src = RunningName
