@@ -50,6 +50,32 @@ Public Class DbLoggingTests
         End Using
     End Sub
 
+    ' A clip that takes over straight from another is recorded from the moment it took over.
+    <Fact>
+    Public Sub ClipThatFollowsAnother_IsRecordedFromTheSwitch()
+        Glob("glob_ProgramSettings").POP_DB_EventName = ""
+        Using pc As New uc_PlayCntrl_2
+            pc.DisplayName = "Main"
+            pc.InitializeDB()
+            Query("DELETE FROM launchpad.default_event")
+
+            Run(pc, "UpdateDB_BGV", "C:\clips\intro.mp4")
+            Thread.Sleep(300)
+            Run(pc, "UpdateDB_BGV", "C:\clips\feature.mp4")
+            Thread.Sleep(1200)
+            Run(pc, "UpdateDB_BGV", "")
+            Dim t0 As Date = Now
+            Dim rows As List(Of String) = Nothing
+            Do
+                Application.DoEvents()
+                Thread.Sleep(50)
+                rows = Query("SELECT RunTime FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
+            Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+            Assert.Single(rows)
+            Assert.InRange(CDbl(rows(0)), 1.0, 3.0)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub EventDialog_ListsTheEventsAndCreatesANewOne()
         Dim db As New clsDBLogger
