@@ -142,6 +142,7 @@ Public Class clsAnalogWay
         If bgWorker.IsBusy = False And bgWorker.CancellationPending = False Then
             bgWorker.RunWorkerAsync()
         End If
+        Return True
     End Function
 
     ''' <summary>
@@ -227,10 +228,10 @@ Public Class clsAnalogWay
     ''' ms.
     ''' </summary>
     Public Function ChromaOnOff(ByVal ChromaEnabled As Boolean) As Boolean
-        If IPAddress = "" Or IPPort = 0 Then ChromaOnOff = False
+        If IPAddress = "" OrElse (IPPort = 0 And IPAddress.Split("."c).Length > 1) Then Return False
         Dim parts() As String = IPAddress.Split("."c)
         If parts.Length > 1 Then
-            ChromaByNet(ChromaEnabled)
+            Return ChromaByNet(ChromaEnabled)
         Else
             If IPAddress.ToUpper.Contains("COM") Then
                 SyncLock myComPort
