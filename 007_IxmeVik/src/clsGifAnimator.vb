@@ -313,13 +313,14 @@ Public Class clsGifAnimator
             Return False
         End If
         ' Callers other than the play control always get the last frame, for example to show a
-        ' still image.
+        ' still image, without moving the play control's frame.
+        Dim iDrawFrame As Integer = iCurrentFrame
         If CalledByucPlayCntrl = False Then
-            iCurrentFrame = myPNG.NumEmbeddedPNG - 1
+            iDrawFrame = myPNG.NumEmbeddedPNG - 1
         End If
         ' The last index is handled by the Else branch, so this branch draws and advances only
         ' through frames 0 to count minus 2.
-        If iCurrentFrame < Me.myPNG.NumEmbeddedPNG - 1 Then
+        If iDrawFrame < Me.myPNG.NumEmbeddedPNG - 1 Then
             _GifState = GifPlayingStates.Playing
             Dim bError As Boolean = False
             Dim destinationRect As Rectangle
@@ -364,9 +365,9 @@ Public Class clsGifAnimator
             Return False
         Else  '' If iCurrentFrame < Me.myPNG.NumEmbeddedPNG - 1 Then
             ' With looping on, the last frame is drawn; the play control then wraps to frame 0,
-            ' while other callers stay on the last frame.
+            ' while other callers leave its frame as it was.
             If _LoopGif Then
-                iCurrentFrame = myPNG.NumEmbeddedPNG - 1
+                iDrawFrame = myPNG.NumEmbeddedPNG - 1
                 Dim bError As Boolean = False
 
                 Dim bmpgfx As System.Drawing.Graphics
@@ -383,7 +384,7 @@ Public Class clsGifAnimator
                             .PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
 
                         End With
-                        sourceRect2Draw = New Rectangle(0, iCurrentFrame * Me._GIFReSizeTo.Height, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
+                        sourceRect2Draw = New Rectangle(0, iDrawFrame * Me._GIFReSizeTo.Height, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
                         destinationRect = New Rectangle(0, 0, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
                         bmpgfx.DrawImage(bPNGFrames, destinationRect, sourceRect2Draw, GraphicsUnit.Pixel)
                         bmpgfx.Dispose()
@@ -420,7 +421,7 @@ Public Class clsGifAnimator
                             .PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
 
                         End With
-                        sourceRect2Draw = New Rectangle(0, iCurrentFrame * Me._GIFReSizeTo.Height, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
+                        sourceRect2Draw = New Rectangle(0, iDrawFrame * Me._GIFReSizeTo.Height, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
                         destinationRect = New Rectangle(0, 0, _GIFReSizeTo.Width, _GIFReSizeTo.Height)
                         bmpgfx.DrawImage(bPNGFrames, destinationRect, sourceRect2Draw, GraphicsUnit.Pixel)
                         bmpgfx.Dispose()
@@ -550,7 +551,7 @@ Public Class clsGifAnimator
 
                 Else
                     _GifState = GifPlayingStates.EndReached
-                    bmpPNGFrame = New Bitmap(myPNG.ToBitmap(myPNG.NumEmbeddedPNG - 2))
+                    bmpPNGFrame = New Bitmap(myPNG.ToBitmap(myPNG.NumEmbeddedPNG - 1))
                     Return True
                 End If
 
