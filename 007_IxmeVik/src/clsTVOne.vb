@@ -104,14 +104,15 @@ Public Class clsTVOne
     Dim IP_Parse() As String = IPAddress.Split(".")
     If IP_Parse.Length > 1 Then
       Dim Socket_OK As Boolean
-      ' Width goes first on its own connection; if it fails, height and position are not sent. The
-      ' results of the later three are not checked.
+      ' Width goes first on its own connection; if it fails, height and position are not sent. A
+      ' failure of any send sets IP_Error.
       Socket_OK = SetParams1(NewSizeLoc)
       If Socket_OK = True Then
-        SetParams2(NewSizeLoc)
-        SetParams3(NewSizeLoc)
-        SetParams4(NewSizeLoc)
+        If Not (SetParams2(NewSizeLoc) And SetParams3(NewSizeLoc) And SetParams4(NewSizeLoc)) Then
+          e.Result = clsTVOne.LastError.IP_Error
+        End If
       Else
+        e.Result = clsTVOne.LastError.IP_Error
       End If
     ElseIf (IPAddress.ToUpper.Contains("COM")) Then
       With myComPort
@@ -154,8 +155,8 @@ Public Class clsTVOne
   Private Sub bgWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
     Dim ReShape_Result As LastError
     If e IsNot Nothing Then
-      ' A run that never sets e.Result leaves Nothing, which CInt turns into 0. So both a
-      ' completed send and a TCP failure arrive here as NotSet.
+      ' A run that never sets e.Result leaves Nothing, which CInt turns into 0. So a completed
+      ' send arrives here as NotSet.
       ReShape_Result = CInt(e.Result)
       Select Case ReShape_Result
         Case clsTVOne.LastError.NoError
