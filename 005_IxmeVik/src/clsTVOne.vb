@@ -225,8 +225,8 @@ Public Class clsTVOne
     ''' </summary>
     Private Shared NewSizeLoc As Rectangle
     ''' <summary>
-    ''' Runs on the worker thread. Sets e.Result only to IP_Error or COM_Error. A successful run, a
-    ''' failed first TCP send, or an address with neither a dot nor COM leaves it unset.
+    ''' Runs on the worker thread. Sets e.Result only to IP_Error or COM_Error. A successful run or
+    ''' an address with neither a dot nor COM leaves it unset.
     ''' </summary>
     Private Sub bgWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
         Dim NewSizeLoc As Rectangle = DirectCast(e.Argument, Rectangle)
@@ -243,13 +243,14 @@ Public Class clsTVOne
 
         Dim IpParts() As String = Me.IPAddress.Split(".")
         If IpParts.Length > 1 Then
-            ' Width goes first. If it fails, height and position are not tried, and the results of
-            ' the other three are not checked.
+            ' Width goes first. If it fails, height and position are not tried. A failure of any
+            ' send sets IP_Error.
             If SetParams1(NewSizeLoc) Then
-                SetParams2(NewSizeLoc)
-                SetParams3(NewSizeLoc)
-                SetParams4(NewSizeLoc)
+                If Not (SetParams2(NewSizeLoc) And SetParams3(NewSizeLoc) And SetParams4(NewSizeLoc)) Then
+                    e.Result = LastError.IP_Error
+                End If
             Else
+                e.Result = LastError.IP_Error
                 Exit Sub
             End If
         ElseIf Me.IPAddress.ToUpper.Contains("COM") Then
