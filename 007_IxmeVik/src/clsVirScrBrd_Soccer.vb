@@ -100,15 +100,20 @@ Public Class clsVirScrBrd_Soccer
 
     ''' <summary>
     ''' The text is read as minutes:seconds, so "05:00" counting down gives "04:59", and counting
-    ''' up from "59:59" gives "60:00". Text without a colon gives "Error", which is then stored and
-    ''' keeps returning "Error" until the value is reset.
+    ''' up from "59:59" gives "60:00". Text that is not minutes:seconds gives "Error", which is then
+    ''' stored and keeps returning "Error" until the value is reset.
     ''' </summary>
     Private Function CalculateNewClockValue(ByVal CurClkVal As String, ByVal ClkRunning As Boolean, ByVal ClkIncrease As Boolean) As String
         If CurClkVal.Contains(":") = False Then
             Return "Error"
         End If
         Dim ClkParts() As String = CurClkVal.Split(":"c)
-        Dim dCurrClockVAl As Date = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
+        Dim dCurrClockVAl As Date
+        Try
+            dCurrClockVAl = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
+        Catch ex As Exception
+            Return "Error"
+        End Try
 
         If ClkRunning = True Then
             If ClkIncrease = True Then 'We need to add a second
