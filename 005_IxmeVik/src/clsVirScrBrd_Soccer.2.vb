@@ -93,7 +93,11 @@ Public Class clsVirScrBrd_Soccer
             Return "Error"
         End If
         Dim ClkParts() As String = CurClkVal.Split(":"c)
-        NewClock = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
+        Try
+            NewClock = Date.MinValue.AddMinutes(CInt(ClkParts(0))).AddSeconds(CInt(ClkParts(1)))
+        Catch ex As Exception
+            Return "Error"
+        End Try
         If ClkRunning Then
             If ClkIncrease Then
                 NewClock = NewClock.AddSeconds(1)
