@@ -159,8 +159,13 @@ Public Class diaExistTmpAudio
             System.IO.Directory.CreateDirectory(sDir)
         End If
 
-        SystemAudio1 = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.wav")
-        SystemAudio2 = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.mp3")
+        Try
+            SystemAudio1 = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.wav")
+            SystemAudio2 = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.mp3")
+        Catch ex As ArgumentException
+            SystemAudio1 = New String() {}
+            SystemAudio2 = New String() {}
+        End Try
 
         ' NbAud is the last index, not a count, because ReDim takes an upper bound. With 3 .wav
         ' and 2 .mp3 files, NbAud = 4 and the array gets 5 slots. With no matches it is -1, which
@@ -201,8 +206,13 @@ Public Class diaExistTmpAudio
             System.IO.Directory.CreateDirectory(sDir)
         End If
 
-        SystemCmds = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.ext")
-        SystemPrc = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.prc")
+        Try
+            SystemCmds = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.ext")
+            SystemPrc = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.prc")
+        Catch ex As ArgumentException
+            SystemCmds = New String() {}
+            SystemPrc = New String() {}
+        End Try
 
         ' Same sizing rule as for audio: .ext paths go first, then .prc paths from offset
         ' SystemCmds.Length. An empty result gives -1 and a zero-length array.
@@ -238,7 +248,11 @@ Public Class diaExistTmpAudio
             System.IO.Directory.CreateDirectory(sDir)
         End If
 
-        SystemPages = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.btn")
+        Try
+            SystemPages = System.IO.Directory.GetFiles(sDir, "*" & sFilter & "*.btn")
+        Catch ex As ArgumentException
+            SystemPages = New String() {}
+        End Try
 
         If SystemPages IsNot Nothing Then
             Dim i As Integer = 0
