@@ -282,11 +282,11 @@ Public Class diaBrightnessColor
                         ' throws, nothing is stored and the exception is logged.
                         Dim b As Boolean = frmUI.mvp.setSignBrightness(idx, f)
                         If bDayTimeMode = True Then 'daytime 
-                            ' CInt follows banker's rounding, so 12.5 is stored as 12 and 6.25 as
-                            ' 6.
-                            glob_BrightnessColorsettings.clsBC(idx).sDayBrightnessPercentage = CInt(cboxBright.Text)
+                            ' The exact percentage is stored, so 12.5 stays 12.5 and 6.25 stays
+                            ' 6.25.
+                            glob_BrightnessColorsettings.clsBC(idx).sDayBrightnessPercentage = CSng(cboxBright.Text)
                         Else
-                            glob_BrightnessColorsettings.clsBC(idx).sNightBrightnessPercentage = CInt(cboxBright.Text)
+                            glob_BrightnessColorsettings.clsBC(idx).sNightBrightnessPercentage = CSng(cboxBright.Text)
                         End If
                     End If
 
