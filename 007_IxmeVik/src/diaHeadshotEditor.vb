@@ -183,7 +183,7 @@ Public Class diaHeadshotEditor
         Me.diaOpenFile.Filter = "Image Files|*.bmp;*.jpg;*.png"
         Me.diaOpenFile.RestoreDirectory = True
         If Me Is Nothing Or Me.IsDisposed Then Exit Sub
-        Me.diaOpenFile.ShowDialog(Me)
+        If Me.diaOpenFile.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         strImageQualifiedName = Me.diaOpenFile.FileName
 
@@ -230,9 +230,15 @@ Public Class diaHeadshotEditor
 
             Dim HasError As Boolean = False
             Try
-                FileCopy(strImageQualifiedName, strNewFilePath)
+                ' A file picked from the headshot folder itself is not copied onto itself.
+                If Not String.Equals(Path.GetFullPath(strImageQualifiedName), Path.GetFullPath(strNewFilePath), StringComparison.OrdinalIgnoreCase) Then
+                    FileCopy(strImageQualifiedName, strNewFilePath)
+                End If
             Catch ex As Exception
                 HasError = True
+                Dim strLogmessage As String = ""
+                If ex.Message IsNot Nothing Then strLogmessage = ex.Message
+                LOG.AddMSG("diaHeadShotEditor->btnChangeHeadshotImage: Copy " & strLogmessage, True)
             End Try
 
             ' A failed copy exits before the roster is touched.
