@@ -199,6 +199,9 @@ Public Class diaHeadshotEditor
                                 FileCopy(sSelectedImage, sDestFolder)
                             Catch ex As Exception
                                 bFailed = True
+                                Dim sTemp As String = ""
+                                If ex.Message Is Nothing = False Then sTemp = ex.Message
+                                LOG.AddMSG("diaHeadShotEditor->btnChangeHeadshotImage: Copy " & sTemp, True)
                             End Try
                             If bFailed = True Then
                                 ' A failed copy leaves the preview cleared and the roster
