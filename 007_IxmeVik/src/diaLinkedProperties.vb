@@ -157,7 +157,7 @@ Public Class diaLinkedProperties
             Dim parentBtn As clsMediaButton = glob_ButtonPage.MediaButtons(iParentButtonIndex)
             With glob_ButtonPage
                 If (.MediaButtons IsNot Nothing) Then
-                    If (parentBtn.HotKeyChar IsNot Nothing) Then
+                    If (parentBtn.HotKeyChar IsNot Nothing) AndAlso (cbox_HotKeyValue.SelectedIndex >= 0) Then
                         parentBtn.HotKeyChar = cbox_HotKeyValue.Items(cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim
                     End If
                     ' Only a swatch picked in this session overwrites the stored one.
