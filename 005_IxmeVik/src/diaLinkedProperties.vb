@@ -182,7 +182,7 @@ Public Class diaLinkedProperties
             If glob_ButtonPage.MediaButtons IsNot Nothing Then
 
                 'hotkey
-                If mb.HotKeyChar IsNot Nothing Then
+                If mb.HotKeyChar IsNot Nothing AndAlso cbox_HotKeyValue.SelectedIndex >= 0 Then
                     mb.HotKeyChar = cbox_HotKeyValue.Items(cbox_HotKeyValue.SelectedIndex).ToString.ToUpper.Trim
                 End If
 
