@@ -418,7 +418,7 @@ Public Class diaMediaBtnOptions
                     Me.lblUserSelectedColor.BackColor = Color.FromArgb(glob_ProgramSettings.iColorSwatches(tmpDialog.SelectedColorIndex))
                 End If
 
-                Me.tmpMdaBtn.UserSelectedColorSwatch = tmpDialog.SelectedColorIndex
+                If Not Me.tmpMdaBtn Is Nothing Then Me.tmpMdaBtn.UserSelectedColorSwatch = tmpDialog.SelectedColorIndex
             End If
             tmpDialog.Close()
             tmpDialog.Dispose()
