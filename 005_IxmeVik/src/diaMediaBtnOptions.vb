@@ -645,7 +645,7 @@ Public Class diaMediaBtnOptions
                             lblUserSelectedColor.BackColor = Color.FromArgb(glob_ProgramSettings.iColorSwatches(dia.SelectedColorIndex))
 
                         End If
-                        tmpMdaBtn.UserSelectedColorSwatch = dia.SelectedColorIndex
+                        If tmpMdaBtn IsNot Nothing Then tmpMdaBtn.UserSelectedColorSwatch = dia.SelectedColorIndex
                     End If
                 End If
             End If
