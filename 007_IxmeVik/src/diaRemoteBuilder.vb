@@ -138,6 +138,8 @@ Public Class diaRemoteBuilder
                 rbtn_LoopFalse.Checked = True
             End If
 
+            rbtn_AutoClose_TRUE.Checked = btn.AutoCloseAtEnd
+            rbtn_AutoClose_FALSE.Checked = Not btn.AutoCloseAtEnd
 
             ' Resize codes must agree with setupRemoteClipOptions: 0 is Stretch, 7 is Zoom, 6 is
             ' ZoomCrop. Any other value shows as Stretch.
