@@ -161,6 +161,8 @@ Public Class diaRemoteBuilder
                 Me.rbtn_LoopTrue.Checked = False
                 Me.rbtn_LoopFalse.Checked = True
             End If
+            Me.rbtn_AutoClose_TRUE.Checked = btn.AutoCloseAtEnd
+            Me.rbtn_AutoClose_FALSE.Checked = Not btn.AutoCloseAtEnd
             '
             If btn.ResizeMethod = _ResizeOptions._Stretch Then
                 Me.rb_resize_Stretch.Checked = True
