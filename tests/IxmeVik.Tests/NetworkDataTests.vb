@@ -702,6 +702,25 @@ Public Class NetworkDataTests
     End Sub
 
     <Fact>
+    Public Sub RemoteButton_EditedAndSavedAgain_KeepsItsAutoClose()
+        Dim ui As frmUI = MainWindowWithButtons()
+        Dim lTrans As List(Of String) = CType(Glob("glob_Transitions"), List(Of String))
+        If lTrans.Count = 0 Then lTrans.AddRange(Engine().getAvailableTransitions().Split(","c))
+        Dim lCurves As List(Of String) = CType(Glob("glob_EaseinCurves"), List(Of String))
+        If lCurves.Count = 0 Then lCurves.AddRange(Engine().getAvailableEasingCurves().Split(","c))
+        Glob("glob_RemoteServersCollection").Servers = {New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Peer", .ServerIPAddress = "127.0.0.1"}}
+        ' A saved remote clip button that leaves its clip open at the end.
+        Dim btn As Object = Glob("glob_ButtonPage").MediaButtons(9)
+        btn.SRC_Type = clsMediaButton.SRCTypes.RemoteClip : btn.Remote_Command = "PLAY" : btn.Remote_PrimaryIP = "Peer"
+        btn.SRC_Path = "clip.png" : btn.Remote_SurfaceName = "Main" : btn.AutoCloseAtEnd = False
+        ' Opened for editing and saved again unchanged.
+        ThroughDialog(ui, 9, "tsEditRemoteBtn_Click", Function(f) CType(Member(f, "mygbox_CONTENT"), Control).Enabled AndAlso Filled(f, "btnOK"))
+        btn = Glob("glob_ButtonPage").MediaButtons(9)
+        Assert.Equal({"PLAY", "clip.png", "Main"}, {btn.Remote_Command, btn.SRC_Path, btn.Remote_SurfaceName})
+        Assert.False(CBool(btn.AutoCloseAtEnd))
+    End Sub
+
+    <Fact>
     Public Sub RemoteServerThatIsNotThere_ReportsAConnectError()
         Dim errors As New List(Of String)
         Dim c As New clsPersistantTCPClient With {.Server_IPAddress = "127.0.0.1", .Server_Port = 19403}
