@@ -1,5 +1,7 @@
 Public Class ucButtonScheduler
 
+    Private dictLastExecutionDate As New Dictionary(Of String, Date)
+
     Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles tmrMain.Tick
         lblTime.Text = Format(Now(), "H:mm")
         If chkEnabled.Checked = True Then
@@ -87,6 +89,7 @@ Public Class ucButtonScheduler
                                 ' the same minute from adding this button again. Only the day of
                                 ' the month is stored.
                                 glob_ButtonPage.MediaButtons(i).ButtonSchedule.DayOfLastExecution = Date.Today.Day
+                                dictLastExecutionDate(glob_ButtonPage.MediaButtons(i).ButtonGUID.ToString) = Date.Today
                             End If
                         End If
                     End If
@@ -137,9 +140,12 @@ Public Class ucButtonScheduler
     End Function
 
     ''' <summary>
-    ''' Compares only the day-of-month number, not the full date.
+    ''' Compares the full date of a run made since this control was created, otherwise only the
+    ''' day-of-month number.
     ''' </summary>
     Private Function HasThisScheduleAlreadyBeenRanToday(btn As clsMediaButton) As Boolean
+        Dim datLast As Date
+        If dictLastExecutionDate.TryGetValue(btn.ButtonGUID.ToString, datLast) AndAlso datLast.Day = btn.ButtonSchedule.DayOfLastExecution Then Return datLast = Date.Today
         Dim iToday As Integer = Date.Today.Day
         If btn.ButtonSchedule.DayOfLastExecution = iToday Then
             Return True
