@@ -1558,7 +1558,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2234,7 +2234,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2673,7 +2673,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
@@ -2765,7 +2765,7 @@ Public Class ucExternalCntrl_TCP
             'ERROR No ETX Found
             Return False
         Else
-            For t As Integer = 2 To iETX
+            For t As Integer = 2 To iETX - 1
                 sMSG = sMSG & Chr(bMsg(t))
             Next
         End If
