@@ -335,7 +335,7 @@ Public Class ucExternalData
                 Array.Copy(bytesFromString, 0, structureBytes, 1, bytesFromString.Length)
                 structureBytes(structureBytes.Length - 1) = 3
 
-                If structureBytes.Length >= MemoryMappedFile_MaxSize Then
+                If structureBytes.Length > MemoryMappedFile_MaxSize - 5 Then
                     If LOG IsNot Nothing Then LOG.AddMSG("RTD.SharedMemory : Data too large (" & structureBytes.Length & " bytes, max " & MemoryMappedFile_MaxSize & ")", True)
                     Exit Sub
                 End If
@@ -502,7 +502,7 @@ Public Class ucExternalData
             End If
             If LOG IsNot Nothing Then LOG.AddMSG("RTD Connection String is " & sConnection & " DTR Enabled: " & bDTR.ToString & " RTS Enabled: " & bRTS.ToString, False)
 
-            If sConnection.Trim.ToUpper.Contains("COM") And Not sConnection.Trim.ToUpper.Contains("WS:") And Not sConnection.Trim.ToUpper.Contains("WSS:") Then
+            If sConnection.Trim.ToUpper.Contains("COM") And Not sConnection.Trim.ToUpper.Contains("WS:") And Not sConnection.Trim.ToUpper.Contains("WSS:") And Not sConnection.ToUpper.Contains("TCP[") And Not sConnection.ToUpper.Contains("UDP[") Then
                 If LOG IsNot Nothing Then LOG.AddMSG("RTD Connection: SERIAL", False)
                 _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
@@ -529,7 +529,7 @@ Public Class ucExternalData
                 End If
             ElseIf sConnection.ToUpper.Contains("TCP[") Then
                 If LOG IsNot Nothing Then LOG.AddMSG("RTD Connection: TCP", False)
-                sConnection = sConnection.Replace("TCP[", "")
+                sConnection = Strings.Replace(sConnection, "TCP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 Dim sParts() As String = sConnection.Split(":"c)
@@ -558,7 +558,7 @@ Public Class ucExternalData
                 End If
             ElseIf sConnection.ToUpper.Contains("UDP[") Then
                 If LOG IsNot Nothing Then LOG.AddMSG("RTD Connection: UDP", False)
-                sConnection = sConnection.Replace("UDP[", "")
+                sConnection = Strings.Replace(sConnection, "UDP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 If IsNumeric(sConnection) Then
