@@ -145,9 +145,9 @@ Public Class ucExternalData
             Console_Data_Fields = myclsRTD.Data_Fields
             Me.Refresh()
 
-            ' Accepted forms are anything containing "COM", "TCP[host:port]" and "UDP[port]". The
-            ' COM test runs first, so it wins if a string matches more than one.
-            If sConnection.Trim.ToUpper.Contains("COM") Then
+            ' Accepted forms are anything containing "COM", "TCP[host:port]" and "UDP[port]". A
+            ' TCP[ or UDP[ form is never taken as COM, even if its host name holds "com".
+            If sConnection.Trim.ToUpper.Contains("COM") And Not sConnection.ToUpper.Contains("TCP[") And Not sConnection.ToUpper.Contains("UDP[") Then
                 _ConMeth.Method = ConnectionMethod.ConMethods.Serial
                 _ConMeth.ComPortName = sConnection.Trim.ToUpper
 
@@ -170,7 +170,7 @@ Public Class ucExternalData
                 End If
 
             ElseIf sConnection.ToUpper.Contains("TCP[") Then
-                sConnection = sConnection.Replace("TCP[", "")
+                sConnection = Strings.Replace(sConnection, "TCP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 Dim ar As String() = sConnection.Split(":"c)
@@ -191,7 +191,7 @@ Public Class ucExternalData
                 End If
             ElseIf sConnection.ToUpper.Contains("UDP[") Then
                 flagAbortUDP = False
-                sConnection = sConnection.Replace("UDP[", "")
+                sConnection = Strings.Replace(sConnection, "UDP[", "", 1, -1, CompareMethod.Text)
                 sConnection = sConnection.Replace("]", "")
                 sConnection = sConnection.Trim
                 If IsNumeric(sConnection) Then
