@@ -35,7 +35,7 @@ Public Class ucLinkedItemDesc
         Dim myButton As System.Windows.Forms.Button
         Dim myType As System.Type
 
-        myButton = sender
+        myButton = TryCast(sender, System.Windows.Forms.Button)
         myType = sender.GetType
 
         ' Exact type name match, so Button subclasses are not handled and the effect is left
