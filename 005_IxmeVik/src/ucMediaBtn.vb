@@ -1079,7 +1079,10 @@ Public Class ucMediaBtn
             If IsNumeric(e.Data.GetData(DataFormats.Text)) Then
                 If myMediaType = SRCTypes.None Then
                     Dim iSrcNdx As Integer = -1 'Arriving/departing source button number
-                    iSrcNdx = CInt(e.Data.GetData(DataFormats.Text))
+                    Try
+                        iSrcNdx = CInt(e.Data.GetData(DataFormats.Text))
+                    Catch ex As OverflowException
+                    End Try
                     If iSrcNdx >= 0 Then
                         ' This is an Switch operation( move source button)
                         ' Target Source Media type empty, msg destination to 'move' to specific button.
@@ -1087,7 +1090,10 @@ Public Class ucMediaBtn
                     End If
                 ElseIf myMediaType = SRCTypes.Linked Then
                     Dim iSrcNdx As Integer = -1 'Arriving/departing source button number
-                    iSrcNdx = CInt(e.Data.GetData(DataFormats.Text))
+                    Try
+                        iSrcNdx = CInt(e.Data.GetData(DataFormats.Text))
+                    Catch ex As OverflowException
+                    End Try
                     If iSrcNdx >= 0 Then
                         ' Add Media item to Link Buttton
                         My.Forms.frmUI.AddItemToLinkButton(iSrcNdx, Me.Tag)
