@@ -521,6 +521,7 @@ Public Class ucMediaBtn
     ' Helper method for setting default thumbnails
     Private Sub SetDefaultThumbnail()
         ' SetDefault Thumbnail for clipType ... 
+        Dim oldBackground As Image = picbox_ThumbNail.BackgroundImage
         Try
             ' Linked uses the cached "Link" overlay when present, otherwise the Link resource.
             ' None and any type not listed get no image.
@@ -566,6 +567,7 @@ Public Class ucMediaBtn
             ' If building the default fails, the thumbnail is left empty.
             picbox_ThumbNail.BackgroundImage = Nothing
         End Try
+        If oldBackground IsNot Nothing AndAlso oldBackground IsNot picbox_ThumbNail.BackgroundImage Then oldBackground.Dispose()
     End Sub
 
     ' Helper method to scale an image to the thumbnail size
@@ -616,16 +618,18 @@ Public Class ucMediaBtn
         ' StartProcess and ExternalCMD share the btnCommand picture.
         Try
             ' Try to create a process icon from resources
-            If My.Resources.btnCommand IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.btnCommand)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.btnCommand
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -635,16 +639,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultTemplateIcon() As Image
         Try
             ' Try to create a template icon from resources
-            If My.Resources.Template IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.Template)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.Template
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -654,16 +660,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultRemoteIcon() As Image
         Try
             ' Try to create a remote icon from resources
-            If My.Resources.RemoteButton IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.RemoteButton)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.RemoteButton
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -673,16 +681,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultExtCMDIcon() As Image
         Try
             ' Try to create a command icon from resources
-            If My.Resources.btnCommand IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.btnCommand)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.btnCommand
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -692,16 +702,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultAudioIcon() As Image
         Try
             ' Try to create an audio icon from resources
-            If My.Resources.Thumb_speaker IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.Thumb_speaker)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.Thumb_speaker
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -711,16 +723,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultBugPlaylistIcon() As Image
         Try
             ' Try to create a bug playlist icon from resources
-            If My.Resources.Bug_Playlist IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.Bug_Playlist)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.Bug_Playlist
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -730,16 +744,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultImageVideoPlaylistIcon() As Image
         Try
             ' Try to create a video playlist icon from resources
-            If My.Resources.VideoPlaylist IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.VideoPlaylist)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.VideoPlaylist
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -749,16 +765,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultAudioPlaylistIcon() As Image
         Try
             ' Try to create an audio playlist icon from resources
-            If My.Resources.AudioPlaylist IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.AudioPlaylist)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.AudioPlaylist
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -771,16 +789,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultVideoIcon() As Image
         Try
             ' Try to create a video icon from resources
-            If My.Resources.overlay_video IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.overlay_video)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.overlay_video
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
@@ -790,16 +810,18 @@ Public Class ucMediaBtn
     Private Function CreateDefaultImageIcon() As Image
         Try
             ' Try to create an image icon from resources
-            If My.Resources.overlay_img IsNot Nothing Then
-                Return ScaleImageToThumbnailSize(My.Resources.overlay_img)
-            Else
-                ' Create an empty thumbnail as last resort
-                Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
-                Using g As Graphics = Graphics.FromImage(emptyBmp)
-                    g.Clear(Color.Black)
-                End Using
-                Return emptyBmp
-            End If
+            Using res As Image = My.Resources.overlay_img
+                If res IsNot Nothing Then
+                    Return ScaleImageToThumbnailSize(res)
+                Else
+                    ' Create an empty thumbnail as last resort
+                    Dim emptyBmp As New Bitmap(picbox_ThumbNail.Width, picbox_ThumbNail.Height)
+                    Using g As Graphics = Graphics.FromImage(emptyBmp)
+                        g.Clear(Color.Black)
+                    End Using
+                    Return emptyBmp
+                End If
+            End Using
         Catch
             Return Nothing
         End Try
