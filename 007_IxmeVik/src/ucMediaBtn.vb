@@ -61,7 +61,9 @@ Public Class ucMediaBtn
                                 mygraph.DrawImageUnscaled(My.Resources.overlay_video, New Point(0, 0))
                             End If
                             'display image
+                            Dim oldImage As Image = picbox_ThumbNail.BackgroundImage
                             picbox_ThumbNail.BackgroundImage = DirectCast(TmpImage.Clone(), Image)
+                            If oldImage IsNot Nothing Then oldImage.Dispose()
                             picbox_ThumbNail.BackgroundImageLayout = ImageLayout.Stretch
                             picbox_ThumbNail.Refresh()
                             mygraph.Dispose()
@@ -306,7 +308,10 @@ Public Class ucMediaBtn
                 If myMediaType = SRCTypes.None Then
                     Dim iSRCIndex As Integer = -1
 
-                    iSRCIndex = CInt(e.Data.GetData(DataFormats.Text))
+                    Try
+                        iSRCIndex = CInt(e.Data.GetData(DataFormats.Text))
+                    Catch ex As OverflowException
+                    End Try
 
                     If iSRCIndex >= 0 Then
                         frmUI.MoveButton(iSRCIndex, CInt(Me.Tag))
@@ -314,7 +319,10 @@ Public Class ucMediaBtn
                 ElseIf myMediaType = SRCTypes.Linked Then
                     Dim iSRCIndex As Integer = -1
 
-                    iSRCIndex = CInt(e.Data.GetData(DataFormats.Text))
+                    Try
+                        iSRCIndex = CInt(e.Data.GetData(DataFormats.Text))
+                    Catch ex As OverflowException
+                    End Try
 
                     If iSRCIndex >= 0 Then
                         AddToLinkButton(iSRCIndex, CInt(Me.Tag))
