@@ -13,6 +13,7 @@ Public Class ucPerformance
     End Property
     Dim glob_CPU As New PerformanceCounter
     Dim glob_RAM As New PerformanceCounter
+    Dim glob_bPollFailed As Boolean = False
 
     Private Sub readMEM_Usage()
 
@@ -53,6 +54,7 @@ Public Class ucPerformance
             End If
         Else
             LOG.AddMSG("Performance> Disable Performace Polling", False)
+            glob_bPollFailed = True
             tmrPollCPU.Enabled = False
             lblCpu_Desc.Visible = False
             lblMemoryWarning.Visible = False
@@ -106,6 +108,7 @@ Public Class ucPerformance
             End If
         Else
             LOG.AddMSG("Performance> Disable Performace Polling", False)
+            glob_bPollFailed = True
             tmrPollCPU.Enabled = False
             lblCpu_Desc.Visible = False
             lblMemoryWarning.Visible = False
@@ -177,8 +180,14 @@ Public Class ucPerformance
         ' reads.
         tmrPollCPU.Enabled = False
         tmrPollCPU.Interval = 2000
+        glob_bPollFailed = False
         Call readCPU_PercentTime()
         Call readMEM_Usage()
-        tmrPollCPU.Enabled = True
+        If Not glob_bPollFailed Then tmrPollCPU.Enabled = True
+    End Sub
+
+    Private Sub ucPerformance_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        glob_CPU.Dispose()
+        glob_RAM.Dispose()
     End Sub
 End Class
