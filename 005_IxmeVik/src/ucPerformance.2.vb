@@ -152,6 +152,11 @@ Public Class ucPerformance
         End If
     End Sub
 
+    Private Sub ucPerformance_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        glob_CPU.Dispose()
+        glob_RAM.Dispose()
+    End Sub
+
     Public Sub New()
         ' This call is required by the designer.
         InitializeComponent()
