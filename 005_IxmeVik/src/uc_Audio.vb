@@ -128,8 +128,8 @@ Public Class uc_Audio
                 _programClip = audioPath
 
                 If glob_FileExists(_programClip) Then
-                    PlayClip(_programClip, looping)
                     SetLabelText_ThreadSafe(lblProgDec, Path.GetFileNameWithoutExtension(_programClip))
+                    PlayClip(_programClip, looping)
                 End If
             Else
                 _previewClip = audioPath
@@ -248,6 +248,7 @@ Public Class uc_Audio
         Try
             ' Initialize media player if needed
             If _mediaPlayer IsNot Nothing Then
+                ControlTimer_ThreadSafe(_fadeOutTimer, False)
                 _mediaPlayer.Stop()
                 _mediaPlayer.Close()
                 _mediaState = MediaState.Stopped
