@@ -94,7 +94,7 @@ Public Class uc_Audio
             If PreviewClip = "" Then
                 'no preview clip set
                 PreviewClip = AudioPath
-                SetLabelText_ThreadSafe(lblProgDec, IO.Path.GetFileNameWithoutExtension(PreviewClip))
+                SetLabelText_ThreadSafe(lblPrevDec, IO.Path.GetFileNameWithoutExtension(PreviewClip))
             ElseIf AudioPath = PreviewClip Then
                 'same file passed, toggle from PREVIEW to PROGRAM
                 PreviewClip = ""
@@ -102,14 +102,14 @@ Public Class uc_Audio
                 ProgramClip = AudioPath
 
                 If System.IO.File.Exists(ProgramClip) Then
-                    playClip(ProgramClip, Looping)
                     SetLabelText_ThreadSafe(lblProgDec, IO.Path.GetFileNameWithoutExtension(ProgramClip))
+                    playClip(ProgramClip, Looping)
                 End If
 
             Else
                 'new MO file passed replaces it self in PREVIEW
                 PreviewClip = AudioPath
-                SetLabelText_ThreadSafe(lblProgDec, IO.Path.GetFileNameWithoutExtension(PreviewClip))
+                SetLabelText_ThreadSafe(lblPrevDec, IO.Path.GetFileNameWithoutExtension(PreviewClip))
             End If
         Else
             'File ['  AudioPath  ']  DOES NOT Exist
@@ -298,6 +298,7 @@ Public Class uc_Audio
             If delay < 1000 Then
                 delay = delay * 1000
             End If
+            tmrPlaylist.Interval = Math.Max(1, delay)
 
 
             If PlaylistCancel Then
@@ -416,6 +417,7 @@ Public Class uc_Audio
 
                 ' A reused player is stopped and closed before the new Open so the old clip does
                 ' not keep sounding.
+                tmrFadeOut.Stop()
                 myAudio.Stop()
                 myAudio.Close()
                 msAudioState = myMediaState.Stopped
@@ -749,8 +751,8 @@ Public Class uc_Audio
 
     ''' <summary>
     ''' Runs at every clip end. A looping clip rewinds to zero and plays again. In playlist mode
-    ''' tmrPlaylist is started, and its first tick, 500 ms later, moves to the next item. A clip
-    ''' passed by hand has set PlaylistCancel, so its end only clears the labels.
+    ''' tmrPlaylist is started, and its first tick, after the item's delay, moves to the next
+    ''' item. A clip passed by hand has set PlaylistCancel, so its end only clears the labels.
     ''' </summary>
     Private Sub myAudio_MediaEnded(sender As Object, e As EventArgs) Handles myAudio.MediaEnded
         If Looping Then
