@@ -559,7 +559,7 @@ Public Class ucExternalCntrl_TCP
         If myMediaDir Is Nothing Then
             Return False
         End If
-        If System.IO.Directory.Exists(MediaDir) Then
+        If System.IO.Directory.Exists(MediaDir & "Audio\") Then
             Dim wildCardFilter() As String = {"*.mp3", "*.wav"}
 
             Dim sWldCrd As String = String.Empty

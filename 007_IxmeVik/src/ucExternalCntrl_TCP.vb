@@ -1020,7 +1020,7 @@ Public Class ucExternalCntrl_TCP
         End If
 
         Dim dirinfo As New IO.DirectoryInfo(MediaDir + "Audio\")
-        If IO.Directory.Exists(MediaDir) Then
+        If IO.Directory.Exists(MediaDir + "Audio\") Then
 
             'Build the filter array
             Dim filters() As String = {"*.mp3", "*.wav"}
