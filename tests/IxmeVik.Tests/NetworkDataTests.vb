@@ -86,6 +86,27 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    ' A stop-video command written as the protocol comment has it, with no '*' after its last
+    ' field: the layer is read without the closing bracket.
+    <Fact>
+    Public Sub ExternalControlServer_StopVideoWithoutATrailingSeparator_StopsThatLayer()
+        Dim ui As frmUI = MainWindowWithSurface()
+        Glob("glob_ProgramSettings").RemoteTCPPort = "TCP:19402"
+        Run(ui, "setupTcpServer")
+        Try
+            Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .BGLayer = True, .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
+            Assert.Equal("OK" & vbLf, Ask(19402, New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)))
+            Dim bg As Func(Of mvplay25Engine.Clip) = Function() Engine().Signs(0).Layers(2).Current
+            WaitFor(Function() bg() IsNot Nothing)
+
+            Assert.Equal("OK" & vbLf, Ask(19402, "[6Main*BG]"))
+            WaitFor(Function() bg() Is Nothing OrElse bg().State <> mvplay25Engine.ClipState.Running)
+            Assert.True(bg() Is Nothing OrElse bg().State <> mvplay25Engine.ClipState.Running)
+        Finally
+            CType(Member(ui, "UcExternalCntrl_TCP1"), ucExternalCntrl_TCP).ServerListening = False
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ExternalControlServer_MalformedFrameAndBareGPIGetAnEmptyReply_SecondServerOnItsFixedPort()
         Dim ui As frmUI = MainWindowWithHandle()

@@ -192,6 +192,29 @@ Public Class PlayingTests
         Assert.Equal(slider.MediaVolumeLevel, player.Volume)
     End Sub
 
+    ' The audio panel's Stop fades the clip out; a clip started from another audio button before
+    ' the fade has run out plays on.
+    <Fact>
+    Public Sub AudioStopped_ThenAnotherAudioButton_PlaysOnWhenTheFadeWouldHaveEnded()
+        Dim sA As String = Nothing, sB As String = Nothing
+        Dim ui As frmUI = UpWithClip(sA, ".mp3")
+        UpWithClip(sB, ".mp3")
+        SetButton(14, sA, clsMediaButton.SRCTypes.Audio)
+        SetButton(15, sB, clsMediaButton.SRCTypes.Audio)
+        Dim aud As Object = Member(ui, "Uc_Audio1")
+
+        Run(ui, "myMouseUp", Pic(14), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Run(aud, "cLblMBtn_Stop_MouseUp", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Run(ui, "myMouseUp", Pic(15), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+        Dim fade As Object = Member(aud, "_fadeOutTimer")
+        For i As Integer = 1 To 100
+            If fade.Enabled Then Run(aud, "_fadeOutTimer_Tick", fade, EventArgs.Empty)
+        Next
+
+        Dim player As System.Windows.Media.MediaPlayer = CType(Member(aud, "_mediaPlayer"), System.Windows.Media.MediaPlayer)
+        Assert.Equal(sB, player?.Source?.LocalPath)
+    End Sub
+
     ' A video playlist button over clips A and B, 5 s each; returns the FG playlist countdown.
     Private Function PlayPlaylist(ByVal ui As frmUI, ByVal iBtn As Integer, ByVal bLoop As Boolean, ByRef sA As String, ByRef sB As String) As clsCountdownTimer
         UpWithClip(sA)
