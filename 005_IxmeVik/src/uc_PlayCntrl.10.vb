@@ -365,20 +365,13 @@ Partial Public Class uc_PlayCntrl
                                         ' over between getSectionOutRect calls.
                                         r = New System.Drawing.Rectangle
                                     Next
-                                    ' stopClip and closeClip on layer 0 run once, after every
-                                    ' section has been moved.
-                                    If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.stopClip(_3DIndex, 0)
-                                    If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.closeClip(_3DIndex, 0)
-
-                                Else
-                                    If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.stopClip(_3DIndex, 0)
-                                    If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.closeClip(_3DIndex, 0)
-
                                 End If
+                                ' stopClip and closeClip on layer 0 run once, after any
+                                ' sections have been moved.
+                                If frmUI.aborting Then Exit Sub
+                                frmUI.mvp.stopClip(_3DIndex, 0)
+                                If frmUI.aborting Then Exit Sub
+                                frmUI.mvp.closeClip(_3DIndex, 0)
                                 ii = 0
                                 iNumFGSections = 0
                             Else

@@ -506,28 +506,17 @@ Partial Public Class uc_PlayCntrl
 
                                         r = Nothing
                                     Next
-                                    ' Layer 0 is stopped and closed once, after every section
-                                    ' has been moved.
-                                    If (frmUI.aborting()) Then
-                                        Return
-                                    End If
-                                    frmUI.mvp.stopClip(_3DIndex, 0)
-                                    If (frmUI.aborting()) Then
-                                        Return
-                                    End If
-                                    frmUI.mvp.closeClip(_3DIndex, 0)
-
-                                Else
-                                    If (frmUI.aborting()) Then
-                                        Return
-                                    End If
-                                    frmUI.mvp.stopClip(_3DIndex, 0)
-                                    If (frmUI.aborting()) Then
-                                        Return
-                                    End If
-                                    frmUI.mvp.closeClip(_3DIndex, 0)
-
                                 End If
+                                ' Layer 0 is stopped and closed once, after any sections have
+                                ' been moved.
+                                If (frmUI.aborting()) Then
+                                    Return
+                                End If
+                                frmUI.mvp.stopClip(_3DIndex, 0)
+                                If (frmUI.aborting()) Then
+                                    Return
+                                End If
+                                frmUI.mvp.closeClip(_3DIndex, 0)
 
                                 si = 0
                                 nsect = 0

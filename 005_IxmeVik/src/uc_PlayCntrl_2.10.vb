@@ -376,19 +376,14 @@ Partial Public Class uc_PlayCntrl_2
                             ' pass cannot reuse the previous section's values.
                             CurrentRect = Nothing
                         Next
-
-                        If frmUI.aborting Then Exit Sub
-                        ' This stop and close of clip 0 runs once, after every section has
-                        ' been realigned.
-                        frmUI.mvp.stopClip(_3DIndex, 0)
-                        If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.closeClip(_3DIndex, 0)
-                    Else
-                        If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.stopClip(_3DIndex, 0)
-                        If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.closeClip(_3DIndex, 0)
                     End If
+
+                    If frmUI.aborting Then Exit Sub
+                    ' This stop and close of clip 0 runs once, after any sections have been
+                    ' realigned.
+                    frmUI.mvp.stopClip(_3DIndex, 0)
+                    If frmUI.aborting Then Exit Sub
+                    frmUI.mvp.closeClip(_3DIndex, 0)
 
                 Else
 

@@ -161,20 +161,13 @@ Partial Public Class uc_PlayCntrl
                                 End If
                                 rcSourceSect = Nothing
                             Next
-                            ' Layer 0 is stopped and closed once, after every section has been
-                            ' moved.
-                            If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.stopClip(_3DIndex, 0)
-                            If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.closeClip(_3DIndex, 0)
-                        Else
-                            ' When resizing is bypassed, section geometry is left untouched and
-                            ' only layer 0 is stopped and closed.
-                            If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.stopClip(_3DIndex, 0)
-                            If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.closeClip(_3DIndex, 0)
                         End If
+                        ' Layer 0 is stopped and closed once, after every section has been
+                        ' moved; when resizing is bypassed the sections are left untouched.
+                        If frmUI.aborting Then Exit Sub
+                        frmUI.mvp.stopClip(_3DIndex, 0)
+                        If frmUI.aborting Then Exit Sub
+                        frmUI.mvp.closeClip(_3DIndex, 0)
                     Else
                         Exit Sub
                     End If
