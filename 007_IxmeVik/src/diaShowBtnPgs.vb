@@ -99,6 +99,7 @@ Public Class diaShowBtnPgs
         ' does not wrap.
         If Index > -1 Then
             If Index < lstButtonPages.Items.Count - 1 Then
+                lstButtonPages.SelectedIndex = -1
                 lstButtonPages.SelectedIndex = Index + 1
             End If
         End If
