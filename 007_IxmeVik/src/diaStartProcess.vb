@@ -109,7 +109,7 @@ Public Class diaStartProcess
         ' path instead of asking for a name.
         sExistingFileLoaded = sPath
         Dim tmpext As New clsStartProcess
-        Dim reader As System.IO.StreamReader
+        Dim reader As System.IO.StreamReader = Nothing
         Dim serializer As System.Xml.Serialization.XmlSerializer = Nothing
         Try
             serializer = New System.Xml.Serialization.XmlSerializer(tmpext.GetType)
@@ -118,6 +118,7 @@ Public Class diaStartProcess
             reader.Close()
             reader.Dispose()
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Dispose()
             LOG.AddMSG("Error Deserializing External Process Info: " & ex.Message, True)
             Exit Sub
         End Try
@@ -175,6 +176,10 @@ Public Class diaStartProcess
             ' Test always runs maximized, whatever window state is selected.
             .WindowStyle = ProcessWindowStyle.Maximized
         End With
-        prc.Start()
+        Try
+            prc.Start()
+        Catch ex As Exception
+            LOG.AddMSG("Error Starting External Process: " & ex.Message, True)
+        End Try
     End Sub
 End Class
