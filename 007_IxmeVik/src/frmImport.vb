@@ -635,7 +635,7 @@ Public Class frmImport
         If sSRCFiles Is Nothing = False Then
             For Each sSRCFile As String In sSRCFiles
                 If sSRCFile Is Nothing = False Then
-                    If sSRCFile <> "" And sSRCFile.StartsWith("._") = False Then
+                    If sSRCFile <> "" And Path.GetFileName(sSRCFile).StartsWith("._") = False Then
 
                         Dim fiSRC As New FileInfo(sSRCFile)
                         Dim lSize As Long = fiSRC.Length
@@ -815,7 +815,7 @@ Public Class frmImport
             If (Me Is Nothing) Or Me.IsDisposed Then Return False
             Select Case _msg.ShowDialog(Me)
                 Case DialogResult.OK, DialogResult.Yes
-                    If FI.IsReadOnly = True Then
+                    If (File.GetAttributes(MediaDir & FI.Name) And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
                         Call Add2_lstStatus("File is Read-Only, Setting Attributes...")
                         File.SetAttributes(MediaDir & FI.Name, IO.FileAttributes.Normal)
                     End If
@@ -984,7 +984,7 @@ Public Class frmImport
         Dim ch As Byte
         Dim s As String = ""
         For i = 0 To 3
-            ch = CByte(fourcc And &HF)
+            ch = CByte(fourcc And &HFF)
             s = s & Chr(ch)
             fourcc >>= 8
         Next
@@ -1024,6 +1024,8 @@ Public Class frmImport
                                     iFrameWidth = 0
                                     iFrameHeight = 80
                                 End If
+                            Else
+                                iNumberOfFrames = 1
                             End If
                         End If
                     End If
@@ -1094,6 +1096,7 @@ Public Class frmImport
                     Return False
                 Else
                     Dim iFrames As Integer = 0
+                    If bTiles Is Nothing OrElse bTiles.Length < iNumberOfFrames Then ReDim Preserve bTiles(iNumberOfFrames - 1)
 
                     For iFrames = 0 To iNumberOfFrames - 1
                         Dim frameToDraw As Bitmap = Nothing
@@ -1462,6 +1465,7 @@ Public Class frmImport
                     _gtemp.Dispose()
                     _gtemp = Nothing
                 End If
+                _HoldBMP.Dispose()
                 _HoldBMP = New Bitmap(bmpCombine)
                 bmpCombine.Dispose()
             End If
@@ -1499,8 +1503,8 @@ Public Class frmImport
                 Directory.CreateDirectory(MediaDir & "\Thumbs")
             End If
 
-            ' An existing thumbnail is replaced. Any failure in deleting or saving is swallowed,
-            ' and the method still returns True.
+            ' An existing thumbnail is replaced. A failure in deleting or saving it returns
+            ' False.
             If File.Exists(MediaDir & "\Thumbs\" & FileName & ".jpg") Then
                 Try
                     File.Delete(MediaDir & "\Thumbs\" & FileName & ".jpg")
@@ -1508,6 +1512,7 @@ Public Class frmImport
                     bmpNewSize.Dispose()
                 Catch ex As Exception
                     bmpNewSize.Dispose()
+                    Return False
                 End Try
             Else
                 bmpNewSize.Save(MediaDir & "\Thumbs\" & FileName & ".jpg", Imaging.ImageFormat.Jpeg)
@@ -1536,7 +1541,7 @@ Public Class frmImport
         End If
 
         picBoxWide.Size = Frame.Size
-        picBoxWide.Image = New Bitmap(CType(Frame.Clone, Bitmap))
+        picBoxWide.Image = New Bitmap(Frame)
         Frame.Dispose()
         Frame = Nothing
 
@@ -1925,9 +1930,9 @@ Public Class frmImport
             End With
 
             tmpg.DrawImage(bmpDesintation, 0, 0, resultBitmap.Width + 1, resultBitmap.Height + 1)
-            ScaleBMP = resultBitmap
             tmpg.Dispose()
             tmpg = Nothing
+            ScaleBMP = New Bitmap(resultBitmap)
         Else
             Return Nothing
         End If
