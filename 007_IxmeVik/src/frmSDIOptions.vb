@@ -174,6 +174,7 @@ Public Class frmSDIOptions
         If chkDualChannel.Checked Then
             Dim dlg As New diaMsgBox("Please Note: " & vbNewLine & "Using dual channel SDI key&fill mode will DISABLE Live Input for all channels", "Notice", True, False, False, True, False, 1.0)
             dlg.ShowDialog(Me)
+            dlg.Dispose()
         End If
 
     End Sub
