@@ -105,7 +105,7 @@ Public Class frmSysSettings
         Dim bDataError As Boolean = False
 
         glob_ProgramSettings.BackupServerExists = chk_BackupServerExists.Checked
-        glob_ProgramSettings.AutoLoadLastUsedBtnPage = True
+        glob_ProgramSettings.AutoLoadLastUsedBtnPage = chk_LoadLastBtnPge.Checked
 
         glob_ProgramSettings.HotkeysRequireCNTRL = chk_ReqCNTRL4HKeys.Checked
 
@@ -359,13 +359,13 @@ Public Class frmSysSettings
                             If xTempArray Is Nothing = True Then
                                 ReDim xTempArray(0)
                                 xTempArray(0) = New clsRemoteServerCollection.clsRemoteServer
-                                xTempArray(0).ServerIPAddress = xTempServer.ServerIPAddress.Trim.ToLower
-                                xTempArray(0).ServerName = xTempServer.ServerName.Trim.ToLower
+                                xTempArray(0).ServerIPAddress = xTempServer.ServerIPAddress.Trim
+                                xTempArray(0).ServerName = xTempServer.ServerName.Trim
                             Else
                                 ReDim Preserve xTempArray(xTempArray.Length)
                                 xTempArray(xTempArray.Length - 1) = New clsRemoteServerCollection.clsRemoteServer
-                                xTempArray(xTempArray.Length - 1).ServerIPAddress = xTempServer.ServerIPAddress.Trim.ToLower
-                                xTempArray(xTempArray.Length - 1).ServerName = xTempServer.ServerName.Trim.ToLower
+                                xTempArray(xTempArray.Length - 1).ServerIPAddress = xTempServer.ServerIPAddress.Trim
+                                xTempArray(xTempArray.Length - 1).ServerName = xTempServer.ServerName.Trim
                             End If
 
                         End If
