@@ -46,8 +46,8 @@ Partial Public Class frmTemplate
         ' since a file cannot be copied onto itself.
         If fname <> ImgPath Then
             ' AllDialogs shows the Windows copy progress and overwrite-confirmation dialogs. Any
-            ' exception, including the user cancelling an overwrite, is only logged, and the
-            ' method goes on to load whatever file sits at ImgPath.
+            ' exception, including the user cancelling an overwrite, is logged and ends the add
+            ' before any element is created or changed.
             Dim ub As FileIO.UIOption = FileIO.UIOption.AllDialogs
             Try
                 My.Computer.FileSystem.CopyFile(fname, ImgPath, ub)
@@ -62,6 +62,7 @@ Partial Public Class frmTemplate
                 End If
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then LOG.AddMSG("frmTemplate->AddImage " & ex.Message, True)
+                Exit Sub
             End Try
             ub = Nothing
         End If
