@@ -303,6 +303,7 @@ Partial Public Class frmTemplate
             ' On a parse failure, the current template stays unchanged and no live or background
             ' windows are added.
             If DS_Had_Errs = True Then
+                sw.Close()
                 Exit Sub
             End If
             ' A Nothing result also leaves the current template in place.
