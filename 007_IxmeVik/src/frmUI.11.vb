@@ -94,6 +94,7 @@ Partial Public Class frmUI
                                     Dim nStatus As Short
                                     Dim nLayer As Short
                                     nDisplayIndex = glob_GetIndexFromName(glob_ButtonPage.MediaButtons(index).VideoDestination)
+                                    If nDisplayIndex < 0 Then Exit Select
                                     dtStartLoop = Now
                                     ' Background media goes to layer 2, everything else to layer
                                     ' 7. The playlist on that layer is stopped before the clip is
@@ -438,7 +439,7 @@ Partial Public Class frmUI
                                             If RemoteIPList IsNot Nothing Then
                                                 Dim rRemote As String = ""
                                                 For Each rRemote In RemoteIPList
-                                                    If rRemote.Trim.ToLower = oRemoteOptions(nIndex).PrimaryRemoteIPAddress Then
+                                                    If rRemote.Trim.ToLower = oRemoteOptions(nIndex).PrimaryRemoteIPAddress.Trim.ToLower Then
                                                         bSend = False
                                                     End If
                                                 Next
@@ -462,10 +463,11 @@ Partial Public Class frmUI
                                                     sRemoteOpt.shTargetSurface = 255
 
                                                     If glob_ButtonPage.MediaButtons(index).SRC_Type = clsMediaButton.SRCTypes.RemoteClip Then
-                                                        oRemoteOptions(nIndex).OpenConnection(1)
-                                                        oRemoteOptions(nIndex).PlayPreloadedVideoOrImage(sRemoteOpt)
-                                                        oRemoteOptions(nIndex).CloseConnection()
-                                                        RemoteIPList.Add(oRemoteOptions(nIndex).PrimaryRemoteIPAddress)
+                                                        If oRemoteOptions(nIndex).OpenConnection(1) Then
+                                                            oRemoteOptions(nIndex).PlayPreloadedVideoOrImage(sRemoteOpt)
+                                                            oRemoteOptions(nIndex).CloseConnection()
+                                                            RemoteIPList.Add(oRemoteOptions(nIndex).PrimaryRemoteIPAddress)
+                                                        End If
                                                     End If
                                                 End If
 
@@ -510,6 +512,7 @@ Partial Public Class frmUI
                             Case clsMediaButton.SRCTypes.Template
                                 Dim nDisplayIndex As Integer
                                 nDisplayIndex = glob_GetIndexFromName(glob_ButtonPage.MediaButtons(index).VideoDestination)
+                                If nDisplayIndex < 0 Then Exit Select
 
                                 If ucPlayCntrl(nDisplayIndex).Locked = False Then
                                     ucPlayCntrl(nDisplayIndex).PassMedia4_3D(glob_ButtonPage.MediaButtons(index).SRC_Path, _
