@@ -224,6 +224,7 @@ Partial Public Class frmUI
                     If mvp.InvokeRequired Then
                         Dim d As New PlayPreloaded_Delegate(AddressOf PlayPreloadedMedia_Sub)
                         Me.BeginInvoke(d, New Object() {cls})
+                        Exit Sub
                     Else
                         Dim tempClip As New clsMediaButton()
                         Dim iPlayStatus As Int16 = -1
