@@ -114,7 +114,7 @@ Partial Class frmUI
                 diaMsgBox.Dispose()
             End Using
 
-            If (res = DialogResult.OK Or DialogResult.Yes) AndAlso Not sPass.Trim() = "" Then
+            If (res = DialogResult.OK Or res = DialogResult.Yes) AndAlso Not sPass.Trim() = "" Then
                 'process password
                 Dim crypt As New clsEncrypt("launchpad")
                 Dim bDecryptError As Boolean = False
@@ -145,7 +145,7 @@ Partial Class frmUI
             Else
                 msgStr = "Admin LogIn Success!"
             End If
-            Using diaMsgBox As Object = New diaMsgBox(msgStr, "Login", True, False, False, True, False, 1.0)
+            Using diaMsgBox As New diaMsgBox(msgStr, "Login", True, False, False, True, False, 1.0)
                 diaMsgBox.ShowDialog(Me)
                 If diaMsgBox IsNot Nothing Then
                     diaMsgBox.Close()
@@ -230,6 +230,7 @@ Partial Class frmUI
                         _PgmWindow.Location = rectTemp.Location
                         _PgmWindow.Size = rectTemp.Size
                     End If
+                    SetupDVIOutputConnector = True
                 Else
                     LOG.AddMSG("2nd Monitor was not connected.", True)
                     sErrorMSG = ">Second Monitor not found."
@@ -269,6 +270,7 @@ Partial Class frmUI
 
                     'Add the SDI1 output
                     AddSDI1()
+                    setupSDIOutputConnectors = True
                 End If
                 If glob_BlackmagicSetings.LaunchPad3_SDI2_CapabiltityID >= 0 And Not glob_BlackmagicSetings.LaunchPad3_SDI2_OutputDescription = "" Then
                     'Resize SDI 2 Program Form
@@ -276,6 +278,7 @@ Partial Class frmUI
 
                     'Add the SDI2 Output
                     AddSDI2()
+                    setupSDIOutputConnectors = True
                 End If
             End If
         End If
@@ -373,7 +376,7 @@ Partial Class frmUI
             Return False
         End If
 
-        Dim objStreamReader As StreamReader
+        Dim objStreamReader As StreamReader = Nothing
         Dim x As XmlSerializer = Nothing
         Dim err As Boolean = False
         Try
@@ -387,6 +390,10 @@ Partial Class frmUI
             objStreamReader.Dispose()
             objStreamReader = Nothing
         Catch ex As Exception
+            If objStreamReader IsNot Nothing Then
+                objStreamReader.Dispose()
+                objStreamReader = Nothing
+            End If
             If ex.Message IsNot Nothing Then
                 LOG.AddMSG("modGlobals->glob_Load3DLayout-> Deserialization Failed " & ex.Message.ToString(), True)
             Else
