@@ -208,7 +208,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 5, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, 3, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add BG_Bug Layer****************
@@ -226,7 +226,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 5, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, 4, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add FG_BugIntro Layer****************
