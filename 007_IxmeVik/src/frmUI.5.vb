@@ -119,7 +119,11 @@ Partial Public Class frmUI
 
                         ' Reached only after a successful open, so the play control is marked
                         ' live.
-                        ucPlayCntrl(k).SetLiveDesc(glob_BlackmagicSetings.Switcher_Input1, ret)
+                        If glob_BlackmagicSetings.IsSwitcherModeSupported = True And glob_BlackmagicSetings.EnableSwitcherMode = True Then
+                            ucPlayCntrl(k).SetLiveDesc(glob_BlackmagicSetings.Switcher_SelectedInput, ret)
+                        Else
+                            ucPlayCntrl(k).SetLiveDesc(glob_BlackmagicSetings.Switcher_Input1, ret)
+                        End If
 
 
                         ret = Nothing
@@ -604,11 +608,13 @@ Partial Public Class frmUI
             Me.Width = iWidth : Me.Height = iHeigth
         Else
             ' A bad or non-positive size is replaced by 1280x1024, and that value is written back
-            ' to the saved settings.
+            ' to the saved settings when they are loaded.
             LOG.AddMSG("Setting frmUI size to 1280x1024 default size. Error in reading UI size setting", True)
             Me.Width = 1280 : Me.Height = 1024
-            glob_ProgramSettings.frmUISize = "1280x1024"
-            SaveGlobProgramSettings()
+            If glob_ProgramSettings IsNot Nothing Then
+                glob_ProgramSettings.frmUISize = "1280x1024"
+                SaveGlobProgramSettings()
+            End If
         End If
 
         ' The form is pinned to the top-left corner after sizing.
