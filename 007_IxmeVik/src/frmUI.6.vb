@@ -26,7 +26,7 @@ Partial Public Class frmUI
         End If
 
         'Resize the Main COntrols to the sizes that work w/ this resolution
-        gbox_Previews.Size = New Size(1280, 305)
+        gbox_Previews.Size = New Size(1170, 305)
         gbox_Previews.Location = New Point(30, 24)
 
         UcExternalData1.Size = New Size(230, 38)
