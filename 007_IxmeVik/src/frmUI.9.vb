@@ -118,8 +118,8 @@ Partial Public Class frmUI
                                                         ' its new slot.
                                                         glob_ButtonPage.MediaButtons(TabsButtonCounter) = ButtonPage.MediaButtons(OLDButtonCounter)
                                                         glob_ButtonPage.MediaButtons(TabsButtonCounter).ButtonItemNumber = TabsButtonCounter
-                                                        OLDButtonCounter += 1
                                                     End If
+                                                    OLDButtonCounter += 1
                                                 Else
                                                     'XML contents less then number of buttons required - make new buttons
                                                     Dim Bt As New clsMediaButton
@@ -228,7 +228,7 @@ Partial Public Class frmUI
             '//stop alll clips//
             If Displays IsNot Nothing Then
                 For idd = 0 To Displays.Length - 1
-                    If ucPlayCntrl.Length >= idd Then
+                    If ucPlayCntrl.Length > idd Then
                         If ucPlayCntrl(idd) IsNot Nothing Then
                             ucPlayCntrl(idd).Locked = False
                             ' The stop method is set before each stop so both layers end with a
