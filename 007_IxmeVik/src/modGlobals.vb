@@ -304,15 +304,16 @@ Public Module modGlobals
             Dim bAbort As Boolean = False
             Try
                 myXml = New XmlSerializer(cls.GetType)
-                Dim oReader = New StreamReader(sFolderPath)
-                ' Malformed XML or a failed cast lands in the Catch and leaves
-                ' glob_ProgramSettings unchanged.
-                cls = CType(myXml.Deserialize(oReader), clsProgramSettings)
-                If cls IsNot Nothing Then
-                    glob_ProgramSettings = cls
-                End If
-                oReader.Close()
-                oReader.Dispose()
+                Using oReader As New StreamReader(sFolderPath)
+                    ' Malformed XML or a failed cast lands in the Catch and leaves
+                    ' glob_ProgramSettings unchanged.
+                    cls = CType(myXml.Deserialize(oReader), clsProgramSettings)
+                    If cls IsNot Nothing Then
+                        glob_ProgramSettings = cls
+                    End If
+                    oReader.Close()
+                    oReader.Dispose()
+                End Using
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                     LOG.AddMSG("Error Deserializing Settings: " & ex.Message.ToString, True)
@@ -386,13 +387,14 @@ Public Module modGlobals
         If System.IO.File.Exists(sFolderPath) Then
             Try
                 myXml = New XmlSerializer(cls.GetType)
-                Dim oReader = New StreamReader(sFolderPath)
-                cls = CType(myXml.Deserialize(oReader), clsRTDSettings)
-                If cls IsNot Nothing Then
-                    glob_RTDSettings = cls
-                End If
-                oReader.Close()
-                oReader.Dispose()
+                Using oReader As New StreamReader(sFolderPath)
+                    cls = CType(myXml.Deserialize(oReader), clsRTDSettings)
+                    If cls IsNot Nothing Then
+                        glob_RTDSettings = cls
+                    End If
+                    oReader.Close()
+                    oReader.Dispose()
+                End Using
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                     LOG.AddMSG("Error Deserializing RTD Settings: " & ex.Message.ToString, True)
@@ -423,6 +425,7 @@ Public Module modGlobals
         End If
         Dim bTmp As Boolean = False
         bTmp = SerializeXmlData(glob_RemoteServerCollectionPath, glob_RemoteServersCollection)
+        Return bTmp
     End Function
     ''' <summary>
     ''' True only when servers.svr was read. A Nothing result still returns True but keeps the old
@@ -440,7 +443,7 @@ Public Module modGlobals
             glob_RemoteServerCollectionPath = glob_RemoteServerCollectionPath & "\servers.svr"
         End If
         If System.IO.File.Exists(glob_RemoteServerCollectionPath) Then
-            Dim oReader As StreamReader
+            Dim oReader As StreamReader = Nothing
             Dim myXml As XmlSerializer = Nothing
             Dim cls As New clsRemoteServerCollection
             Try
@@ -455,6 +458,7 @@ Public Module modGlobals
                 LOG.AddMSG("Completed reading remote server collection file", False)
                 Return True
             Catch ex As Exception
+                If oReader IsNot Nothing Then oReader.Dispose()
                 If ex.Message IsNot Nothing Then
                     LOG.AddMSG("Error Deserializing Remote server Settings: " & ex.Message.ToString, True)
                 Else
@@ -560,13 +564,14 @@ Public Module modGlobals
         If System.IO.File.Exists(sFolderPath) Then
             Try
                 myXml = New XmlSerializer(cls.GetType)
-                Dim oReader = New StreamReader(sFolderPath)
-                cls = CType(myXml.Deserialize(oReader), clsBlackmagicSettings)
-                If cls IsNot Nothing Then
-                    glob_BlackmagicSetings = cls
-                End If
-                oReader.Close()
-                oReader.Dispose()
+                Using oReader As New StreamReader(sFolderPath)
+                    cls = CType(myXml.Deserialize(oReader), clsBlackmagicSettings)
+                    If cls IsNot Nothing Then
+                        glob_BlackmagicSetings = cls
+                    End If
+                    oReader.Close()
+                    oReader.Dispose()
+                End Using
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                     LOG.AddMSG("Error Deserializing SDI Settings: " & ex.Message.ToString, True)
@@ -643,10 +648,11 @@ Public Module modGlobals
         If System.IO.File.Exists(sFolderPath) Then
             Try
                 myXml = New XmlSerializer(cls.GetType)
-                Dim oReader = New StreamReader(sFolderPath)
-                cls = CType(myXml.Deserialize(oReader), clsBrightnessColorSettings)
-                oReader.Close()
-                oReader.Dispose()
+                Using oReader As New StreamReader(sFolderPath)
+                    cls = CType(myXml.Deserialize(oReader), clsBrightnessColorSettings)
+                    oReader.Close()
+                    oReader.Dispose()
+                End Using
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                     LOG.AddMSG("Error Deserializing BrightnessColor Settings: " & ex.Message.ToString, True)
@@ -724,6 +730,7 @@ Public Module modGlobals
         sFolderPath = sFolderPath & "\BrightnessColor.clr"
         Dim bTmp As Boolean = False
         bTmp = SerializeXmlData(sFolderPath, clsTmp)
+        Return bTmp
     End Function
     ''' <summary>
     ''' DriveInfo takes the root of ClipDirectory, so only the drive is checked; a missing folder on
@@ -1494,14 +1501,14 @@ Public Module modGlobals
                         If Not glob_ButtonPage.MediaButtons(ButtonCLS.ButtonItemNumber).SRC_Type = clsMediaButton.SRCTypes.VideoPlaylist Then
                             'It is not a template or a playlist
                             If Not System.IO.File.Exists(glob_ButtonPage.MediaButtons(ButtonCLS.ButtonItemNumber).ThumbnailPath) Then
-                                ' Substring drops the last four characters of the file name, so
+                                ' The extension is dropped from the file name, so
                                 ' "clip.mov" gives "clip". That is looked up as ClipDirectory &
                                 ' "Thumbs\clip.bmp", then .jpg, then .png, and the first file
                                 ' found wins. ClipDirectory must end with a backslash, because
                                 ' "Thumbs\" is appended with no separator.
-                                Dim sBmp As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & fiTmp.Name.Substring(0, fiTmp.Name.Length - 4) & ".bmp"
-                                Dim sJpg As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & fiTmp.Name.Substring(0, fiTmp.Name.Length - 4) & ".jpg"
-                                Dim sPng As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & fiTmp.Name.Substring(0, fiTmp.Name.Length - 4) & ".png"
+                                Dim sBmp As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & System.IO.Path.GetFileNameWithoutExtension(fiTmp.Name) & ".bmp"
+                                Dim sJpg As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & System.IO.Path.GetFileNameWithoutExtension(fiTmp.Name) & ".jpg"
+                                Dim sPng As String = glob_ProgramSettings.ClipDirectory & "Thumbs\" & System.IO.Path.GetFileNameWithoutExtension(fiTmp.Name) & ".png"
 
                                 If System.IO.File.Exists(sBmp) Then
                                     glob_ButtonPage.MediaButtons(ButtonCLS.ButtonItemNumber).ThumbnailPath = sBmp.Trim
@@ -2116,7 +2123,7 @@ Public Module modGlobals
                                         sTmpLast1 = ""
                                         sTmpLast0 = System.Globalization.CultureInfo.CurrentCulture.TextInfo.ToTitleCase(sTmpLast(0).ToLower.Trim)
                                         sTmpLast1 = System.Globalization.CultureInfo.CurrentCulture.TextInfo.ToTitleCase(sTmpLast(1).ToLower.Trim)
-                                        sLast = sTmpLast0 & sTmpLast1
+                                        sLast = sTmpLast0 & "'" & sTmpLast1
                                     End If
                                 End If
                                 sName = sFirst & " " & sLast
