@@ -285,6 +285,7 @@ Public Class ucExternalCntrl_TCP
             Else
                 _bgTCPWorker.CancelAsync()
                 _bgCMDQueueWorker.CancelAsync()
+                StopListening()
             End If
         End Set
     End Property
@@ -310,17 +311,32 @@ Public Class ucExternalCntrl_TCP
         If lstCMDQueue.Count <= 0 Then Exit Sub
 
         'Loop through the queue and process each of them
-        While lstCMDQueue.Count > 0 And _bgCMDQueueWorker.CancellationPending = False
-            Dim bCMD As Byte() = lstCMDQueue(0)
+        While _bgCMDQueueWorker.CancellationPending = False
+            Dim bCMD As Byte() = Nothing
+            SyncLock lstCMDQueue
+                If lstCMDQueue.Count <= 0 Then Exit While
+                bCMD = lstCMDQueue(0)
+                lstCMDQueue.RemoveAt(0)
+            End SyncLock
             Dim sReply As String = ""
             Try
                 ProcessSetMessage(bCMD, sReply)
 
             Catch ex As Exception
                 Dim emsg As String = ex.Message
+                LOG.AddMSG("ProcessSetMessage->" + emsg, True)
             End Try
-            lstCMDQueue.RemoveAt(0)
         End While
+        e.Cancel = _bgCMDQueueWorker.CancellationPending
+    End Sub
+
+    Private Sub _bgCMDQueueWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bgCMDQueueWorker.RunWorkerCompleted
+        'Pick up any command that arrived while the worker was finishing
+        SyncLock lstCMDQueue
+            If e.Cancelled = False And lstCMDQueue.Count > 0 And _bgCMDQueueWorker.IsBusy = False Then
+                _bgCMDQueueWorker.RunWorkerAsync()
+            End If
+        End SyncLock
     End Sub
 
     'This function will call the appropriate processor to process the message sent with the 
@@ -376,12 +392,14 @@ Public Class ucExternalCntrl_TCP
 
                         Case Else
                             'If all else fails
-                            lstCMDQueue.Add(bCMD)
-                            If _bgCMDQueueWorker.IsBusy Then
+                            SyncLock lstCMDQueue
+                                lstCMDQueue.Add(bCMD)
+                                If _bgCMDQueueWorker.IsBusy Then
 
-                            Else
-                                _bgCMDQueueWorker.RunWorkerAsync()
-                            End If
+                                Else
+                                    _bgCMDQueueWorker.RunWorkerAsync()
+                                End If
+                            End SyncLock
                             Reply = "OK"
                             Return True
 
@@ -394,12 +412,16 @@ Public Class ucExternalCntrl_TCP
             End If
         Else
             'Not a formal command
-            lstCMDQueue.Add(bCMD)
-            If _bgCMDQueueWorker.IsBusy Then
+            SyncLock lstCMDQueue
+                lstCMDQueue.Add(bCMD)
+                If _bgCMDQueueWorker.IsBusy Then
 
-            Else
-                _bgCMDQueueWorker.RunWorkerAsync()
-            End If
+                Else
+                    _bgCMDQueueWorker.RunWorkerAsync()
+                End If
+            End SyncLock
+            Reply = "OK"
+            Return True
 
         End If
 
@@ -973,7 +995,7 @@ Public Class ucExternalCntrl_TCP
         End If
 
         Dim dirinfo As New IO.DirectoryInfo(MediaDir + "Templates\")
-        If IO.Directory.Exists(MediaDir) Then
+        If IO.Directory.Exists(MediaDir + "Templates\") Then
 
 
             Dim fs As System.IO.FileInfo()
@@ -1312,7 +1334,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -1524,7 +1546,7 @@ Public Class ucExternalCntrl_TCP
                     'Check element [1] to make sure it's a NUMBER  VALID in the correct range
 
                     Dim iSomeNumber As Integer = 0
-                    If IsNumeric(sCMDSplit(0)) And (sCMDSplit(1).Trim = "-1") = False Then
+                    If IsNumeric(sCMDSplit(0)) And (sCMDSplit(0).Trim = "-1") = False Then
                         iSomeNumber = CType(sCMDSplit(0), Integer)
                     Else
                         If (sCMDSplit(0).Trim = "") = False Then
@@ -1716,7 +1738,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -2209,7 +2231,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -2334,7 +2356,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -2407,7 +2429,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -2440,7 +2462,8 @@ Public Class ucExternalCntrl_TCP
                     iSomeNumber = 0
 
                     ''Check element ([1] to make sure it is either "BG" or "FG"
-                    Dim sLayer As String = sCMDSplit(1)
+                    Dim sLayer As String = "FG"
+                    If sCMDSplit.Length >= 2 Then sLayer = sCMDSplit(1)
                     If sLayer.ToUpper.Trim = "BG" Then
                         myCls.BGLayer = True
                     ElseIf sLayer.ToUpper.Trim = "FG" Then
@@ -2824,7 +2847,7 @@ Public Class ucExternalCntrl_TCP
         If EndofCMD < 0 Then
             Return False
         End If
-        For i = 2 To EndofCMD
+        For i = 2 To EndofCMD - 1
             sCMD += Chr(bMsg(i))
         Next
 
@@ -2969,7 +2992,7 @@ Public Class ucExternalCntrl_TCP
 
         End Try
 
-        If UhOh = True Then Exit Sub
+        If UhOh = True Then LOG.AddMSG("tmrPortOpen->Serial port could not be opened", True)
         tmrPortOpen.Enabled = True
 
     End Sub
@@ -3093,6 +3116,7 @@ Public Class ucExternalCntrl_TCP
 
     Private Sub WaitForClientConnect()
 
+        If IAmListening = False OrElse server Is Nothing Then Exit Sub
         Dim state As Object = New Object()
         server.BeginAcceptTcpClient(New AsyncCallback(AddressOf OnClientConnect), state)
     End Sub 'WaitForClientConnect
