@@ -64,7 +64,7 @@ Public Class ucRegKeyWatcher
             RaiseEvent Registry_Data_Ready()
         End If
 
-        tmrReadKeys.Enabled = True
+        tmrReadKeys.Enabled = _Running
     End Sub
 
     ''' <summary>
