@@ -122,6 +122,7 @@ Public Class ucStatCrew
 
 #Region "Block Move Results Properties"
     Private myResultColumns() As clsResultColumn
+    Private ReadOnly myResultColumnsLock As New Object
 
     Public Enum BlockTimerState
         _NotSet = 0
@@ -131,16 +132,17 @@ Public Class ucStatCrew
 
     ''' <summary>
     ''' Keeps one column per variable number. A repeat replaces that column's list; otherwise the
-    ''' array grows by one. The first call creates the array outside any lock.
+    ''' array grows by one. The whole call holds myResultColumnsLock.
     ''' </summary>
     Private Sub AddResultColumn(ByVal iVBL As Integer, ByVal lst As List(Of String))
+        SyncLock myResultColumnsLock
         If myResultColumns Is Nothing Then
             ReDim myResultColumns(0)
             myResultColumns(0) = New clsResultColumn
             myResultColumns(0).VariableNumber = iVBL
             myResultColumns(0).ItemList = lst
         Else
-            SyncLock myResultColumns
+            SyncLock myResultColumnsLock
                 Dim _k As Integer = 0
                 Dim _preexisting As Boolean = False
                 Dim _FPos As Integer = 0
@@ -163,6 +165,7 @@ Public Class ucStatCrew
                 myResultColumns(myResultColumns.Length - 1).ItemList = lst
             End SyncLock
         End If
+        End SyncLock
     End Sub
 
     Private iBlockSize_Blocks As Integer = 0
@@ -172,13 +175,14 @@ Public Class ucStatCrew
     Public bBlockTimerState As BlockTimerState = BlockTimerState._NotSet
 
     Private Sub tmrBlockMove_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrBlockMove.Tick
-        ' The timer is off while the tick runs, and only _Enabled or _NotSet turns it back on.
-        ' Once the state is _Disabled, this handler leaves the timer stopped.
+        ' The timer is off while the tick runs, and is turned back on before the handler returns.
+        ' While the state is _Disabled, the state is checked again every 11 seconds.
         tmrBlockMove.Enabled = False
 
         If Not bBlockTimerState = BlockTimerState._NotSet Then
             If bBlockTimerState = BlockTimerState._Disabled Then
-                tmrBlockMove.Enabled = False
+                tmrBlockMove.Interval = 11000
+                tmrBlockMove.Enabled = True
             ElseIf bBlockTimerState = BlockTimerState._Enabled Then
                 ' Hold times of 1 to 30 seconds are used as given, so 8 becomes 8000 ms. Anything
                 ' else falls back to 5.5 s here and 5 s in UpdateBlockIntervalValues.
@@ -405,8 +409,11 @@ Public Class ucStatCrew
             Try
                 Dim _deserializer1 As New XmlSerializer(clsHomeHeads.GetType)
                 Dim _tr1 As New StreamReader(myHomeHeadshotFile)
-                clsHomeHeads = _deserializer1.Deserialize(_tr1)
-                _tr1.Close()
+                Try
+                    clsHomeHeads = _deserializer1.Deserialize(_tr1)
+                Finally
+                    _tr1.Close()
+                End Try
                 _tr1.Dispose()
 
             Catch ex As Exception
@@ -418,8 +425,11 @@ Public Class ucStatCrew
             Try
                 Dim _deserializer2 As New XmlSerializer(clsVisitorHeads.GetType)
                 Dim _tr2 As New StreamReader(myVisitorHeadshotFile)
-                clsVisitorHeads = _deserializer2.Deserialize(_tr2)
-                _tr2.Close()
+                Try
+                    clsVisitorHeads = _deserializer2.Deserialize(_tr2)
+                Finally
+                    _tr2.Close()
+                End Try
                 _tr2.Dispose()
             Catch ex As Exception
                 LOG.AddMSG("Failed to deserialize Visitor headshots XML", True)
@@ -496,8 +506,11 @@ Public Class ucStatCrew
         Try
             Dim _deserializer As New XmlSerializer(xpDS.GetType)
             Dim _tr As New StreamReader(myXPathDef)
-            xpDS = _deserializer.Deserialize(_tr)
-            _tr.Close()
+            Try
+                xpDS = _deserializer.Deserialize(_tr)
+            Finally
+                _tr.Close()
+            End Try
             _tr.Dispose()
             'DEFINITION LOADED CORRECTLY
             '==========================================
@@ -512,6 +525,10 @@ Public Class ucStatCrew
                     StatCrew_Data_Field_Values.Clear()
                 End If
             End If
+
+            SyncLock myResultColumnsLock
+                myResultColumns = Nothing
+            End SyncLock
 
             Dim iCtr As Integer = 0
             Dim xpVBL As clsXPathDataSRC.clsXPathVBL
@@ -879,8 +896,9 @@ ErrOccured:
 
             request.Method = "GET"
             Dim _stream As IO.Stream
+            Dim response As WebResponse = Nothing
             Try
-                Dim response As WebResponse = request.GetResponse()
+                response = request.GetResponse()
                 ' The response is cast to HttpWebResponse, so an address that is not HTTP or HTTPS
                 ' fails here and the copy returns False.
                 Console.WriteLine(DirectCast(response, HttpWebResponse).StatusDescription)
@@ -925,6 +943,7 @@ ErrOccured:
                 Dim _s As String = ex.Message
                 Return False
             Finally
+                If response IsNot Nothing Then response.Close()
             End Try
 
         Catch ex As Exception
@@ -1102,8 +1121,8 @@ Errorhandler:
                     ' Placeholders are replaced only for player stats. The name test ignores case,
                     ' but the replacement matches "<GUESTPLAYER>" and "<HOMEPLAYER>" exactly. A
                     ' path naming both gets only the guest name. A selected name containing the
-                    ' quote character used in the path breaks the expression, and the exception
-                    ' fails the whole parse.
+                    ' quote character that encloses the placeholder is written as a concat()
+                    ' expression.
                     Dim _xPath As String = xpVBL.VBLXPathSRC
                     'check for tags in xpath string like <GUESTPLAYER>
                     If xpVBL.VBL_isPlayerStat AndAlso (_xPath.Contains("<") And _xPath.Contains(">")) Then
@@ -1111,10 +1130,10 @@ Errorhandler:
                             Dim sGST As String = xpDS.SelectedPlayer_GUEST.ToString.Trim
                             'SP10-96 - incorrect player being selected when stat has same last name
                             'reason: HOME player selection was overwriting value
-                            _xPath = _xPath.Replace("<GUESTPLAYER>", sGST)
+                            _xPath = ReplacePlayerTag(_xPath, "<GUESTPLAYER>", sGST)
                         ElseIf _xPath.ToUpper.Contains("HOMEPLAYER") Then
                             Dim sHP As String = xpDS.SelectedPlayer_HOME.ToString.Trim
-                            _xPath = _xPath.Replace("<HOMEPLAYER>", sHP)
+                            _xPath = ReplacePlayerTag(_xPath, "<HOMEPLAYER>", sHP)
                         End If
 
                     End If
@@ -1350,6 +1369,18 @@ FileErr:
 
     End Function
 
+    Private Function ReplacePlayerTag(ByVal sPath As String, ByVal sTag As String, ByVal sName As String) As String
+        Dim _i As Integer = sPath.IndexOf(sTag)
+        If _i < 1 OrElse _i + sTag.Length >= sPath.Length Then Return sPath.Replace(sTag, sName)
+        Dim _q As Char = sPath(_i - 1)
+        If Not (_q = "'"c OrElse _q = """"c) OrElse sPath(_i + sTag.Length) <> _q OrElse Not sName.Contains(_q) Then
+            Return sPath.Replace(sTag, sName)
+        End If
+        Dim _o As String = If(_q = "'"c, """", "'")
+        Dim _parts As String() = sName.Split(_q)
+        Return sPath.Replace(_q & sTag & _q, "concat(" & _q & String.Join(_q & ", " & _o & _q & _o & ", " & _q, _parts) & _q & ")")
+    End Function
+
     Private Function BuildRoster(ByVal IsHome As Boolean) As Boolean
         If IsHome Then
             If xpDS.HomeRoster_XPath.Trim = "" Then
@@ -1566,7 +1597,7 @@ FileErr:
         ' Check local variable and decide
         'If result was good or not
         Dim bCleanRead As Boolean = False
-        If Not e Is Nothing Then
+        If Not e Is Nothing AndAlso e.Error Is Nothing Then
             ' NotSet, from an unchanged source, matches no case and leaves both LEDs unchanged.
             ' LED colours change only when this handler runs on the thread that owns them.
             Select Case CType(e.Result, LastError)
@@ -1692,7 +1723,7 @@ FileErr:
         bgWrkerLocalRead = Nothing
         SetLabelText_ThreadSafe(lblStatus, "Local ReRead Complete.")
 
-        If Not e Is Nothing Then
+        If Not e Is Nothing AndAlso e.Error Is Nothing Then
             If CType(e.Result, LastError) = LastError.NoError Then
                 Dim d As New Data_Ready_Delegate(AddressOf Data_Ready_Handler)
                 Me.BeginInvoke(d)
