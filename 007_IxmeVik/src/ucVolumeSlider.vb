@@ -9,8 +9,8 @@ Public Class ucVolumeSlider
     Private _MediaVolume As Double = 0.985 'Media volume 0 to 1
     Private BarPos As Integer = 1
     Private BarHeight As Integer = 10
-    Private iLastsystemVolSent As Integer = 0
-    Private dLastMediaVolSent As Double = 0.0
+    Private iLastsystemVolSent As Integer = -1
+    Private dLastMediaVolSent As Double = -1.0
 
     Public Property SystemVolumeLevel() As Integer
         Get
@@ -61,8 +61,8 @@ Public Class ucVolumeSlider
 
     Private Sub SetVolume()
 
-        ' At the top clamp of 1, nothing is computed or sent.
-        If BarPos > 1 Then
+        ' The top clamp of 1 is computed and sent like any other position.
+        If BarPos >= 1 Then
             Dim dpercenty As Double = Me.BarPos / Me.Height
             ' For example, a BarPos of 76 on a height of 152 gives 0.5, so 32500; the lowest
             ' reachable BarPos of 139 gives about 5592.
