@@ -320,6 +320,7 @@ Partial Public Class uc_PlayCntrl
 
                         If BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource Or _
                            BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Then
+                            If Not BGVHasPlayableItem() Then Exit Sub
                             If BGVPlaylist.PlaylistItems.Length > BGVPlaylist.CurrentPlayListItem + 1 Then
                                 BGVPlaylist.CurrentPlayListItem += 1
                             Else
@@ -340,11 +341,15 @@ Partial Public Class uc_PlayCntrl
 
 
                 Dim strSrcPath As String = BGVPlaylist.PlaylistItems(BGVPlaylist.CurrentPlayListItem).SrcPath
-                ' An empty path or a missing file returns before any timer is started. The tick
-                ' handler has already stopped its timer, so this method does not move past this
-                ' item.
-                If strSrcPath = "" Then Exit Sub
-                If System.IO.File.Exists(strSrcPath) = False Then
+                ' An empty path or a missing file starts no timer. Independant and MasterClockSource
+                ' lists move on to the next item while any item in the list can still be played.
+                If strSrcPath = "" OrElse System.IO.File.Exists(strSrcPath) = False Then
+                    If (BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                        BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                        BGVHasPlayableItem() Then
+                        BGVPlaylist.CurrentPlayListItem += 1
+                        ProcessPlayList(Layer)
+                    End If
                     Exit Sub
                 End If
 
@@ -592,6 +597,22 @@ Partial Public Class uc_PlayCntrl
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' True when some background video item has an existing file and is unscheduled or in its window now.
+    ''' </summary>
+    Private Function BGVHasPlayableItem() As Boolean
+        Dim dtNow As DateTime = Now()
+        For i As Integer = 0 To BGVPlaylist.PlaylistItems.Length - 1
+            With BGVPlaylist.PlaylistItems(i)
+                If .SrcPath <> "" AndAlso System.IO.File.Exists(.SrcPath) AndAlso _
+                   (Not .Scheduled OrElse (dtNow > .StartDateTime And dtNow < .EndDateTime)) Then
+                    Return True
+                End If
+            End With
+        Next
+        Return False
+    End Function
 
     ''' <summary>
     ''' This returns True, and marks the list stopped and cancelled, only when the layer has no item
