@@ -466,10 +466,12 @@ Partial Public Class uc_PlayCntrl
                                 If Not db_BG_bgWorker.IsBusy Then
                                     If frmUI.aborting Then Exit Sub
                                     ' This message is written when the delayed write does start.
-                                    ' If the worker is still busy, nothing is sent or logged for
-                                    ' this clip, and the start time and source still move on.
+                                    ' If the worker is still busy, the start time and source are
+                                    ' kept, so a later tick sends this clip.
                                     db_BG_bgWorker.RunWorkerAsync(New Object() {POP_BVMedia_Src, dur.TotalSeconds})
                                     LOG.AddMSG("ucPlaycntrl->ProcessBGVideo 1 -> Cannot write to DB. IsBusy", True)
+                                Else
+                                    Exit Sub
                                 End If
                             End If
                         End If
@@ -801,7 +803,7 @@ Partial Public Class uc_PlayCntrl
                             Dim dEnd As DateTime = Now
                             ' Up to 500 ms of message pumping, and other handlers may run
                             ' meanwhile. If the worker is still busy afterwards, this clip's
-                            ' record is not sent.
+                            ' record is sent on a later tick.
                             While DateTime.Compare(Now, dEnd.AddMilliseconds(500)) < 0 And Not frmUI.aborting
                                 Application.DoEvents()
                             End While
@@ -814,6 +816,8 @@ Partial Public Class uc_PlayCntrl
                                     If frmUI.aborting Then Exit Sub
                                     db_FG_bgWorker.RunWorkerAsync(New Object() {POP_NBVMedia_Src, dur.TotalSeconds})
                                     LOG.AddMSG("ucPlaycntrl->ProcessFGVideo 1 -> Cannot write to DB. IsBusy", True)
+                                Else
+                                    Exit Sub
                                 End If
                             End If
                         End If
