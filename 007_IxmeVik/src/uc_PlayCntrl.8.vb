@@ -123,8 +123,8 @@ Partial Public Class uc_PlayCntrl
                     _ForegroundGfxTemplate.GfxElements = Nothing
 
                     If frmUI.aborting Then Exit Sub
-                    ' With zero sections on layer 7 the method exits here. Layer 5, the playlist
-                    ' reset and the stop button below are then left as they are.
+                    ' With zero sections on layer 7 only layer 0 is stopped and closed before
+                    ' layer 5, the playlist reset and the stop button below are handled.
                     Dim n As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
                     Dim i As Integer = 0
                     If n > 0 Then
@@ -169,7 +169,10 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting Then Exit Sub
                         frmUI.mvp.closeClip(_3DIndex, 0)
                     Else
-                        Exit Sub
+                        If frmUI.aborting Then Exit Sub
+                        frmUI.mvp.stopClip(_3DIndex, 0)
+                        If frmUI.aborting Then Exit Sub
+                        frmUI.mvp.closeClip(_3DIndex, 0)
                     End If
                     i = 0
                     n = 0
@@ -404,7 +407,11 @@ Partial Public Class uc_PlayCntrl
         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
         ' The preview panel falls back to a tiled transparent pattern and forgets its image
         ' source.
-        pnl_BVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+        Dim oldBVImage As Image = pnl_BVprogram.BackgroundImage
+        Using bmpTransparentBG As Image = My.Resources.TransparentBG
+            pnl_BVprogram.BackgroundImage = bmpTransparentBG.Clone
+        End Using
+        If oldBVImage IsNot Nothing Then oldBVImage.Dispose()
         pnl_BVprogram.BackgroundImageSRC = ""
         pnl_BVprogram.Update()
 
