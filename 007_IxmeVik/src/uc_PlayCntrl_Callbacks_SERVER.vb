@@ -70,10 +70,11 @@ showme_again:
                                         Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                         If parts Is Nothing = False Then
                                             If parts.Length = 2 Then
-                                                If parts(1) Is Nothing = False Then
-                                                    ' CInt throws on text that is not a number, such as
-                                                    ' "TCP:abc", and nothing in this method catches it.
-                                                    remoteClient.RemotePort = CInt(parts(1))
+                                                Dim iPort As Integer
+                                                If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                    ' Text that is not a number, such as "TCP:abc",
+                                                    ' falls back to 1001.
+                                                    remoteClient.RemotePort = iPort
                                                 Else
                                                     remoteClient.RemotePort = 1001
                                                 End If
@@ -486,10 +487,8 @@ showme_again:
         'stop the transition timer
         tmr_BG_BugPlaylist.Stop()
 
-        ' This adds a fixed 500 ms per tick, not globPlaylistTimerInterval, so bug item delays
-        ' match real time only while that interval is 500. With an interval of 250 and a 5 second
-        ' delay, the item moves on after about 2.5 seconds.
-        BG_BUG_AccululatedCounter += 500 '500ms = .5 second
+        ' The counter is in milliseconds and grows by one timer interval per tick.
+        BG_BUG_AccululatedCounter += globPlaylistTimerInterval
 showme_again:
 
         ' If the playlist is gone, cancelled, not running or has no items, the timer stays stopped
@@ -619,9 +618,8 @@ showme_again:
         'stop the transition timer
         tmr_FG_BugPlaylist.Stop()
 
-        ' This adds a fixed 500 ms per tick whatever Interval was set above, so the delay matches
-        ' real time only while globPlaylistTimerInterval is 500.
-        FG_BUG_AccululatedCounter += 500 '500ms = .5 second
+        ' The counter is in milliseconds and grows by the Interval set above on each tick.
+        FG_BUG_AccululatedCounter += globPlaylistTimerInterval
 showme_again:
 
         If FG_BugPlaylist Is Nothing = False AndAlso FG_BugPlaylist.PlayList_Cancel = False AndAlso FG_BugPlaylist.RunningPlaylistMode AndAlso FG_BugPlaylist.PlaylistItems Is Nothing = False Then
