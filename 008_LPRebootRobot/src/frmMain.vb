@@ -38,6 +38,7 @@ Public Class frmMain
                         ' AfterMainFormCloses.
                         Me.Close()
                         Me.Dispose()
+                        Exit For
                     End If
                 Next
             Else
@@ -56,6 +57,7 @@ Public Class frmMain
                             System.Diagnostics.Process.Start(strFile25)
                             Me.Close()
                             Me.Dispose()
+                            Exit For
                         End If
                     Next
                 Else
