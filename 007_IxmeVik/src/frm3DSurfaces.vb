@@ -153,7 +153,7 @@ Public Class frm3DSurfaces
                     For iRenderSection = 0 To (numSections - 1)
                         incRect = New Rectangle
                         If frmUI.aborting Then Exit Sub
-                        ' A failed input-rect read logs the error and ends Load. Surfaces and
+                        ' A failed input- or output-rect read logs the error and ends Load. Surfaces and
                         ' sections already added stay in the tree, and later ones are never
                         ' loaded.
                         If (frmUI.mvp.getSectionInRect(iSurfaces, 1, iRenderSection, incRect.X, incRect.Y, incRect.Width, incRect.Height) = False) Then
@@ -163,7 +163,10 @@ Public Class frm3DSurfaces
 
                         outRect = New Rectangle
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.getSectionOutRect(iSurfaces, 1, iRenderSection, outRect.X, outRect.Y, outRect.Width, outRect.Height)
+                        If (frmUI.mvp.getSectionOutRect(iSurfaces, 1, iRenderSection, outRect.X, outRect.Y, outRect.Width, outRect.Height) = False) Then
+                            LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
+                            Exit Sub
+                        End If
 
 
                         eventualNodeSection = New TreeNode
@@ -288,7 +291,7 @@ Public Class frm3DSurfaces
     End Sub
 
     Private Sub DeleteSurface()
-        If tvSurfaces.SelectedNode IsNot Nothing Then
+        If tvSurfaces.SelectedNode IsNot Nothing AndAlso DirectCast(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode = ExtraNodeInfo.NodeType.SurfaceNode Then
             tvSurfaces.SelectedNode.Remove()
         End If
 
@@ -309,6 +312,7 @@ Public Class frm3DSurfaces
 
     Private Sub DeleteSection()
         If tvSurfaces.SelectedNode Is Nothing Then Exit Sub
+        If DirectCast(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode <> ExtraNodeInfo.NodeType.SectionNode Then Exit Sub
         tvSurfaces.SelectedNode.Remove()
     End Sub
 
@@ -326,14 +330,21 @@ Public Class frm3DSurfaces
         If (IsNumeric(txtInRecHeight.Text)) And (IsNumeric(txtInRecPosX.Text)) And (IsNumeric(txtInRecPosY.Text)) And (IsNumeric(txtInRecWidth.Text)) Then
             If (IsNumeric(txtOutRecHeight.Text)) And (IsNumeric(txtOutRecPosX.Text)) And (IsNumeric(txtOutRecPosY.Text)) And (IsNumeric(txtOutRecWidth.Text)) Then
 
+                ' IsNumeric accepts decimals, and CInt rounds them to even, so 2.5 becomes 2 and
+                ' 3.5 becomes 4. A value outside the Integer range changes nothing.
+                Dim updatedRectInput As Rectangle
+                Dim updatedRectOutput As Rectangle
+                Try
+                    updatedRectInput = New Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
+                    updatedRectOutput = New Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
+                Catch ex As OverflowException
+                    MsgBox("Values are out of range.")
+                    Exit Sub
+                End Try
+
                 'UI
                 tvSurfaces.SelectedNode.Text = txtSectionName.Text
                 tvSurfaces.SelectedNode.Name = txtSectionName.Text
-                ' IsNumeric accepts decimals, and CInt rounds them to even, so 2.5 becomes 2 and
-                ' 3.5 becomes 4. A value outside the Integer range passes IsNumeric but makes CInt
-                ' throw an OverflowException.
-                Dim updatedRectInput As New Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
-                Dim updatedRectOutput As New Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
 
                 'extra node info
                 exNodeInfo.InRec = updatedRectInput
@@ -342,6 +353,8 @@ Public Class frm3DSurfaces
 
                 updatedRectInput = Nothing
                 updatedRectOutput = Nothing
+            Else
+                MsgBox("Values must be numeric.")
             End If
         Else
             MsgBox("Values must be numeric.")
@@ -385,8 +398,15 @@ Public Class frm3DSurfaces
                 eventualNode.Name = txtSectionName.Text
                 eventualNode.Text = txtSectionName.Text
 
-                Dim updatedRectInput As New Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
-                Dim updatedRectOutput As New Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
+                Dim updatedRectInput As Rectangle
+                Dim updatedRectOutput As Rectangle
+                Try
+                    updatedRectInput = New Rectangle(CInt(txtInRecPosX.Text), CInt(txtInRecPosY.Text), CInt(txtInRecWidth.Text), CInt(txtInRecHeight.Text))
+                    updatedRectOutput = New Rectangle(CInt(txtOutRecPosX.Text), CInt(txtOutRecPosY.Text), CInt(txtOutRecWidth.Text), CInt(txtOutRecHeight.Text))
+                Catch ex As OverflowException
+                    MsgBox("Values are out of range.")
+                    Exit Sub
+                End Try
 
                 exNodeInfoOutput.InRec = updatedRectInput
                 exNodeInfoOutput.OutRect = updatedRectOutput
