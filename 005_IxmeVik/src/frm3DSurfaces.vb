@@ -210,15 +210,17 @@ Public Class frm3DSurfaces
                         Dim rrInc As New Rectangle 'Section Input Rect
                         Dim rrOut As New Rectangle 'Section Output Rect
                         If frmUI.aborting Then Exit Sub
-                        ' A failed input rectangle stops the whole load. The output rectangle
-                        ' result is not checked, so a failure leaves it empty.
+                        ' A failed input or output rectangle stops the whole load.
                         If frmUI.mvp.getSectionInRect(i, 1, i2, rrInc.X, rrInc.Y, rrInc.Width, rrInc.Height) = False Then
                             LOG.AddMSG("frm3DSurfaces->getSectionInRect Failed", True)
                             Exit Sub
                         End If
 
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.getSectionOutRect(i, 1, i2, rrOut.X, rrOut.Y, rrOut.Width, rrOut.Height)
+                        If frmUI.mvp.getSectionOutRect(i, 1, i2, rrOut.X, rrOut.Y, rrOut.Width, rrOut.Height) = False Then
+                            LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
+                            Exit Sub
+                        End If
 
                         Dim asn As New TreeNode
                         Dim aeni As New ExtraNodeInfo
@@ -599,11 +601,11 @@ Public Class frm3DSurfaces
     End Sub
 
     ''' <summary>
-    ''' Removes whatever node is selected, surface or section, together with its children. Only the
-    ''' tree changes until a save.
+    ''' Removes the selected surface node together with its sections. Only the tree changes until
+    ''' a save.
     ''' </summary>
     Private Sub DeleteSurface()
-        If tvSurfaces.SelectedNode IsNot Nothing Then
+        If tvSurfaces.SelectedNode IsNot Nothing AndAlso CType(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode = ExtraNodeInfo.NodeType.SurfaceNode Then
             tvSurfaces.SelectedNode.Remove()
         End If
         UpdateMoveButtons()
@@ -703,10 +705,10 @@ Public Class frm3DSurfaces
     End Sub
 
     ''' <summary>
-    ''' Same removal as DeleteSurface, so a selected surface is removed here too.
+    ''' Removes the selected section node; a selected surface stays.
     ''' </summary>
     Private Sub DeleteSection()
-        If tvSurfaces.SelectedNode IsNot Nothing Then
+        If tvSurfaces.SelectedNode IsNot Nothing AndAlso CType(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode = ExtraNodeInfo.NodeType.SectionNode Then
             tvSurfaces.SelectedNode.Remove()
         Else
             Exit Sub
@@ -720,8 +722,7 @@ Public Class frm3DSurfaces
 
 
     ''' <summary>
-    ''' bSilent only hides the message for the input rectangle. A non-numeric output rectangle
-    ''' always returns without a message.
+    ''' bSilent hides the message for a non-numeric rectangle.
     ''' </summary>
     Private Sub UpdateSection(Optional bSilent As Boolean = False)
 
@@ -742,6 +743,7 @@ Public Class frm3DSurfaces
 
             If IsNumeric(txtOutRecHeight.Text) And IsNumeric(txtOutRecPosX.Text) And IsNumeric(txtOutRecPosY.Text) And IsNumeric(txtOutRecWidth.Text) Then
             Else
+                If bSilent = False Then MsgBox("Values must be numeric.")
                 Exit Sub
             End If
         Else
