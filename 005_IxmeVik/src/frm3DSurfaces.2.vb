@@ -187,15 +187,17 @@ Public Class frm3DSurfaces
                     For y = 0 To numSec - 1
                         Dim SectInRec As New Drawing.Rectangle
                         If (frmUI.aborting()) Then Exit Sub
-                        ' A failed input-rect read stops the whole load after logging. The
-                        ' output-rect result below is not checked.
+                        ' A failed input- or output-rect read stops the whole load after logging.
                         If Not frmUI.mvp.getSectionInRect(x, 1, y, SectInRec.X, SectInRec.Y, SectInRec.Width, SectInRec.Height) Then
                             LOG.AddMSG("frm3DSurfaces->getSectionInRect Failed", True)
                             Exit Sub
                         End If
                         Dim SectOutRec As New Drawing.Rectangle
                         If (frmUI.aborting()) Then Exit Sub
-                        frmUI.mvp.getSectionOutRect(x, 1, y, SectOutRec.X, SectOutRec.Y, SectOutRec.Width, SectOutRec.Height)
+                        If Not frmUI.mvp.getSectionOutRect(x, 1, y, SectOutRec.X, SectOutRec.Y, SectOutRec.Width, SectOutRec.Height) Then
+                            LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
+                            Exit Sub
+                        End If
                         'PHASE1--Should only have 1 section per surface.
                         Dim n2 As New TreeNode
                         Dim ei2 As New ExtraNodeInfo
@@ -492,10 +494,11 @@ Public Class frm3DSurfaces
         If res = Global.System.Windows.Forms.DialogResult.Yes Or res = Windows.Forms.DialogResult.OK Then DeleteSurface()
     End Sub
     ''' <summary>
-    ''' This removes the selected node with all its children, whatever its type.
+    ''' This removes the selected surface node with all its sections.
     ''' </summary>
-    Private Sub DeleteSurface()     'Deletes any node and any underlying (leaves) nodes
+    Private Sub DeleteSurface()
         If tvSurfaces.SelectedNode Is Nothing Then Exit Sub
+        If CType(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode <> ExtraNodeInfo.NodeType.SurfaceNode Then Exit Sub
         tvSurfaces.SelectedNode.Remove()
     End Sub
 
@@ -506,10 +509,11 @@ Public Class frm3DSurfaces
         If res = Global.System.Windows.Forms.DialogResult.Yes Or res = Windows.Forms.DialogResult.OK Then DeleteSection()
     End Sub
     ''' <summary>
-    ''' This removes whichever node is selected, including a surface node.
+    ''' This removes the selected section node; a selected surface stays.
     ''' </summary>
     Private Sub DeleteSection()
         If tvSurfaces.SelectedNode Is Nothing Then Exit Sub
+        If CType(tvSurfaces.SelectedNode.Tag, ExtraNodeInfo).TypeOfNode <> ExtraNodeInfo.NodeType.SectionNode Then Exit Sub
         tvSurfaces.SelectedNode.Remove()
     End Sub
 
@@ -520,8 +524,6 @@ Public Class frm3DSurfaces
         If tvSurfaces.SelectedNode Is Nothing Then Exit Sub
         Dim ei As New ExtraNodeInfo
         ei = tvSurfaces.SelectedNode.Tag
-        ' A non-numeric output rect is ignored silently, while a non-numeric input rect shows a
-        ' message.
         If ei.TypeOfNode = ExtraNodeInfo.NodeType.SectionNode Then
 
             If IsNumeric(txtInRecHeight.Text) And IsNumeric(txtInRecPosX.Text) And IsNumeric(txtInRecPosY.Text) And IsNumeric(txtInRecWidth.Text) Then
@@ -537,6 +539,8 @@ Public Class frm3DSurfaces
                     ei.OutRect = outrec
                     inrec = Nothing
                     outrec = Nothing
+                Else
+                    MsgBox("Values must be numeric.")
                 End If
             Else
                 MsgBox("Values must be numeric.")
