@@ -61,11 +61,14 @@ Public Class frmCreateExternalCMD
             FILE_CMD.Protocol = clsExternalTcpCmd.ConnectionMethods.HTTP_GET
         End If
 
-        ' A blank or non-numeric pause is ignored, so msPauseBetweenCMDs keeps the value
-        ' clsExternalTcpCmd starts with.
+        ' A blank, non-numeric or out-of-range pause is ignored, so msPauseBetweenCMDs keeps the
+        ' value clsExternalTcpCmd starts with.
         If txtPause.Text.Trim <> "" Then
             If IsNumeric(txtPause.Text) Then
-                FILE_CMD.msPauseBetweenCMDs = CInt(txtPause.Text.Trim)
+                Try
+                    FILE_CMD.msPauseBetweenCMDs = CInt(txtPause.Text.Trim)
+                Catch ex As OverflowException
+                End Try
             End If
         End If
 
@@ -301,7 +304,7 @@ Public Class frmCreateExternalCMD
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim FILE_CMD As New clsExternalTcpCmd
 
-        Dim encoding As IO.StreamReader
+        Dim encoding As IO.StreamReader = Nothing
         Dim serializer As XmlSerializer = Nothing
 
         Dim path As String = "D:\Clips\ExternalCmds\a.ext"
@@ -315,6 +318,7 @@ Public Class frmCreateExternalCMD
                 encoding.Close()
                 encoding.Dispose()
             Catch ex As Exception
+                If encoding IsNot Nothing Then encoding.Dispose()
                 LOG.AddMSG("Error Deserializing SDI Settings: " + ex.Message, True)
             End Try
         End If
@@ -340,7 +344,7 @@ Public Class frmCreateExternalCMD
         sExistingFileLoaded = sPath
         Dim FILE_CMD As New clsExternalTcpCmd
 
-        Dim encoding As IO.StreamReader
+        Dim encoding As IO.StreamReader = Nothing
         Dim serializer As XmlSerializer = Nothing
 
         Try
@@ -351,6 +355,7 @@ Public Class frmCreateExternalCMD
             encoding.Close()
             encoding.Dispose()
         Catch ex As Exception
+            If encoding IsNot Nothing Then encoding.Dispose()
             LOG.AddMSG("Error Deserializing External Command: " + ex.Message, True)
             Exit Sub
         End Try
