@@ -45,10 +45,13 @@ Public Class frmCreateExternalCMD
 
         'Check Pause between CMDs
         If txtPause.Text.Trim <> "" Then
-            ' Non-numeric pause text is ignored, and the pause keeps the value from
-            ' clsExternalTcpCmd.
+            ' Non-numeric or out-of-range pause text is ignored, and the pause keeps the value
+            ' from clsExternalTcpCmd.
             If IsNumeric(txtPause.Text) Then
-                extCMD.msPauseBetweenCMDs = CInt(txtPause.Text.Trim)
+                Try
+                    extCMD.msPauseBetweenCMDs = CInt(txtPause.Text.Trim)
+                Catch ex As OverflowException
+                End Try
             End If
         End If
 
