@@ -257,8 +257,8 @@ Public Class frmExistingItems
         Dim iNextBtn As Integer = GetNextAvailableButtonIndex(myTargetBtn)
         If iNextBtn < 0 Then btnDone.Enabled = True : Exit Sub
         myTargetBtn = iNextBtn
-        If sSelectedButton_SourceMediaPath = "" Then Exit Sub
-        If File.Exists(sSelectedButton_SourceMediaPath) = False Then Exit Sub
+        If sSelectedButton_SourceMediaPath = "" Then btnDone.Enabled = True : Exit Sub
+        If File.Exists(sSelectedButton_SourceMediaPath) = False Then btnDone.Enabled = True : Exit Sub
         Dim NewMediaButton As New clsMediaButton
         With NewMediaButton
 
