@@ -399,8 +399,8 @@ Public Class frmExistingItems
     End Enum
     Private Sub btnDone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDone.Click
         ' btnDone is enabled again on the paths that reach glob_ButtonAvailable, when no free
-        ' button is found and when the display dialog is cancelled; other early Exit Sub paths
-        ' leave it disabled.
+        ' button is found, when no file is selected or it is gone and when the display dialog is
+        ' cancelled; other early Exit Sub paths leave it disabled.
         btnDone.Enabled = False
 
 
@@ -546,7 +546,11 @@ Public Class frmExistingItems
 
                 ' This also runs for Audio and Template, which create no button.
                 My.Forms.frmUI.RefreshCurrentTabOnly()
+            Else
+                btnDone.Enabled = True
             End If
+        Else
+            btnDone.Enabled = True
         End If
     End Sub
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click

@@ -354,8 +354,9 @@ Public Class frmExistingItems
     End Function
 
     Private Sub btnDone_Click(sender As Object, e As EventArgs) Handles btnDone.Click
-        ' Done is re-enabled after a button has been added, when no free button is found and when
-        ' the display dialog is cancelled; other early Exit Sub paths leave it disabled.
+        ' Done is re-enabled after a button has been added, when no free button is found, when
+        ' no file is selected or it is gone and when the display dialog is cancelled; other early
+        ' Exit Sub paths leave it disabled.
         btnDone.Enabled = False
         ' The target becomes the slot actually used. The next Done searches from there, finds that
         ' slot filled, and moves on to the next free one.
@@ -517,6 +518,8 @@ Public Class frmExistingItems
                 End Select
                 ' Update the Buttons page with new buttons available
                 frmUI.RefreshCurrentTabOnly()
+            Else
+                btnDone.Enabled = True
             End If
         End If
     End Sub
