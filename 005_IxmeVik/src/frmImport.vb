@@ -1337,7 +1337,7 @@ Public Class frmImport
         'get FOURCC video codec
         Dim s As String = ""
         For i As Integer = 0 To 3
-            Dim j As Byte = (fourcc And 15)
+            Dim j As Byte = (fourcc And 255)
             s &= Chr(j)
             fourcc >>= 8
         Next i
@@ -2092,7 +2092,7 @@ Public Class frmImport
         End If
 
         picBoxWide.Size = Frame.Size
-        picBoxWide.Image = New Bitmap(CType(Frame.Clone, Bitmap))
+        picBoxWide.Image = New Bitmap(Frame)
 
 
         Frame.Dispose() 'destroy
