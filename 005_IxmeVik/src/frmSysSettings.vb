@@ -342,7 +342,7 @@ Public Class frmSysSettings
 
         If lstRemoteServers.SelectedIndex >= 0 Then
             ' The array is rebuilt without every entry whose IP matches the selected one, ignoring
-            ' case. Kept entries have their names and IPs trimmed and lower-cased.
+            ' case. Kept entries have their names and IPs trimmed.
             If lstRemoteServers.Items.Count > 1 And glob_RemoteServersCollection.Servers.Length >= 2 Then
 
                 Dim _tmpServCol() As clsRemoteServerCollection.clsRemoteServer = Nothing
@@ -358,15 +358,15 @@ Public Class frmSysSettings
                             If _tmpServCol Is Nothing Then
                                 ReDim _tmpServCol(0)
                                 _tmpServCol(0) = New clsRemoteServerCollection.clsRemoteServer
-                                _tmpServCol(0).ServerIPAddress = _tmpServerStruct.ServerIPAddress.Trim.ToLower
-                                _tmpServCol(0).ServerName = _tmpServerStruct.ServerName.Trim.ToLower
+                                _tmpServCol(0).ServerIPAddress = _tmpServerStruct.ServerIPAddress.Trim
+                                _tmpServCol(0).ServerName = _tmpServerStruct.ServerName.Trim
 
                             Else
 
                                 ReDim Preserve _tmpServCol(_tmpServCol.Length)
                                 _tmpServCol(_tmpServCol.Length - 1) = New clsRemoteServerCollection.clsRemoteServer
-                                _tmpServCol(_tmpServCol.Length - 1).ServerIPAddress = _tmpServerStruct.ServerIPAddress.Trim.ToLower
-                                _tmpServCol(_tmpServCol.Length - 1).ServerName = _tmpServerStruct.ServerName.Trim.ToLower
+                                _tmpServCol(_tmpServCol.Length - 1).ServerIPAddress = _tmpServerStruct.ServerIPAddress.Trim
+                                _tmpServCol(_tmpServCol.Length - 1).ServerName = _tmpServerStruct.ServerName.Trim
 
                             End If
 
