@@ -165,6 +165,8 @@ Public Class diaShowBtnPgs
         Dim idx As Integer = lstButtonPages.SelectedIndex
         If idx > -1 Then
             If idx < lstButtonPages.Items.Count - 1 Then
+                ' In multi-select mode, setting SelectedIndex adds to the selection, so clear it first.
+                lstButtonPages.SelectedIndex = -1
                 lstButtonPages.SelectedIndex = idx + 1
             End If
         End If
