@@ -751,4 +751,17 @@ Public Class NetworkDataTests
         Assert.Single(errors)
     End Sub
 
+    <Fact>
+    Public Sub MediaButtonNetworkCommand_PauseBeyondTheIntegerRange_IsStillSaved()
+        Dim ui As frmUI = MainWindowWithButtons()
+        Dim bClicked As Boolean = False
+        Dim seen As List(Of String) = ThroughDialog(ui, 8, "NetworkCommandToolStripMenuItem_Click",
+                                                    Function(f)
+                                                        If Not bClicked Then bClicked = Filled(f, "btnSave", "rbtnUDP", "", "txtIP", "127.0.0.1", "txtIPPort", "18105", "txtHEX1", "47 4F", "txtPause", "99999999999")
+                                                        Return False
+                                                    End Function)
+        Assert.Equal({"frmCreateExternalCMD:Create External CMD", "Form:Save as..", "diaMsgBox:Save Success"}, seen.Take(3))
+        Assert.EndsWith("cmd8.ext", CStr(Glob("glob_ButtonPage").MediaButtons(8).SRC_Path))
+    End Sub
+
 End Class

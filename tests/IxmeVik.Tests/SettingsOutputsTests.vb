@@ -356,4 +356,52 @@ Public Class SettingsOutputsTests
         Return sw.ToString
     End Function
 
+    <Fact>
+    Public Sub PlayoutZones_DeleteSectionWithASurfaceSelectedKeepsTheSurface()
+        Directory.Delete(Path.Combine(NewContentDir(), "DisplayLayouts"))
+        Run(MainWindow(), "setMediaDir")
+        Run(MainWindow(), "BuildSubFolders", Glob("MediaDir"))
+        glob_OutputSettings = New clsOutputs
+        Dim keep As clsDisplaySurface() = Displays
+        Displays = Nothing
+        Try
+            RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+                {"frm3DSurfaces", Sub(f)
+                                      Ctl(Of TextBox)(f, "txtSurfaceName").Text = "Ribbon"
+                                      Ctl(Of TextBox)(f, "txtSurfaceWidth").Text = "1280"
+                                      Ctl(Of TextBox)(f, "txtSurfaceHeight").Text = "96"
+                                      Ctl(Of Button)(f, "btnAddNewSurface").PerformClick()
+                                      Dim tv As TreeView = Ctl(Of TreeView)(f, "tvSurfaces")
+                                      tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Ribbon")
+                                      Ctl(Of Button)(f, "btnDeleteSection").PerformClick()
+                                      Ctl(Of Button)(f, "btnSaveFile").PerformClick()
+                                  End Sub}})
+        Finally
+            Displays = keep
+        End Try
+        Assert.True(CBool(Run(MainWindow(), "ReadLayoutToLayoutContainer", "")))
+        Assert.Contains(CType(Glob("tmpLOCntnr"), cls3DLayoutContainer).Layouts, Function(l) l.SurfaceName = "Ribbon")
+    End Sub
+
+    <Fact>
+    Public Sub SystemSettings_RemovingAServerKeepsTheOthersAsTyped()
+        Dim keep As clsRemoteServerCollection = glob_RemoteServersCollection
+        glob_RemoteServersCollection = New clsRemoteServerCollection With {.Servers = {
+            New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Old Box", .ServerIPAddress = "10.0.0.1"},
+            New clsRemoteServerCollection.clsRemoteServer With {.ServerName = "Studio B", .ServerIPAddress = "Studio-B.Local"}}}
+        Try
+            RunHandler("SystemSettingsToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
+                {"frmSysSettings", Sub(f)
+                                       Ctl(Of ListBox)(f, "lstRemoteServers").SelectedIndex = 0
+                                       Ctl(Of Button)(f, "btnRemoveServer").PerformClick()
+                                       Ctl(Of Button)(f, "Button1").PerformClick()
+                                   End Sub}})
+            Dim svr As clsRemoteServerCollection.clsRemoteServer = glob_RemoteServersCollection.Servers.Single
+            Assert.Equal("Studio B", svr.ServerName)
+            Assert.Equal("Studio-B.Local", svr.ServerIPAddress)
+        Finally
+            glob_RemoteServersCollection = keep
+        End Try
+    End Sub
+
 End Class
