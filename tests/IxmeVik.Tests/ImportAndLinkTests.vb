@@ -515,4 +515,32 @@ Public Class ImportAndLinkTests
         Assert.Equal("AUDIO", b.VideoDestination)
     End Sub
 
+    ' An image picked in the existing-media browser and gone from the folder before Done leaves
+    ' Done usable for another pick.
+    <Fact>
+    Public Sub ExistingImage_GoneBeforeDone_DoneStaysUsable()
+        Dim ui As frmUI = Up()
+        Dim sName As String = "ex" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim sPic As String = ButtonPageTests.BlankImage(sName & ".png")
+        ButtonPageTests.BlankImage("Thumbs/" & sName & ".jpg")
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 26}, False)
+        SelectButton(ui, 26)
+        Dim bDoneEnabled As Boolean = False
+        Dim bPicked As Boolean = False
+        ButtonPageTests.Answered(Sub() Run(ui, "tsExistImage_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                If TypeOf f Is frmExistingItems AndAlso Not bPicked Then
+                    bPicked = True
+                    Dim pb As clsExtItmPicBox = ButtonPageTests.AllControls(f).OfType(Of clsExtItmPicBox).First(Function(x) x._SRCFileName = sName)
+                    Run(f, "IMG_Click", pb, EventArgs.Empty)
+                    File.Delete(sPic)
+                    Run(f, "btnDone_Click", Nothing, EventArgs.Empty)
+                    bDoneEnabled = CType(Member(f, "btnDone"), Button).Enabled
+                    f.Close()
+                End If
+            End Sub)
+        Assert.True(bDoneEnabled)
+        Assert.Equal(clsMediaButton.SRCTypes.None, ButtonPageTests.Page().MediaButtons(26).SRC_Type)
+    End Sub
+
 End Class
