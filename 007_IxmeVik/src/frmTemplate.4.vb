@@ -465,7 +465,7 @@ SetTopEdges:
             'handle keystrokes globally
             If SelectedObjIndex >= 0 Then
                 ' The tracked index must lie inside the element array before it is used.
-                If (myGfxTemplate.GfxElements.Length > SelectedObjIndex) Then
+                If (myGfxTemplate.GfxElements IsNot Nothing) AndAlso (myGfxTemplate.GfxElements.Length > SelectedObjIndex) AndAlso (myGfxTemplate.GfxElements(SelectedObjIndex) IsNot Nothing) Then
                     myPoint = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjLocation
                     ZoomModifier = 1
                     ZoomModifier = CDec(pnl_Child.ZoomPercent / 100)
