@@ -491,13 +491,14 @@ SetTopEdges:
 
                     End Select
                     ' For any other key, the list selection is set back to the tracked element,
-                    ' and the function returns False so normal key processing continues.
+                    ' and the key is passed on so normal key processing continues.
                     lstGfxObjs.SelectedIndex = SelectedObjIndex
                 End If
             End If
 
         End If
 
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
     ''' <summary>
