@@ -578,7 +578,7 @@ SetTopEdges:
     ''' bounds check for any type.
     ''' </summary>
     Private Sub lstGfxObjs_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles lstGfxObjs.KeyPress
-        If SelectedObjIndex < 0 Then
+        If SelectedObjIndex < 0 OrElse myGfxTemplate.GfxElements Is Nothing OrElse SelectedObjIndex >= myGfxTemplate.GfxElements.Length OrElse myGfxTemplate.GfxElements(SelectedObjIndex) Is Nothing Then
             Exit Sub
         End If
 
