@@ -634,7 +634,7 @@ SetTopEdges:
         movetoIndex = lstGfxObjs.IndexFromPoint(clientPoint)
         ' The drag data is expected to be the source index as text.
         Dim obj As String = CStr(e.Data.GetData(DataFormats.StringFormat))
-        movefromIndex = CInt(obj)
+        If Not Integer.TryParse(obj, movefromIndex) Then Exit Sub
         If (movefromIndex > -1) And (movetoIndex > -1) Then
 
             ' The item travels one position per call. Moving from 5 to 2 calls the up step with 5,
