@@ -581,11 +581,11 @@ Partial Public Class frmTemplate
                 Return (True)
             End If
 
-            Return (False)
+            Return MyBase.ProcessCmdKey(msg, keyData)
 
         End If
 
-        Return (False)
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
 
