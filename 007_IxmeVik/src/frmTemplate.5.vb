@@ -469,7 +469,7 @@ Partial Public Class frmTemplate
     Private Sub MoveToTopToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MoveToTopToolStripMenuItem.Click
         If myGfxTemplate.GfxElements Is Nothing Then Exit Sub
         If (SelectedObjIndex > (myGfxTemplate.GfxElements.Length - 1)) Then Exit Sub
-        If SelectedObjIndex = 0 Then Exit Sub
+        If SelectedObjIndex < 2 Then Exit Sub
         If SelectedObjIndex = -1 Then Exit Sub
 
         If myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Or _
