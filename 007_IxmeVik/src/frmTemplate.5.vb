@@ -574,7 +574,7 @@ Partial Public Class frmTemplate
         If myGfxTemplate.GfxElements Is Nothing Then Exit Sub
         If SelectedObjIndex = -1 Then Exit Sub
         ' The last element has nothing below it to swap with, so the routine exits there.
-        If SelectedObjIndex = (myGfxTemplate.GfxElements.Length - 1) Then Exit Sub
+        If SelectedObjIndex >= (myGfxTemplate.GfxElements.Length - 1) Then Exit Sub
 
         If myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer Or _
                myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
