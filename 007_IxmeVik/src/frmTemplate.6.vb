@@ -281,7 +281,7 @@ Partial Public Class frmTemplate
 
         ' Handles at most one move every 100 ms. The timestamp only advances when a left-button
         ' move is actually handled.
-        If Now.TimeOfDay.TotalMilliseconds > dblLastMoveInMS + 100 Then
+        If Now.TimeOfDay.TotalMilliseconds > dblLastMoveInMS + 100 Or Now.TimeOfDay.TotalMilliseconds < dblLastMoveInMS Then
 
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 ' Invoke on a delegate runs the handler synchronously on the UI thread.
