@@ -346,6 +346,7 @@ Partial Public Class frmTemplate
 
         If Not IsNothing(myGfxTemplate.GfxElements) AndAlso myGfxTemplate.GfxElements.Length > 0 Then
             For Each tmpGFX In myGfxTemplate.GfxElements
+                If IsNothing(tmpGFX) Then Continue For
                 If tmpGFX.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow And BGExist = False Then
                     NewTmpArray(0) = tmpGFX
                     BGExist = True
@@ -379,7 +380,7 @@ Partial Public Class frmTemplate
         ' Index 0 keeps the live window only when it is already the first element. Otherwise slot
         ' 0 stays Nothing, so readers of GfxElements must allow a Nothing entry there. Live
         ' windows elsewhere in the list are dropped.
-        If myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
+        If Not IsNothing(myGfxTemplate.GfxElements(0)) AndAlso myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
             NewTmpArray(0) = myGfxTemplate.GfxElements(0)
             ' Reapplies the current live-video setting to the kept live window.
             NewTmpArray(0).SupportsLiveVideo = ft_allowLive
@@ -405,6 +406,7 @@ Partial Public Class frmTemplate
 
             If Not IsNothing(myGfxTemplate.GfxElements) AndAlso myGfxTemplate.GfxElements.Length > 0 Then
                 For Each tmpGFX In myGfxTemplate.GfxElements
+                    If IsNothing(tmpGFX) Then Continue For
                     ' The first existing BG layer replaces the new default and keeps its own
                     ' SupportsBGVideoResize; any further BG layers are dropped.
                     If tmpGFX.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer And BGExist = False Then
