@@ -500,6 +500,7 @@ Partial Public Class frmTemplate
                         Exit Sub
                     End If
                 Catch ex As Exception
+                    Exit Sub
                 End Try
                 CopyOption = Nothing
             End If
