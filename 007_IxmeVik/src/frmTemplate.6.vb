@@ -527,6 +527,7 @@ Partial Public Class frmTemplate
                 ' warning. The wallpaper is still set afterwards.
                 Dim wRatio As Double = IMG.Width / pnl_Child.Size.Width
                 Dim hRatio As Double = IMG.Height / pnl_Child.Size.Height
+                IMG.Dispose()
                 If wRatio >= 2 Or hRatio > 2 Then
                     If Me Is Nothing Or Me.IsDisposed = True Then
                         Exit Sub
