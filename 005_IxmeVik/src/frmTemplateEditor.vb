@@ -35,7 +35,7 @@ Partial Public Class frmTemplate
 
         ' Moves are handled at most once per 100 ms and only while the left button is held. The
         ' timestamp advances only when a move is handled.
-        If Now.TimeOfDay.TotalMilliseconds > dblLastMoveInMS + 100 Then
+        If Now.TimeOfDay.TotalMilliseconds > dblLastMoveInMS + 100 Or Now.TimeOfDay.TotalMilliseconds < dblLastMoveInMS Then
 
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim handler As New pnl_Child_DelegateMouseMove(AddressOf pnl_Child_HandleMouseMove)
