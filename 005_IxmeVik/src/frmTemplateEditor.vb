@@ -106,6 +106,7 @@ Partial Public Class frmTemplate
         If myGfxTemplate.GfxElements IsNot Nothing AndAlso myGfxTemplate.GfxElements.Length > 0 Then
             Dim genEle As clsGFXElement
             For Each genEle In myGfxTemplate.GfxElements
+                If genEle Is Nothing Then Continue For
                 ' The first live window already in the template replaces the new default in slot 0
                 ' and keeps its size and position. Later live windows are dropped, and every other
                 ' element is appended in its original order. Example: [Text, Live A, Logo, Live B]
@@ -141,7 +142,7 @@ Partial Public Class frmTemplate
 
         ' Slot 0 is reserved for the live window. When the first element is not one, slot 0 stays
         ' Nothing and the BG layer still goes in slot 1.
-        If myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
+        If myGfxTemplate.GfxElements(0) IsNot Nothing AndAlso myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
             nArr(0) = myGfxTemplate.GfxElements(0)
             nArr(0).SupportsLiveVideo = Me.ft_allowLive
         End If
@@ -165,6 +166,7 @@ Partial Public Class frmTemplate
             If myGfxTemplate.GfxElements IsNot Nothing AndAlso myGfxTemplate.GfxElements.Length > 0 Then
                 Dim genEle As clsGFXElement
                 For Each genEle In myGfxTemplate.GfxElements
+                    If genEle Is Nothing Then Continue For
                     ' The result is ordered live window, BG layer, then the rest. The first
                     ' existing BG layer replaces the new default in slot 1. Further BG layers and
                     ' any live window outside index 0 are not copied. Example: [Live, Text, BG]
