@@ -264,8 +264,7 @@ Partial Public Class frmTemplate
                 Dim UIo As Microsoft.VisualBasic.FileIO.UIOption
                 UIo = Microsoft.VisualBasic.FileIO.UIOption.AllDialogs
                 ' AllDialogs shows the shell's progress and overwrite prompts. Cancelling one
-                ' throws, and that exception is swallowed here, so the steps below still run with
-                ' DestFile.
+                ' throws, and a failed or cancelled copy leaves the wallpaper unchanged.
                 Try
                     FileIO.FileSystem.CopyFile(newFile, DestFile, UIo)
                     ' A size mismatch aborts before the template is changed.
@@ -277,6 +276,7 @@ Partial Public Class frmTemplate
                         Exit Sub
                     End If
                 Catch ex As Exception
+                    Exit Sub
                 End Try
                 UIo = Nothing
             End If
