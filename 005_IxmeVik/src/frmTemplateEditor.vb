@@ -313,6 +313,7 @@ Partial Public Class frmTemplate
                 ' width alone.
                 Dim TstWidth As Double = aImg.Width / pnl_Child.Size.Width
                 Dim TstHeight As Double = aImg.Height / pnl_Child.Size.Height
+                aImg.Dispose()
 
                 If TstWidth >= 2 Or TstHeight > 2 Then
 
