@@ -661,6 +661,7 @@ Partial Public Class frmTemplate
         If myGfxTemplate.GfxElements IsNot Nothing Then
             If myGfxTemplate.GfxElements.Length > 0 Then
                 For Each ThisGfxEL In myGfxTemplate.GfxElements
+                    If ThisGfxEL Is Nothing Then Continue For
                     ' An existing live window replaces the new one, so its size and settings are
                     ' kept. Only the first is kept; further live windows are dropped.
                     If ThisGfxEL.GraphicObjType = ObjTypes.LiveWindow And bHasLiveWindow = False Then

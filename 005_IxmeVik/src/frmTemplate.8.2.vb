@@ -26,7 +26,7 @@ Partial Public Class frmTemplate
 
 
                 Dim tmpGfxElls(0) As clsGFXElement
-                If myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
+                If myGfxTemplate.GfxElements(0) IsNot Nothing AndAlso myGfxTemplate.GfxElements(0).GraphicObjType = clsGFXElement.ObjTypes.LiveWindow Then
                     tmpGfxElls(0) = myGfxTemplate.GfxElements(0)
                     ' The kept live window takes its live-video flag from ft_allowLive each time
                     ' the layout is rebuilt.
@@ -50,6 +50,7 @@ Partial Public Class frmTemplate
                     Dim foundVid As Object = False
                     If myGfxTemplate.GfxElements Is Nothing = False AndAlso myGfxTemplate.GfxElements.Length > 0 Then
                         For Each xObj As clsGFXElement In myGfxTemplate.GfxElements
+                            If xObj Is Nothing Then Continue For
                             If xObj.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer And foundVid = False Then
                                 ' Only the first existing BG video layer in old order replaces the
                                 ' new placeholder, keeping its settings; later ones are not
