@@ -136,7 +136,7 @@ Partial Public Class frmTemplate
                             Try
                                 ' With UIOption.AllDialogs the shell shows progress and asks
                                 ' before overwriting. A cancel there throws
-                                ' OperationCanceledException, which this Catch absorbs.
+                                ' OperationCanceledException, and the wallpaper stays unchanged.
                                 My.Computer.FileSystem.CopyFile(sourceMedia, dstPath, OverWriteOld)
                                 ' FileInfo loads file data on first use of Length, so both sizes
                                 ' here are read after the copy. A mismatch shows a message and
@@ -152,6 +152,7 @@ Partial Public Class frmTemplate
                                     Exit Sub
                                 End If
                             Catch ex As Exception
+                                Exit Sub
                             End Try
                             OverWriteOld = Nothing
                         End If
@@ -179,6 +180,7 @@ Partial Public Class frmTemplate
                                 ' the wallpaper is still set.
                                 Dim resDiffW As Double = imgInP.Width / Me.pnl_Child.Size.Width
                                 Dim resDiffH As Double = imgInP.Height / Me.pnl_Child.Size.Height
+                                imgInP.Dispose()
                                 If resDiffW >= 2 Or resDiffH > 2 Then
                                     If Me Is Nothing = True Or Me.IsDisposed = True Then Exit Sub
                                     Dim diaX As New diaMsgBox("NOTE:" & vbNewLine & "Images should as close to their intended size as possible." & vbNewLine & "Using images which are larger than required can affect performance.", "Image size warning", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
