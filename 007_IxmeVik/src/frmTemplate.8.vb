@@ -26,6 +26,7 @@ Partial Public Class frmTemplate
 
         ' The zoom multiple is reset to 1 and the canvas redrawn before the rectangles are
         ' measured. DoEvents lets the pending paint run first.
+        If ZoomMultiple = 0.5 Then Me.pnl_Child.Scale(New SizeF(2, 2))
         ZoomMultiple = 1 : ReDraw()
         Application.DoEvents()
         ' With no elements nothing is saved, and the Templates folder is not created.
