@@ -268,7 +268,9 @@ Partial Public Class frmTemplate
                 .TransitionName = myUcBtn.TransitionName
                 .TransitionCurve = myUcBtn.TransitionCurve
                 .TransitionDuration = myUcBtn.TransitionDuration
-                .ButtonGUID = glob_ButtonPage.MediaButtons(Me.iButtonTag).ButtonGUID
+                If Me.iButtonTag >= 0 AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons.Length > Me.iButtonTag Then
+                    .ButtonGUID = glob_ButtonPage.MediaButtons(Me.iButtonTag).ButtonGUID
+                End If
                 .ShowOnBackgroundLayer = myUcBtn.ShowBug
             End With
 
