@@ -367,7 +367,7 @@ Partial Public Class frmTemplate
                 'if the image is currently 0, then we must "create" height and width from the original source image.
                 If txtImgWidth.Text = "0" Then
                     myRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
-                    myRect.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
+                    myRect.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Width
                 ElseIf IsNumeric(txtImgWidth.Text) And IsNumeric(txtImgHeight.Text) Then
                     ' In Zoom Original the scroll value is a percentage of the typed size. 400 at
                     ' a value of 50 gives 200.
