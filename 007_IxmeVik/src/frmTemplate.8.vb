@@ -377,9 +377,9 @@ Partial Public Class frmTemplate
                 myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = myRect
 
             Case "Lock to 4:3"
-                ' In the lock modes the scroll value is added to the current height on every
-                ' scroll event, so repeated events keep growing the element.
-                HeightRaw = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + (hscrlImgSize.Value)
+                ' In the lock modes the current height changes by how far the bar moved in this
+                ' scroll event, so the element follows the bar up and down.
+                HeightRaw = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + (e.NewValue - hscrlImgSize.Value)
                 myRect.Height = HeightRaw
                 i4Ratio = 1.33333333333333D
                 ' Width is derived from height. 330 tall gives 440 wide at 4:3, and 360 tall gives
@@ -387,7 +387,7 @@ Partial Public Class frmTemplate
                 myRect.Width = Convert.ToInt32(New Decimal(myRect.Height) * i4Ratio)
                 myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = myRect
             Case "Lock to 16:9"
-                HeightRaw = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + (hscrlImgSize.Value)
+                HeightRaw = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + (e.NewValue - hscrlImgSize.Value)
                 myRect.Height = HeightRaw
                 i16Ratio = 1.77777777777778D
                 myRect.Width = Convert.ToInt32(New Decimal(myRect.Height) * i16Ratio)
