@@ -439,15 +439,14 @@ SanitizeText:
             Case "Zoom Original"
                 If Me.txtImgWidth.Text = "0" Then
                     CurrentRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
-                    CurrentRect.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
+                    CurrentRect.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Width
                 Else
                     Dim Default_Width As Double = 1.0
                     Double.TryParse(Me.txtImgWidth.Text, Default_Width)
                     Dim Default_Height As Double = 1.0
                     Double.TryParse(Me.txtImgHeight.Text, Default_Height)
                     ' Scales the typed size by the scroll value as a percent. A width of 200 at
-                    ' value 50 gives 100. When the width box reads "0", the current height is used
-                    ' for both sides.
+                    ' value 50 gives 100. When the width box reads "0", the current size is kept.
                     CurrentRect.Width = CInt((Default_Width) * (hscrlImgSize.Value / 100))
                     CurrentRect.Height = CInt((Default_Height) * (hscrlImgSize.Value / 100))
                 End If
