@@ -452,15 +452,15 @@ SanitizeText:
                 End If
                 myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = CurrentRect
             Case "Lock to 4:3"
-                ' The scroll value is added to the current height on every scroll event, so
-                ' repeated scrolling keeps growing the object. Height 90 plus value 30 gives 120,
-                ' and 120 times 4/3 rounds to a width of 160.
-                CurrentRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + hscrlImgSize.Value
+                ' The height changes by how far the bar moved in this scroll event (its Value is
+                ' still the old one here). Height 90 and a move from 0 to 30 give 120, and 120
+                ' times 4/3 rounds to a width of 160.
+                CurrentRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + e.NewValue - hscrlImgSize.Value
                 Dim aspect As Decimal = CDec(4 / 3)
                 CurrentRect.Width = Convert.ToInt32(CurrentRect.Height * aspect)
                 myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = CurrentRect
             Case "Lock to 16:9"
-                CurrentRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + hscrlImgSize.Value
+                CurrentRect.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + e.NewValue - hscrlImgSize.Value
                 Dim aspect As Decimal = CDec(16 / 9)
                 CurrentRect.Width = Convert.ToInt32(CurrentRect.Height * aspect)
                 myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = CurrentRect
