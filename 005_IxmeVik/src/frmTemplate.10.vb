@@ -202,10 +202,10 @@ Partial Public Class frmTemplate
             mySize = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle
             Select Case cbox_Aspect.Text
                 Case "Zoom Original"
-                    ' A width of "0" gives a square whose side is the current height.
+                    ' A width of "0" keeps the current size.
                     If txtImgWidth.Text = "0" Then
                         mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
-                        mySize.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height
+                        mySize.Width = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Width
                         myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = mySize
                     ElseIf IsNumeric(txtImgWidth.Text) And IsNumeric(txtImgHeight.Text) Then
                         ' The scrollbar value is a percentage of the typed size. A width of 400 at
@@ -216,17 +216,17 @@ Partial Public Class frmTemplate
                     End If
                 Case "Lock to 4:3"
 
-                    ' The scrollbar value is added to the current height on every scroll event, so
-                    ' repeated events keep growing it. A height of 300 with a value of 30 becomes
-                    ' 330, and the width becomes 440.
-                    mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + hscrlImgSize.Value
+                    ' The height changes by how far the scrollbar moved in this scroll event (its
+                    ' Value is still the old one here). A height of 300 and a move from 0 to 30
+                    ' give 330, and the width becomes 440.
+                    mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + e.NewValue - hscrlImgSize.Value
                     Dim myaspect As Decimal = 1.33333333333333D
                     mySize.Width = Convert.ToInt32(CDec(mySize.Height) * myaspect)
                     myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = mySize
 
                 Case "Lock to 16:9"
 
-                    mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + hscrlImgSize.Value
+                    mySize.Height = myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle.Height + e.NewValue - hscrlImgSize.Value
                     Dim myaspect As Decimal = 1.77777777777778D
                     mySize.Width = Convert.ToInt32(CDec(mySize.Height) * myaspect)
                     myGfxTemplate.GfxElements(SelectedObjIndex).GraphicObjRectangle = mySize
