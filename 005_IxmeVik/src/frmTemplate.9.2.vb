@@ -653,7 +653,9 @@ Partial Public Class frmTemplate
                         myButton.TransitionName = ucMediaBtn1.TransitionName
                         myButton.TransitionCurve = ucMediaBtn1.TransitionCurve
                         myButton.TransitionDuration = ucMediaBtn1.TransitionDuration
-                        myButton.ButtonGUID = glob_ButtonPage.MediaButtons(iButtonTag).ButtonGUID
+                        If iButtonTag >= 0 AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons.Length > iButtonTag Then
+                            myButton.ButtonGUID = glob_ButtonPage.MediaButtons(iButtonTag).ButtonGUID
+                        End If
                         myButton.ShowOnBackgroundLayer = ucMediaBtn1.ShowBug
                     Else
                         Exit Sub
