@@ -594,4 +594,32 @@ Public Class TemplateTests
         End Try
     End Sub
 
+    ' In a lock mode, dragging the size bar up and back down gives the element its size back.
+    <Fact>
+    Public Sub SizeBar_InALockMode_DraggedUpAndBack_GivesTheElementItsHeightBack()
+        Dim tmr As Timer = Nothing
+        Dim ed As frmTemplate = ThreeTextsInEditor(UpWithOneChannel(), tmr)
+        Try
+            Dim tpl As clsGFXTemplate = Member(ed, "myGfxTemplate")
+            Dim i As Integer = tpl.GfxElements.Length - 1
+            Dim dgv As DataGridView = CType(Member(ed, "dgvGfxObjs"), DataGridView)
+            dgv.ClearSelection()
+            dgv.Rows(i).Selected = True
+            CType(Member(ed, "cbox_Aspect"), ComboBox).SelectedItem = "Lock to 4:3"
+            Dim h0 As Integer = tpl.GfxElements(i).GraphicObjRectangle.Height
+            Dim bar As HScrollBar = Member(ed, "hscrlImgSize")
+            Dim v0 As Integer = bar.Value
+            ' (as the bar scrolls: the Scroll event with the new value, then the value set)
+            Run(ed, "hscrlImgSize_Scroll", bar, New ScrollEventArgs(ScrollEventType.ThumbTrack, v0 + 10))
+            bar.Value = v0 + 10
+            Assert.Equal(h0 + 10, tpl.GfxElements(i).GraphicObjRectangle.Height)
+            Run(ed, "hscrlImgSize_Scroll", bar, New ScrollEventArgs(ScrollEventType.ThumbTrack, v0))
+            bar.Value = v0
+            Assert.Equal(h0, tpl.GfxElements(i).GraphicObjRectangle.Height)
+        Finally
+            tmr.Stop()
+            Run(ed, "btnExit_Click", Nothing, EventArgs.Empty)
+        End Try
+    End Sub
+
 End Class
