@@ -99,6 +99,7 @@ Partial Public Class frmUI
                     objStreamReaderEXT1.Close()
                     objStreamReaderEXT1.Dispose()
                 Catch ex As Exception
+                    If objStreamReaderEXT1 IsNot Nothing Then objStreamReaderEXT1.Close()
                     LOG.AddMSG("Error Deserializing External Command: " & ex.Message, True)
                     Return False
                 End Try
