@@ -188,7 +188,7 @@ Partial Public Class frmUI
             ' These ServicePointManager settings are process-wide and apply to every later web
             ' request in the application.
             System.Net.ServicePointManager.Expect100Continue = True
-            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
+            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
             Dim oHttpRequest As System.Net.HttpWebRequest = DirectCast(WebRequest.Create(sURL), HttpWebRequest)
             Dim responseStream As Stream
