@@ -223,9 +223,11 @@ Partial Public Class frmUI
                 Return bReturnVal
             Catch ex As Exception
                 If myHttpWebResponse IsNot Nothing Then myHttpWebResponse.Close()
+                LOG.AddMSG("SendWebRequest > " & ex.Message, True)
                 Return False
             End Try
         Catch Except As Exception
+            LOG.AddMSG("SendWebRequest > " & Except.Message, True)
             Return False
         End Try
 
@@ -246,6 +248,7 @@ Partial Public Class frmUI
             tSender.Connect(IP.Trim(), Port)
         Catch ex As Exception
             Dim sMsg As String = ex.Message
+            LOG.AddMSG("UDP_Send > " & sMsg, True)
             bError = True
         End Try
         If Not bError Then
@@ -301,6 +304,7 @@ Partial Public Class frmUI
 
         Catch ex1 As SocketException
             Dim sMsg As String = ex1.Message
+            LOG.AddMSG("TCP_Send > " & sMsg, True)
         Catch ex2 As ArgumentNullException
             Dim sMsg As String = ex2.Message
         Finally
