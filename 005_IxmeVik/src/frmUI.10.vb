@@ -504,6 +504,7 @@ Partial Public Class frmUI
             'Create Temp WebRequest
             request = System.Net.HttpWebRequest.Create(sURL)
         Catch ex As Exception
+            LOG.AddMSG("SendWebRequest > " & ex.Message, True)
             request = Nothing
         End Try
 
@@ -539,6 +540,7 @@ Partial Public Class frmUI
                 Return bSuccessful
             Catch ex As Exception
                 If objResponse IsNot Nothing Then objResponse.Close()
+                LOG.AddMSG("SendWebRequest > " & ex.Message, True)
                 Return False
             End Try
         End If
@@ -556,6 +558,7 @@ Partial Public Class frmUI
                 ' device that is offline is not detected.
                 ucUDP.Connect(IP.Trim, Port)
             Catch ex As Exception
+                LOG.AddMSG("UDP_Send > " & ex.Message, True)
                 bError = True
             End Try
 
@@ -597,6 +600,7 @@ Partial Public Class frmUI
             ' worker until the OS timeout expires.
             Dim result As IAsyncResult = client.BeginConnect(IP.Trim, Port, Nothing, Nothing)
             If Not result.AsyncWaitHandle.WaitOne(iWait, True) Then
+                LOG.AddMSG("TCP_Send > no connection to " & IP & ":" & Port.ToString, True)
                 client.Close()
                 Exit Sub
             End If
@@ -622,6 +626,7 @@ Partial Public Class frmUI
             client.Close()
 
         Catch ex As System.Net.Sockets.SocketException
+            LOG.AddMSG("TCP_Send > " & IP & ":" & Port.ToString & " " & ex.Message, True)
             If client IsNot Nothing Then client.Close()
         Catch ex As System.ArgumentNullException
             If client IsNot Nothing Then client.Close()
