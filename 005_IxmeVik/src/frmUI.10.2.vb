@@ -479,11 +479,12 @@ Partial Public Class frmUI
     ''' </summary>
     Private Function SendWebRequest(ByVal sURL As String) As Boolean
         Net.ServicePointManager.Expect100Continue = True
-        Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
+        Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
         Dim objRequest As HttpWebRequest = Nothing
         Try
             objRequest = CType(System.Net.WebRequest.Create(sURL), HttpWebRequest)
         Catch ex As Exception
+            LOG.AddMSG("SendWebRequest > " & ex.Message, True)
             objRequest = Nothing
         End Try
         If objRequest Is Nothing Then : Return False
@@ -512,6 +513,7 @@ Partial Public Class frmUI
                 Return bRet
             Catch e As Exception
                 If Not objResponse Is Nothing Then objResponse.Close()
+                LOG.AddMSG("SendWebRequest > " & e.Message, True)
                 Return False
             End Try
         End If
@@ -532,6 +534,7 @@ Partial Public Class frmUI
             udpC.Connect(IP.Trim, Port)
         Catch ex As Exception
             Dim sError_UDPsend As String = ex.Message
+            LOG.AddMSG("UDP_Send > " & sError_UDPsend, True)
             bError = True
         End Try
 
@@ -589,6 +592,7 @@ Partial Public Class frmUI
             clientSocket.Close()
         Catch e As System.Net.Sockets.SocketException
             Dim ex_TCP As String = e.Message
+            LOG.AddMSG("TCP_Send > " & ex_TCP, True)
         Catch e As ArgumentNullException
             Dim ex_TCP As String = e.Message
         Finally
