@@ -280,11 +280,11 @@ Partial Public Class frmUI
                 Try
                     Directory.CreateDirectory(SRCFolder)
                 Catch ex As Exception
+                    LOG.AddMSG("Creating folder " & SRCFolder & " " & ex.Message, True)
                     bErr = True
                     Exit Try
                 End Try
-                ' If the Audio folder cannot be created, the import stops without a message or log
-                ' entry.
+                ' If the Audio folder cannot be created, the error is logged and the import stops.
                 If bErr = True Then Exit Sub
             End If
             dI = Nothing
