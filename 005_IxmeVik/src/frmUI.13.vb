@@ -49,13 +49,14 @@ Partial Public Class frmUI
         ' append to MediaDir see the trailing backslash.
         If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
         Dim AudDir As String = MediaDir & "Audio\"
-        ' If the Audio folder cannot be created, the import stops silently and no file is copied
-        ' or assigned.
+        ' If the Audio folder cannot be created, the error is logged and the import stops; no file
+        ' is copied or assigned.
         If Not New System.IO.DirectoryInfo(AudDir).Exists Then
             Dim bError As Boolean = False
             Try
                 Directory.CreateDirectory(AudDir)
             Catch ex As Exception
+                LOG.AddMSG("Creating folder " & AudDir & " " & ex.Message, True)
                 bError = True
             End Try
             If bError Then Exit Sub
