@@ -423,9 +423,10 @@ Partial Public Class frmUI
                     Try
                         Directory.CreateDirectory(sAudioDir)
                     Catch ex As Exception
+                        LOG.AddMSG("Creating folder " & sAudioDir & " " & ex.Message, True)
                         bErr = True
                     End Try
-                    ' If the Audio folder cannot be created, the import stops with no message.
+                    ' If the Audio folder cannot be created, the error is logged and the import stops.
                     If bErr = True Then Exit Sub
                 End If
 
