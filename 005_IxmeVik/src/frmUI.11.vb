@@ -642,6 +642,7 @@ Partial Public Class frmUI
                                     Me.BeginInvoke(dEL, New Object() {cls})
                                 Catch ex As Exception
                                 End Try
+                                Exit Sub
                             Else
                                 'FIND A MEDIABUTTON CONTROL AND PLAY THIS CLIP
                                 Dim MediaBtn As New clsMediaButton
