@@ -356,6 +356,7 @@ Partial Public Class frmUI
 							Catch ex As Exception
 
 							End Try
+							Exit Sub
 
 						Else
 							Dim tMediaButton As New clsMediaButton
