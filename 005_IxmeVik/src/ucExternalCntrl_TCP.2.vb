@@ -1540,7 +1540,7 @@ Public Class ucExternalCntrl_TCP
             Return False
         End If
         Dim i As Integer
-        For i = 2 To LastETX
+        For i = 2 To LastETX - 1
             msg &= Chr(bMsg(i))
         Next
         If msg = "" Then
