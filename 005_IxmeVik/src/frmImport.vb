@@ -1648,10 +1648,8 @@ Public Class frmImport
 
                     Dim sSavethis As String = String.Empty
                     Try
-                        ' The last four characters are stripped as the extension, so "clip.mp4"
-                        ' becomes "clip". A name under four characters throws and leaves sSavethis
-                        ' empty. No thumbnail path is then set, yet the method still returns True.
-                        sSavethis = FileName.Substring(0, (FileName.Length - 4))
+                        ' The extension is stripped, so "clip.mp4" becomes "clip".
+                        sSavethis = Path.GetFileNameWithoutExtension(FileName)
                     Catch ex As Exception
                         sSavethis = String.Empty
                     End Try
