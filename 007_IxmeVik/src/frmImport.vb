@@ -1226,9 +1226,8 @@ Public Class frmImport
                     If _extract_frame Is Nothing = False Then
 
                         btnNxt_copy.Enabled = True
-                        ' Drops the last four characters, which fits a dot plus three letters:
-                        ' "intro.mp4" becomes "intro.jpg".
-                        Dim sTmpFileName = FileName.Substring(0, FileName.Length - 4)
+                        ' Drops the extension: "intro.mp4" becomes "intro.jpg".
+                        Dim sTmpFileName = System.IO.Path.GetFileNameWithoutExtension(FileName)
                         Call SetThumbnailCapture(_extract_frame, sTmpFileName & ".jpg")
 
                         sTmpFileName = Nothing
