@@ -404,4 +404,19 @@ Public Class SettingsOutputsTests
         End Try
     End Sub
 
+    ' A corrupt settings file, once read, is not kept open: the settings are saved over it.
+    <Fact>
+    Public Sub ProgramSettings_CorruptFileRead_IsSavedOverAndReadBack()
+        WithSettingsFile(
+            Sub()
+                glob_ProgramSettings = New clsProgramSettings With {.ClipDirectory = NewContentDir(), .RemoteTCPPort = "TCP:19505"}
+                File.WriteAllText(sPgm, "<clsProgramSettings><RemoteTCPPort>TCP:1")
+                Assert.False(ReadGlobProgramSettings())
+                SaveGlobProgramSettings()
+                glob_ProgramSettings = New clsProgramSettings
+                Assert.True(ReadGlobProgramSettings())
+                Assert.Equal("TCP:19505", glob_ProgramSettings.RemoteTCPPort)
+            End Sub)
+    End Sub
+
 End Class
