@@ -196,4 +196,22 @@ Public Class MediaButtonTests
         Assert.Equal(CStr(Glob("MediaDir")) & "PlayLists\" & sName, Page().MediaButtons(17).SRC_Path)
     End Sub
 
+    ' A clip whose extension has four letters finds its thumbnail Thumbs\<name>.jpg, the name the
+    ' import gives it.
+    <Fact>
+    Public Sub VideoButton_WithAFourLetterExtension_FindsItsThumbnail()
+        ButtonPageTests.UpWindow()
+        Dim sName As String = "mp" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim sThumb As String = CStr(Glob("glob_ProgramSettings").ClipDirectory) & "Thumbs\" & sName & ".jpg"
+        Directory.CreateDirectory(Path.GetDirectoryName(sThumb.Replace("\", "/")))
+        Using bmp As New Bitmap(16, 9)
+            bmp.Save(sThumb.Replace("\", "/"), Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim sClip As String = CStr(Glob("MediaDir")) & sName & ".mpeg"
+        MakeClip(sClip.Replace("\", "/"), "red", 1)
+        Glob("glob_ButtonAvailable", New clsMediaButton With {.ButtonItemNumber = 19, .SRC_Type = clsMediaButton.SRCTypes.Video, .SRC_Path = sClip, .ThumbnailPath = "", .VideoDestination = "MAIN"}, False)
+
+        Assert.Equal(sThumb, Page().MediaButtons(19).ThumbnailPath)
+    End Sub
+
 End Class
