@@ -36,4 +36,15 @@ Public Class GlobalsTests
         Assert.Equal(clsOutputs.SDIOutput.SDI_Modes.Inline, glob_OutputSettings.SDI_1.Current_MODE)
         Assert.Equal(-1, glob_OutputSettings.NDI_1_CurrentFormat)
     End Sub
+
+    ' A name without a comma keeps the apostrophe of its last name, as the comma forms do.
+    <Fact>
+    Public Sub NameWithoutACommaKeepsTheApostropheOfItsLastName()
+        Dim sName As String = "JOHN O'NEIL"
+        Dim sLast As String = ""
+        Dim sFirst As String = ""
+        glob_ConvertToCamelCase(sName, sLast, sFirst)
+        Assert.Equal("John O'Neil", sName)
+        Assert.Equal("O'Neil", sLast)
+    End Sub
 End Class
