@@ -37,7 +37,7 @@ Public Class ucRegKeyWatcher
         If frmUI.ucPlayCntrl IsNot Nothing Then
             tmrReadKeys.Enabled = False
             ReadKeysAndPublish()
-            tmrReadKeys.Enabled = True
+            tmrReadKeys.Enabled = _Running
         End If
     End Sub
 
@@ -101,7 +101,7 @@ Public Class ucRegKeyWatcher
                     Dim bReEnable As Boolean = tmrReadKeys.Enabled
                     tmrReadKeys.Stop()
                     ReadKeysAndPublish()
-                    tmrReadKeys.Enabled = bReEnable
+                    tmrReadKeys.Enabled = bReEnable And _Running
                 End If
             End If
         End If
