@@ -51,7 +51,7 @@ Public Class ucRegKeyWatcher
         If frmUI.ucPlayCntrl IsNot Nothing Then
             Me.tmrReadKeys.Enabled = False
             ReadKeysAndPublish()
-            tmrReadKeys.Enabled = True
+            tmrReadKeys.Enabled = _Running
         End If
     End Sub
 
