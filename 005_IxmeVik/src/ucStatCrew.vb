@@ -2174,13 +2174,14 @@ Public Class ucStatCrew
     ''' appending to it, and the array grows by one slot for each new index.
     ''' </summary>
     Private Sub AddResultColumn(iVBL As Integer, lst As List(Of String))
+        SyncLock _dataLock
         If myResultColumns Is Nothing Then
             ReDim myResultColumns(0)
             myResultColumns(0) = New clsResultColumn
             myResultColumns(0).VariableNumber = iVBL
             myResultColumns(0).ItemList = lst
         Else
-            SyncLock myResultColumns
+            SyncLock _dataLock
                 Dim iCount As Integer = 0
                 Dim bSearch As Boolean = False
                 For iCount = 0 To myResultColumns.Length - 1
@@ -2199,6 +2200,7 @@ Public Class ucStatCrew
                 End If
             End SyncLock
         End If
+        End SyncLock
     End Sub
     Public bBlockTimerState As BlockTimerState = BlockTimerState._NotSet
     Private Sub tmrBlockMove_Tick(sender As Object, e As EventArgs) Handles tmrBlockMove.Tick
