@@ -1474,7 +1474,7 @@ Public Class ucStatCrew
         For Each xpvbl In xpDS.XPathVBL
             If xpvbl.VBL_isColumnResult = True Then
                 ' Column mode needs a column entry plus a row count and a hold time both above
-                ' zero. Otherwise the block timer switches itself off on its next tick.
+                ' zero. Otherwise the block timer pages nothing until a later parse enables it.
                 If xpDS.DefaultHoldTimeRowsInResultsTable > 0 And xpDS.DefaultNumberOfRowsInResultsTable > 0 Then
                     iBlockSize_Blocks = xpDS.DefaultNumberOfRowsInResultsTable
                     iHoldTimeSec_Blocks = xpDS.DefaultHoldTimeRowsInResultsTable
@@ -2204,12 +2204,11 @@ Public Class ucStatCrew
     End Sub
     Public bBlockTimerState As BlockTimerState = BlockTimerState._NotSet
     Private Sub tmrBlockMove_Tick(sender As Object, e As EventArgs) Handles tmrBlockMove.Tick
-        ' The timer is stopped during each tick and restarted only for _NotSet and _Enabled, so
-        ' _Disabled ends the cycle.
+        ' The timer is stopped during each tick and restarted before the handler returns.
         tmrBlockMove.Enabled = False
         Select Case bBlockTimerState
-            Case BlockTimerState._NotSet
-                ' Until a parse decides the mode, the timer keeps checking every 11 seconds.
+            Case BlockTimerState._NotSet, BlockTimerState._Disabled
+                ' Until a parse enables paging, the timer keeps checking every 11 seconds.
                 tmrBlockMove.Interval = 11000
                 tmrBlockMove.Enabled = True
             Case BlockTimerState._Enabled
@@ -2222,8 +2221,6 @@ Public Class ucStatCrew
                 End If
                 ApplyResultsBlockMove()
                 tmrBlockMove.Enabled = True
-            Case BlockTimerState._Disabled
-                tmrBlockMove.Enabled = False
         End Select
     End Sub
 
