@@ -309,6 +309,7 @@ Public Class ucStatCrew
                     If StatCrew_Data_Field_Values IsNot Nothing Then
                         StatCrew_Data_Field_Values.Clear()
                     End If
+                    myResultColumns = Nothing
                 End SyncLock
 
                 If xpDS IsNot Nothing Then
