@@ -1018,7 +1018,7 @@ Public Class ucStatCrew
                 Dim Url As String = myXMLSrc
                 Dim Req As WebRequest = Nothing
                 Req = WebRequest.Create(Url)
-                Dim myHttpWebResponse As WebResponse
+                Dim myHttpWebResponse As WebResponse = Nothing
                 Dim GetStream As System.IO.Stream
                 ' Credentials are sent only when both the user name and the password are set.
                 If _HTTPUsername <> "" And _HTTPPassword <> "" Then
@@ -1079,6 +1079,8 @@ Public Class ucStatCrew
                         sMessage = ex.Message
                     End If
                     Return False
+                Finally
+                    If myHttpWebResponse IsNot Nothing Then myHttpWebResponse.Close()
                 End Try
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
