@@ -1291,10 +1291,10 @@ Public Class ucStatCrew
                     If sPath.Contains("<") = True And sPath.Contains(">") = True Then
                         If sPath.ToUpper.Contains("GUESTPLAYER") Then
                             Dim sGuestPlayer As String = xpDS.SelectedPlayer_GUEST.ToString.Trim
-                            sPath = sPath.Replace("<GUESTPLAYER>", sGuestPlayer)
+                            sPath = ReplacePlayerTag(sPath, "<GUESTPLAYER>", sGuestPlayer)
                         ElseIf sPath.ToUpper.Contains("HOMEPLAYER") Then
                             Dim sHomePlayer As String = xpDS.SelectedPlayer_HOME.ToString.Trim
-                            sPath = sPath.Replace("<HOMEPLAYER>", sHomePlayer)
+                            sPath = ReplacePlayerTag(sPath, "<HOMEPLAYER>", sHomePlayer)
                         End If
                     End If
                 End If
@@ -1498,6 +1498,21 @@ Public Class ucStatCrew
         xmlXPATHNav = Nothing
 
         Return True
+    End Function
+
+    ''' <summary>
+    ''' A name holding the quote character that encloses the token is written as a concat()
+    ''' expression, e.g. O'Brien in a token quoted with ' gives concat('O', "'", 'Brien').
+    ''' </summary>
+    Private Function ReplacePlayerTag(ByVal sPath As String, ByVal sTag As String, ByVal sName As String) As String
+        Dim iPos As Integer = sPath.IndexOf(sTag)
+        If iPos < 1 OrElse iPos + sTag.Length >= sPath.Length Then Return sPath.Replace(sTag, sName)
+        Dim cQuote As Char = sPath(iPos - 1)
+        If Not (cQuote = "'"c OrElse cQuote = """"c) OrElse sPath(iPos + sTag.Length) <> cQuote OrElse Not sName.Contains(cQuote) Then
+            Return sPath.Replace(sTag, sName)
+        End If
+        Dim sOther As String = If(cQuote = "'"c, """", "'")
+        Return sPath.Replace(cQuote & sTag & cQuote, "concat(" & cQuote & String.Join(cQuote & ", " & sOther & cQuote & sOther & ", " & cQuote, sName.Split(cQuote)) & cQuote & ")")
     End Function
 
 #Region "Player Roster Handler"
