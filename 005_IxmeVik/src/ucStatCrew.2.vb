@@ -140,6 +140,7 @@ Public Class ucStatCrew
     End Class
 
     Private Sub AddResultColumn(ByVal iVBL As Integer, ByVal lst As List(Of String))
+        SyncLock myResultColumnsLock
         If myResultColumns Is Nothing Then
             ReDim myResultColumns(0)
             myResultColumns(0) = New clsResultColumn
@@ -148,7 +149,7 @@ Public Class ucStatCrew
         Else
             ' Columns are keyed by variable number. A repeat number replaces the list in place,
             ' and a new number grows the array by one.
-            SyncLock myResultColumns
+            SyncLock myResultColumnsLock
                 Dim iLoc As Integer = 0
                 Dim bFound As Boolean = False
                 Dim iEnd As Integer = myResultColumns.Length - 1
@@ -168,15 +169,17 @@ Public Class ucStatCrew
                 End If
             End SyncLock
         End If
+        End SyncLock
     End Sub
 
     Private Sub tmrBlockMove_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrBlockMove.Tick
         tmrBlockMove.Enabled = False
 
-        ' Once _Disabled, the timer stays off. Only Load and the _Enabled and _NotSet branches
-        ' here turn it back on, so changing the state later does not restart it.
+        ' While _Disabled, the state is checked again every 11 s, so a later parse that enables
+        ' paging starts it.
         If (bBlockTimerState = BlockTimerState._Disabled) Then
-            tmrBlockMove.Enabled = False
+            tmrBlockMove.Interval = 11000
+            tmrBlockMove.Enabled = True
         ElseIf (bBlockTimerState = BlockTimerState._Enabled) Then
             ' Hold times of 1 to 30 seconds are used as given; for example, 8 gives 8000 ms.
             ' Anything else falls back to 5.5 s here and to 5 s in UpdateBlockIntervalValues.
@@ -477,6 +480,9 @@ Public Class ucStatCrew
                         End SyncLock
                     End If
                 End If
+                SyncLock myResultColumnsLock
+                    myResultColumns = Nothing
+                End SyncLock
 
                 If xpDS IsNot Nothing Then
                     SetLabelText_ThreadSafe(lblStatCrew, xpDS.DataSRCDescription)
@@ -1221,8 +1227,9 @@ Public Class ucStatCrew
 
 
                 request.Method = "GET"
+                Dim response As Net.WebResponse = Nothing
                 Try
-                    Dim response As Net.WebResponse = request.GetResponse()
+                    response = request.GetResponse()
                     ' The cast needs an HTTP response. Any other scheme fails here and ends in the
                     ' inner Catch, which returns False.
                     Console.WriteLine(CType(response, Net.HttpWebResponse).StatusDescription)
@@ -1270,6 +1277,8 @@ Public Class ucStatCrew
                         LOG.AddMSG(ex.Message, False)
                     End If
                     Return False
+                Finally
+                    If response IsNot Nothing Then response.Close()
                 End Try
 
             Catch ex As Exception
@@ -1280,6 +1289,21 @@ Public Class ucStatCrew
 
         End If
         Return False
+    End Function
+
+    ''' <summary>
+    ''' A name holding the quote character that encloses the token is written as a concat()
+    ''' expression, e.g. O'Brien in a token quoted with ' gives concat('O', "'", 'Brien').
+    ''' </summary>
+    Private Function ReplacePlayerTag(ByVal sPath As String, ByVal sTag As String, ByVal sName As String) As String
+        Dim iPos As Integer = sPath.IndexOf(sTag)
+        If iPos < 1 OrElse iPos + sTag.Length >= sPath.Length Then Return sPath.Replace(sTag, sName)
+        Dim cQuote As Char = sPath(iPos - 1)
+        If Not (cQuote = "'"c OrElse cQuote = """"c) OrElse sPath(iPos + sTag.Length) <> cQuote OrElse Not sName.Contains(cQuote) Then
+            Return sPath.Replace(sTag, sName)
+        End If
+        Dim sOther As String = If(cQuote = "'"c, """", "'")
+        Return sPath.Replace(cQuote & sTag & cQuote, "concat(" & cQuote & String.Join(cQuote & ", " & sOther & cQuote & sOther & ", " & cQuote, sName.Split(cQuote)) & cQuote & ")")
     End Function
 
     Private Function ParseJSON() As Boolean
@@ -1463,11 +1487,11 @@ Public Class ucStatCrew
                         ' it CONATINS shortcode
                         If sXPath.ToUpper.Contains("GUESTPLAYER") Then
                             Dim sGuestPlayer As String = Me.xpDS.SelectedPlayer_GUEST.ToString.Trim
-                            sXPath = sXPath.Replace("<GUESTPLAYER>", sGuestPlayer)
+                            sXPath = ReplacePlayerTag(sXPath, "<GUESTPLAYER>", sGuestPlayer)
 
                         ElseIf sXPath.ToUpper.Contains("HOMEPLAYER") Then
                             Dim sHomePlayer As String = Me.xpDS.SelectedPlayer_HOME.ToString.Trim
-                            sXPath = sXPath.Replace("<HOMEPLAYER>", sHomePlayer)
+                            sXPath = ReplacePlayerTag(sXPath, "<HOMEPLAYER>", sHomePlayer)
                         End If
                     End If
                 End If
@@ -1904,6 +1928,7 @@ Public Class ucStatCrew
     Dim _LastReadWriteDate As DateTime = DateTime.MinValue
 
     Dim myResultColumns() As clsResultColumn
+    Private ReadOnly myResultColumnsLock As New Object
     Dim iBlockSize_Blocks As Integer = 0
     Dim iHoldTimeSec_Blocks As Integer = 0
     Public iLastPointer_Blocks As Integer = 1
@@ -2175,7 +2200,7 @@ Public Class ucStatCrew
         End If
         Dim bCanRead As Boolean = False
 
-        If Not e Is Nothing Then
+        If Not e Is Nothing AndAlso e.Error Is Nothing Then
             Select Case CType(e.Result, LastError)
                 Case LastError.NoError
                     ' LED colours change only when no Invoke is needed. From another thread the
@@ -2326,7 +2351,7 @@ Public Class ucStatCrew
 
         SetLabelText_ThreadSafe(lblStatus, "Local ReRead Complete.")
 
-        If Not e Is Nothing Then
+        If Not e Is Nothing AndAlso e.Error Is Nothing Then
             If CType(e.Result, LastError) = LastError.NoError Then
                 Dim d As New Data_Ready_Delegate(AddressOf Data_Ready_Handler)
                 ' Only a successful re-read raises ReadyForReading.
