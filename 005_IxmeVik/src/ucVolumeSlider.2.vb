@@ -50,10 +50,10 @@ Partial Public Class ucVolumeSlider
         End If
     End Sub
 
-    Private iLastsystemVolSent As Integer = 0, dLastMediaVolSent As Double = 0
+    Private iLastsystemVolSent As Integer = -1, dLastMediaVolSent As Double = -1
     Private Sub SetVolume()
         If Me.Height > 0 Then
-            If BarPos > 1 Then
+            If BarPos >= 1 Then
 
                 'Convert Mediavolume position to percentage of height
                 Dim dpc As Double = BarPos / Me.Height
