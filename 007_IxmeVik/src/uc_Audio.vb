@@ -173,7 +173,12 @@ Public Class uc_Audio
                 xmlSettings.DtdProcessing = System.Xml.DtdProcessing.Prohibit
                 xmlSettings.XmlResolver = Nothing
                 Dim playReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(reader, xmlSettings)
-                PlayFile = CType(serializer.Deserialize(playReader), clsPlayFile2XML)
+                Try
+                    PlayFile = CType(serializer.Deserialize(playReader), clsPlayFile2XML)
+                Catch ex As Exception
+                    LOG.AddMSG("uc_Audio->PassPlayList Cannot read play file [" & ex.Message & "]", True)
+                    PlayFile = Nothing
+                End Try
                 playReader.Close()
                 reader.Close()
                 serializer = Nothing
