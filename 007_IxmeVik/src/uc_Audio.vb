@@ -538,6 +538,7 @@ Public Class uc_Audio
 
                 myAudio.Stop()
                 myAudio.Close()
+                msAudioState = myMediaState.Stopped
 
                 lblProgDec.Text = ""
                 lblPosition.Text = ""
