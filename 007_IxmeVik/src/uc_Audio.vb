@@ -616,8 +616,8 @@ Public Class uc_Audio
         End If
     End Sub
 
-    Private iLastsystemVolSet As Integer = 0
-    Private dLastMediaVolSet As Double = 0
+    Private iLastsystemVolSet As Integer = -1
+    Private dLastMediaVolSet As Double = -1
 
     Private Sub UcVolumeSlider_VolumeChange(SysVolume As Integer, MediaLevel As Double) Handles UcVolumeSlider.VolumeChange
 
