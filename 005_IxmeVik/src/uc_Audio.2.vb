@@ -44,8 +44,8 @@ Public Class uc_Audio
     Private WithEvents _fadeOutTimer As New Timer With {.Interval = 25}
     Private WithEvents _playlistTimer As New Timer
 
-    Private _lastSystemVolume As Integer = 0        ' Device is range 0000 - 65535
-    Private _lastMediaVolume As Double = 0.00       ' WPF is 0f - 1f;   1f = 100%
+    Private _lastSystemVolume As Integer = -1       ' Device is range 0000 - 65535
+    Private _lastMediaVolume As Double = -1.0       ' WPF is 0f - 1f;   1f = 100%
 
     Private _mediaState As MediaState = uc_Audio.MediaState.NotSet
 
