@@ -764,4 +764,58 @@ Public Class NetworkDataTests
         Assert.EndsWith("cmd8.ext", CStr(Glob("glob_ButtonPage").MediaButtons(8).SRC_Path))
     End Sub
 
+
+    ' Starts stats parser #1 on a file on disk with these variables, paging 3 rows every 5 s.
+    Private Shared Function StartStatsOn(ByVal ui As frmUI, ByVal sXml As String, ByVal vbls() As clsXPathDataSRC.clsXPathVBL) As ucStatCrew
+        Dim sDef As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".def")
+        Glob("SerializeXmlData", sDef, New clsXPathDataSRC With {.XPathVBL = vbls, .DefaultNumberOfRowsInResultsTable = 3, .DefaultHoldTimeRowsInResultsTable = 5})
+        Dim rtd As Object = Glob("glob_RTDSettings")
+        rtd.StatCrewXMLSrcType = ucStatCrew.XMLSrcType.MappedDrive
+        rtd.StatCrewXMLPath = sXml
+        rtd.StatCrewXPathDef = sDef
+        rtd.StatCrewRefreshTimeInSeconds = "1"
+        Run(ui, "InitStatCrew")
+        Return CType(Member(ui, "UcStatCrew1"), ucStatCrew)
+    End Function
+
+    <Fact>
+    Public Sub StatsPlayer_WithAnApostropheInTheName_ReachesTheDataFields()
+        Dim ui As frmUI = MainWindowWithHandle()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(sXml, "<game><player name=""O'Brien"" pts='12'/><player name='Smith' pts='7'/></game>")
+        CType(Member(ui, "UcStatCrew1"), ucStatCrew).LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
+        Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player[@name='<HOMEPLAYER>']", .VBLXPathAttribute = "pts", .VBL_isPlayerStat = True}})
+        Try
+            WaitFor(Function() File.Exists(sc.LocalCopyPath), 10)
+            ' The operator picks the home player from the roster.
+            sc.SetSelectedPlayerFromRoster(True, "O'Brien")
+            WaitFor(Function() sc.SnapshotDataFieldValues().Contains("12"), 10)
+            Assert.Equal({"12"}, sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatsDefinition_ReloadedWithFewerVariables_PagesNoOldResultColumn()
+        Dim ui As frmUI = MainWindowWithHandle()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(sXml, "<game><team side='home' score='14'/><player pts='3'/><player pts='5'/></game>")
+        CType(Member(ui, "UcStatCrew1"), ucStatCrew).LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
+        Dim score As New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Home Score", .VBLXPathSRC = "/game/team[@side='home']", .VBLXPathAttribute = "score"}
+        Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {score, New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player", .VBLXPathAttribute = "pts", .VBL_isColumnResult = True}})
+        Try
+            WaitFor(Function() Member(sc, "myResultColumns") IsNot Nothing, 10)
+            Assert.NotNull(Member(sc, "myResultColumns"))
+            ' The operator loads a definition with the home score alone; the block timer pages on.
+            StartStatsOn(ui, sXml, {score})
+            sc.ApplyResultsBlockMove()
+            Assert.Single(sc.SnapshotDataFieldValues())
+        Finally
+            sc.StopTimer()
+        End Try
+    End Sub
+
 End Class
