@@ -402,4 +402,23 @@ Public Class PlayingTests
         End Try
     End Sub
 
+
+    <Fact>
+    Public Sub AudioClip_FirstVolumeDragIntoTheMuteZone_MutesTheClip()
+        Dim sClip As String = Nothing
+        UpWithClip(sClip, ".mp3")
+        PC_VolumeControl.CoreAudioVolumeControl.SetMasterVolume(1.0F)
+        Using aud As New uc_Audio
+            aud.PassMedia(sClip, False, True)
+            Dim player As System.Windows.Media.MediaPlayer = CType(Member(aud, "_mediaPlayer"), System.Windows.Media.MediaPlayer)
+            Dim slider As ucVolumeSlider = CType(Member(aud, "UcVolumeSlider"), ucVolumeSlider)
+            Assert.True(player.Volume > 0.5)
+
+            Run(slider, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, slider.Height, 0))
+            Run(slider, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, slider.Height, 0))
+            Assert.Equal(0.0, slider.MediaVolumeLevel)
+            Assert.Equal(0.0, player.Volume)
+        End Using
+    End Sub
+
 End Class
