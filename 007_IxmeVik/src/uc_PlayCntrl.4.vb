@@ -320,7 +320,7 @@ Partial Public Class uc_PlayCntrl
 
                         If BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource Or _
                            BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Then
-                            If Not BGVHasPlayableItem() Then Exit Sub
+                            If Not HasPlayableItem(BGVPlaylist) Then Exit Sub
                             If BGVPlaylist.PlaylistItems.Length > BGVPlaylist.CurrentPlayListItem + 1 Then
                                 BGVPlaylist.CurrentPlayListItem += 1
                             Else
@@ -346,7 +346,7 @@ Partial Public Class uc_PlayCntrl
                 If strSrcPath = "" OrElse System.IO.File.Exists(strSrcPath) = False Then
                     If (BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
                         BGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
-                        BGVHasPlayableItem() Then
+                        HasPlayableItem(BGVPlaylist) Then
                         BGVPlaylist.CurrentPlayListItem += 1
                         ProcessPlayList(Layer)
                     End If
@@ -404,6 +404,7 @@ Partial Public Class uc_PlayCntrl
 
                         If FGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource Or _
                            FGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Then
+                            If Not HasPlayableItem(FGVPlaylist) Then Exit Sub
                             If FGVPlaylist.PlaylistItems.Length > FGVPlaylist.CurrentPlayListItem + 1 Then
                                 FGVPlaylist.CurrentPlayListItem += 1
                             Else
@@ -420,8 +421,13 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
                 Dim strSrcPath As String = FGVPlaylist.PlaylistItems(FGVPlaylist.CurrentPlayListItem).SrcPath
-                If strSrcPath = "" Then Exit Sub
-                If System.IO.File.Exists(strSrcPath) = False Then
+                If strSrcPath = "" OrElse System.IO.File.Exists(strSrcPath) = False Then
+                    If (FGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                        FGVPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                        HasPlayableItem(FGVPlaylist) Then
+                        FGVPlaylist.CurrentPlayListItem += 1
+                        ProcessPlayList(Layer)
+                    End If
                     Exit Sub
                 End If
 
@@ -475,6 +481,7 @@ Partial Public Class uc_PlayCntrl
 
                         If BG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource Or _
                            BG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Then
+                            If Not HasPlayableItem(BG_BugPlaylist) Then Exit Sub
                             If BG_BugPlaylist.PlaylistItems.Length > BG_BugPlaylist.CurrentPlayListItem + 1 Then
                                 BG_BugPlaylist.CurrentPlayListItem += 1
                             Else
@@ -491,8 +498,13 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
                 Dim strSrcPath As String = BG_BugPlaylist.PlaylistItems(BG_BugPlaylist.CurrentPlayListItem).SrcPath
-                If strSrcPath = "" Then Exit Sub
-                If System.IO.File.Exists(strSrcPath) = False Then
+                If strSrcPath = "" OrElse System.IO.File.Exists(strSrcPath) = False Then
+                    If (BG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                        BG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                        HasPlayableItem(BG_BugPlaylist) Then
+                        BG_BugPlaylist.CurrentPlayListItem += 1
+                        ProcessPlayList(Layer)
+                    End If
                     Exit Sub
                 End If
 
@@ -551,6 +563,7 @@ Partial Public Class uc_PlayCntrl
 
                         If FG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource Or _
                            FG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Then
+                            If Not HasPlayableItem(FG_BugPlaylist) Then Exit Sub
                             If FG_BugPlaylist.PlaylistItems.Length > FG_BugPlaylist.CurrentPlayListItem + 1 Then
                                 FG_BugPlaylist.CurrentPlayListItem += 1
                             Else
@@ -567,8 +580,13 @@ Partial Public Class uc_PlayCntrl
 #End Region
 
                 Dim strSrcPath As String = FG_BugPlaylist.PlaylistItems(FG_BugPlaylist.CurrentPlayListItem).SrcPath
-                If strSrcPath = "" Then Exit Sub
-                If System.IO.File.Exists(strSrcPath) = False Then
+                If strSrcPath = "" OrElse System.IO.File.Exists(strSrcPath) = False Then
+                    If (FG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                        FG_BugPlaylist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                        HasPlayableItem(FG_BugPlaylist) Then
+                        FG_BugPlaylist.CurrentPlayListItem += 1
+                        ProcessPlayList(Layer)
+                    End If
                     Exit Sub
                 End If
 
@@ -599,12 +617,12 @@ Partial Public Class uc_PlayCntrl
     End Sub
 
     ''' <summary>
-    ''' True when some background video item has an existing file and is unscheduled or in its window now.
+    ''' True when some item of the list has an existing file and is unscheduled or in its window now.
     ''' </summary>
-    Private Function BGVHasPlayableItem() As Boolean
+    Private Function HasPlayableItem(ByVal pl As clsPlaylist) As Boolean
         Dim dtNow As DateTime = Now()
-        For i As Integer = 0 To BGVPlaylist.PlaylistItems.Length - 1
-            With BGVPlaylist.PlaylistItems(i)
+        For i As Integer = 0 To pl.PlaylistItems.Length - 1
+            With pl.PlaylistItems(i)
                 If .SrcPath <> "" AndAlso System.IO.File.Exists(.SrcPath) AndAlso _
                    (Not .Scheduled OrElse (dtNow > .StartDateTime And dtNow < .EndDateTime)) Then
                     Return True
