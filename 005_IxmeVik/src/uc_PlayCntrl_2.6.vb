@@ -680,8 +680,14 @@ Partial Public Class uc_PlayCntrl_2
 
                     'Exit if no file path exists...
                     If Not glob_FileExists(sFilePath) Then
-                        ' A missing file exits with no countdown started, so this layer waits for
-                        ' an outside advance.
+                        ' A missing file starts no countdown. Independant and MasterClockSource lists
+                        ' move on to the next item while any item in the list can still be played.
+                        Dim bEnd As Boolean = False
+                        If (Playlist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                            Playlist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                            _AnyItemPlayable(Playlist) AndAlso _AdvancePlaylistPointer(layer, -1, -1, bEnd) AndAlso Not bEnd Then
+                            _ProcessNextPlayListItem_AllLayers(layer, False, 0)
+                        End If
                         Exit Sub
                     End If
 
@@ -858,6 +864,15 @@ Partial Public Class uc_PlayCntrl_2
         End If
         Return False
 
+    End Function
+
+    Private Function _AnyItemPlayable(ByVal Playlist As clsPlaylist) As Boolean
+        Dim tNow As DateTime = Date.Now
+        For Each item As clsPlayFile2XML.PlayListItem In Playlist.PlaylistItems
+            If item IsNot Nothing AndAlso item.SrcPath IsNot Nothing AndAlso glob_FileExists(item.SrcPath.Trim) AndAlso _
+                (Not item.Scheduled OrElse (tNow > item.StartDateTime And tNow < item.EndDateTime)) Then Return True
+        Next
+        Return False
     End Function
 
     Private Function _AnyItemInSchedule(ByVal Playlist As clsPlaylist) As Boolean
