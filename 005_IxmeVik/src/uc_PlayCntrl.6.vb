@@ -161,6 +161,7 @@ Partial Public Class uc_PlayCntrl
                                             ' Exit Sub is needed so this call does not also play
                                             ' the expired item after the next one has been
                                             ' handled.
+                                            If Not _AnyItemPlayable(_Playlist) Then Exit Sub
                                             Me.BeginInvoke(New Action(Of Int16, Boolean)(AddressOf _ProcessNextPlayListItem_AllLayers), CShort(layer), False)
                                             Exit Sub
 
@@ -173,7 +174,17 @@ Partial Public Class uc_PlayCntrl
 
                                 sFilename = sFilename.Trim()
                                 'check if source files exist
-                                If glob_FileExists(sFilename) = False Then Exit Sub
+                                If glob_FileExists(sFilename) = False Then
+                                    ' Independant and MasterClockSource lists move on to the next item
+                                    ' while any item in the list can still be played.
+                                    Dim bEnd As Boolean = False
+                                    If (_Playlist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.Independant Or _
+                                        _Playlist.TimingRole = clsPlayFile2XML.PlaylistTimingRole.MasterClockSource) AndAlso _
+                                        _AnyItemPlayable(_Playlist) AndAlso _AdvancePlaylistPointer(layer, -1, -1, bEnd) AndAlso Not bEnd Then
+                                        _ProcessNextPlayListItem_AllLayers(layer, False)
+                                    End If
+                                    Exit Sub
+                                End If
 
                                 'paused:  'will exit loop and exit proc and jump directly to final section...so we dont spin the loop but instead
                                 'allow the ongoing flow to continue for the next tick..once we get back to an active flow(player mode) all sections execute as expected
@@ -640,6 +651,18 @@ EndProc:
             Case Else
         End Select
     End Sub
+
+    ''' <summary>
+    ''' True when some item has an existing file and is unscheduled or in its window now.
+    ''' </summary>
+    Private Function _AnyItemPlayable(ByVal _Playlist As clsPlaylist) As Boolean
+        Dim dtNow As DateTime = Now
+        For Each item As clsPlayFile2XML.PlayListItem In _Playlist.PlaylistItems
+            If item IsNot Nothing AndAlso item.SrcPath IsNot Nothing AndAlso glob_FileExists(item.SrcPath.Trim) AndAlso _
+                (Not item.Scheduled OrElse (dtNow > item.StartDateTime And dtNow < item.EndDateTime)) Then Return True
+        Next
+        Return False
+    End Function
 
     ''' <summary>
     ''' Entry point for all playlist moves. With CalledBy and iPlayIndex both at -1 it steps forward
