@@ -299,9 +299,8 @@ Partial Public Class uc_PlayCntrl
 
                             If frmUI.aborting Then Exit Sub
                             ' The section count is read from layer 7, but the rects are moved on
-                            ' layers 1 to 4. With zero or fewer sections the sub returns here,
-                            ' leaving layers 0 and 5 open, the playlist check below undone and the
-                            ' button type unchanged.
+                            ' layers 1 to 4. With zero or fewer sections only layer 0 is stopped
+                            ' and closed.
                             Dim iNumFGSections As Int16 = frmUI.mvp.getNumSections(_3DIndex, 7)
                             If iNumFGSections > 0 Then
                                 Dim ii As Integer = 0
@@ -375,7 +374,10 @@ Partial Public Class uc_PlayCntrl
                                 ii = 0
                                 iNumFGSections = 0
                             Else
-                                Exit Sub
+                                If frmUI.aborting Then Exit Sub
+                                frmUI.mvp.stopClip(_3DIndex, 0)
+                                If frmUI.aborting Then Exit Sub
+                                frmUI.mvp.closeClip(_3DIndex, 0)
                             End If
 
                         Else

@@ -438,8 +438,7 @@ Partial Public Class uc_PlayCntrl
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            ' With no sections on layer 7 the method exits here, so layer 5 is not
-                            ' closed and the button is not reset.
+                            ' With no sections on layer 7 only layer 0 is stopped and closed.
                             Dim nsect As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
                             If nsect > 0 Then
                                 Dim si As Integer = 0
@@ -521,7 +520,14 @@ Partial Public Class uc_PlayCntrl
                                 si = 0
                                 nsect = 0
                             Else
-                                Exit Sub
+                                If (frmUI.aborting()) Then
+                                    Return
+                                End If
+                                frmUI.mvp.stopClip(_3DIndex, 0)
+                                If (frmUI.aborting()) Then
+                                    Return
+                                End If
+                                frmUI.mvp.closeClip(_3DIndex, 0)
                             End If
                         Else
                             tmrDraw_FGOverlay.Enabled = False

@@ -320,9 +320,8 @@ Partial Public Class uc_PlayCntrl_2
 
                     ' Layer 7's section rectangles are read back, and the same sections on layers
                     ' 1 to 4 are moved to them. With no sections there is nothing to realign, and
-                    ' clip 0 is not stopped either.
+                    ' only clip 0 is stopped and closed.
                     Dim SectionCount As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
-                    If SectionCount <= 0 Then Exit Sub
 
 
                     ' bByPassResizeWindow True skips the section realignment and only stops and
