@@ -421,4 +421,58 @@ Public Class PlayingTests
         End Using
     End Sub
 
+    ' A looped playlist whose next clip has gone missing since it was loaded goes on to the clip
+    ' after it.
+    <Fact>
+    Public Sub LoopedPlaylist_GoesPastAClipThatHasGoneMissing()
+        Dim sA As String = Nothing, sB As String = Nothing
+        Dim ui As frmUI = MainWindow()
+        Dim cd As clsCountdownTimer = PlayPlaylist(ui, 10, True, sA, sB)
+        Try
+            File.Delete(sB)
+            Dim n As Integer = Engine().Opened.Count
+            Run(ui.ucPlayCntrl(0), "_PlayListCountdown_FGVideo_TimeElapsed", cd, EventArgs.Empty)
+            Assert.Equal({sA}, Engine().Opened.Skip(n).Select(Function(o) o.FileName).ToArray)
+            Assert.True(cd.IsRunning)
+        Finally
+            cd.Stop()
+        End Try
+    End Sub
+
+    ' A live-window template with a wallpaper clip, taken off with its stop button while the live
+    ' layer has no sections: the wallpaper goes off and the button is cleared.
+    <Fact>
+    Public Sub LiveWindowTemplate_StoppedWithNoLiveSections_TakesItsWallpaperOff()
+        Dim sClip As String = Nothing
+        Dim ui As frmUI = UpWithClip(sClip)
+        Dim pc As uc_PlayCntrl_2 = ui.ucPlayCntrl(0)
+        Dim sTpl As String = Glob("MediaDir").ToString.Replace("\", "/") & "live" & Guid.NewGuid.ToString("N").Substring(0, 6) & ".tmp"
+        Dim tpl As New clsGFXTemplate With {.ParentCanvasWallPaper = sClip}
+        tpl.GfxElements = {New clsGFXElement With {.GraphicObjName = "w", .GraphicObjType = clsGFXElement.ObjTypes.LiveWindow,
+                                                   .GraphicObjRectangle = New Rectangle(0, 0, 960, 540), .GraphicObjLocation = New Point(0, 0)}}
+        Assert.True(CBool(Glob("SerializeXmlData", sTpl, tpl)))
+        Dim lay As List(Of mvplay25Engine.Layer) = Engine().Signs(0).Layers
+        Dim secs As List(Of mvplay25Engine.Section) = lay(FG).Sections.ToList
+        Try
+            SetButton(16, sTpl, clsMediaButton.SRCTypes.Template)
+            Run(ui, "myMouseUp", Pic(16), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), False)
+            Dim t0 As Date = Now
+            While lay(6).Current Is Nothing AndAlso Now < t0.AddSeconds(5)
+                Application.DoEvents()
+            End While
+            Assert.Equal(sClip, lay(0).Current?.FileName)
+
+            lay(FG).Sections.Clear()
+            Run(pc, "cLblMBtn_Stop_FGBug_MouseUp", Nothing, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+
+            Assert.Null(lay(6).Current)
+            Assert.Null(lay(0).Current)
+            Assert.Equal(cLblMediaButton.MediaButtonType.None, CType(Member(pc, "cLblMBtn_Stop_FGBug"), cLblMediaButton).ButtonType)
+        Finally
+            lay(FG).Sections.Clear()
+            lay(FG).Sections.AddRange(secs)
+            pc.Hide_FGBug(True)
+        End Try
+    End Sub
+
 End Class
