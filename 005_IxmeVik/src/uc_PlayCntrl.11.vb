@@ -249,7 +249,11 @@ Partial Public Class uc_PlayCntrl
         ' The program preview goes back to the tiled transparent image and its source is cleared,
         ' so the panel no longer points at the stopped clip.
         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
-        pnl_BVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+        Dim oldBVImage As Image = pnl_BVprogram.BackgroundImage
+        Using bmpTransparentBG As Image = My.Resources.TransparentBG
+            pnl_BVprogram.BackgroundImage = bmpTransparentBG.Clone
+        End Using
+        If oldBVImage IsNot Nothing Then oldBVImage.Dispose()
         pnl_BVprogram.BackgroundImageSRC = ""
         pnl_BVprogram.Update()
 

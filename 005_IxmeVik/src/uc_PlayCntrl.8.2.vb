@@ -208,7 +208,11 @@ Partial Public Class uc_PlayCntrl
 
         '#####RESET POB HERE 
         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
-        pnl_BVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+        Dim oldBVImage As Image = pnl_BVprogram.BackgroundImage
+        Using bmpTransparentBG As Image = My.Resources.TransparentBG
+            pnl_BVprogram.BackgroundImage = bmpTransparentBG.Clone
+        End Using
+        If oldBVImage IsNot Nothing Then oldBVImage.Dispose()
 
         pnl_BVprogram.BackgroundImageSRC = ""
         pnl_BVprogram.Update()

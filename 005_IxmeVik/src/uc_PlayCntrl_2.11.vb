@@ -264,7 +264,11 @@ Partial Public Class uc_PlayCntrl_2
         ' The preview goes back to the tiled transparent pattern and its source path is cleared,
         ' matching an empty layer.
         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile
-        pnl_BVprogram.BackgroundImage = My.Resources.TransparentBG.Clone
+        Dim oldBVImage As Image = pnl_BVprogram.BackgroundImage
+        Using bmpTransparentBG As Image = My.Resources.TransparentBG
+            pnl_BVprogram.BackgroundImage = bmpTransparentBG.Clone
+        End Using
+        If oldBVImage IsNot Nothing Then oldBVImage.Dispose()
         pnl_BVprogram.BackgroundImageSRC = ""
 
         pnl_BVprogram.Update()
