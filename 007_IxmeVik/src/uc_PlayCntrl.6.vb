@@ -235,7 +235,7 @@ Partial Public Class uc_PlayCntrl
 
             End If
 
-            If Me.cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName Then
+            If Me.cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName.Trim.ToUpper Then
                 bThisIsANewFGBug = False
             Else
                 bThisIsANewFGBug = True
