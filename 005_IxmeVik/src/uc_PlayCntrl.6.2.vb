@@ -687,7 +687,7 @@ Partial Public Class uc_PlayCntrl
             End If
 
             'see if the template name matches the one currently running
-            If Me.cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName Then
+            If Me.cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName.Trim.ToUpper Then
                 Me.bThisIsANewFGBug = False
             Else
                 Me.bThisIsANewFGBug = True

@@ -356,7 +356,7 @@ Partial Public Class uc_PlayCntrl
                 End If
             End If
 
-            If cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName Then
+            If cLblMBtn_Stop_FGBug.Text.Trim.ToUpper = TemplateName.Trim.ToUpper Then
                 bThisIsANewFGBug = False
             Else
                 bThisIsANewFGBug = True
