@@ -290,6 +290,7 @@ Partial Public Class uc_PlayCntrl
             ' An unchanged template with no dynamic elements is not redrawn. The bitmap already on
             ' layer 6 stays.
             If TemplateHasDynamicVariables(Me._ForegroundGfxTemplate) = False Then
+                Me.bBusyDrawingFG = False
                 Exit Sub
             End If
         End If
@@ -299,7 +300,7 @@ Partial Public Class uc_PlayCntrl
 
         Draw_FG_BMP(BMP)
         Dim BMP_Pointer As IntPtr = Nothing
-        If Not GetPointerFromBMP(BMP_Pointer, BMP) Then
+        If BMP Is Nothing OrElse Not GetPointerFromBMP(BMP_Pointer, BMP) Then
             If BMP IsNot Nothing Then BMP.Dispose()
             Me.bBusyDrawingFG = False
             Exit Sub
@@ -440,6 +441,7 @@ Partial Public Class uc_PlayCntrl
             If TemplateHasDynamicVariables(Me._BackgroundGfxTemplate) = False Then
                 'Wasn't a new bug and will not be updated, so this does NOTHING.  Previous bug stays,
                 'as its just a bug already sent in setNextBitmap and active now.
+                Me.bBusyDrawingBG = False
                 Exit Sub
             End If
         End If
