@@ -455,7 +455,7 @@ Partial Public Class uc_PlayCntrl
 
         Draw_BG_BMP(BMP)
         Dim BMP_Pointer As IntPtr = Nothing
-        If Not GetPointerFromBMP(BMP_Pointer, BMP) Then
+        If BMP Is Nothing OrElse Not GetPointerFromBMP(BMP_Pointer, BMP) Then
             If BMP IsNot Nothing Then BMP.Dispose()
             Me.bBusyDrawingBG = False
             Exit Sub
