@@ -72,8 +72,8 @@ Partial Public Class uc_PlayCntrl
             ' The flag is cleared only after a successful hand-off, so a failed new bug is sent
             ' again through setNextBitmap on the next call rather than through setBitmap.
             If bErr = False Then bThisIsANewFGBug = False
-            bBusyDrawingFG = False
         End If
+        bBusyDrawingFG = False
     End Sub
 
     Private Function TemplateHasDynamicVariables(ByVal tmp As clsGFXTemplate) As Boolean
@@ -251,8 +251,8 @@ Partial Public Class uc_PlayCntrl
             ' Cleared only on success, so a failed new background bug is retried with
             ' setNextBitmap.
             If bErr = False Then bThisIsANewBGBug = False
-            bBusyDrawingBG = False
         End If
+        bBusyDrawingBG = False
     End Sub
 
     ''' <summary>
