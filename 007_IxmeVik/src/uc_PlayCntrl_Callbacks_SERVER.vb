@@ -166,8 +166,9 @@ showme_again:
                                             Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                             If parts Is Nothing = False Then
                                                 If parts.Length = 2 Then
-                                                    If parts(1) Is Nothing = False Then
-                                                        remoteClient.RemotePort = CInt(parts(1))
+                                                    Dim iPort As Integer
+                                                    If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                        remoteClient.RemotePort = iPort
                                                     Else
                                                         remoteClient.RemotePort = 1001
                                                     End If
@@ -323,8 +324,9 @@ showme_again:
                                         Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                         If parts Is Nothing = False Then
                                             If parts.Length = 2 Then
-                                                If parts(1) Is Nothing = False Then
-                                                    remoteClient.RemotePort = CInt(parts(1))
+                                                Dim iPort As Integer
+                                                If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                    remoteClient.RemotePort = iPort
                                                 Else
                                                     remoteClient.RemotePort = 1001
                                                 End If
@@ -405,8 +407,9 @@ showme_again:
                                             Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                             If parts Is Nothing = False Then
                                                 If parts.Length = 2 Then
-                                                    If parts(1) Is Nothing = False Then
-                                                        remoteClient.RemotePort = CInt(parts(1))
+                                                    Dim iPort As Integer
+                                                    If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                        remoteClient.RemotePort = iPort
                                                     Else
                                                         remoteClient.RemotePort = 1001
                                                     End If
@@ -529,8 +532,9 @@ showme_again:
                                                 Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                                 If parts Is Nothing = False Then
                                                     If parts.Length = 2 Then
-                                                        If parts(1) Is Nothing = False Then
-                                                            remoteClient.RemotePort = CInt(parts(1))
+                                                        Dim iPort As Integer
+                                                        If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                            remoteClient.RemotePort = iPort
                                                         Else
                                                             remoteClient.RemotePort = 1001
                                                         End If
@@ -657,8 +661,9 @@ showme_again:
                                                 Dim parts() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                                 If parts Is Nothing = False Then
                                                     If parts.Length = 2 Then
-                                                        If parts(1) Is Nothing = False Then
-                                                            remoteClient.RemotePort = CInt(parts(1))
+                                                        Dim iPort As Integer
+                                                        If parts(1) Is Nothing = False AndAlso Integer.TryParse(parts(1), iPort) Then
+                                                            remoteClient.RemotePort = iPort
                                                         Else
                                                             remoteClient.RemotePort = 1001
                                                         End If
