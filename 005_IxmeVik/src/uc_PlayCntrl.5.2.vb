@@ -101,8 +101,9 @@ Partial Public Class uc_PlayCntrl
                         Dim sa() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                         If sa IsNot Nothing Then
                             If sa.Length = 2 Then
-                                If sa(1) IsNot Nothing Then
-                                    myCLient.RemotePort = CInt(sa(1))
+                                Dim iPort As Integer
+                                If sa(1) IsNot Nothing AndAlso Integer.TryParse(sa(1), iPort) Then
+                                    myCLient.RemotePort = iPort
                                 Else
                                     myCLient.RemotePort = 1001
                                 End If
@@ -139,9 +140,8 @@ Partial Public Class uc_PlayCntrl
         ' The timer is stopped on entry so a slow pass, such as the remote sends below, cannot
         ' overlap the next tick. It is restarted only at the end of the template branch.
         tmr_BG_BugPlaylist.Stop()
-        ' The counter adds a fixed 500 per tick and is compared against milliseconds, so timing is
-        ' only correct while globPlaylistTimerInterval is 500.
-        BG_BUG_AccululatedCounter += 500
+        ' The counter is in milliseconds and grows by one timer interval per tick.
+        BG_BUG_AccululatedCounter += globPlaylistTimerInterval
 
         If (Me.BG_BugPlaylist IsNot Nothing) And (Not Me.BG_BugPlaylist.PlayList_Cancel) And (Me.BG_BugPlaylist.RunningPlaylistMode) And (Me.BG_BugPlaylist.PlaylistItems IsNot Nothing) Then
             ' Only Template items are timed here. For any other item type the timer stays stopped
@@ -186,8 +186,9 @@ Partial Public Class uc_PlayCntrl
                                         Dim sa() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                         If sa IsNot Nothing Then
                                             If sa.Length = 2 Then
-                                                If sa(1) IsNot Nothing Then
-                                                    myCLient.RemotePort = CInt(sa(1))
+                                                Dim iPort As Integer
+                                                If sa(1) IsNot Nothing AndAlso Integer.TryParse(sa(1), iPort) Then
+                                                    myCLient.RemotePort = iPort
                                                 Else
                                                     myCLient.RemotePort = 1001
                                                 End If
@@ -283,7 +284,7 @@ Partial Public Class uc_PlayCntrl
 
         tmr_FG_BugPlaylist.Interval = globPlaylistTimerInterval
         tmr_FG_BugPlaylist.Stop()
-        FG_BUG_AccululatedCounter += 500
+        FG_BUG_AccululatedCounter += globPlaylistTimerInterval
 
         If (Me.FG_BugPlaylist IsNot Nothing) And (Not Me.FG_BugPlaylist.PlayList_Cancel) And (Me.FG_BugPlaylist.RunningPlaylistMode) And (Me.FG_BugPlaylist.PlaylistItems IsNot Nothing) Then
             If (Me.FG_BugPlaylist.PlaylistItems(Me.FG_BugPlaylist.CurrentPlayListItem).SrcType = PlayListItem.SRCTypes.Template) Then
@@ -316,8 +317,9 @@ Partial Public Class uc_PlayCntrl
                                         Dim sa() As String = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Split(":")
                                         If sa IsNot Nothing Then
                                             If sa.Length = 2 Then
-                                                If sa(1) IsNot Nothing Then
-                                                    myCLient.RemotePort = CInt(sa(1))
+                                                Dim iPort As Integer
+                                                If sa(1) IsNot Nothing AndAlso Integer.TryParse(sa(1), iPort) Then
+                                                    myCLient.RemotePort = iPort
                                                 Else
                                                     myCLient.RemotePort = 1001
                                                 End If
