@@ -379,7 +379,7 @@ Partial Public Class uc_PlayCntrl
 
                 'Mark End last Template
                 If (POP_BGVMedia_Start <> Date.MinValue And POP_BGVMedia_Src <> "") Then
-                    POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src)
+                    If Not POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src) Then Exit Sub
                     POP_BGVMedia_Start = Now
                     POP_BGVMedia_Src = RunningName
                 Else
@@ -394,7 +394,7 @@ Partial Public Class uc_PlayCntrl
 
     End Sub
 
-    Private Sub POP_DB_RecordRunTime(Layer As _3DLayers, dStartingDateTime As Date, sMediaName As String)
+    Private Function POP_DB_RecordRunTime(Layer As _3DLayers, dStartingDateTime As Date, sMediaName As String) As Boolean
         ' Duration is taken before any wait below, so the 500 ms pause is not counted. For
         ' example, a start of 10:00:00 and a call at 10:02:05 gives 125 seconds.
         Dim dDur As TimeSpan = Now.Subtract(dStartingDateTime)
@@ -409,7 +409,7 @@ Partial Public Class uc_PlayCntrl
                 Else
                     ' The worker is still busy with an earlier record. Messages are pumped for up
                     ' to 500 ms, or until aborting, and the start is then retried once. If the
-                    ' worker is still busy after that, this record is dropped.
+                    ' worker is still busy after that, False is returned.
                     Dim d As DateTime = Now
                     While Not (Now >= d.AddMilliseconds(500) Or frmUI.aborting = True)
                         ' DoEvents lets other UI events run during the wait, including the other
@@ -422,6 +422,8 @@ Partial Public Class uc_PlayCntrl
                                 db_FG_bgWorker.RunWorkerAsync(New Object() {sMediaName, dDur.TotalSeconds})
                                 LOG.AddMSG("ucPlaycntrl->ProcessFGVideo 1 -> Cannot write to DB. IsBusy", True)
                             End If
+                        Else
+                            Return False
                         End If
                     End If
                 End If
@@ -443,12 +445,15 @@ Partial Public Class uc_PlayCntrl
                                 db_BG_bgWorker.RunWorkerAsync(New Object() {sMediaName, dDur.TotalSeconds})
                                 LOG.AddMSG("ucPlaycntrl->ProcessBGVideo 1 -> Cannot write to DB. IsBusy", True)
                             End If
+                        Else
+                            Return False
                         End If
                     End If
                 End If
             End If
         End If
-    End Sub
+        Return True
+    End Function
 
     Private Sub tmr_FG_ClipProperties_Tick(sender As Object, e As EventArgs) Handles tmrFGClipProperties.Tick
         ' The timer is off during the poll so this handler cannot re-enter itself.
@@ -703,7 +708,7 @@ Partial Public Class uc_PlayCntrl
 
                 'Mark End last Template
                 If (POP_FGVMedia_Start <> Date.MinValue And POP_FGVMedia_Src <> "") Then
-                    POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src)
+                    If Not POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src) Then Exit Sub
                     POP_FGVMedia_Start = Now
                     POP_FGVMedia_Src = RunningName
                 Else

@@ -439,7 +439,8 @@ Partial Public Class uc_PlayCntrl_2
     ''' <summary>
     ''' This tracks one open run-time record per layer, comparing names trimmed and
     ''' case-insensitively. An empty name closes any open record. A different name closes the open
-    ''' record and starts the new one at once. The same name does nothing.
+    ''' record and starts the new one at once; a record the busy worker could not take stays open. The
+    ''' same name does nothing.
     ''' </summary>
     Private Sub UpdateDB_BGV(ByVal RunningName As String)
         If RunningName.Trim = "" Then
@@ -450,7 +451,7 @@ Partial Public Class uc_PlayCntrl_2
             End If
         ElseIf POP_BGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower Then
             If POP_BGVMedia_Start <> DateTime.MinValue And POP_BGVMedia_Src <> "" Then
-                POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src)
+                If Not POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src) Then Exit Sub
                 POP_BGVMedia_Start = Now
                 POP_BGVMedia_Src = RunningName
             Else
@@ -460,7 +461,7 @@ Partial Public Class uc_PlayCntrl_2
         End If
     End Sub
 
-    Private Sub POP_DB_RecordRunTime(ByVal Layer As _3DLayers, ByVal dStartingDateTime As DateTime, ByVal sMediaName As String)
+    Private Function POP_DB_RecordRunTime(ByVal Layer As _3DLayers, ByVal dStartingDateTime As DateTime, ByVal sMediaName As String) As Boolean
         Dim tsRunTime As TimeSpan
         ' The run time is taken now, before any wait below, so the 500 ms wait does not add to the
         ' recorded seconds.
@@ -478,8 +479,8 @@ Partial Public Class uc_PlayCntrl_2
                     End If
                 Else
                     ' If the worker is busy, messages are pumped for up to 500 ms, or until
-                    ' aborting, and then one more attempt is made. If it is still busy, the record
-                    ' is logged as lost and not retried. A pending cancellation drops the record
+                    ' aborting, and then one more attempt is made. If it is still busy, this is
+                    ' logged and False is returned. A pending cancellation drops the record
                     ' without a log entry.
                     Dim dWaitStart As DateTime = Now
                     Do Until Now >= dWaitStart.AddMilliseconds(500) Or My.Forms.frmUI.aborting()
@@ -489,6 +490,7 @@ Partial Public Class uc_PlayCntrl_2
                         db_FG_bgWorker.RunWorkerAsync(New Object() {sMediaName, tsRunTime.TotalSeconds})
                     ElseIf db_FG_bgWorker.IsBusy Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPlaycntrl->ProcessFGVideo 1 -> Cannot write to DB. IsBusy", True)
+                        Return False
                     End If
                 End If
             End If
@@ -500,7 +502,7 @@ Partial Public Class uc_PlayCntrl_2
                     End If
                 Else
                     ' Same wait-and-retry-once rule as the FG branch above. A busy BG worker after
-                    ' 500 ms loses the record.
+                    ' 500 ms returns False.
                     Dim dWaitStart As DateTime = Now
                     Do Until Now >= dWaitStart.AddMilliseconds(500) Or My.Forms.frmUI.aborting()
                         Application.DoEvents()
@@ -509,11 +511,13 @@ Partial Public Class uc_PlayCntrl_2
                         db_BG_bgWorker.RunWorkerAsync(New Object() {sMediaName, tsRunTime.TotalSeconds})
                     ElseIf db_BG_bgWorker.IsBusy Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPlaycntrl->ProcessBGVideo 1 -> Cannot write to DB. IsBusy", True)
+                        Return False
                     End If
                 End If
             End If
         End If
-    End Sub
+        Return True
+    End Function
 
     Private Sub tmr_FG_ClipProperties_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrFGClipProperties.Tick
         ' The timer is off during the work for the same re-entrancy reason as the BG timer.

@@ -94,7 +94,7 @@ Partial Public Class uc_PlayCntrl_2
             End If
         ElseIf (POP_FGVMedia_Src.Trim.ToLower <> RunningName.Trim.ToLower) Then
             If (POP_FGVMedia_Start <> Nothing And POP_FGVMedia_Src <> "") Then
-                POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src)
+                If Not POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src) Then Exit Sub
                 POP_FGVMedia_Src = RunningName
                 POP_FGVMedia_Start = Now
             Else
