@@ -99,4 +99,44 @@ Public Class DbLoggingTests
         Assert.Contains("spring_fair_", Query("SHOW TABLES FROM launchpad"))
     End Sub
 
+    ' A clip that follows another while the record before it is still being written (a slow
+    ' database, here a locked table) is recorded once the writer is free.
+    <Fact>
+    Public Sub ClipThatFollowsAnother_WhileTheLastRecordIsStillBeingWritten_IsRecordedLater()
+        Glob("glob_ProgramSettings").POP_DB_EventName = ""
+        Using pc As New uc_PlayCntrl_2
+            pc.DisplayName = "Main"
+            pc.InitializeDB()
+            Query("DELETE FROM launchpad.default_event")
+            Using con As New MySqlConnection(ServerConn)
+                con.Open()
+                Using cmd As New MySqlCommand("LOCK TABLES launchpad.default_event WRITE", con)
+                    cmd.ExecuteNonQuery()
+                End Using
+                Run(pc, "UpdateDB_BGV", "C:\clips\intro.mp4")
+                Thread.Sleep(100)
+                Run(pc, "UpdateDB_BGV", "C:\clips\feature.mp4")
+                Thread.Sleep(300)
+                Run(pc, "UpdateDB_BGV", "C:\clips\closing.mp4")
+                Using cmd As New MySqlCommand("UNLOCK TABLES", con)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+            Dim t0 As Date = Now
+            While pc.db_BG_bgWorker.IsBusy AndAlso (Now - t0).TotalSeconds < 10
+                Application.DoEvents()
+                Thread.Sleep(50)
+            End While
+            Run(pc, "UpdateDB_BGV", "")
+            t0 = Now
+            Dim rows As List(Of String) = Nothing
+            Do
+                Application.DoEvents()
+                Thread.Sleep(50)
+                rows = Query("SELECT ClipName FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
+            Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+            Assert.Single(rows)
+        End Using
+    End Sub
+
 End Class
