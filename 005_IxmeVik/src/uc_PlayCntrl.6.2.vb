@@ -43,7 +43,7 @@ Partial Public Class uc_PlayCntrl
             'close the current active record
             If ((POP_BGVMedia_Start <> Nothing) And (POP_BGVMedia_Src <> "")) Then
                 'there is an active record to Close
-                POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src)
+                If Not POP_DB_RecordRunTime(_3DLayers.BG_ClipLayer, POP_BGVMedia_Start, POP_BGVMedia_Src) Then Exit Sub
                 ' Only closes here. The new name is picked up on the next call.
                 POP_BGVMedia_Start = Nothing
                 POP_BGVMedia_Src = ""
@@ -67,9 +67,9 @@ Partial Public Class uc_PlayCntrl
     ''' Queues one run-time row for the layer's worker as {name, seconds}. Elapsed time is taken
     ''' before any wait below, so the 500 ms pause is not counted. For example, a clip started at
     ''' 10:00:00.0 and closed at 10:02:30.5 gives 150.5. The row is dropped when the worker has a
-    ''' cancellation pending, when aborting, or when the worker is still busy after the wait.
+    ''' cancellation pending or when aborting; False when the worker is still busy after the wait.
     ''' </summary>
-    Private Sub POP_DB_RecordRunTime(ByVal Layer As _3DLayers, ByVal dStartingDateTime As DateTime, ByVal sMediaName As String)
+    Private Function POP_DB_RecordRunTime(ByVal Layer As _3DLayers, ByVal dStartingDateTime As DateTime, ByVal sMediaName As String) As Boolean
         Dim EndingDateTime As DateTime = Now
         Dim ElapsedTime As TimeSpan = EndingDateTime.Subtract(dStartingDateTime)
         ''MySQL servers have to be set to actually accept high precision numbers or they round and truncate
@@ -96,6 +96,8 @@ Partial Public Class uc_PlayCntrl
                                 db_FG_bgWorker.RunWorkerAsync(New Object() {sMediaName, ElapsedTime.TotalSeconds})
                                 LOG.AddMSG("ucPlaycntrl->ProcessFGVideo 1 -> Cannot write to DB. IsBusy", True)
                             End If
+                        Else
+                            Return False
                         End If
                     End If
                 End If
@@ -119,14 +121,16 @@ Partial Public Class uc_PlayCntrl
                                 db_BG_bgWorker.RunWorkerAsync(New Object() {sMediaName, ElapsedTime.TotalSeconds})
                                 LOG.AddMSG("ucPlaycntrl->ProcessBGVideo 1 -> Cannot write to DB. IsBusy", True)
                             End If
+                        Else
+                            Return False
                         End If
                     End If
                 End If
             End If
         End If
 
-
-    End Sub
+        Return True
+    End Function
 
 #End Region
 
@@ -405,7 +409,7 @@ Partial Public Class uc_PlayCntrl
             'close the current active record
             If ((POP_FGVMedia_Start <> Nothing) And (POP_FGVMedia_Src <> "")) Then
                 'there is an active record to Close
-                POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src)
+                If Not POP_DB_RecordRunTime(_3DLayers.FG_ClipLayer, POP_FGVMedia_Start, POP_FGVMedia_Src) Then Exit Sub
                 POP_FGVMedia_Start = Nothing
                 POP_FGVMedia_Src = ""
             Else
