@@ -34,8 +34,8 @@ Public Class uc_Audio
     Dim WithEvents _positionTimer As New Timer With {.Interval = 500}
     Dim WithEvents _fadeOutTimer As New Timer With {.Interval = 25}
     Dim WithEvents _playlistTimer As New Timer()
-    Dim _lastSystemVolume As Integer = 0
-    Dim _lastMediaVolume As Double = 0.0
+    Dim _lastSystemVolume As Integer = -1
+    Dim _lastMediaVolume As Double = -1.0
     Dim _mediaState As MediaState = MediaState.NotSet
 
 
