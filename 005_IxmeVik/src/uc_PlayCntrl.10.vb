@@ -299,8 +299,7 @@ Partial Public Class uc_PlayCntrl
 
                             If frmUI.aborting Then Exit Sub
                             ' The section count is read from layer 7, but the rects are moved on
-                            ' layers 1 to 4. With zero or fewer sections only layer 0 is stopped
-                            ' and closed.
+                            ' layers 1 to 4. With zero or fewer sections no rect is moved.
                             Dim iNumFGSections As Int16 = frmUI.mvp.getNumSections(_3DIndex, 7)
                             If iNumFGSections > 0 Then
                                 Dim ii As Integer = 0
@@ -365,20 +364,14 @@ Partial Public Class uc_PlayCntrl
                                         r = New System.Drawing.Rectangle
                                     Next
                                 End If
-                                ' stopClip and closeClip on layer 0 run once, after any
-                                ' sections have been moved.
-                                If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.stopClip(_3DIndex, 0)
-                                If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.closeClip(_3DIndex, 0)
                                 ii = 0
                                 iNumFGSections = 0
-                            Else
-                                If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.stopClip(_3DIndex, 0)
-                                If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.closeClip(_3DIndex, 0)
                             End If
+                            ' stopClip and closeClip on layer 0 run once, after any sections have been moved.
+                            If frmUI.aborting Then Exit Sub
+                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            If frmUI.aborting Then Exit Sub
+                            frmUI.mvp.closeClip(_3DIndex, 0)
 
                         Else
                             tmrDraw_FGOverlay.Enabled = False

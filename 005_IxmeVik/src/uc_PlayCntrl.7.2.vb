@@ -438,7 +438,7 @@ Partial Public Class uc_PlayCntrl
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            ' With no sections on layer 7 only layer 0 is stopped and closed.
+                            ' With no sections on layer 7 no rect is moved.
                             Dim nsect As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
                             If nsect > 0 Then
                                 Dim si As Integer = 0
@@ -506,29 +506,18 @@ Partial Public Class uc_PlayCntrl
                                         r = Nothing
                                     Next
                                 End If
-                                ' Layer 0 is stopped and closed once, after any sections have
-                                ' been moved.
-                                If (frmUI.aborting()) Then
-                                    Return
-                                End If
-                                frmUI.mvp.stopClip(_3DIndex, 0)
-                                If (frmUI.aborting()) Then
-                                    Return
-                                End If
-                                frmUI.mvp.closeClip(_3DIndex, 0)
-
                                 si = 0
                                 nsect = 0
-                            Else
-                                If (frmUI.aborting()) Then
-                                    Return
-                                End If
-                                frmUI.mvp.stopClip(_3DIndex, 0)
-                                If (frmUI.aborting()) Then
-                                    Return
-                                End If
-                                frmUI.mvp.closeClip(_3DIndex, 0)
                             End If
+                            ' Layer 0 is stopped and closed once, after any sections have been moved.
+                            If (frmUI.aborting()) Then
+                                Return
+                            End If
+                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            If (frmUI.aborting()) Then
+                                Return
+                            End If
+                            frmUI.mvp.closeClip(_3DIndex, 0)
                         Else
                             tmrDraw_FGOverlay.Enabled = False
                             SetLabelText_ThreadSafe(cLblMBtn_Stop_FGBug, "")

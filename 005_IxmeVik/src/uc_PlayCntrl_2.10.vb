@@ -319,8 +319,7 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting Then Exit Sub
 
                     ' Layer 7's section rectangles are read back, and the same sections on layers
-                    ' 1 to 4 are moved to them. With no sections there is nothing to realign, and
-                    ' only clip 0 is stopped and closed.
+                    ' 1 to 4 are moved to them. With no sections there is nothing to realign.
                     Dim SectionCount As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
 
 
