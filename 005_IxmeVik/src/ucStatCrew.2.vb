@@ -141,15 +141,14 @@ Public Class ucStatCrew
 
     Private Sub AddResultColumn(ByVal iVBL As Integer, ByVal lst As List(Of String))
         SyncLock myResultColumnsLock
-        If myResultColumns Is Nothing Then
-            ReDim myResultColumns(0)
-            myResultColumns(0) = New clsResultColumn
-            myResultColumns(0).VariableNumber = iVBL
-            myResultColumns(0).ItemList = lst
-        Else
-            ' Columns are keyed by variable number. A repeat number replaces the list in place,
-            ' and a new number grows the array by one.
-            SyncLock myResultColumnsLock
+            If myResultColumns Is Nothing Then
+                ReDim myResultColumns(0)
+                myResultColumns(0) = New clsResultColumn
+                myResultColumns(0).VariableNumber = iVBL
+                myResultColumns(0).ItemList = lst
+            Else
+                ' Columns are keyed by variable number. A repeat number replaces the list in place,
+                ' and a new number grows the array by one.
                 Dim iLoc As Integer = 0
                 Dim bFound As Boolean = False
                 Dim iEnd As Integer = myResultColumns.Length - 1
@@ -167,8 +166,7 @@ Public Class ucStatCrew
                     myResultColumns(myResultColumns.Length - 1).VariableNumber = iVBL
                     myResultColumns(myResultColumns.Length - 1).ItemList = lst
                 End If
-            End SyncLock
-        End If
+            End If
         End SyncLock
     End Sub
 

@@ -2193,13 +2193,12 @@ Public Class ucStatCrew
     ''' </summary>
     Private Sub AddResultColumn(iVBL As Integer, lst As List(Of String))
         SyncLock _dataLock
-        If myResultColumns Is Nothing Then
-            ReDim myResultColumns(0)
-            myResultColumns(0) = New clsResultColumn
-            myResultColumns(0).VariableNumber = iVBL
-            myResultColumns(0).ItemList = lst
-        Else
-            SyncLock _dataLock
+            If myResultColumns Is Nothing Then
+                ReDim myResultColumns(0)
+                myResultColumns(0) = New clsResultColumn
+                myResultColumns(0).VariableNumber = iVBL
+                myResultColumns(0).ItemList = lst
+            Else
                 Dim iCount As Integer = 0
                 Dim bSearch As Boolean = False
                 For iCount = 0 To myResultColumns.Length - 1
@@ -2216,8 +2215,7 @@ Public Class ucStatCrew
                     myResultColumns(myResultColumns.Length - 1).VariableNumber = iVBL
                     myResultColumns(myResultColumns.Length - 1).ItemList = lst
                 End If
-            End SyncLock
-        End If
+            End If
         End SyncLock
     End Sub
     Public bBlockTimerState As BlockTimerState = BlockTimerState._NotSet

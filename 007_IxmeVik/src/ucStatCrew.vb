@@ -136,13 +136,12 @@ Public Class ucStatCrew
     ''' </summary>
     Private Sub AddResultColumn(ByVal iVBL As Integer, ByVal lst As List(Of String))
         SyncLock myResultColumnsLock
-        If myResultColumns Is Nothing Then
-            ReDim myResultColumns(0)
-            myResultColumns(0) = New clsResultColumn
-            myResultColumns(0).VariableNumber = iVBL
-            myResultColumns(0).ItemList = lst
-        Else
-            SyncLock myResultColumnsLock
+            If myResultColumns Is Nothing Then
+                ReDim myResultColumns(0)
+                myResultColumns(0) = New clsResultColumn
+                myResultColumns(0).VariableNumber = iVBL
+                myResultColumns(0).ItemList = lst
+            Else
                 Dim _k As Integer = 0
                 Dim _preexisting As Boolean = False
                 Dim _FPos As Integer = 0
@@ -163,8 +162,7 @@ Public Class ucStatCrew
                 myResultColumns(myResultColumns.Length - 1) = New clsResultColumn
                 myResultColumns(myResultColumns.Length - 1).VariableNumber = iVBL
                 myResultColumns(myResultColumns.Length - 1).ItemList = lst
-            End SyncLock
-        End If
+            End If
         End SyncLock
     End Sub
 
