@@ -23,6 +23,18 @@ Public Class DbLoggingTests
         Return lst
     End Function
 
+    ' The rows the query finds once the logger's worker has written them (waits up to 5 s).
+    Private Shared Function WrittenRows(sql As String) As List(Of String)
+        Dim t0 As Date = Now
+        Dim rows As List(Of String)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(50)
+            rows = Query(sql)
+        Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+        Return rows
+    End Function
+
     <Fact>
     Public Sub ClipThatEnds_IsRecordedInTheEventTable_EvenWhenTheDatabaseDidNotExist()
         Query("DROP DATABASE IF EXISTS launchpad")
@@ -35,13 +47,7 @@ Public Class DbLoggingTests
             Run(pc, "UpdateDB_BGV", "C:\clips\intro.mp4")
             Thread.Sleep(1200)
             Run(pc, "UpdateDB_BGV", "")
-            Dim t0 As Date = Now
-            Dim rows As List(Of String) = Nothing
-            Do
-                Application.DoEvents()
-                Thread.Sleep(50)
-                rows = Query("SELECT Channel, ClipName, RunTime FROM launchpad.default_event")
-            Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+            Dim rows As List(Of String) = WrittenRows("SELECT Channel, ClipName, RunTime FROM launchpad.default_event")
             Assert.Single(rows)
             Dim f() As String = rows(0).Split("|"c)
             Assert.Equal("Main", f(0))
@@ -64,13 +70,7 @@ Public Class DbLoggingTests
             Run(pc, "UpdateDB_BGV", "C:\clips\feature.mp4")
             Thread.Sleep(1200)
             Run(pc, "UpdateDB_BGV", "")
-            Dim t0 As Date = Now
-            Dim rows As List(Of String) = Nothing
-            Do
-                Application.DoEvents()
-                Thread.Sleep(50)
-                rows = Query("SELECT RunTime FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
-            Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+            Dim rows As List(Of String) = WrittenRows("SELECT RunTime FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
             Assert.Single(rows)
             Assert.InRange(CDbl(rows(0)), 1.0, 3.0)
         End Using
@@ -128,13 +128,7 @@ Public Class DbLoggingTests
                 Thread.Sleep(50)
             End While
             Run(pc, "UpdateDB_BGV", "")
-            t0 = Now
-            Dim rows As List(Of String) = Nothing
-            Do
-                Application.DoEvents()
-                Thread.Sleep(50)
-                rows = Query("SELECT ClipName FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
-            Loop While rows.Count = 0 AndAlso (Now - t0).TotalSeconds < 5
+            Dim rows As List(Of String) = WrittenRows("SELECT ClipName FROM launchpad.default_event WHERE ClipName = 'feature_mp4'")
             Assert.Single(rows)
         End Using
     End Sub

@@ -402,7 +402,6 @@ Public Class PlayingTests
         End Try
     End Sub
 
-
     <Fact>
     Public Sub AudioClip_FirstVolumeDragIntoTheMuteZone_MutesTheClip()
         Dim sClip As String = Nothing

@@ -197,8 +197,9 @@ Public Class SettingsOutputsTests
         Assert.Equal(New Size(1280, 96), lay.SurfaceSize)
     End Sub
 
-    <Fact>
-    Public Sub PlayoutZones_NewSectionIsSavedWithItsName()
+    ' In the playout-zones dialog of a fresh content folder, the surface "Ribbon" (1280x96) is added,
+    ' the callback does the rest, and the layouts are saved and read back.
+    Private Function LayoutsAfterAddingRibbon(ByVal thenDo As Action(Of Form)) As cls3DLayoutContainer
         Directory.Delete(Path.Combine(NewContentDir(), "DisplayLayouts"))
         Run(MainWindow(), "setMediaDir")
         Run(MainWindow(), "BuildSubFolders", Glob("MediaDir"))
@@ -213,24 +214,33 @@ Public Class SettingsOutputsTests
                                       Ctl(Of TextBox)(f, "txtSurfaceWidth").Text = "1280"
                                       Ctl(Of TextBox)(f, "txtSurfaceHeight").Text = "96"
                                       Ctl(Of Button)(f, "btnAddNewSurface").PerformClick()
-                                      For Each s As String In {"txtInRecPosX", "txtInRecPosY", "txtOutRecPosX", "txtOutRecPosY"}
-                                          Ctl(Of TextBox)(f, s).Text = "0"
-                                      Next
-                                      For Each s As String In {"txtInRecWidth", "txtOutRecWidth"}
-                                          Ctl(Of TextBox)(f, s).Text = "640"
-                                      Next
-                                      For Each s As String In {"txtInRecHeight", "txtOutRecHeight"}
-                                          Ctl(Of TextBox)(f, s).Text = "96"
-                                      Next
-                                      Ctl(Of TextBox)(f, "txtSectionName").Text = "Left"
-                                      Ctl(Of Button)(f, "btnAddNewSection").PerformClick()
+                                      thenDo(f)
                                       Ctl(Of Button)(f, "btnSaveFile").PerformClick()
                                   End Sub}})
         Finally
             Displays = keep
         End Try
         Assert.True(CBool(Run(MainWindow(), "ReadLayoutToLayoutContainer", "")))
-        Dim lay As cls3DDisplayLayout = CType(Glob("tmpLOCntnr"), cls3DLayoutContainer).Layouts.Single(Function(l) l.SurfaceName = "Ribbon")
+        Return CType(Glob("tmpLOCntnr"), cls3DLayoutContainer)
+    End Function
+
+    <Fact>
+    Public Sub PlayoutZones_NewSectionIsSavedWithItsName()
+        Dim con As cls3DLayoutContainer = LayoutsAfterAddingRibbon(
+            Sub(f)
+                For Each s As String In {"txtInRecPosX", "txtInRecPosY", "txtOutRecPosX", "txtOutRecPosY"}
+                    Ctl(Of TextBox)(f, s).Text = "0"
+                Next
+                For Each s As String In {"txtInRecWidth", "txtOutRecWidth"}
+                    Ctl(Of TextBox)(f, s).Text = "640"
+                Next
+                For Each s As String In {"txtInRecHeight", "txtOutRecHeight"}
+                    Ctl(Of TextBox)(f, s).Text = "96"
+                Next
+                Ctl(Of TextBox)(f, "txtSectionName").Text = "Left"
+                Ctl(Of Button)(f, "btnAddNewSection").PerformClick()
+            End Sub)
+        Dim lay As cls3DDisplayLayout = con.Layouts.Single(Function(l) l.SurfaceName = "Ribbon")
         Assert.Contains(lay.arSections, Function(s) s.SectionName = "Left")
     End Sub
 
@@ -358,29 +368,13 @@ Public Class SettingsOutputsTests
 
     <Fact>
     Public Sub PlayoutZones_DeleteSectionWithASurfaceSelectedKeepsTheSurface()
-        Directory.Delete(Path.Combine(NewContentDir(), "DisplayLayouts"))
-        Run(MainWindow(), "setMediaDir")
-        Run(MainWindow(), "BuildSubFolders", Glob("MediaDir"))
-        glob_OutputSettings = New clsOutputs
-        Dim keep As clsDisplaySurface() = Displays
-        Displays = Nothing
-        Try
-            RunHandler("PlayerWindowToolStripMenuItem_Click", New Dictionary(Of String, Action(Of Form)) From {
-                {"frm3DSurfaces", Sub(f)
-                                      Ctl(Of TextBox)(f, "txtSurfaceName").Text = "Ribbon"
-                                      Ctl(Of TextBox)(f, "txtSurfaceWidth").Text = "1280"
-                                      Ctl(Of TextBox)(f, "txtSurfaceHeight").Text = "96"
-                                      Ctl(Of Button)(f, "btnAddNewSurface").PerformClick()
-                                      Dim tv As TreeView = Ctl(Of TreeView)(f, "tvSurfaces")
-                                      tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Ribbon")
-                                      Ctl(Of Button)(f, "btnDeleteSection").PerformClick()
-                                      Ctl(Of Button)(f, "btnSaveFile").PerformClick()
-                                  End Sub}})
-        Finally
-            Displays = keep
-        End Try
-        Assert.True(CBool(Run(MainWindow(), "ReadLayoutToLayoutContainer", "")))
-        Assert.Contains(CType(Glob("tmpLOCntnr"), cls3DLayoutContainer).Layouts, Function(l) l.SurfaceName = "Ribbon")
+        Dim con As cls3DLayoutContainer = LayoutsAfterAddingRibbon(
+            Sub(f)
+                Dim tv As TreeView = Ctl(Of TreeView)(f, "tvSurfaces")
+                tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Ribbon")
+                Ctl(Of Button)(f, "btnDeleteSection").PerformClick()
+            End Sub)
+        Assert.Contains(con.Layouts, Function(l) l.SurfaceName = "Ribbon")
     End Sub
 
     <Fact>
