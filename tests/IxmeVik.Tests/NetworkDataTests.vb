@@ -778,6 +778,13 @@ Public Class NetworkDataTests
         Return CType(Member(ui, "UcStatCrew1"), ucStatCrew)
     End Function
 
+    ' Stops parser #1 and lets a parse still in flight end on this thread: its end is posted to this
+    ' test's synchronization context, and a parse that never ends makes the parser drop every later one.
+    Private Shared Sub StopStats(ByVal sc As ucStatCrew)
+        sc.StopTimer()
+        WaitFor(Function() Not CBool(Member(sc, "bBGWorkerRunning")), 10)
+    End Sub
+
     <Fact>
     Public Sub StatsPlayer_WithAnApostropheInTheName_ReachesTheDataFields()
         Dim ui As frmUI = MainWindowWithHandle()
@@ -787,13 +794,14 @@ Public Class NetworkDataTests
         CType(Member(ui, "UcStatCrew1"), ucStatCrew).LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
         Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player[@name='<HOMEPLAYER>']", .VBLXPathAttribute = "pts", .VBL_isPlayerStat = True}})
         Try
-            WaitFor(Function() File.Exists(sc.LocalCopyPath), 10)
+            ' The first parse has ended (a re-read asked for while it runs would lose to it).
+            WaitFor(Function() File.Exists(sc.LocalCopyPath) AndAlso Not CBool(Member(sc, "bBGWorkerRunning")), 10)
             ' The operator picks the home player from the roster.
             sc.SetSelectedPlayerFromRoster(True, "O'Brien")
             WaitFor(Function() sc.SnapshotDataFieldValues().Contains("12"), 10)
             Assert.Equal({"12"}, sc.SnapshotDataFieldValues())
         Finally
-            sc.StopTimer()
+            StopStats(sc)
         End Try
     End Sub
 
@@ -807,14 +815,15 @@ Public Class NetworkDataTests
         Dim score As New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Home Score", .VBLXPathSRC = "/game/team[@side='home']", .VBLXPathAttribute = "score"}
         Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {score, New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player", .VBLXPathAttribute = "pts", .VBL_isColumnResult = True}})
         Try
-            WaitFor(Function() Member(sc, "myResultColumns") IsNot Nothing, 10)
+            ' The first parse has ended, so the reload's parse is not dropped.
+            WaitFor(Function() Member(sc, "myResultColumns") IsNot Nothing AndAlso Not CBool(Member(sc, "bBGWorkerRunning")), 10)
             Assert.NotNull(Member(sc, "myResultColumns"))
             ' The operator loads a definition with the home score alone; the block timer pages on.
             StartStatsOn(ui, sXml, {score})
             sc.ApplyResultsBlockMove()
             Assert.Single(sc.SnapshotDataFieldValues())
         Finally
-            sc.StopTimer()
+            StopStats(sc)
         End Try
     End Sub
 
