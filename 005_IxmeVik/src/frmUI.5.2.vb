@@ -717,8 +717,8 @@ Partial Public Class frmUI
 
     End Sub
     Private Sub frmUI_Close_Scripts()
-        Dim js As New clsScripts(MediaDir)
-        js.RunShutdownScripts()
+        Dim myscripts As New clsScripts(MediaDir)
+        myscripts.RunShutdownScripts()
     End Sub
     ''' <summary>
     ''' The timers are disabled but not disposed, so anything that turns one back on before the form

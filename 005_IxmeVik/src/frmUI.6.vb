@@ -8,9 +8,9 @@ Partial Public Class frmUI
     Private Sub frmUI_Close_Scripts()
         'Kick off shutdown scripts
 
-        Dim mySctipt As New clsScripts(MediaDir)
+        Dim myscripts As New clsScripts(MediaDir)
 
-        mySctipt.RunShutdownScripts()
+        myscripts.RunShutdownScripts()
     End Sub
     Private Sub frmUI_Close_Timers()
 
