@@ -7,7 +7,7 @@ Partial Public Class frmUI
     tmrGetPreviewVideoFormat.Enabled = False
 
     Dim iNumSources As Integer = mvp.getPreviewSignCount
-    Dim lVideoForatmStatus As Short = 0
+    Dim subSignID As Short = 0
     Dim K As Short = 0
     Dim scSourceIDs As Short
     Dim iCurInputIdx = 1 'blackmagic uses input idx's 1-4 instead of our standard 0 to 3. So account for that by initilizing this to 1 instead of 0 and increase the value by 1, not 2 each time thru the for/next
@@ -16,7 +16,7 @@ Partial Public Class frmUI
     scSourceIDs = 10000
     For K = 0 To iNumSources - 1
       lCurSourceFormat = ""
-      lCurSourceFormat = mvp.getVideoSignalFormat(scSourceIDs, lVideoForatmStatus)
+      lCurSourceFormat = mvp.getVideoSignalFormat(scSourceIDs, subSignID)
       scSourceIDs = scSourceIDs + 1
 
       If lCurSourceFormat.Contains("Unknown") Then lCurSourceFormat = "No Source"
