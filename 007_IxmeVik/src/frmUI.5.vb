@@ -551,8 +551,8 @@ Partial Public Class frmUI
         'Verify assigned UI size is in Proper format
 
         Dim bValueError As Boolean = False
-        Dim iWidth As Integer, iHeigth As Integer
-        iWidth = 0 : iHeigth = 0
+        Dim iWidth As Integer, iHeight As Integer
+        iWidth = 0 : iHeight = 0
 
         If glob_ProgramSettings IsNot Nothing Then
             If glob_ProgramSettings.frmUISize.Trim <> "" Then
@@ -580,7 +580,7 @@ Partial Public Class frmUI
                         If sSize(1) IsNot Nothing Then
                             If IsNumeric(sSize(1)) Then
                                 Try
-                                    iHeigth = sSize(1)
+                                    iHeight = sSize(1)
                                 Catch ex As Exception
                                     bValueError = True
                                 End Try
@@ -603,9 +603,9 @@ Partial Public Class frmUI
             bValueError = True
         End If
 
-        If bValueError = False And iWidth > 0 And iHeigth > 0 Then
-            LOG.AddMSG("Setting frmUI size to " & iWidth.ToString & "x" & iHeigth.ToString & " Based on PGMSettings.", False)
-            Me.Width = iWidth : Me.Height = iHeigth
+        If bValueError = False And iWidth > 0 And iHeight > 0 Then
+            LOG.AddMSG("Setting frmUI size to " & iWidth.ToString & "x" & iHeight.ToString & " Based on PGMSettings.", False)
+            Me.Width = iWidth : Me.Height = iHeight
         Else
             ' A bad or non-positive size is replaced by 1280x1024, and that value is written back
             ' to the saved settings when they are loaded.
