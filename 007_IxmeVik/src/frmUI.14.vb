@@ -140,16 +140,16 @@ Partial Public Class frmUI
                 Case Else
                     If Me Is Nothing Then Exit Sub
                     If Me.IsDisposed Then Exit Sub
-                    Dim finialResult As DialogResult = Windows.Forms.DialogResult.None
+                    Dim iResult As DialogResult = Windows.Forms.DialogResult.None
                     Using dialog As New diaMsgBox(
                 "Are you Sure you wanted to RE-ENABLE Windows Explorer?",
                 "Shell Replacement", True, True, False, True, False, 1
             )
-                        finialResult = dialog.ShowDialog(Me)
+                        iResult = dialog.ShowDialog(Me)
                         dialog.Close()
                         If dialog IsNot Nothing Then dialog.Dispose()
                     End Using
-                    If finialResult = DialogResult.Yes Or finialResult = DialogResult.OK Then
+                    If iResult = DialogResult.Yes Or iResult = DialogResult.OK Then
                         regKey.SetValue("Shell", "Explorer.exe")
 
                         glob_ProgramSettings.ShellReplacementMode = False
