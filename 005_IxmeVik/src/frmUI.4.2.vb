@@ -443,7 +443,7 @@ Partial Public Class frmUI
                                             ' days ago, in local time. They go to the Recycle Bin
                                             ' rather than being deleted outright.
                                             If difference.TotalDays > 365 Then
-                                                LOG.AddMSG("Removing old ButtonPage Archive [" & sFile.ToString & "]", False)
+                                                LOG.AddMSG("Removing old ButtonPage Archive [" & sFile & "]", False)
                                                 log_dspl("Removing Archive [" & fileInfo.Name & "]")
                                                 My.Computer.FileSystem.DeleteFile(sFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
 

@@ -21,7 +21,7 @@ Partial Public Class frmUI
         End If
 
         If System.IO.File.Exists(sPath) = False Then
-            LOG.AddMSG("File path: " & sPath.ToString & " Could not be found.", False)
+            LOG.AddMSG("File path: " & sPath & " Could not be found.", False)
             Return False
         End If
 
@@ -182,7 +182,7 @@ Partial Public Class frmUI
                                 If glob_OutputSettings.lstAvailableInputDeviceNames(0) <> "" Then
                                     ''-- Open Layer 1 with the device name
                                     LOG.AddMSG(" Layout[" & shSignIndex.ToString & "] Layer[" & _3DLayers.LIVE.ToString & "] mvp.openVideoDevice2() Using " & glob_OutputSettings.lstAvailableInputDeviceNames(0), False)
-                                    bCamOn = mvp.openVideoDevice2(CShort(shSignIndex), _
+                                    bCamOn = mvp.openVideoDevice2(shSignIndex, _
                                                           _3DLayers.LIVE, _
                                                           glob_OutputSettings.lstAvailableInputDeviceNames(0), _
                                                           False, _

@@ -99,7 +99,7 @@ Partial Public Class frmUI
         If (FilePath = "") Then FilePath = MediaDir & "DisplayLayouts\" & "3DLayout.dlt"
 
         If Not glob_FileExists(FilePath) Then
-            LOG.AddMSG("File path: " & FilePath.ToString & " Could not be found.", False)
+            LOG.AddMSG("File path: " & FilePath & " Could not be found.", False)
             Return False
         Else
             If Not DeSerializeXmlData(FilePath, tmpLOCntnr) Then

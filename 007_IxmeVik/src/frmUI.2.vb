@@ -767,7 +767,7 @@ Partial Public Class frmUI
                             ' stays.
                             If oTS.TotalDays > 365 Then
                                 'delete
-                                LOG.AddMSG("Removing old ButtonPage Archive [" & fle.ToString & "]")
+                                LOG.AddMSG("Removing old ButtonPage Archive [" & fle & "]")
                                 log_dspl("Removing Archive [" & info.Name & "]")
                                 ' The file goes to the Recycle Bin, not permanent deletion. A
                                 ' failure can raise a dialog in the middle of start-up.

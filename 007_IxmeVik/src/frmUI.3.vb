@@ -372,7 +372,7 @@ Partial Class frmUI
             FilePath = MediaDir & "DisplayLayouts\3DLayout.dlt"
         End If
         If Not IO.File.Exists(FilePath) Then
-            LOG.AddMSG("File path: " & FilePath.ToString() & " Could not be found.", False)
+            LOG.AddMSG("File path: " & FilePath & " Could not be found.", False)
             Return False
         End If
 

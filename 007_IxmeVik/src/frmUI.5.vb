@@ -395,7 +395,7 @@ Partial Public Class frmUI
         ' unchanged.
         If sVal <> Nothing Then
 
-            LOG.AddMSG("EWFCheck-> EWF State = " & sVal.ToString, False)
+            LOG.AddMSG("EWFCheck-> EWF State = " & sVal, False)
 
             If String.IsNullOrEmpty(sVal) = False Then
                 If sVal.Trim.ToUpper = "0" Then
@@ -497,7 +497,7 @@ Partial Public Class frmUI
 
         If Not sVal = Nothing And Not sVal2 = Nothing Then
 
-            LOG.AddMSG("EWFCheck-> EWF State = " & sVal.ToString & ", WindowsUpdate State = " & sVal2.ToString, False)
+            LOG.AddMSG("EWFCheck-> EWF State = " & sVal & ", WindowsUpdate State = " & sVal2, False)
 
             If String.IsNullOrEmpty(sVal) = False And String.IsNullOrEmpty(sVal2) = False Then
                 If sVal.Trim.ToUpper = "1" And Not sVal2.Trim.ToUpper = "1" Then

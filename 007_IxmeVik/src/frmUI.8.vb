@@ -598,7 +598,7 @@ Partial Public Class frmUI
 
             If DeserializeButtonPageXML(AutoOpenPath) Then
                 If System.IO.Path.GetFileNameWithoutExtension(AutoOpenPath).Trim <> "" Then
-                    LOG.AddMSG("SUCCESS: AutoOpen " & AutoOpenPath.ToString, False)
+                    LOG.AddMSG("SUCCESS: AutoOpen " & AutoOpenPath, False)
                     Me.Text = System.IO.Path.GetFileNameWithoutExtension(AutoOpenPath)
                     Return True
                 Else
