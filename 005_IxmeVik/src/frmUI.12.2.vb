@@ -29,10 +29,10 @@ Partial Public Class frmUI
                 Dim iPortNumber As Integer = 0
                 Dim bErr As Boolean = False
                 Try
-                    Dim ibyteDiff As Integer = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Length
+                    Dim endIDX As Integer = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Length
                     ' This takes everything after the first colon: length 8 minus 4 gives
                     ' Substring(4, 4) = "5000". Upper-casing does not change digits.
-                    sPortNumber = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Substring(lLocOfColon, ibyteDiff - lLocOfColon)
+                    sPortNumber = glob_ProgramSettings.RemoteTCPPort.Trim.ToUpper.Substring(lLocOfColon, endIDX - lLocOfColon)
                     If Not sPortNumber = "" Then iPortNumber = CInt(sPortNumber)
 
                 Catch ex As Exception
