@@ -34,7 +34,7 @@ Partial Public Class frmUI
                                                        End Sub)
                                     Catch ex As Exception
                                         If ex IsNot Nothing Then
-                                            Dim ststus As String = ex.Message
+                                            Dim sstatus As String = ex.Message
                                         End If
                                     End Try
                                 End If
@@ -58,7 +58,7 @@ Partial Public Class frmUI
                             Me.BeginInvoke(Update_Dele, New Object() {cls})
                         Catch ex As Exception
                             If ex IsNot Nothing Then
-                                Dim ststus As String = ex.Message
+                                Dim sstatus As String = ex.Message
                             End If
                         End Try
                     Else
@@ -168,7 +168,7 @@ Partial Public Class frmUI
                                                                End Sub)
                                             Catch ex As Exception
                                                 If ex IsNot Nothing Then
-                                                    Dim ststus As String = ex.Message
+                                                    Dim sstatus As String = ex.Message
                                                 End If
                                             End Try
                                         End If
@@ -194,7 +194,7 @@ Partial Public Class frmUI
                                 Me.BeginInvoke(Update_Dele, New Object() {cls})
                             Catch ex As Exception
                                 If ex IsNot Nothing Then
-                                    Dim ststus As String = ex.Message
+                                    Dim sstatus As String = ex.Message
                                 End If
                             End Try
                         Else
