@@ -21,10 +21,10 @@ Partial Public Class frmUI
         Dim scrollLines As Integer = CInt(e.Delta * SystemInformation.MouseWheelScrollLines / 120)
 
         'Default scroll value for mouse wheel
-        Dim UCheight As Integer = Panel1.VerticalScroll.SmallChange + 20
+        Dim iScrollBy As Integer = Panel1.VerticalScroll.SmallChange + 20
         ' A positive wheel delta means scroll up, so the step becomes negative. With a SmallChange
         ' of 10 each notch moves 30 pixels.
-        If scrollLines > 0 Then UCheight *= -1
+        If scrollLines > 0 Then iScrollBy *= -1
 
         Dim tmpCntrl As Control
         Dim tmpRadio As RadioButton
@@ -36,80 +36,80 @@ Partial Public Class frmUI
                         Case Is = 1
                             ' A step that would go above the top sets Value to 0 instead, so Value
                             ' never goes negative.
-                            If (Panel1.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel1.VerticalScroll.Value = Panel1.VerticalScroll.Value + UCheight
+                            If (Panel1.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel1.VerticalScroll.Value = Panel1.VerticalScroll.Value + iScrollBy
                                 Panel1.PerformLayout()
                             Else
                                 Panel1.VerticalScroll.Value = 0
                                 Panel1.PerformLayout()
                             End If
                         Case Is = 2
-                            If (Panel2.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel2.VerticalScroll.Value = Panel2.VerticalScroll.Value + UCheight
+                            If (Panel2.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel2.VerticalScroll.Value = Panel2.VerticalScroll.Value + iScrollBy
                                 Panel2.PerformLayout()
                             Else
                                 Panel2.VerticalScroll.Value = 0
                                 Panel2.PerformLayout()
                             End If
                         Case Is = 3
-                            If (Panel3.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel3.VerticalScroll.Value = Panel3.VerticalScroll.Value + UCheight
+                            If (Panel3.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel3.VerticalScroll.Value = Panel3.VerticalScroll.Value + iScrollBy
                                 Panel3.PerformLayout()
                             Else
                                 Panel3.VerticalScroll.Value = 0
                                 Panel3.PerformLayout()
                             End If
                         Case Is = 4
-                            If (Panel4.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel4.VerticalScroll.Value = Panel4.VerticalScroll.Value + UCheight
+                            If (Panel4.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel4.VerticalScroll.Value = Panel4.VerticalScroll.Value + iScrollBy
                                 Panel4.PerformLayout()
                             Else
                                 Panel4.VerticalScroll.Value = 0
                                 Panel4.PerformLayout()
                             End If
                         Case Is = 5
-                            If (Panel5.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel5.VerticalScroll.Value = Panel5.VerticalScroll.Value + UCheight
+                            If (Panel5.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel5.VerticalScroll.Value = Panel5.VerticalScroll.Value + iScrollBy
                                 Panel5.PerformLayout()
                             Else
                                 Panel5.VerticalScroll.Value = 0
                                 Panel5.PerformLayout()
                             End If
                         Case Is = 6
-                            If (Panel6.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel6.VerticalScroll.Value = Panel6.VerticalScroll.Value + UCheight
+                            If (Panel6.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel6.VerticalScroll.Value = Panel6.VerticalScroll.Value + iScrollBy
                                 Panel6.PerformLayout()
                             Else
                                 Panel6.VerticalScroll.Value = 0
                                 Panel6.PerformLayout()
                             End If
                         Case Is = 7
-                            If (Panel7.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel7.VerticalScroll.Value = Panel7.VerticalScroll.Value + UCheight
+                            If (Panel7.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel7.VerticalScroll.Value = Panel7.VerticalScroll.Value + iScrollBy
                                 Panel7.PerformLayout()
                             Else
                                 Panel7.VerticalScroll.Value = 0
                                 Panel7.PerformLayout()
                             End If
                         Case Is = 8
-                            If (Panel8.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel8.VerticalScroll.Value = Panel8.VerticalScroll.Value + UCheight
+                            If (Panel8.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel8.VerticalScroll.Value = Panel8.VerticalScroll.Value + iScrollBy
                                 Panel8.PerformLayout()
                             Else
                                 Panel8.VerticalScroll.Value = 0
                                 Panel8.PerformLayout()
                             End If
                         Case Is = 9
-                            If (Panel9.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel9.VerticalScroll.Value = Panel9.VerticalScroll.Value + UCheight
+                            If (Panel9.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel9.VerticalScroll.Value = Panel9.VerticalScroll.Value + iScrollBy
                                 Panel9.PerformLayout()
                             Else
                                 Panel9.VerticalScroll.Value = 0
                                 Panel9.PerformLayout()
                             End If
                         Case Is = 10
-                            If (Panel10.VerticalScroll.Value) + UCheight >= 0 Then
-                                Panel10.VerticalScroll.Value = Panel10.VerticalScroll.Value + UCheight
+                            If (Panel10.VerticalScroll.Value) + iScrollBy >= 0 Then
+                                Panel10.VerticalScroll.Value = Panel10.VerticalScroll.Value + iScrollBy
                                 Panel10.PerformLayout()
                             Else
                                 Panel10.VerticalScroll.Value = 0
