@@ -592,21 +592,21 @@ Partial Public Class frmUI
                                     Dim iMenuSize As Drawing.Size = ContextMenuStrip1.Size
                                     ' Every page is placed using Panel1's location, so all page
                                     ' panels are taken to sit where Panel1 sits.
-                                    Dim iMenuITCoodsX As Integer = Me.Panel1.Location.X + rect.Location.X
+                                    Dim MenuX As Integer = Me.Panel1.Location.X + rect.Location.X
                                     ' The menu is raised by its height less 50, so its lower 50
                                     ' pixels overlap the button. Panel1.Y 100, button Y 400 and a
                                     ' 300 pixel menu give Y 250: the menu ends at 550, which is 50
                                     ' below the button top at 500.
-                                    Dim iMenuITCoodsY As Integer = Me.Panel1.Location.Y + rect.Location.Y - (iMenuSize.Height - 50)
+                                    Dim MenuY As Integer = Me.Panel1.Location.Y + rect.Location.Y - (iMenuSize.Height - 50)
 
                                     ' Only the right edge is kept inside the primary screen
                                     ' working area, with a 10 pixel margin. A width of 1920, a 200
                                     ' pixel menu and X 1800 give 1710. Y is not adjusted.
-                                    If iMenuITCoodsX + iMenuSize.Width > Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width Then
+                                    If MenuX + iMenuSize.Width > Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width Then
                                         'keep the menu inside the working area
-                                        iMenuITCoodsX = Screen.PrimaryScreen.WorkingArea.Width - iMenuSize.Width - 10
+                                        MenuX = Screen.PrimaryScreen.WorkingArea.Width - iMenuSize.Width - 10
                                     End If
-                                    ContextMenuStrip1.Show(iMenuITCoodsX, iMenuITCoodsY)
+                                    ContextMenuStrip1.Show(MenuX, MenuY)
 
 
                                 End If
