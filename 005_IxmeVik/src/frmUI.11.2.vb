@@ -361,7 +361,7 @@ Partial Public Class frmUI
 						Else
 							Dim tMediaButton As New clsMediaButton
 							Dim iStatus As Short = -1
-							iStatus = ucPlayCntrl(X).GetNextClipStatus(2)
+							iStatus = ucPlayCntrl(X).GetNextClipStatus(_3DLayers.BG_ClipLayer)
 							If iStatus > 0 Then
 								If iStatus >= 4 And Not iStatus = 6 Then
 									tMediaButton.ShowOnBackgroundLayer = True
@@ -371,7 +371,7 @@ Partial Public Class frmUI
 								End If
 							End If
 							iStatus = -1
-							iStatus = ucPlayCntrl(X).GetNextClipStatus(7)
+							iStatus = ucPlayCntrl(X).GetNextClipStatus(_3DLayers.FG_ClipLayer)
 							If iStatus > 0 Then
 								If iStatus >= 4 And Not iStatus = 6 Then
 									tMediaButton.ShowOnBackgroundLayer = False

@@ -653,7 +653,7 @@ Partial Public Class frmUI
                                 ' with the same MediaBtn reused and its layer flag switched
                                 ' between them. A slot plays only when its status is 4 or above
                                 ' and not 6, so an empty slot (1) is skipped.
-                                sNextClipStatus = ucPlayCntrl(Index255).GetNextClipStatus(2)
+                                sNextClipStatus = ucPlayCntrl(Index255).GetNextClipStatus(_3DLayers.BG_ClipLayer)
 
                                 '5=BUSY BUFFERING -- 1 =EMPTY
                                 '2PRELOADEDNEXTCLIP = 5, 3PRELOADEDPLAYNEXT = 6
@@ -665,7 +665,7 @@ Partial Public Class frmUI
                                     End If
                                 End If
                                 sNextClipStatus = -1
-                                sNextClipStatus = ucPlayCntrl(Index255).GetNextClipStatus(7)
+                                sNextClipStatus = ucPlayCntrl(Index255).GetNextClipStatus(_3DLayers.FG_ClipLayer)
 
                                 '5=BUSY BUFFERING -- 1 =EMPTY
                                 '2PRELOADEDNEXTCLIP = 5, 3PRELOADEDPLAYNEXT = 6

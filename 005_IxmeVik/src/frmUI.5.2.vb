@@ -204,15 +204,15 @@ Partial Public Class frmUI
                         If lLayout.bStretchLive = False Then
                             LOG.AddMSG("[INFO] Setting NextClip Resize method for Sign " & shSignIndex.ToString & ", Layer 0 'LiveVideo'  to _ZoomAndCrop", False)
                             mvp.setClipResizeOption(shSignIndex, _
-                                                    1, _
+                                                    _3DLayers.LIVE, _
                                                     6, _
                                                     1)
                             mvp.setNextClipTransition(shSignIndex, _
-                                                      1, _
+                                                      _3DLayers.LIVE, _
                                                       "Crossfade", _
                                                       1)
                             mvp.setNextClipEasingCurve(shSignIndex, _
-                                                       1, _
+                                                       _3DLayers.LIVE, _
                                                        "InCubic", _
                                                        0, _
                                                        0, _
@@ -220,15 +220,15 @@ Partial Public Class frmUI
                         Else
                             LOG.AddMSG("[INFO] Setting Next Clip Resize method for Sign " & shSignIndex.ToString & ", Layer 1 'LiveVideo' to _Stretch", False)
                             mvp.setClipResizeOption(shSignIndex, _
-                                                    1, _
+                                                    _3DLayers.LIVE, _
                                                     0, _
                                                     1)
                             mvp.setNextClipTransition(shSignIndex, _
-                                                      1, _
+                                                      _3DLayers.LIVE, _
                                                       "Crossfade", _
                                                       1)
                             mvp.setNextClipEasingCurve(shSignIndex, _
-                                                       1, _
+                                                       _3DLayers.LIVE, _
                                                        "InCubic", _
                                                        0, _
                                                        0, _

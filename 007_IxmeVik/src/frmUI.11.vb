@@ -491,10 +491,10 @@ Partial Public Class frmUI
                                             For nIndex = 0 To Displays.Length - 1
 
                                                 If Displays(nIndex) IsNot Nothing Then
-                                                    If ucPlayCntrl(nIndex).GetNextClipStatus(2) = dataClipStatus.CLIPSTATUS_CLIP_PRELOADED Or ucPlayCntrl(nIndex).GetNextClipStatus(2) = 4 Then
+                                                    If ucPlayCntrl(nIndex).GetNextClipStatus(_3DLayers.BG_ClipLayer) = dataClipStatus.CLIPSTATUS_CLIP_PRELOADED Or ucPlayCntrl(nIndex).GetNextClipStatus(_3DLayers.BG_ClipLayer) = 4 Then
                                                         oTmp.ShowOnBackgroundLayer = True
                                                         ucPlayCntrl(nIndex).PlayNextClip(oTmp, False)
-                                                    ElseIf ucPlayCntrl(nIndex).GetNextClipStatus(7) = dataClipStatus.CLIPSTATUS_CLIP_PRELOADED Or ucPlayCntrl(nIndex).GetNextClipStatus(7) = 4 Then
+                                                    ElseIf ucPlayCntrl(nIndex).GetNextClipStatus(_3DLayers.FG_ClipLayer) = dataClipStatus.CLIPSTATUS_CLIP_PRELOADED Or ucPlayCntrl(nIndex).GetNextClipStatus(_3DLayers.FG_ClipLayer) = 4 Then
                                                         oTmp.ShowOnBackgroundLayer = False
                                                         ucPlayCntrl(nIndex).PlayNextClip(oTmp, False)
                                                     End If

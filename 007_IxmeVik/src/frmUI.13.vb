@@ -228,7 +228,7 @@ Partial Public Class frmUI
                     Else
                         Dim tempClip As New clsMediaButton()
                         Dim iPlayStatus As Int16 = -1
-                        iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(2)
+                        iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(_3DLayers.BG_ClipLayer)
                         If iPlayStatus > 0 Then
                             If iPlayStatus >= 4 And iPlayStatus <> 6 Then
                                 tempClip.ShowOnBackgroundLayer = True
@@ -239,7 +239,7 @@ Partial Public Class frmUI
                             End If
                         End If
                         iPlayStatus = -1
-                        iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(7)
+                        iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(_3DLayers.FG_ClipLayer)
                         If iPlayStatus > 0 Then
                             If iPlayStatus >= 4 And iPlayStatus <> 6 Then
                                 tempClip.ShowOnBackgroundLayer = False
