@@ -205,7 +205,7 @@ Partial Public Class frmUI
                             LOG.AddMSG("[INFO] Setting NextClip Resize method for Sign " & shSignIndex.ToString & ", Layer 0 'LiveVideo'  to _ZoomAndCrop", False)
                             mvp.setClipResizeOption(shSignIndex, _
                                                     _3DLayers.LIVE, _
-                                                    6, _
+                                                    _ResizeOptions._ZoomAndCrop, _
                                                     1)
                             mvp.setNextClipTransition(shSignIndex, _
                                                       _3DLayers.LIVE, _
@@ -221,7 +221,7 @@ Partial Public Class frmUI
                             LOG.AddMSG("[INFO] Setting Next Clip Resize method for Sign " & shSignIndex.ToString & ", Layer 1 'LiveVideo' to _Stretch", False)
                             mvp.setClipResizeOption(shSignIndex, _
                                                     _3DLayers.LIVE, _
-                                                    0, _
+                                                    _ResizeOptions._Stretch, _
                                                     1)
                             mvp.setNextClipTransition(shSignIndex, _
                                                       _3DLayers.LIVE, _

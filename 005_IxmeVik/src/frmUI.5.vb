@@ -191,7 +191,7 @@ Partial Public Class frmUI
                         LOG.AddMSG("  Layout[" & Index.ToString & "] Setting NextClip Resize Method to _ZoomAndCrop", False)
                         Dim bos As Boolean = False
                         '(ByVal sign As Short, ByVal layerId As Short, ByVal resizeMode As Short, ByVal keepAspectRatio As Short) As Boolean
-                        bos = mvp.setClipResizeOption(Index, _3DLayers.LIVE, 6, 1)
+                        bos = mvp.setClipResizeOption(Index, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                         LOG.AddMSG("    Layout[" & Index.ToString & "] setClipResizeOption Returned " & bos.ToString, False)
                         '(ByVal sign As Short, ByVal layerId As Short, ByVal name As String, ByVal durationMs As Double) As Boolean
                         bos = mvp.setNextClipTransition(Index, _3DLayers.LIVE, "Crossfade", 1.0)
@@ -202,7 +202,7 @@ Partial Public Class frmUI
                     Else
                         LOG.AddMSG("  Layout[" & Index.ToString & "] Setting NextClip Resize Method to _Stretch", False)
                         Dim bos As Boolean = False
-                        bos = mvp.setClipResizeOption(Index, _3DLayers.LIVE, 0, 1)
+                        bos = mvp.setClipResizeOption(Index, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
                         LOG.AddMSG("    Layout[" & Index.ToString & "] setClipResizeOption Returned " & bos.ToString, False)
                         bos = mvp.setNextClipTransition(Index, _3DLayers.LIVE, "Crossfade", 1.0)
                         LOG.AddMSG("    Layout[" & Index.ToString & "] setNextClipTransition Returned " & bos.ToString, False)
@@ -258,12 +258,12 @@ Partial Public Class frmUI
                     ' Return values are not checked here.
                     If tmp3DDisLayout.bStretchLive = False Then
                         LOG.AddMSG("[INFO] Setting NextClip Resize method for Sign " & Index.ToString & ", Layer 0 'LiveVideo'  to _ZoomAndCrop", False)
-                        mvp.setClipResizeOption(Index, _3DLayers.LIVE, 6, 1)
+                        mvp.setClipResizeOption(Index, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                         mvp.setNextClipTransition(Index, _3DLayers.LIVE, "Crossfade", 1.0)
                         mvp.setNextClipEasingCurve(Index, _3DLayers.LIVE, "InCubic", 0.0, 0.0, 0.0)
                     Else
                         LOG.AddMSG("[INFO] Setting Next Clip Resize method for Sign " & Index.ToString & ", Layer 1 'LiveVideo' to _Stretch", False)
-                        mvp.setClipResizeOption(Index, _3DLayers.LIVE, 0, 1)
+                        mvp.setClipResizeOption(Index, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
                         mvp.setNextClipTransition(Index, _3DLayers.LIVE, "Crossfade", 1.0)
                         mvp.setNextClipEasingCurve(Index, _3DLayers.LIVE, "InCubic", 0.0, 0.0, 0.0)
                     End If

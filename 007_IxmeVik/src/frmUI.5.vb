@@ -51,14 +51,14 @@ Partial Public Class frmUI
                             LOG.AddMSG("[INFO] Setting NextClip Resize method for Sign " & k.ToString & ", Layer 0 'LiveVideo'  to _ZoomAndCrop", False)
                             ' Layer 1 is the live layer for every sign here. Resize, transition
                             ' and easing are set before the device is opened.
-                            mvp.setClipResizeOption(k, _3DLayers.LIVE, 6, 1)
+                            mvp.setClipResizeOption(k, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
 
                             mvp.setNextClipTransition(k, _3DLayers.LIVE, "Crossfade", 1)
                             mvp.setNextClipEasingCurve(k, _3DLayers.LIVE, "InCubic", 0, 0, 0)
 
                         Else                                        'Otherwise set to Stretch
                             LOG.AddMSG("[INFO] Setting Next Clip Resize method for Sign " & k.ToString & ", Layer 1 'LiveVideo' to _Stretch", False)
-                            mvp.setClipResizeOption(k, _3DLayers.LIVE, 0, 1)
+                            mvp.setClipResizeOption(k, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
 
                             mvp.setNextClipTransition(k, _3DLayers.LIVE, "Crossfade", 1)
                             mvp.setNextClipEasingCurve(k, _3DLayers.LIVE, "InCubic", 0, 0, 0)
@@ -102,14 +102,14 @@ Partial Public Class frmUI
                         'Works on multiviewr as well
                         If pOfLayouts.bStretchLive = False Then     'Go With ZoomAndCrop For defualt Live setting
                             LOG.AddMSG("[INFO] Setting NextClip Resize method for Sign " & k.ToString & ", Layer 0 'LiveVideo'  to _ZoomAndCrop", False)
-                            mvp.setClipResizeOption(k, _3DLayers.LIVE, 6, 1)
+                            mvp.setClipResizeOption(k, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
 
                             mvp.setNextClipTransition(k, _3DLayers.LIVE, "Crossfade", 1)
                             mvp.setNextClipEasingCurve(k, _3DLayers.LIVE, "InCubic", 0, 0, 0)
 
                         Else                                        'Otherwise set to Stretch
                             LOG.AddMSG("[INFO] Setting Next Clip Resize method for Sign " & k.ToString & ", Layer 1 'LiveVideo' to _Stretch", False)
-                            mvp.setClipResizeOption(k, _3DLayers.LIVE, 0, 1)
+                            mvp.setClipResizeOption(k, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
 
                             mvp.setNextClipTransition(k, _3DLayers.LIVE, "Crossfade", 1)
                             mvp.setNextClipEasingCurve(k, _3DLayers.LIVE, "InCubic", 0, 0, 0)

@@ -708,7 +708,7 @@ Partial Public Class frmUI
                     retSetcolor_1 = mvp.setSectionBkColor(signRef, layerRef, sectionRef, 0, 0, 255, 255)
 
                     mvp.setSignProgramWindow(signRef, previewHandle)
-                    mvp.setClipResizeOption(signRef, layerRef, 0, 1)
+                    mvp.setClipResizeOption(signRef, layerRef, _ResizeOptions._Stretch, 1)
                     ' Each preview takes its input from the matching Switcher_Input setting.
                     mvp.openVideoDevice2(signRef, layerRef, glob_BlackmagicSetings.Switcher_Input1, False, 0, 0)
                     refreshMe()
@@ -736,7 +736,7 @@ Partial Public Class frmUI
                     retSetcolor_1 = mvp.setSectionBkColor(signRef, layerRef, sectionRef, 0, 0, 255, 255)
 
                     mvp.setSignProgramWindow(signRef, previewHandle)
-                    mvp.setClipResizeOption(signRef, layerRef, 0, 1)
+                    mvp.setClipResizeOption(signRef, layerRef, _ResizeOptions._Stretch, 1)
                     mvp.openVideoDevice2(signRef, layerRef, glob_BlackmagicSetings.Switcher_Input2, False, 0, 0)
                     refreshMe()
                 End If
@@ -764,7 +764,7 @@ Partial Public Class frmUI
                     retSetcolor_3 = mvp.setSectionBkColor(signRef, layerRef, sectionRef, 0, 0, 255, 255)
 
                     mvp.setSignProgramWindow(signRef, previewHandle)
-                    mvp.setClipResizeOption(signRef, layerRef, 0, 1)
+                    mvp.setClipResizeOption(signRef, layerRef, _ResizeOptions._Stretch, 1)
                     mvp.openVideoDevice2(signRef, layerRef, glob_BlackmagicSetings.Switcher_Input3, False, 0, 0)
                     refreshMe()
                 End If
@@ -795,7 +795,7 @@ Partial Public Class frmUI
                     retSetcolor_4 = mvp.setSectionBkColor(signRef, layerRef, sectionRef, 0, 0, 255, 255)
 
                     mvp.setSignProgramWindow(signRef, previewHandle)
-                    mvp.setClipResizeOption(signRef, layerRef, 0, 1)
+                    mvp.setClipResizeOption(signRef, layerRef, _ResizeOptions._Stretch, 1)
                     mvp.openVideoDevice2(signRef, layerRef, glob_BlackmagicSetings.Switcher_Input4, False, 0, 0)
                     refreshMe()
                 End If
