@@ -82,7 +82,7 @@ Partial Public Class frmUI
         End If
 
         'show plays media file from Path
-        If glob_ButtonPage.MediaButtons(iSelectedButton).SRC_Type <> 0 Then
+        If glob_ButtonPage.MediaButtons(iSelectedButton).SRC_Type <> clsMediaButton.SRCTypes.None Then
 
             If glob_ButtonPage.MediaButtons(iSelectedButton).SRC_Type = clsMediaButton.SRCTypes.Image Or
                                 glob_ButtonPage.MediaButtons(iSelectedButton).SRC_Type = clsMediaButton.SRCTypes.Video Or
@@ -324,7 +324,7 @@ Partial Public Class frmUI
 
             ' Reject buttons that are themselves Linked and therefore
             ' should not be chained into this linked button, and empty buttons
-            If candidateButton.SRC_Type = clsMediaButton.SRCTypes.Linked OrElse candidateButton.SRC_Type = 0 Then
+            If candidateButton.SRC_Type = clsMediaButton.SRCTypes.Linked OrElse candidateButton.SRC_Type = clsMediaButton.SRCTypes.None Then
                 invalidLinkedItems.Add(itm)
                 Continue For
             End If
@@ -646,7 +646,7 @@ Partial Public Class frmUI
             If DoesGUIDExist(itm, tstItmIndex) AndAlso tstItmIndex >= 0 Then
 
                 ' A new item of type 0 never conflicts.
-                If (glob_ButtonPage.MediaButtons(tstIndex).SRC_Type = 0) Then
+                If (glob_ButtonPage.MediaButtons(tstIndex).SRC_Type = clsMediaButton.SRCTypes.None) Then
 
                 ElseIf (glob_ButtonPage.MediaButtons(tstIndex).SRC_Type = clsMediaButton.SRCTypes.RemoteAudio) Or
                        (glob_ButtonPage.MediaButtons(tstIndex).SRC_Type = clsMediaButton.SRCTypes.RemoteAudioPlaylist) Or
