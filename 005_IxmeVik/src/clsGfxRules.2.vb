@@ -1358,7 +1358,7 @@ Public Class clsGfxRules
                 bRetBool = False
             Else
                 Dim tsDiff As TimeSpan = _dtB - _dtA
-                Dim sReturtext As String = ""
+                Dim sBuild As String = ""
                 ' A ParamB at exactly midnight is taken as a date without a time. Only the largest
                 ' non-zero whole unit is shown, with no rounding up. For example, 1 day 5 hrs left
                 ' gives "1 Day", 3 hrs 20 mins gives "3 Hrs", and under a minute or any past date
@@ -1370,30 +1370,30 @@ Public Class clsGfxRules
                         Case Is >= 0
                             If tsDiff.Days > 0 Then
                                 If tsDiff.Days > 1 Then
-                                    sReturtext = String.Format("{0} Days", tsDiff.Days)
+                                    sBuild = String.Format("{0} Days", tsDiff.Days)
                                 Else
-                                    sReturtext = String.Format("{0} Day", tsDiff.Days)
+                                    sBuild = String.Format("{0} Day", tsDiff.Days)
                                 End If
                             ElseIf tsDiff.Hours > 0 Then
                                 If tsDiff.Hours > 1 Then
-                                    sReturtext = String.Format("{0} Hrs", tsDiff.Hours)
+                                    sBuild = String.Format("{0} Hrs", tsDiff.Hours)
                                 Else
-                                    sReturtext = String.Format("{0} Hr", tsDiff.Hours)
+                                    sBuild = String.Format("{0} Hr", tsDiff.Hours)
                                 End If
                             ElseIf tsDiff.Minutes > 0 Then
                                 If tsDiff.Minutes > 1 Then
-                                    sReturtext = String.Format("{0} Mins", tsDiff.Minutes)
+                                    sBuild = String.Format("{0} Mins", tsDiff.Minutes)
                                 Else
-                                    sReturtext = String.Format("{0} Min", tsDiff.Minutes)
+                                    sBuild = String.Format("{0} Min", tsDiff.Minutes)
                                 End If
                             Else
                                 'all values of time remaining are 0 or less
-                                sReturtext = "0 Days"
+                                sBuild = "0 Days"
                             End If
 
                         Case Else
                             ' the number ofdays remaining are negative so we dont show them
-                            sReturtext = "0 Days"
+                            sBuild = "0 Days"
                     End Select
                 Else
                     'DateB has a time of day
@@ -1401,15 +1401,15 @@ Public Class clsGfxRules
                         ' For example, 2 days 3 hrs 15 mins 40 secs left gives "2 Days : 3 Hrs :
                         ' 15 Mins". Seconds are passed but not shown, and these units are never
                         ' singularized.
-                        sReturtext = String.Format("{0} Days : {1} Hrs : {2} Mins", tsDiff.Days, tsDiff.Hours, tsDiff.Minutes, tsDiff.Seconds)
+                        sBuild = String.Format("{0} Days : {1} Hrs : {2} Mins", tsDiff.Days, tsDiff.Hours, tsDiff.Minutes, tsDiff.Seconds)
                         ' so the 'return' value is the difference
                     Else
                         ' the number of days remaining are negative so we dont show them
-                        sReturtext = "0 Days : 0 Hrs : 0 Mins"
+                        sBuild = "0 Days : 0 Hrs : 0 Mins"
                     End If
                 End If
 
-                sReturntextValue = sReturtext
+                sReturntextValue = sBuild
                 bRetBool = True
             End If
 
