@@ -92,8 +92,8 @@ Partial Public Class frmTemplate
         ' X is the form's centre on screen. Y is half the form height and does not include the
         ' form's top position.
         Dim iCenterX = CInt(Me.Location.X + (Me.Width / 2))
-        Dim iCenrterY = CInt(Me.Height / 2)
-        Dim PointLocation As Point = New Point(iCenterX, iCenrterY)
+        Dim iCenterY = CInt(Me.Height / 2)
+        Dim PointLocation As Point = New Point(iCenterX, iCenterY)
         Dim NewImgName As String = InputBox("Enter a name for this field", "New Image Object", oNewFile.Name, PointLocation.X, PointLocation.Y)
         ' InputBox returns an empty string on Cancel as well, so both fall back to a generated
         ' name such as "Pic4".
@@ -416,8 +416,8 @@ Partial Public Class frmTemplate
                 myGfxTemplate.GfxElements(0).GraphicObjParentSize = pnl_Child.Size
                 Dim oNewFile2 As New FileInfo(NewSequenceDirectory + oNewFile.Name)
                 Dim iCenterX = CInt(Me.Location.X + (Me.Width / 2))
-                Dim iCenrterY = CInt(Me.Height / 2)
-                Dim PointLocation As Point = New Point(iCenterX, iCenrterY)
+                Dim iCenterY = CInt(Me.Height / 2)
+                Dim PointLocation As Point = New Point(iCenterX, iCenterY)
                 Dim NewPNGName As String = InputBox("Enter a name for this field", "New Text Object", oNewFile2.Name, PointLocation.X, PointLocation.Y)
                 If NewPNGName = "" Then
                     myGfxTemplate.GfxElements(0).GraphicObjName = "PNG0"
@@ -454,8 +454,8 @@ Partial Public Class frmTemplate
                 myGfxTemplate.GfxElements(iNewElementIndex).GraphicObjParentSize = pnl_Child.Size
                 Dim oNewFile2 As New FileInfo(NewSequenceDirectory + oNewFile.Name)
                 Dim iCenterX = CInt(Me.Location.X + (Me.Width / 2))
-                Dim iCenrterY = CInt(Me.Height / 2)
-                Dim PointLocation As Point = New Point(iCenterX, iCenrterY)
+                Dim iCenterY = CInt(Me.Height / 2)
+                Dim PointLocation As Point = New Point(iCenterX, iCenterY)
                 Dim NewPNGName As String = InputBox("Enter a name for this field", "New Text Object", oNewFile2.Name, PointLocation.X, PointLocation.Y)
                 If NewPNGName = "" Then
                     myGfxTemplate.GfxElements(iNewElementIndex).GraphicObjName = "PNG" & iNewElementIndex
