@@ -577,15 +577,15 @@ Partial Public Class frmTemplate
         ReDraw()
     End Sub
     Private Sub UpdateTextColor1()
-        Dim AppID As Integer = 0
+        Dim iSel As Integer = 0
 
         ' Each selected list row is treated as an element index. Only text-bearing types take the
         ' colour (dynamic image, RTD types, StatCrewObj, StatCrewObj2, date-time, text, web
         ' variable); other selected elements are left unchanged.
-        For AppID = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(AppID)
+        For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
+            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
-                If myGfxTemplate.GfxElements.Length > AppID Then
+                If myGfxTemplate.GfxElements.Length > iSel Then
                     If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
                         If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
                             ' The colour is stored as a packed ARGB integer, alpha included.
@@ -609,13 +609,13 @@ Partial Public Class frmTemplate
         ReDraw()
     End Sub
     Private Sub UpdateTextColor2()
-        Dim AppID As Integer = 0
+        Dim iSel As Integer = 0
 
         ' The same type filter as the first text colour applies, writing the second text colour.
-        For AppID = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(AppID)
+        For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
+            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
-                If myGfxTemplate.GfxElements.Length > AppID Then
+                If myGfxTemplate.GfxElements.Length > iSel Then
                     If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
                         If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
                             myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb
@@ -637,13 +637,13 @@ Partial Public Class frmTemplate
         End If
     End Sub
     Private Sub UpdateTextStrokeColor()
-        Dim AppID As Integer = 0
+        Dim iSel As Integer = 0
 
         ' The same type filter as the text colours applies, writing the outline colour.
-        For AppID = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(AppID)
+        For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
+            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
-                If myGfxTemplate.GfxElements.Length > AppID Then
+                If myGfxTemplate.GfxElements.Length > iSel Then
                     If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
                         If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
                             myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjTextStrokeColor = picTextStrokeColor.BackColor.ToArgb
