@@ -583,13 +583,13 @@ Partial Public Class frmTemplate
         ' colour (dynamic image, RTD types, StatCrewObj, StatCrewObj2, date-time, text, web
         ' variable); other selected elements are left unchanged.
         For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
+            Dim iCurrentlySelectedItem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
                 If myGfxTemplate.GfxElements.Length > iSel Then
-                    If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
-                        If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
+                    If myGfxTemplate.GfxElements(iCurrentlySelectedItem) IsNot Nothing Then
+                        If myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
                             ' The colour is stored as a packed ARGB integer, alpha included.
-                            myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjTextColor = picTextColor.BackColor.ToArgb
+                            myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjTextColor = picTextColor.BackColor.ToArgb
                         End If
                     End If
                 End If
@@ -613,12 +613,12 @@ Partial Public Class frmTemplate
 
         ' The same type filter as the first text colour applies, writing the second text colour.
         For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
+            Dim iCurrentlySelectedItem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
                 If myGfxTemplate.GfxElements.Length > iSel Then
-                    If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
-                        If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
-                            myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb
+                    If myGfxTemplate.GfxElements(iCurrentlySelectedItem) IsNot Nothing Then
+                        If myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
+                            myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjTextColor2 = picTextColor2.BackColor.ToArgb
                         End If
                     End If
                 End If
@@ -641,12 +641,12 @@ Partial Public Class frmTemplate
 
         ' The same type filter as the text colours applies, writing the outline colour.
         For iSel = 0 To lstGfxObjs.SelectedIndices.Count - 1
-            Dim iCurrentlySelectedIem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
+            Dim iCurrentlySelectedItem As Integer = lstGfxObjs.SelectedIndices.Item(iSel)
             If myGfxTemplate IsNot Nothing AndAlso myGfxTemplate.GfxElements IsNot Nothing Then
                 If myGfxTemplate.GfxElements.Length > iSel Then
-                    If myGfxTemplate.GfxElements(iCurrentlySelectedIem) IsNot Nothing Then
-                        If myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
-                            myGfxTemplate.GfxElements(iCurrentlySelectedIem).GraphicObjTextStrokeColor = picTextStrokeColor.BackColor.ToArgb
+                    If myGfxTemplate.GfxElements(iCurrentlySelectedItem) IsNot Nothing Then
+                        If myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.DynamicImg Or clsGFXElement.IsRTDType(myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType) Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.StatCrewObj2 Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.TextObj Or myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjType = clsGFXElement.ObjTypes.WebVariable Then
+                            myGfxTemplate.GfxElements(iCurrentlySelectedItem).GraphicObjTextStrokeColor = picTextStrokeColor.BackColor.ToArgb
                         End If
                     End If
                 End If
