@@ -303,8 +303,8 @@ Imports System.IO
     Private Sub UpdateMyFont(ByVal clsFnt As clsFont)
         If clsFnt.FontFamilyName <> "" And clsFnt.FontSize > 0 And clsFnt.FontStyle > -1 Then
             Try
-                Dim FontFamilyName As String = CStr(clsFnt.FontFamilyName)
-                Dim FontEmSize As Single = CSng(clsFnt.FontSize)
+                Dim FontFamilyName As String = clsFnt.FontFamilyName
+                Dim FontEmSize As Single = clsFnt.FontSize
                 Dim FontStyle As FontStyle = CType(clsFnt.FontStyle, FontStyle)
                 If myFont IsNot Nothing Then
                     If myFont.Name <> FontFamilyName Or myFont.Size <> FontEmSize Or myFont.Style <> FontStyle Then

@@ -228,21 +228,21 @@ Partial Public Class frmTemplate
                                 bIsReplace = True
                             Else
                                 'NO
-                                lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                                lngNewIdx = myGfxTemplate.GfxElements.Length
                             End If
                         Else
                             'this item can't be replaced
-                            lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                            lngNewIdx = myGfxTemplate.GfxElements.Length
                         End If
 
                     Else
-                        lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                        lngNewIdx = myGfxTemplate.GfxElements.Length
                     End If
                 Else
-                    lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                    lngNewIdx = myGfxTemplate.GfxElements.Length
                 End If
             Else
-                lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                lngNewIdx = myGfxTemplate.GfxElements.Length
             End If
         End If
 
@@ -428,21 +428,21 @@ Partial Public Class frmTemplate
                                 bIsReplace = True
                             Else
                                 'NO
-                                lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                                lngNewIdx = myGfxTemplate.GfxElements.Length
                             End If
                         Else
                             'this item can't be replaced
-                            lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                            lngNewIdx = myGfxTemplate.GfxElements.Length
                         End If
 
                     Else
-                        lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                        lngNewIdx = myGfxTemplate.GfxElements.Length
                     End If
                 Else
-                    lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                    lngNewIdx = myGfxTemplate.GfxElements.Length
                 End If
             Else
-                lngNewIdx = CInt(myGfxTemplate.GfxElements.Length)
+                lngNewIdx = myGfxTemplate.GfxElements.Length
             End If
         End If
 

@@ -431,12 +431,12 @@ Partial Public Class frmTemplate
 
         Select Case myPicDialog.ShowDialog(Me)
             Case Windows.Forms.DialogResult.OK
-                If CStr(myPicDialog.FileName) <> "" Then
+                If myPicDialog.FileName <> "" Then
                     Dim errBubbleUp As Boolean
                     Dim myLogoName As String = ""
                     Dim loadImg1 As Bitmap = Nothing
                     errBubbleUp = False
-                    myLogoName = CStr(myPicDialog.FileName)
+                    myLogoName = myPicDialog.FileName
                     myPicDialog.Dispose()
                     myPicDialog = Nothing
                     ' A file that fails to load is ignored without a message.
