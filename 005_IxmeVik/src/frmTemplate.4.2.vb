@@ -281,7 +281,7 @@ Partial Public Class frmTemplate
             ' An unknown display name jumps past all sizing. The button tag, target name and
             ' feature flags set above are still kept.
             If iTargetDisplayIndex < 0 Then
-                GoTo jumper
+                GoTo EndOfSetChild
             End If
         End If
         sizework.Width = displaywidth
@@ -315,7 +315,7 @@ Partial Public Class frmTemplate
         Call CenterPanel()
         cbox_ZoomLevels.Text = pnl_Child.ZoomPercent.ToString
         txtScalerPreset.Text = ScalerPreset
-jumper:
+EndOfSetChild:
     End Sub
     Private Sub AutoSizeChild()
         Dim bwidthLarger As Boolean = False
