@@ -56,7 +56,7 @@ Public Class clsGfxRules
 
     End Sub
 
-    Private _ParamA As ParamATypes = 0
+    Private _ParamA As ParamATypes = ParamATypes.None
     Property ParamA_SRC() As ParamATypes
         Get
             Return _ParamA
@@ -80,7 +80,7 @@ Public Class clsGfxRules
         End Set
     End Property
 
-    Private _ParamB As ParamBTypes = 0
+    Private _ParamB As ParamBTypes = ParamBTypes.None
     Property ParamB_SRC() As ParamBTypes
         Get
             Return _ParamB
@@ -128,7 +128,7 @@ Public Class clsGfxRules
         End Set
     End Property
 
-    Dim _ThenResult As ResultActions = 0
+    Dim _ThenResult As ResultActions = ResultActions.NONE
     Property ThenResult() As ResultActions
         Get
             Return _ThenResult
@@ -138,7 +138,7 @@ Public Class clsGfxRules
         End Set
     End Property
 
-    Dim _ElseResult As ResultActions = 0
+    Dim _ElseResult As ResultActions = ResultActions.NONE
     Property ElseResult() As ResultActions
         Get
             Return _ElseResult
@@ -148,7 +148,7 @@ Public Class clsGfxRules
         End Set
     End Property
 
-    Dim _ErrorResult As ResultActions = 0
+    Dim _ErrorResult As ResultActions = ResultActions.NONE
     Property ErrorResult() As ResultActions
         Get
             Return _ErrorResult
