@@ -330,15 +330,15 @@ Partial Public Class frmTemplate
                 If Not sSubDirForLayoutXML.EndsWith("\") Then sSubDirForLayoutXML &= "\"
                 sSubDirForLayoutXML &= "Thumbs\Templates"
                 'Do we need to create the directory?
-                Dim ReturnTrue As Boolean = False
+                Dim bDOuterr As Boolean = False
                 If Not System.IO.Directory.Exists(sSubDirForLayoutXML) Then
                     Try
                         System.IO.Directory.CreateDirectory(sSubDirForLayoutXML)
                     Catch ex As Exception
                         If Not ex.Message Is Nothing Then LOG.AddMSG(ex.Message, True)
-                        ReturnTrue = True
+                        bDOuterr = True
                     End Try
-                    If ReturnTrue Then Exit Sub
+                    If bDOuterr Then Exit Sub
                 End If
                 ' The thumbnail is named after the template file without its folder. Templates
                 ' with the same file name share one .bmp.
