@@ -99,28 +99,28 @@ Partial Public Class uc_PlayCntrl_2
             Exit Sub
         End If
 
-        Dim poop As New clsScalerInfo
+        Dim SCInfo As New clsScalerInfo
 
-        If glob_JSON_DeserializeObject(tmpLOCntnr.Layouts(_3DIndex).sScalerCom, poop) = False Then
+        If glob_JSON_DeserializeObject(tmpLOCntnr.Layouts(_3DIndex).sScalerCom, SCInfo) = False Then
             If Not LOG Is Nothing Then
                 LOG.AddMSG("SetScalerWindow: DeserializeObject Failed", True)
             End If
             Exit Sub
         End If
-        If Not poop Is Nothing Then
+        If Not SCInfo Is Nothing Then
             ' The preset is chosen in this order: the argument, then the layout's default preset,
             ' then whatever pset came in the stored JSON. For example, an argument of " 3 "
             ' becomes "3". If all three are empty, nothing is launched.
             If sPreset.Trim <> "" Then
-                poop.pset = sPreset.Trim
+                SCInfo.pset = sPreset.Trim
             ElseIf tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim <> "" Then
-                poop.pset = tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim
+                SCInfo.pset = tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim
             End If
-            If poop.pset.Trim <> "" Then
+            If SCInfo.pset.Trim <> "" Then
                 Dim sNewStartObj As String = ""
                 ' The updated settings go to ScalerControl.exe as a single JSON argument. The
                 ' window is shown only under a debugger.
-                If glob_JSON_SerializeObject(poop, sNewStartObj, False) Then
+                If glob_JSON_SerializeObject(SCInfo, sNewStartObj, False) Then
                     sNewStartObj = """" & sNewStartObj.Replace("""", "\""") & """"   ' one command-line argument, its quotes kept
                     If System.Diagnostics.Debugger.IsAttached Then
                         glob_StartExternalProcess(sExecPath, sNewStartObj, ProcessWindowStyle.Normal)
@@ -160,21 +160,21 @@ Partial Public Class uc_PlayCntrl_2
             Exit Sub
         End If
 
-        Dim poop As New clsScalerInfo
+        Dim SCInfo As New clsScalerInfo
 
-        If glob_JSON_DeserializeObject(tmpLOCntnr.Layouts(_3DIndex).sScalerCom, poop) = False Then
+        If glob_JSON_DeserializeObject(tmpLOCntnr.Layouts(_3DIndex).sScalerCom, SCInfo) = False Then
             If Not LOG Is Nothing Then
                 LOG.AddMSG("ReturnExternalScalerToDefaultPreset: DeserializeObject Failed", True)
             End If
             Exit Sub
         End If
 
-        If Not poop Is Nothing Then
+        If Not SCInfo Is Nothing Then
             ' The default preset always replaces the pset from the stored JSON, whatever that
             ' value was.
-            poop.pset = tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim
+            SCInfo.pset = tmpLOCntnr.Layouts(_3DIndex).sScalerDefaultPresetNumber.Trim
             Dim sNewStartObj As String = ""
-            If glob_JSON_SerializeObject(poop, sNewStartObj, False) Then
+            If glob_JSON_SerializeObject(SCInfo, sNewStartObj, False) Then
                 sNewStartObj = """" & sNewStartObj.Replace("""", "\""") & """"   ' one command-line argument, its quotes kept
                 If System.Diagnostics.Debugger.IsAttached Then
                     glob_StartExternalProcess(sExecPath, sNewStartObj, ProcessWindowStyle.Normal)
