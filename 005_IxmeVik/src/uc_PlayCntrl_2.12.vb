@@ -123,7 +123,7 @@ Partial Public Class uc_PlayCntrl_2
     '********************************************************************************************************************************
     'NOTE - Wallpapers need to be scaled down to render
     Private Async Function PassTemplateXML(FilePath As String, bShowOnBackground As Boolean, Optional bCalledByPlaylist As Boolean = False) As Task
-        Dim goop As clsGFXTemplate = Nothing
+        Dim tmpGFX As clsGFXTemplate = Nothing
         Dim ct As CancellationToken
         '********************************************************************************************************
         'STEP-1 - check that the file path is valid
@@ -140,18 +140,18 @@ Partial Public Class uc_PlayCntrl_2
         '********************************************************************************************************
         'STEP-2 - Deserialize the XML file into a temporary XML 
         '********************************************************************************************************
-        goop = New clsGFXTemplate
+        tmpGFX = New clsGFXTemplate
         ' A failed or empty deserialization returns before either layer or playlist is touched.
-        If Not DeSerializeXmlData(FilePath, goop) Then
+        If Not DeSerializeXmlData(FilePath, tmpGFX) Then
             If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PassTemplateXML DeSerializeXmlData FAILED", True)
             Return
         End If
-        If goop Is Nothing Then
+        If tmpGFX Is Nothing Then
             If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PassTemplateXML tmpGFX is NULL", True)
             Return
         End If
         ' Bad file paths are stripped before any layer uses the template.
-        Call RemoveBadFilePaths_template(goop)
+        Call RemoveBadFilePaths_template(tmpGFX)
         '********************************************************************************************************
         'STEP-3 - Send the XML to the FG or BG buffers
         '********************************************************************************************************
@@ -173,7 +173,7 @@ Partial Public Class uc_PlayCntrl_2
         _fgLoadCts = New CancellationTokenSource()
         ct = _fgLoadCts.Token
         Try
-            Await Load_ForegroundBugs(goop, IO.Path.GetFileNameWithoutExtension(FilePath), ct)
+            Await Load_ForegroundBugs(tmpGFX, IO.Path.GetFileNameWithoutExtension(FilePath), ct)
             ' ct belongs to this call, so a newer load started during the Await makes this load
             ' return without drawing.
             If ct.IsCancellationRequested Then
@@ -200,7 +200,7 @@ LOAD_BG:
         _bgLoadCts = New CancellationTokenSource()
         ct = _bgLoadCts.Token
         Try
-            Await Load_BackgroundBugs(goop, IO.Path.GetFileNameWithoutExtension(FilePath), ct)
+            Await Load_BackgroundBugs(tmpGFX, IO.Path.GetFileNameWithoutExtension(FilePath), ct)
             If ct.IsCancellationRequested Then
                 Return
             Else
