@@ -83,11 +83,11 @@ Partial Public Class uc_PlayCntrl
                     End If
                 Else
                     'Wait 500ms or more to see if it clears up
-                    Dim NOWWWW As DateTime = Now
+                    Dim dWaitStart As DateTime = Now
                     ' DoEvents runs queued UI messages during the wait, so other handlers can run
                     ' inside this call. The wait ends early when aborting. There is one retry
                     ' only.
-                    Do Until Now >= NOWWWW.AddMilliseconds(500) Or frmUI.aborting
+                    Do Until Now >= dWaitStart.AddMilliseconds(500) Or frmUI.aborting
                         Application.DoEvents()
                     Loop
                     If db_FG_bgWorker.CancellationPending = False Then
@@ -110,9 +110,9 @@ Partial Public Class uc_PlayCntrl
                     End If
                 Else
                     'Wait 500ms or more to see if it clears up
-                    Dim NOWWWW As DateTime = Now
+                    Dim dWaitStart As DateTime = Now
                     ' Same wait and single retry as the foreground branch.
-                    Do Until Now >= NOWWWW.AddMilliseconds(500) Or frmUI.aborting
+                    Do Until Now >= dWaitStart.AddMilliseconds(500) Or frmUI.aborting
                         Application.DoEvents()
                     Loop
                     If db_BG_bgWorker.CancellationPending = False Then

@@ -451,11 +451,11 @@ Partial Public Class uc_PlayCntrl
                             db_BG_bgWorker.RunWorkerAsync(New Object() {POP_BVMedia_Src, dur.TotalSeconds})
                             ' What occurs when we go into this tmr again between scheduled entries? wont write again apparently.
                         Else
-                            Dim dEnd As DateTime = Now
+                            Dim dWaitStart As DateTime = Now
                             ' Pumps messages for up to 500 ms, or until aborting, waiting for the
                             ' previous write. Other UI events, including the FG timer tick, can
                             ' run inside this loop.
-                            While DateTime.Compare(Now, dEnd.AddMilliseconds(500)) < 0 And Not frmUI.aborting
+                            While DateTime.Compare(Now, dWaitStart.AddMilliseconds(500)) < 0 And Not frmUI.aborting
                                 Application.DoEvents()
                             End While
                             ' DO ONE LAST CHECK
@@ -800,11 +800,11 @@ Partial Public Class uc_PlayCntrl
                             If frmUI.aborting Then Exit Sub
                             db_FG_bgWorker.RunWorkerAsync(New Object() {POP_NBVMedia_Src, dur.TotalSeconds})
                         Else
-                            Dim dEnd As DateTime = Now
+                            Dim dWaitStart As DateTime = Now
                             ' Up to 500 ms of message pumping, and other handlers may run
                             ' meanwhile. If the worker is still busy afterwards, this clip's
                             ' record is sent on a later tick.
-                            While DateTime.Compare(Now, dEnd.AddMilliseconds(500)) < 0 And Not frmUI.aborting
+                            While DateTime.Compare(Now, dWaitStart.AddMilliseconds(500)) < 0 And Not frmUI.aborting
                                 Application.DoEvents()
                             End While
                             ' DO ONE LAST CHECK
