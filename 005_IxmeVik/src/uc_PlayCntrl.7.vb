@@ -80,7 +80,7 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting = False Then
 
 
-                Dim ecps As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 2)
+                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 2)
 
                 sClip = "NOTSET"
                 Dim bErrorCatch As Boolean = False
@@ -120,7 +120,7 @@ Partial Public Class uc_PlayCntrl
                     If (sClip.Trim <> "" And sClip.Trim.ToUpper <> "NOTSET" And sClip.Trim.ToUpper <> "__BITMAP__") Then
 
 
-                        Select Case ecps
+                        Select Case PlayerState
 
                             Case _PlayerState.Running
                                 SetBGButtons_Running(sClip)
@@ -470,7 +470,7 @@ Partial Public Class uc_PlayCntrl
             frmUI.mvp.getNextClipStatus(_3DIndex, 7)
 
             If frmUI.aborting = False Then
-                Dim ecps As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 7)
+                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 7)
 
                 sClip = "NOTSET"
                 Dim bErrorCatch As Boolean = False
@@ -506,7 +506,7 @@ Partial Public Class uc_PlayCntrl
 
                     If (sClip.Trim <> "" And sClip.Trim.ToUpper <> "NOTSET" And sClip.Trim.ToUpper <> "__BITMAP__") Then
 
-                        Select Case ecps
+                        Select Case PlayerState
 
                             Case _PlayerState.Running
                                 SetFGButtons_Running(sClip)
