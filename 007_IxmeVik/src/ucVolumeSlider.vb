@@ -66,11 +66,11 @@ Public Class ucVolumeSlider
             Dim dpercenty As Double = Me.BarPos / Me.Height
             ' For example, a BarPos of 76 on a height of 152 gives 0.5, so 32500; the lowest
             ' reachable BarPos of 139 gives about 5592.
-            Dim iVolDelta As Integer = 65000 - (65000 * dpercenty)
-            If iVolDelta <> Me.SystemVolumeLevel Then
+            Dim iSysVol As Integer = 65000 - (65000 * dpercenty)
+            If iSysVol <> Me.SystemVolumeLevel Then
                 ' Moves of 100 units or less are ignored so small drags do not flood the host.
-                If Math.Abs(Me.SystemVolumeLevel - iVolDelta) > 100 Then
-                    Me.SystemVolumeLevel = iVolDelta
+                If Math.Abs(Me.SystemVolumeLevel - iSysVol) > 100 Then
+                    Me.SystemVolumeLevel = iSysVol
                     Me.MediaVolumeLevel = 1.0 - dpercenty
                     ' The bottom 15% of the track mutes both levels.
                     If MediaVolumeLevel < 0.15 Then
@@ -88,7 +88,7 @@ Public Class ucVolumeSlider
 
                 End If
             End If
-            iVolDelta = 0
+            iSysVol = 0
             dpercenty = 0.0
         End If
     End Sub
