@@ -112,7 +112,7 @@ Public Class ucPerformance
     ''' values and leaves the ByRef outputs untouched.
     ''' </summary>
     Private Function CalcWidth_Color(ByVal iPercentage As Integer, ByRef iWidth As Integer, ByRef iClr As System.Drawing.Color) As Boolean
-        Dim bSucccess As Boolean
+        Dim bSuccess As Boolean
         Dim iWidthBlock As Integer = 100
         If iPercentage > 0 And iPercentage <= 100 Then
             Dim dblPercent As Decimal = iPercentage / 100
@@ -130,11 +130,11 @@ Public Class ucPerformance
                 Case 75 To 100
                     iClr = Color.FromArgb(248, 4, 4)
             End Select
-            bSucccess = True
+            bSuccess = True
         Else
-            bSucccess = False
+            bSuccess = False
         End If
-        Return bSucccess
+        Return bSuccess
     End Function
 
     ''' <summary>
