@@ -127,8 +127,8 @@ Public Class ucPerformance
         Dim iMaxBarWidth As Integer = 100
 
         If iPercentage > 0 And iPercentage <= 100 Then
-            Dim dblVariance As Decimal = iPercentage / 100
-            iWidth = iMaxBarWidth * dblVariance
+            Dim dblPercent As Decimal = iPercentage / 100
+            iWidth = iMaxBarWidth * dblPercent
             If iWidth < 0 Then iWidth = 0
 
             ' Bands: up to 24 green, 25 to 49 yellow, 50 to 74 orange, 75 to 100 red.
