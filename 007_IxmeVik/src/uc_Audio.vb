@@ -389,7 +389,7 @@ Public Class uc_Audio
 
             If myAudio Is Nothing Then
                 'start loading a new file for audio (FIRST TIME)
-                Dim hassError As Boolean = False
+                Dim hasError As Boolean = False
                 Try
                     ' Assigning the WithEvents field hooks MediaEnded, MediaFailed and MediaOpened
                     ' for this player.
@@ -410,10 +410,10 @@ Public Class uc_Audio
                     LOG.AddMSG("uc_Audio->playClip ErrorDuring Instance [" & Msg & "]", True)
                     SetLabelText_ThreadSafe(lblProgDec, "CANNOT CREATE PLAYER")
                     msAudioState = myMediaState.NotSet
-                    hassError = True
+                    hasError = True
                 End Try
 
-                If hassError Then
+                If hasError Then
                     Exit Sub
                 End If
 
