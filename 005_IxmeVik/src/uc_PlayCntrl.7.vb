@@ -157,7 +157,7 @@ Partial Public Class uc_PlayCntrl
 
     Private Function SecondsToTimeFormat(iTotalSeconds) As String
         Dim minutes As String = String.Empty
-        Dim minutesInSeconds As Integer
+        Dim iMinutes As Integer
         Dim secondsLeftOver As Integer
         Dim bNegative As Boolean = False
         ' CInt rounds to the nearest whole second, with halves going to the even number, so 2.5
@@ -166,14 +166,14 @@ Partial Public Class uc_PlayCntrl
 
 
         ' Minutes are not capped at 59. For example, 3725 seconds shows as "62:05".
-        minutesInSeconds = iWholeSeconds \ 60
+        iMinutes = iWholeSeconds \ 60
 
         ' Integer division and Mod both keep the sign, so -65 gives -1 and -5. The sign is shown
         ' once as a prefix, giving "-01:05". For -30, minutes are 0 and only the seconds carry the
         ' sign, giving "-00:30".
-        If minutesInSeconds < 0 Then
+        If iMinutes < 0 Then
             bNegative = True
-            minutesInSeconds = minutesInSeconds * -1
+            iMinutes = iMinutes * -1
         End If
 
         secondsLeftOver = iWholeSeconds Mod 60
@@ -188,7 +188,7 @@ Partial Public Class uc_PlayCntrl
             sNeg = "-"
         End If
 
-        Return sNeg & String.Format("{0:D2}:{1:D2}", minutesInSeconds, secondsLeftOver)
+        Return sNeg & String.Format("{0:D2}:{1:D2}", iMinutes, secondsLeftOver)
 
     End Function
 
