@@ -140,14 +140,14 @@ Partial Public Class uc_PlayCntrl
         Try
             Dim state As _PlayerState = _PlayerState.Uninitialized
             With Now()
-                Dim TwoSecondsfromNow As Date = .AddMilliseconds(3000)
+                Dim tTimeUp As Date = .AddMilliseconds(3000)
                 If Not frmUI.mvp.openClip(_3DIndex, nco.Layer, btn.SRC_Path) Then
                     LOG.AddMSG("ucPlayCntrl: openClip() FAILED", True)
                     Return False
                 Else
                     ' This busy-polls the player for at most 3000 ms. A timeout is not treated as
                     ' failure; the method carries on with whatever state was last read.
-                    Do Until state = _PlayerState.Ready Or state = _PlayerState.Paused Or state = _PlayerState.ClipError Or Date.Now > TwoSecondsfromNow
+                    Do Until state = _PlayerState.Ready Or state = _PlayerState.Paused Or state = _PlayerState.ClipError Or Date.Now > tTimeUp
 
                         state = frmUI.mvp.getNextClipStatus(_3DIndex, nco.Layer)
                         ' Sleep(0) only yields the rest of the time slice to other ready threads,
@@ -160,7 +160,7 @@ Partial Public Class uc_PlayCntrl
 
             'Wait for clip to START playing
             With Now()
-                Dim TwoSecondsfromNow As Date = .AddMilliseconds(3000)
+                Dim tTimeUp As Date = .AddMilliseconds(3000)
                 If Not frmUI.mvp.playNextClip(_3DIndex, nco.Layer) Then
                     LOG.AddMSG("ucPlayCntrl: playNextClip() FAILED", True)
                     Return False
@@ -168,7 +168,7 @@ Partial Public Class uc_PlayCntrl
                     ' The state carries over from the open wait. If opening ended in ClipError,
                     ' this loop is skipped and the check below returns False, even though
                     ' playNextClip was already sent.
-                    Do Until state = _PlayerState.Running Or state = _PlayerState.ClipError Or Date.Now > TwoSecondsfromNow
+                    Do Until state = _PlayerState.Running Or state = _PlayerState.ClipError Or Date.Now > tTimeUp
 
                         state = frmUI.mvp.getCurrentClipStatus(_3DIndex, nco.Layer)
                         Thread.Sleep(0)
@@ -183,11 +183,11 @@ Partial Public Class uc_PlayCntrl
 
             'Pause the clip
             With Now()
-                Dim TwoSecondsfromNow As Date = .AddMilliseconds(3000)
+                Dim tTimeUp As Date = .AddMilliseconds(3000)
                 frmUI.mvp.pauseClip(_3DIndex, nco.Layer)
                 ' A timeout or ClipError here does not fail the preload; only the ClipError check
                 ' after starting playback returns False.
-                Do Until state = _PlayerState.Paused Or Date.Now > TwoSecondsfromNow Or state = _PlayerState.ClipError
+                Do Until state = _PlayerState.Paused Or Date.Now > tTimeUp Or state = _PlayerState.ClipError
 
                     state = frmUI.mvp.getCurrentClipStatus(_3DIndex, nco.Layer)
                     Thread.Sleep(0)
