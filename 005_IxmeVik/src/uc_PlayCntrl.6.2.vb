@@ -226,23 +226,23 @@ Partial Public Class uc_PlayCntrl
     ''' shows 0, and aborting returns an empty string.
     ''' </summary>
     Private Function GetFGClipPosition() As String
-        Dim sCPositionZero As String = ""
+        Dim sResult As String = ""
         Dim dClipPosition As Double = -1
         If frmUI.aborting() Then
-            sCPositionZero = ""
-            Return sCPositionZero
+            sResult = ""
+            Return sResult
         End If
         dClipPosition = frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.FG_ClipLayer, True)
         If dClipPosition < 0 Then
-            sCPositionZero = "-/-"
+            sResult = "-/-"
         Else
             Dim sClipPosition As String = String.Format("{0,3:f3}", dClipPosition)
 
 
             Dim ClipSegmentLength As Double = -1
             If frmUI.aborting() Then
-                sCPositionZero = ""
-                Return sCPositionZero
+                sResult = ""
+                Return sResult
             End If
             ClipSegmentLength = frmUI.mvp.getClipDuration(_3DIndex, _3DLayers.FG_ClipLayer, True)
             ' A negative duration counts as 0, so any position then yields 0 remaining.
@@ -255,10 +255,10 @@ Partial Public Class uc_PlayCntrl
 
 
             If dPositionValue >= 0 Then
-                sCPositionZero = SecondsToTimeFormat(dPositionValue)
+                sResult = SecondsToTimeFormat(dPositionValue)
             End If
         End If
-        Return sCPositionZero
+        Return sResult
 
     End Function
 
