@@ -279,12 +279,12 @@ Partial Public Class uc_PlayCntrl
                                 ' The black frame is read from a fixed file name in the
                                 ' application folder. If that file is missing, the call logs and
                                 ' exits without switching.
-                                Dim sBlachPath As String = My.Application.Info.DirectoryPath
-                                If Not sBlachPath.EndsWith("\") Then sBlachPath = sBlachPath & "\"
-                                sBlachPath = sBlachPath & "switcher_black.bmp"
-                                If File.Exists(sBlachPath) = True Then
+                                Dim sBlackPath As String = My.Application.Info.DirectoryPath
+                                If Not sBlackPath.EndsWith("\") Then sBlackPath = sBlackPath & "\"
+                                sBlackPath = sBlackPath & "switcher_black.bmp"
+                                If File.Exists(sBlackPath) = True Then
                                     Dim hBitmap As System.IntPtr = System.IntPtr.Zero
-                                    Dim imgSource As Image = SafeImageFromFile(sBlachPath)
+                                    Dim imgSource As Image = SafeImageFromFile(sBlackPath)
                                     If imgSource Is Nothing = False Then
                                         Dim bm As System.Drawing.Bitmap = Nothing
                                         Try
