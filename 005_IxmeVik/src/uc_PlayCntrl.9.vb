@@ -699,7 +699,7 @@ Partial Public Class uc_PlayCntrl
                     longArrayGfxElementsSaved(iTmp) = ArrayElementsSaved(iTmp).ToString()
                 Next
 
-            Catch itmappErrorBasic As Exception
+            Catch ex As Exception
                 ' Silent error handling 
             End Try
         End If
