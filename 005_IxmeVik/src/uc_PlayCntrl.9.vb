@@ -47,13 +47,13 @@ Partial Public Class uc_PlayCntrl
                                 ' DoEvents keeps the UI pumping during the wait, and the abort
                                 ' flag is checked about every 50 ms. At most 5 s are spent waiting
                                 ' for the status value 5 that the check below expects.
-                                Do Until (Now >= dtStartOpenWait.AddSeconds(5)) Or (frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = 5) Or frmUI.aborting
+                                Do Until (Now >= dtStartOpenWait.AddSeconds(5)) Or (frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = _PlayerState.Running) Or frmUI.aborting
                                     Thread.Sleep(50)
                                     Application.DoEvents()
                                 Loop
 
                                 If frmUI.aborting = False Then
-                                    If frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = 5 Then
+                                    If frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = _PlayerState.Running Then
                                         'The media was opened. Run it to completion if IT's IS NOT MEANT TO LOOP
                                         If tmpGFX.BugIntroVideoLoop = False Then
                                             Dim dblLength As Double = 0

@@ -67,12 +67,12 @@ Partial Public Class uc_PlayCntrl_2
         Dim dNow As Date = Now
         ' Polls every 50 ms for at most 5 s until the layer reports status 5. Abort or
         ' cancellation ends the wait early.
-        While (Now < dNow.AddSeconds(5)) = True And frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> 5 And frmUI.aborting = False And ct.IsCancellationRequested = False
+        While (Now < dNow.AddSeconds(5)) = True And frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> ClipStatus.PlayingClip And frmUI.aborting = False And ct.IsCancellationRequested = False
             Await Task.Delay(50)
         End While
         ' A looping intro is not waited for. An intro that did not reach status 5 within the
         ' window is also not waited for.
-        If frmUI.aborting = True OrElse ct.IsCancellationRequested = True OrElse frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> 5 OrElse tmpGFX.BugIntroVideoLoop = True Then Exit Function
+        If frmUI.aborting = True OrElse ct.IsCancellationRequested = True OrElse frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> ClipStatus.PlayingClip OrElse tmpGFX.BugIntroVideoLoop = True Then Exit Function
         Dim dbClipDur As Double = 0
         Dim dbClipPos As Double = 0
         If frmUI.aborting = True OrElse ct.IsCancellationRequested Then Exit Function
