@@ -49,27 +49,26 @@ Partial Public Class uc_PlayCntrl
         Dim dTransitionDuration As Double = 000.0
 
 
-        ' Layers other than 2, 4, 6 and 7 leave this as Nothing, so nothing below runs. These
-        ' literals must equal BG_ClipLayer, BG_Bug, FG_Bug and FG_ClipLayer, because later steps
-        ' pick the same playlists by enum name.
+        ' Layers other than BG_ClipLayer, BG_Bug, FG_Bug and FG_ClipLayer leave this as Nothing,
+        ' so nothing below runs.
         Dim _Playlist As clsPlaylist = Nothing
         Select Case layer
-            Case 4
+            Case _3DLayers.BG_Bug
                 _Playlist = BG_BugPlaylist
                 sTransitionName = BG_BugTransitionName
                 sTransitionCurve = BG_BugTransitionCurve
                 dTransitionDuration = BG_BugTransitionDuration
-            Case 2
+            Case _3DLayers.BG_ClipLayer
                 _Playlist = BGVPlaylist
                 sTransitionName = BGVTransitionName
                 sTransitionCurve = BGVTransitionCurve
                 dTransitionDuration = BGVTransitionDuration
-            Case 6
+            Case _3DLayers.FG_Bug
                 _Playlist = FG_BugPlaylist
                 sTransitionName = FG_BugTransitionName
                 sTransitionCurve = FG_BugTransitionCurve
                 dTransitionDuration = FG_BugTransitionDuration
-            Case 7
+            Case _3DLayers.FG_ClipLayer
                 _Playlist = FGVPlaylist
                 sTransitionName = FGVTransitionName
                 sTransitionCurve = FGVTransitionCurve
@@ -511,13 +510,13 @@ EndProc:
         If layer < 0 Then Exit Sub
         Dim _Playlist As clsPlaylist = Nothing
         Select Case layer
-            Case 4
+            Case _3DLayers.BG_Bug
                 _Playlist = BG_BugPlaylist
-            Case 2
+            Case _3DLayers.BG_ClipLayer
                 _Playlist = BGVPlaylist
-            Case 6
+            Case _3DLayers.FG_Bug
                 _Playlist = FG_BugPlaylist
-            Case 7
+            Case _3DLayers.FG_ClipLayer
                 _Playlist = FGVPlaylist
 
         End Select
