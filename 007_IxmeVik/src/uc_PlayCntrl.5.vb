@@ -277,16 +277,16 @@ Partial Public Class uc_PlayCntrl
 
         ' ---- Set the Loop # ----
         lblLoopBV.Visible = True
-        Dim theState As Integer = -255
+        Dim iLoops As Integer = -255
         ' When aborting, the buttons and name are already updated but the loop icon is left as it
         ' was.
         If frmUI.aborting Then Exit Sub
-        theState = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.BG_ClipLayer)
+        iLoops = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.BG_ClipLayer)
 
         ' -255 means no count was read, and the previous icon stays. 0 shows the endless-loop
         ' icon. Any other count, not only 1, shows the same x1 image.
-        If theState <> -255 Then
-            If theState = 0 Then
+        If iLoops <> -255 Then
+            If iLoops = 0 Then
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
@@ -346,12 +346,12 @@ Partial Public Class uc_PlayCntrl
 
         ' ---- Set the Loop # ----
         lblLoopBV.Visible = True
-        Dim theState As Integer = -255
+        Dim iLoops As Integer = -255
         If frmUI.aborting Then Exit Sub
-        theState = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.BG_ClipLayer)
+        iLoops = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.BG_ClipLayer)
 
-        If theState <> -255 Then
-            If theState = 0 Then
+        If iLoops <> -255 Then
+            If iLoops = 0 Then
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
@@ -656,13 +656,13 @@ Partial Public Class uc_PlayCntrl
 
         ' ---- Set the Loop # ----
         lblLoopNBV.Visible = True
-        Dim theState As Integer = -255
+        Dim iLoops As Integer = -255
         If frmUI.aborting Then Exit Sub
-        theState = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.FG_ClipLayer)
+        iLoops = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.FG_ClipLayer)
 
         ' -255 leaves the icon unchanged. 0 shows the endless-loop icon; any other count shows x1.
-        If theState <> -255 Then
-            If theState = 0 Then
+        If iLoops <> -255 Then
+            If iLoops = 0 Then
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
@@ -714,12 +714,12 @@ Partial Public Class uc_PlayCntrl
 
         ' ---- Set the Loop # ----
         lblLoopNBV.Visible = True
-        Dim theState As Integer = -255
+        Dim iLoops As Integer = -255
         If frmUI.aborting Then Exit Sub
-        theState = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.FG_ClipLayer)
+        iLoops = frmUI.mvp.getClipNumLoops(_3DIndex, frmUI.mvp.E3DLayers.FG_ClipLayer)
 
-        If theState <> -255 Then
-            If theState = 0 Then
+        If iLoops <> -255 Then
+            If iLoops = 0 Then
                 ' Infinity (mobius) logo
                 ' 02/04/2013
                 Try
