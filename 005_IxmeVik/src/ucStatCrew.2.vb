@@ -964,7 +964,7 @@ Public Class ucStatCrew
     End Function
 
     Private Function GetModDateFTP(ByRef SRCModDate As DateTime) As Boolean
-        Dim fie As Boolean = False
+        Dim bError As Boolean = False
         If String.IsNullOrEmpty(myXMLSrc) Then Return False
         If String.IsNullOrEmpty(_FTPPassword) Then Return False
         If String.IsNullOrEmpty(_FTPUsername) Then Return False
@@ -973,13 +973,13 @@ Public Class ucStatCrew
         Try
             FilenameRemote = New Uri(myXMLSrc)
             If FilenameRemote.Scheme <> Uri.UriSchemeFtp Then
-                fie = True
+                bError = True
             End If
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -995,10 +995,10 @@ Public Class ucStatCrew
             ServerDateModified = CType(ftp.GetResponse, System.Net.FtpWebResponse).LastModified
             SRCModDate = ServerDateModified
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1007,7 +1007,7 @@ Public Class ucStatCrew
     End Function
 
     Private Function GetModDateMapped(ByRef SRCModDate As DateTime) As Boolean
-        Dim FIE As Boolean = False
+        Dim bError As Boolean = False
         If Not (myXMLSrc = "") And IO.File.Exists(myXMLSrc) Then
             Dim fi As IO.FileInfo = Nothing
             Try
@@ -1018,9 +1018,9 @@ Public Class ucStatCrew
                     SRCModDate = fi.LastWriteTime
                 End If
             Catch ex As Exception
-                FIE = True
+                bError = True
             End Try
-            If FIE Then
+            If bError Then
                 Return False
             End If
 

@@ -712,7 +712,7 @@ Public Class ucStatCrew
 
     Private _LastReadWriteDate As DateTime
     Private Function GetModDateFTP(ByRef SRCModDate As DateTime) As Boolean
-        Dim retval As Boolean = False
+        Dim bError As Boolean = False
         If String.IsNullOrEmpty(myXMLSrc) Then
             Return False
         End If
@@ -727,16 +727,16 @@ Public Class ucStatCrew
         Dim myURI As Uri = Nothing
         Try
             myURI = New Uri(myXMLSrc)
-            ' retval flags failure in this function. A malformed address or a non-FTP scheme
+            ' bError flags failure in this function. A malformed address or a non-FTP scheme
             ' returns False before any request is made.
             If myURI.Scheme <> Uri.UriSchemeFtp Then ' Confirm the URI scheme is FTP.
-                retval = True
+                bError = True
             End If
         Catch ex As Exception
-            retval = True
+            bError = True
         End Try
 
-        If retval Then
+        If bError Then
             Return False
         End If
 
@@ -751,9 +751,9 @@ Public Class ucStatCrew
             Dim ftpresponse As FtpWebResponse = DirectCast(request.GetResponse(), FtpWebResponse)
             SRCModDate = ftpresponse.LastModified
         Catch ex As Exception
-            retval = True
+            bError = True
         End Try
-        If retval Then
+        If bError Then
             Return False
         Else
             Return True
@@ -761,7 +761,7 @@ Public Class ucStatCrew
     End Function
 
     Private Function GetModDateMapped(ByRef SRCModDate As DateTime) As Boolean
-        Dim retval As Boolean = False
+        Dim bError As Boolean = False
         If myXMLSrc <> "" And glob_FileExists(myXMLSrc) Then
             Dim fleInfo As FileInfo = Nothing
             Try
@@ -770,9 +770,9 @@ Public Class ucStatCrew
                     SRCModDate = fleInfo.LastWriteTime
                 End If
             Catch ex As Exception
-                retval = True
+                bError = True
             End Try
-            If retval Then
+            If bError Then
                 Return False
             Else
                 Return True
