@@ -153,21 +153,21 @@ ByVal IsError As Boolean)
 
     Private Sub OnMessage(ByVal sender As Object, ByVal e As MessageEventArgs)
         'for ansi code strings the content returned in Data is the string
-        Dim bMeg() As Byte = Nothing
+        Dim bytMsg() As Byte = Nothing
         If e.Data IsNot Nothing Then
             If Not String.IsNullOrEmpty(e.Data) Then
                 Try
-                    bMeg = Text.Encoding.UTF8.GetBytes(e.Data)
-                    If bMeg Is Nothing Then
+                    bytMsg = Text.Encoding.UTF8.GetBytes(e.Data)
+                    If bytMsg Is Nothing Then
                         Exit Sub
                     End If
-                    If bMeg.Length < 1 Then
+                    If bytMsg.Length < 1 Then
                         Exit Sub
                     End If
-                    RaiseEvent DataReceived(bMeg)
+                    RaiseEvent DataReceived(bytMsg)
                     dtLastMessageReceived = Now
                 Catch ex As Exception
-                    bMeg = Nothing
+                    bytMsg = Nothing
                 End Try
             End If
         End If
