@@ -1389,21 +1389,21 @@ Public Class ucExternalCntrl_TCP
 
                     sFullFileName = Nothing
 
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(1)) And (sCMDSplit(1).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(1), Integer)
+                        iSurface = CType(sCMDSplit(1), Integer)
                     Else
                         If (sCMDSplit(1).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(1))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(1))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     ''Check element ([2] to make sure it is either "BG" or "FG"
                     Dim sLayer As String = sCMDSplit(2)
@@ -1545,21 +1545,21 @@ Public Class ucExternalCntrl_TCP
 
                     'Check element [1] to make sure it's a NUMBER  VALID in the correct range
 
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(0)) And (sCMDSplit(0).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(0), Integer)
+                        iSurface = CType(sCMDSplit(0), Integer)
                     Else
                         If (sCMDSplit(0).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(0))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(0))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
 
                     ''Check element ([2] to make sure it is either "BG" or "FG"
@@ -1637,21 +1637,21 @@ Public Class ucExternalCntrl_TCP
                     End If
                     sFullFileName = Nothing
 
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(1)) And (sCMDSplit(1).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(1), Integer)
+                        iSurface = CType(sCMDSplit(1), Integer)
                     Else
                         If (sCMDSplit(1).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(1))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(1))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     'Check element [2] to make sure it's a VALID TRANSITIONManager.DAT--> if not set it to Crossfade
                     If (sCMDSplit(2).ToUpper.Trim = "") = False Then
@@ -1884,21 +1884,21 @@ Public Class ucExternalCntrl_TCP
 
                     ''Check element [1] to make sure it's a NUMBER -YES
 
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(1)) And (sCMDSplit(1).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(1), Integer)
+                        iSurface = CType(sCMDSplit(1), Integer)
                     Else
                         If (sCMDSplit(1).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(1))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(1))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     'Check element [2] to make sure it is either "BG" or "FG"
                     Dim sLayer As String = sCMDSplit(2)
@@ -2042,21 +2042,21 @@ Public Class ucExternalCntrl_TCP
 
                     ''Check element [1] to make sure it's a NUMBER -YES
 
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(1)) And (sCMDSplit(1).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(1), Integer)
+                        iSurface = CType(sCMDSplit(1), Integer)
                     Else
                         If (sCMDSplit(1).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(1))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(1))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     'Check element [2] for the transition--> if not set it to Crossfade
                     If sCMDSplit.Length >= 3 Then
@@ -2312,21 +2312,21 @@ Public Class ucExternalCntrl_TCP
                     Dim myCls As New clsRemoteClipOption
 
                     'Check element [1] to make sure it's a NUMBER  VALID in the correct range
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(1)) And (sCMDSplit(1).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(1), Integer)
+                        iSurface = CType(sCMDSplit(1), Integer)
                     Else
                         If (sCMDSplit(1).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(1))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(1))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
 
                     sReply = "OK"
@@ -2372,21 +2372,21 @@ Public Class ucExternalCntrl_TCP
                     Dim myCls As New clsRemoteClipOption
 
                     'Check element [0] to make sure it's a NUMBER  VALID in the correct range
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(0)) And (sCMDSplit(0).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(0), Integer)
+                        iSurface = CType(sCMDSplit(0), Integer)
                     Else
                         If (sCMDSplit(0).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(0))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(0))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     ''Check element ([1] to make sure it is either "BG" or "FG"
                     Dim sLayer As String = sCMDSplit(1)
@@ -2445,21 +2445,21 @@ Public Class ucExternalCntrl_TCP
                     Dim myCls As New clsRemoteClipOption
 
                     'Check element [0] to make sure it's a NUMBER  VALID in the correct range
-                    Dim iSomeNumber As Integer = 0
+                    Dim iSurface As Integer = 0
                     If IsNumeric(sCMDSplit(0)) And (sCMDSplit(0).Trim = "-1") = False Then
-                        iSomeNumber = CType(sCMDSplit(0), Integer)
+                        iSurface = CType(sCMDSplit(0), Integer)
                     Else
                         If (sCMDSplit(0).Trim = "") = False Then
                             'Maybe SUrfacename
-                            iSomeNumber = glob_GetIndexFromName(sCMDSplit(0))
+                            iSurface = glob_GetIndexFromName(sCMDSplit(0))
                         Else
                             'Surfaceindex is missing
                             sReply = "Surfaceindex is missing"
                             Return False
                         End If
                     End If
-                    myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-                    iSomeNumber = 0
+                    myCls.shTargetSurface = CType(iSurface, Int16).ToString
+                    iSurface = 0
 
                     ''Check element ([1] to make sure it is either "BG" or "FG"
                     Dim sLayer As String = "FG"
@@ -2699,21 +2699,21 @@ Public Class ucExternalCntrl_TCP
             Dim myCls As New clsRemoteClipOption
 
             'Check element [0] to make sure it's a NUMBER  VALID in the correct range
-            Dim iSomeNumber As Integer = 0
+            Dim iSurface As Integer = 0
             If IsNumeric(sCMD) And (sCMD.Trim = "-1") = False Then
-                iSomeNumber = CType(sCMD, Integer)
+                iSurface = CType(sCMD, Integer)
             Else
                 If (sCMD.Trim = "") = False Then
                     'Maybe SUrfacename
-                    iSomeNumber = glob_GetIndexFromName(sCMD)
+                    iSurface = glob_GetIndexFromName(sCMD)
                 Else
                     'Surfaceindex is missing
                     sReply = "Surfaceindex is missing"
                     Return False
                 End If
             End If
-            myCls.shTargetSurface = CType(iSomeNumber, Int16).ToString
-            iSomeNumber = 0
+            myCls.shTargetSurface = CType(iSurface, Int16).ToString
+            iSurface = 0
 
             sReply = "OK"
             calldSetLiveVideoCommand(myCls)
