@@ -2979,7 +2979,7 @@ Public Class ucExternalCntrl_TCP
 
     Private Sub tmrPortOpen_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPortOpen.Tick
 
-        Dim UhOh As Boolean = False
+        Dim bError As Boolean = False
         tmrPortOpen.Enabled = False
         Try
             If Me.myComPort.IsOpen = False Then
@@ -2988,11 +2988,11 @@ Public Class ucExternalCntrl_TCP
 
         Catch ex As Exception
             Dim msg As String = ex.Message
-            UhOh = True
+            bError = True
 
         End Try
 
-        If UhOh = True Then LOG.AddMSG("tmrPortOpen->Serial port could not be opened", True)
+        If bError = True Then LOG.AddMSG("tmrPortOpen->Serial port could not be opened", True)
         tmrPortOpen.Enabled = True
 
     End Sub
