@@ -1336,19 +1336,19 @@ Errorhandler:
             ' The first column-result variable sets block paging, but only when the definition
             ' gives both a row count and a hold time above zero. Otherwise the block timer is told
             ' to stop.
-            Dim _PMGTest As Boolean = False
+            Dim bColMode As Boolean = False
             For Each xpVBL In xpDS.XPathVBL
                 If xpVBL.VBL_isColumnResult Then
                     If xpDS.DefaultHoldTimeRowsInResultsTable > 0 And xpDS.DefaultNumberOfRowsInResultsTable > 0 Then
                         iBlockSize_Blocks = xpDS.DefaultNumberOfRowsInResultsTable
                         iHoldTimeSec_Blocks = xpDS.DefaultHoldTimeRowsInResultsTable
-                        _PMGTest = True
+                        bColMode = True
                         Exit For
                     End If
                 End If
             Next
 
-            If Not _PMGTest Then
+            If Not bColMode Then
                 bBlockTimerState = BlockTimerState._Disabled
             Else
                 bBlockTimerState = BlockTimerState._Enabled
