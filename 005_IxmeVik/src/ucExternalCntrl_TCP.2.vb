@@ -860,17 +860,17 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets Is Nothing Then Return False
-        If QueryDeets.Length >= 7 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing And QueryDeets(3) IsNot Nothing And QueryDeets(4) IsNot Nothing _
-            And QueryDeets(5) IsNot Nothing And QueryDeets(6) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit Is Nothing Then Return False
+        If sCMDSplit.Length >= 7 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing And sCMDSplit(3) IsNot Nothing And sCMDSplit(4) IsNot Nothing _
+            And sCMDSplit(5) IsNot Nothing And sCMDSplit(6) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & QueryDeets(0)
+                Dim foundFile As String = MediaDir & sCMDSplit(0)
                 If IsInsideFolder(MediaDir, foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -899,27 +899,27 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
-                Select Case QueryDeets(2).ToUpper.Trim
+                cls.sTargetSurfaceName = sCMDSplit(1).Trim
+                Select Case sCMDSplit(2).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
                         cls.BGLayer = False
                     Case Else
-                        QueryDeets(2) = "FG"
+                        sCMDSplit(2) = "FG"
                 End Select
-                If QueryDeets(3).ToUpper.Trim <> "" Then
+                If sCMDSplit(3).ToUpper.Trim <> "" Then
                     If glob_Transitions IsNot Nothing Then
                         If glob_Transitions.Count > 0 Then
                             Dim bTransitionExists As Boolean = False
                             For Each t In glob_Transitions
-                                If t = QueryDeets(3) Then
+                                If t = sCMDSplit(3) Then
                                     bTransitionExists = True
                                     Exit For
                                 End If
                             Next
                             If bTransitionExists Then
-                                cls.TransitionName = QueryDeets(3).Trim
+                                cls.TransitionName = sCMDSplit(3).Trim
                             Else
                                 cls.TransitionName = "Crossfade"
                             End If
@@ -932,7 +932,7 @@ Public Class ucExternalCntrl_TCP
                 Else
                     cls.TransitionName = "Crossfade"
                 End If
-                Select Case QueryDeets(4).ToUpper.Trim
+                Select Case sCMDSplit(4).ToUpper.Trim
                     Case "T"
                         cls.Looping = True
                     Case "F"
@@ -940,7 +940,7 @@ Public Class ucExternalCntrl_TCP
                     Case Else
                         cls.Looping = False
                 End Select
-                Select Case QueryDeets(5).ToUpper.Trim
+                Select Case sCMDSplit(5).ToUpper.Trim
                     Case "T"
                         cls.AutoClose = True
                     Case "F"
@@ -949,7 +949,7 @@ Public Class ucExternalCntrl_TCP
                         cls.AutoClose = True
                 End Select
 
-                Select Case QueryDeets(6).ToUpper.Trim
+                Select Case sCMDSplit(6).ToUpper.Trim
                     Case "T"
                         cls.AutoStart = True
                     Case "F"
@@ -959,9 +959,9 @@ Public Class ucExternalCntrl_TCP
                 End Select
                 cls.AudioEnabled = True
                 cls.ResizeOption = 0
-                If QueryDeets.Length >= 8 Then
-                    If QueryDeets(7) IsNot Nothing Then
-                        Select Case QueryDeets(7).ToUpper.Trim
+                If sCMDSplit.Length >= 8 Then
+                    If sCMDSplit(7) IsNot Nothing Then
+                        Select Case sCMDSplit(7).ToUpper.Trim
                             Case "S"
                                 cls.ResizeOption = 0
                             Case "Z"
@@ -1000,23 +1000,23 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets Is Nothing Then Return False
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing Then
+        Dim sArrPreLoad() As String = msg.Split("*")
+        If sArrPreLoad Is Nothing Then Return False
+        If sArrPreLoad.Length >= 2 Then
+            If sArrPreLoad(0) IsNot Nothing And sArrPreLoad(1) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                cls.sTargetSurfaceName = QueryDeets(0).Trim
-                Select Case QueryDeets(1).ToUpper.Trim
+                cls.sTargetSurfaceName = sArrPreLoad(0).Trim
+                Select Case sArrPreLoad(1).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
                         cls.BGLayer = False
                     Case Else
-                        QueryDeets(1) = "FG"
+                        sArrPreLoad(1) = "FG"
                 End Select
                 sReply = "OK"
                 calldPlayPreLoadedVideoCommand(cls)
@@ -1043,14 +1043,14 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets.Length >= 3 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit.Length >= 3 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & "Templates\" & QueryDeets(0)
+                Dim foundFile As String = MediaDir & "Templates\" & sCMDSplit(0)
                 If IsInsideFolder(MediaDir & "Templates\", foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -1062,19 +1062,19 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
-                If QueryDeets(2).ToUpper.Trim <> "" Then
+                cls.sTargetSurfaceName = sCMDSplit(1).Trim
+                If sCMDSplit(2).ToUpper.Trim <> "" Then
                     If glob_Transitions IsNot Nothing Then
                         If glob_Transitions.Count > 0 Then
                             Dim bTransitionExists As Boolean = False
                             For Each t In glob_Transitions
-                                If t = QueryDeets(2) Then
+                                If t = sCMDSplit(2) Then
                                     bTransitionExists = True
                                     Exit For
                                 End If
                             Next
                             If bTransitionExists Then
-                                cls.TransitionName = QueryDeets(2).Trim
+                                cls.TransitionName = sCMDSplit(2).Trim
                             Else
                                 cls.TransitionName = "Crossfade"
                             End If
@@ -1087,10 +1087,10 @@ Public Class ucExternalCntrl_TCP
                 Else
                     cls.TransitionName = "Crossfade"
                 End If
-                If QueryDeets.Length > 3 Then
-                    If QueryDeets(3) <> Nothing Then
-                        If String.IsNullOrEmpty(QueryDeets(3)) = False Then
-                            Select Case QueryDeets(3).Trim.ToUpper
+                If sCMDSplit.Length > 3 Then
+                    If sCMDSplit(3) <> Nothing Then
+                        If String.IsNullOrEmpty(sCMDSplit(3)) = False Then
+                            Select Case sCMDSplit(3).Trim.ToUpper
                                 Case "BG"
                                     cls.BGLayer = True
                                 Case "FG"
@@ -1135,15 +1135,15 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 3 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 3 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & "Audio\" & QueryDeets(0)
+                Dim foundFile As String = MediaDir & "Audio\" & sCMDSplit(0)
                 If IsInsideFolder(MediaDir & "Audio\", foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -1172,7 +1172,7 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                Select Case QueryDeets(1).ToUpper.Trim
+                Select Case sCMDSplit(1).ToUpper.Trim
                     Case "T"
                         cls.TransitionName = "T"
                     Case "F"
@@ -1181,7 +1181,7 @@ Public Class ucExternalCntrl_TCP
                         sReply = "Fade should be 'T' or 'F'"
                         Return False
                 End Select
-                Select Case QueryDeets(2).ToUpper.Trim
+                Select Case sCMDSplit(2).ToUpper.Trim
                     Case "T"
                         cls.Looping = True
                     Case "F"
@@ -1223,15 +1223,15 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets.Length >= 3 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit.Length >= 3 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & "PlayLists\" & QueryDeets(0)
+                Dim foundFile As String = MediaDir & "PlayLists\" & sCMDSplit(0)
                 If IsInsideFolder(MediaDir & "PlayLists\", foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -1258,19 +1258,19 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
-                Select Case QueryDeets(2).ToUpper.Trim
+                cls.sTargetSurfaceName = sCMDSplit(1).Trim
+                Select Case sCMDSplit(2).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
                         cls.BGLayer = False
                     Case Else
-                        QueryDeets(2) = "FG"
+                        sCMDSplit(2) = "FG"
                 End Select
-                If QueryDeets.Length >= 4 Then
-                    If QueryDeets(3) IsNot Nothing Then
-                        If QueryDeets(3).Trim <> "" Then
-                            cls.TransitionName = QueryDeets(3).Trim
+                If sCMDSplit.Length >= 4 Then
+                    If sCMDSplit(3) IsNot Nothing Then
+                        If sCMDSplit(3).Trim <> "" Then
+                            cls.TransitionName = sCMDSplit(3).Trim
                         Else
                             cls.TransitionName = "CrossFade"
                         End If
@@ -1279,10 +1279,10 @@ Public Class ucExternalCntrl_TCP
                     End If
                 End If
 
-                If QueryDeets.Length >= 5 Then
-                    If QueryDeets(4) IsNot Nothing Then
-                        If QueryDeets(4).Trim <> "" Then
-                            Select Case QueryDeets(4).Trim.ToUpper
+                If sCMDSplit.Length >= 5 Then
+                    If sCMDSplit(4) IsNot Nothing Then
+                        If sCMDSplit(4).Trim <> "" Then
+                            Select Case sCMDSplit(4).Trim.ToUpper
                                 Case "T"
                                     cls.Looping = True
                                 Case "F"
@@ -1297,10 +1297,10 @@ Public Class ucExternalCntrl_TCP
                         cls.Looping = False
                     End If
                 End If
-                If QueryDeets.Length >= 6 Then
-                    If QueryDeets(5) IsNot Nothing Then
-                        If QueryDeets(5).Trim <> "" Then
-                            Select Case QueryDeets(5).Trim.ToUpper
+                If sCMDSplit.Length >= 6 Then
+                    If sCMDSplit(5) IsNot Nothing Then
+                        If sCMDSplit(5).Trim <> "" Then
+                            Select Case sCMDSplit(5).Trim.ToUpper
                                 Case "S"
                                     cls.ResizeOption = 0
                                 Case "Z"
@@ -1348,15 +1348,15 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & "PlayLists\" & QueryDeets(0)
+                Dim foundFile As String = MediaDir & "PlayLists\" & sCMDSplit(0)
                 If IsInsideFolder(MediaDir & "PlayLists\", foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -1383,11 +1383,11 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
-                If QueryDeets.Length >= 3 Then
-                    If QueryDeets(2) IsNot Nothing Then
-                        If QueryDeets(2).Trim <> "" Then
-                            cls.TransitionName = QueryDeets(2).Trim
+                cls.sTargetSurfaceName = sCMDSplit(1).Trim
+                If sCMDSplit.Length >= 3 Then
+                    If sCMDSplit(2) IsNot Nothing Then
+                        If sCMDSplit(2).Trim <> "" Then
+                            cls.TransitionName = sCMDSplit(2).Trim
                         Else
                             cls.TransitionName = "CrossFade"
                         End If
@@ -1397,10 +1397,10 @@ Public Class ucExternalCntrl_TCP
                 Else
                     cls.TransitionName = "CrossFade"
                 End If
-                If QueryDeets.Length >= 4 Then
-                    If QueryDeets(3) IsNot Nothing Then
-                        If QueryDeets(3).Trim <> "" Then
-                            Select Case QueryDeets(3).Trim.ToUpper
+                If sCMDSplit.Length >= 4 Then
+                    If sCMDSplit(3) IsNot Nothing Then
+                        If sCMDSplit(3).Trim <> "" Then
+                            Select Case sCMDSplit(3).Trim.ToUpper
                                 Case "T"
                                     cls.Looping = True
                                 Case "F"
@@ -1417,10 +1417,10 @@ Public Class ucExternalCntrl_TCP
                 Else
                     cls.Looping = False
                 End If
-                If QueryDeets.Length > 4 Then
-                    If QueryDeets(4) <> Nothing Then
-                        If String.IsNullOrEmpty(QueryDeets(4)) = False Then
-                            Select Case QueryDeets(4).Trim.ToUpper
+                If sCMDSplit.Length > 4 Then
+                    If sCMDSplit(4) <> Nothing Then
+                        If String.IsNullOrEmpty(sCMDSplit(4)) = False Then
+                            Select Case sCMDSplit(4).Trim.ToUpper
                                 Case "BG"
                                     cls.BGLayer = True
                                 Case "FG"
@@ -1468,15 +1468,15 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                Dim foundFile As String = MediaDir & "PlayLists\" & QueryDeets(0)
+                Dim foundFile As String = MediaDir & "PlayLists\" & sCMDSplit(0)
                 If IsInsideFolder(MediaDir & "PlayLists\", foundFile) = False OrElse IO.File.Exists(foundFile) = False Then
                     sReply = "File could not be found"
                     Return False
@@ -1503,8 +1503,8 @@ Public Class ucExternalCntrl_TCP
                 End If
                 cls.FilePath = foundFile
                 foundFile = Nothing
-                If QueryDeets(1).Trim <> "" Then
-                    Select Case QueryDeets(1).Trim.ToUpper
+                If sCMDSplit(1).Trim <> "" Then
+                    Select Case sCMDSplit(1).Trim.ToUpper
                         Case "T"
                             cls.Looping = True
                         Case "F"
@@ -1546,25 +1546,25 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 3 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 3 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
                 If MediaDir.EndsWith("\") = False Then
                     MediaDir = MediaDir & "\"
                 End If
-                If QueryDeets(1).ToUpper.Contains("BG") Then
+                If sCMDSplit(1).ToUpper.Contains("BG") Then
                     cls.BGLayer = True
                 Else
                     cls.BGLayer = False
                 End If
-                cls.sTargetSurfaceName = QueryDeets(1)
-                If IsNumeric(QueryDeets(2)) = False Then
+                cls.sTargetSurfaceName = sCMDSplit(1)
+                If IsNumeric(sCMDSplit(2)) = False Then
                     sReply = "ERROR - Target is not numeric"
                     Return False
                 Else
-                    cls.TargetVariable = QueryDeets(2)
+                    cls.TargetVariable = sCMDSplit(2)
                 End If
                 sReply = "OK"
                 call_dPlay_MasterPlayListSync(cls)
@@ -1599,11 +1599,11 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 1 Then
-            If QueryDeets(0) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 1 Then
+            If sCMDSplit(0) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
-                cls.sTargetSurfaceName = QueryDeets(1).Trim
+                cls.sTargetSurfaceName = sCMDSplit(1).Trim
 
                 sReply = "OK"
                 calldStopVideoCommand(cls)
@@ -1636,12 +1636,12 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
-                cls.sTargetSurfaceName = QueryDeets(0).Trim
-                Select Case QueryDeets(1).ToUpper.Trim
+                cls.sTargetSurfaceName = sCMDSplit(0).Trim
+                Select Case sCMDSplit(1).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
@@ -1681,12 +1681,12 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
-                cls.sTargetSurfaceName = QueryDeets(0).Trim
-                Select Case QueryDeets(1).ToUpper.Trim
+                cls.sTargetSurfaceName = sCMDSplit(0).Trim
+                Select Case sCMDSplit(1).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
@@ -1726,12 +1726,12 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.ToUpper.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.ToUpper.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing Then
                 Dim cls As New clsRemoteClipOption
-                cls.sTargetSurfaceName = QueryDeets(0).Trim
-                Select Case QueryDeets(1).ToUpper.Trim
+                cls.sTargetSurfaceName = sCMDSplit(0).Trim
+                Select Case sCMDSplit(1).ToUpper.Trim
                     Case "BG"
                         cls.BGLayer = True
                     Case "FG"
@@ -1789,20 +1789,20 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets.Length >= 3 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing And QueryDeets(2) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit.Length >= 3 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
-                If IsNumeric(QueryDeets(0)) Then
-                    cls.TargetVariable = QueryDeets(0).Trim.ToUpper
+                If IsNumeric(sCMDSplit(0)) Then
+                    cls.TargetVariable = sCMDSplit(0).Trim.ToUpper
                 Else
                     sReply = "Variable passed is NOT numeric"
                     LOG.AddMSG("ProcessSetVariable->Destination variable was not numeric", True)
                     Return False
                 End If
-                cls.VariableValue = QueryDeets(1).Trim
-                cls.VariableDescription = QueryDeets(2).Trim
+                cls.VariableValue = sCMDSplit(1).Trim
+                cls.VariableDescription = sCMDSplit(2).Trim
 
                 sReply = "OK"
                 calldSetVBLCommand(cls)
@@ -1834,15 +1834,15 @@ Public Class ucExternalCntrl_TCP
         If msg = "" Then
             Return False
         End If
-        Dim QueryDeets() As String = msg.Split("*")
-        If QueryDeets.Length >= 2 Then
-            If QueryDeets(0) IsNot Nothing And QueryDeets(1) IsNot Nothing Then
+        Dim sCMDSplit() As String = msg.Split("*")
+        If sCMDSplit.Length >= 2 Then
+            If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing Then
 
                 Dim cls As New clsRemoteClipOption
-                If String.IsNullOrEmpty(QueryDeets(0)) = False Then
-                    If QueryDeets(0).Trim.ToUpper = "H" Then
+                If String.IsNullOrEmpty(sCMDSplit(0)) = False Then
+                    If sCMDSplit(0).Trim.ToUpper = "H" Then
                         cls.HeadShotTeam = "H"
-                    ElseIf QueryDeets(0).Trim.ToUpper = "G" Then
+                    ElseIf sCMDSplit(0).Trim.ToUpper = "G" Then
                         cls.HeadShotTeam = "G"
                     Else
                         sReply = "TeamName must not be H or G"
@@ -1852,8 +1852,8 @@ Public Class ucExternalCntrl_TCP
                     sReply = "TeamName must not be NULL"
                     Return False
                 End If
-                If String.IsNullOrEmpty(QueryDeets(1)) = False Then
-                    cls.HeadShotName = QueryDeets(1).Trim
+                If String.IsNullOrEmpty(sCMDSplit(1)) = False Then
+                    cls.HeadShotName = sCMDSplit(1).Trim
                 Else
                     sReply = "PlayerName must not be NULL"
                     Return False

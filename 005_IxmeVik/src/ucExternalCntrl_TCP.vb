@@ -1345,21 +1345,21 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose Is Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit Is Nothing Then
                 'ERROR Split has failed
                 Return False
             Else
-                If sArrClose.Length >= 7 Then
-                    If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing _
-                        And sArrClose(2) IsNot Nothing And sArrClose(3) IsNot Nothing _
-                        And sArrClose(4) IsNot Nothing And sArrClose(5) IsNot Nothing _
-                        And sArrClose(6) IsNot Nothing Then
+                If sCMDSplit.Length >= 7 Then
+                    If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing _
+                        And sCMDSplit(2) IsNot Nothing And sCMDSplit(3) IsNot Nothing _
+                        And sCMDSplit(4) IsNot Nothing And sCMDSplit(5) IsNot Nothing _
+                        And sCMDSplit(6) IsNot Nothing Then
 
                         'add the TargetSurfaceName
                         Dim RemoteMediaItemOption As New clsRemoteClipOption
                         'Check that the file exists
-                        Dim FilePath As String = sArrClose(0)
+                        Dim FilePath As String = sCMDSplit(0)
                         If String.IsNullOrWhiteSpace(FilePath) Then
                             'The file passed is NULL
                             If LOG IsNot Nothing Then LOG.AddMSG("uc ExternalCntrlTCp: ProcessPLAY_Video: File Passed is NULL", True)
@@ -1414,10 +1414,10 @@ Public Class ucExternalCntrl_TCP
 
                         'Start pulling out our values from our array.				
                         'SurfaceName [1]
-                        RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1).Trim
+                        RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1).Trim
 
                         'BG or FG [2]
-                        Dim sLyrNo As String = sArrClose(2)
+                        Dim sLyrNo As String = sCMDSplit(2)
                         If sLyrNo.ToUpper.Trim = "BG" Then
                             'PLAY AUDIO, SET VBL, AND START PLAYBACK IN BG
                             RemoteMediaItemOption.BGLayer = True
@@ -1430,7 +1430,7 @@ Public Class ucExternalCntrl_TCP
                         sLyrNo = Nothing
 
                         'Transition Name [3]
-                        If Not sArrClose(3).ToUpper.Trim = "" Then
+                        If Not sCMDSplit(3).ToUpper.Trim = "" Then
                             If glob_Transitions IsNot Nothing Then
                                 If glob_Transitions.Count > 0 Then
                                     'Check List for selected TransName
@@ -1440,7 +1440,7 @@ Public Class ucExternalCntrl_TCP
 
                                     For Each tn As String In glob_Transitions
                                         TransitionName = tn
-                                        If String.Equals(tn, sArrClose(3), StringComparison.OrdinalIgnoreCase) Then
+                                        If String.Equals(tn, sCMDSplit(3), StringComparison.OrdinalIgnoreCase) Then
                                             TransValid = True
                                             Exit For
                                         End If
@@ -1464,9 +1464,9 @@ Public Class ucExternalCntrl_TCP
                         End If
 
                         'Looping [4]			
-                        If sArrClose(4).ToUpper.Trim = "T" Then
+                        If sCMDSplit(4).ToUpper.Trim = "T" Then
                             RemoteMediaItemOption.Looping = True
-                        ElseIf sArrClose(4).ToUpper.Trim = "F" Then
+                        ElseIf sCMDSplit(4).ToUpper.Trim = "F" Then
                             RemoteMediaItemOption.Looping = False
                         Else
                             RemoteMediaItemOption.Looping = False
@@ -1474,18 +1474,18 @@ Public Class ucExternalCntrl_TCP
 
 
                         'AutoClose[5]
-                        If sArrClose(5).ToUpper.Trim = "T" Then 'Auto close the windows on completion
+                        If sCMDSplit(5).ToUpper.Trim = "T" Then 'Auto close the windows on completion
                             RemoteMediaItemOption.AutoClose = True
-                        ElseIf sArrClose(5).ToUpper.Trim = "F" Then ' DO not autoclose the windows
+                        ElseIf sCMDSplit(5).ToUpper.Trim = "F" Then ' DO not autoclose the windows
                             RemoteMediaItemOption.AutoClose = False
                         Else
                             RemoteMediaItemOption.AutoClose = True
                         End If
 
                         'AutoStart[6]
-                        If sArrClose(6).ToUpper.Trim = "T" Then
+                        If sCMDSplit(6).ToUpper.Trim = "T" Then
                             RemoteMediaItemOption.AutoStart = True		
-                        ElseIf sArrClose(6).ToUpper.Trim = "F" Then
+                        ElseIf sCMDSplit(6).ToUpper.Trim = "F" Then
                             RemoteMediaItemOption.AutoStart = False		
                         Else
                             RemoteMediaItemOption.AutoStart = True
@@ -1496,9 +1496,9 @@ Public Class ucExternalCntrl_TCP
 
                         'Resize [8]
                         RemoteMediaItemOption.ResizeOption = 0
-                        If sArrClose.Length >= 8 Then
-                            If Not sArrClose(7) Is Nothing Then
-                                Select Case sArrClose(7).ToUpper.Trim
+                        If sCMDSplit.Length >= 8 Then
+                            If Not sCMDSplit(7) Is Nothing Then
+                                Select Case sCMDSplit(7).ToUpper.Trim
                                     Case "S"    '0 = STRETCH TO FULLSCREEN
                                         RemoteMediaItemOption.ResizeOption = 0
                                     Case "Z"    '7 = CROP TO FULLSCREEN
@@ -1517,8 +1517,8 @@ Public Class ucExternalCntrl_TCP
                         ' the play until DateTime.UtcNow reaches the specified
                         ' Ticks value; if absent/empty/unparseable, plays now.
                         RemoteMediaItemOption.TimeOnTargetTicks = 0L
-                        If sArrClose.Length > 8 AndAlso sArrClose(8) IsNot Nothing Then
-                            Dim sTot As String = sArrClose(8).Trim
+                        If sCMDSplit.Length > 8 AndAlso sCMDSplit(8) IsNot Nothing Then
+                            Dim sTot As String = sCMDSplit(8).Trim
                             Dim nTot As Long = 0
                             If Long.TryParse(sTot, nTot) AndAlso nTot > 0 Then
                                 RemoteMediaItemOption.TimeOnTargetTicks = nTot
@@ -1638,9 +1638,9 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose.Length >= 3 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing And sArrClose(2) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit.Length >= 3 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
@@ -1648,7 +1648,7 @@ Public Class ucExternalCntrl_TCP
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check the File Path
-                    Dim FilePath As String = MediaDir & "Templates\" & sArrClose(0)
+                    Dim FilePath As String = MediaDir & "Templates\" & sCMDSplit(0)
 
                     'Check that the file exists
                     If Not IsInsideFolder(MediaDir & "Templates\", FilePath) OrElse Not glob_FileExists(FilePath) Then
@@ -1670,10 +1670,10 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the TargetSurface
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1).Trim
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1).Trim
 
                     'Set the Transition In
-                    If Not sArrClose(2).ToUpper.Trim = "" Then
+                    If Not sCMDSplit(2).ToUpper.Trim = "" Then
                         If glob_Transitions IsNot Nothing Then
                             If glob_Transitions.Count > 0 Then
                                 'Check List for selected TransName
@@ -1682,7 +1682,7 @@ Public Class ucExternalCntrl_TCP
 
                                 For Each tn As String In glob_Transitions
                                     TransitionName = tn
-                                    If String.Equals(tn, sArrClose(2), StringComparison.OrdinalIgnoreCase) Then
+                                    If String.Equals(tn, sCMDSplit(2), StringComparison.OrdinalIgnoreCase) Then
                                         TransValid = True
                                         Exit For
                                     End If
@@ -1705,13 +1705,13 @@ Public Class ucExternalCntrl_TCP
                         RemoteMediaItemOption.TransitionName = "Crossfade"
                     End If
 
-                    If sArrClose.Length > 3 Then
-                        If Not sArrClose(3) = Nothing Then
+                    If sCMDSplit.Length > 3 Then
+                        If Not sCMDSplit(3) = Nothing Then
 
-                            If Not String.IsNullOrEmpty(sArrClose(3)) Then
-                                If sArrClose(3).Trim.ToUpper = "BG" Then
+                            If Not String.IsNullOrEmpty(sCMDSplit(3)) Then
+                                If sCMDSplit(3).Trim.ToUpper = "BG" Then
                                     RemoteMediaItemOption.BGLayer = True
-                                ElseIf sArrClose(3).Trim.ToUpper = "FG" Then
+                                ElseIf sCMDSplit(3).Trim.ToUpper = "FG" Then
                                     RemoteMediaItemOption.BGLayer = False
                                 Else
                                     RemoteMediaItemOption.BGLayer = False
@@ -1772,15 +1772,15 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 3 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing And sArrClose(2) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 3 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check the File Path
-                    Dim FilePath As String = MediaDir & "Audio\" & sArrClose(0)
+                    Dim FilePath As String = MediaDir & "Audio\" & sCMDSplit(0)
                     If Not IsInsideFolder(MediaDir & "Audio\", FilePath) OrElse Not glob_FileExists(FilePath) Then
                         sReply = "File could not be found"
                         Return False
@@ -1823,9 +1823,9 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Fade
-                    If sArrClose(1).ToUpper.Trim = "T" Then
+                    If sCMDSplit(1).ToUpper.Trim = "T" Then
                         RemoteMediaItemOption.TransitionName = "T"
-                    ElseIf sArrClose(1).ToUpper.Trim = "F" Then
+                    ElseIf sCMDSplit(1).ToUpper.Trim = "F" Then
                         RemoteMediaItemOption.TransitionName = "F"
                     Else
                         sReply = "Fade should be 'T' or 'F'"
@@ -1834,9 +1834,9 @@ Public Class ucExternalCntrl_TCP
 
 
                     'Looper
-                    If sArrClose(2).ToUpper.Trim = "T" Then
+                    If sCMDSplit(2).ToUpper.Trim = "T" Then
                         RemoteMediaItemOption.Looping = True
-                    ElseIf sArrClose(2).ToUpper.Trim = "F" Then
+                    ElseIf sCMDSplit(2).ToUpper.Trim = "F" Then
                         RemoteMediaItemOption.Looping = False
                     Else
                         sReply = "Loop should be 'T' or 'F'"
@@ -1890,16 +1890,16 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose.Length >= 3 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing And sArrClose(2) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit.Length >= 3 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
 
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check the File Path
-                    Dim FilePath As String = MediaDir & "PlayLists\" & sArrClose(0)
+                    Dim FilePath As String = MediaDir & "PlayLists\" & sCMDSplit(0)
 
                     'Check that the file exists
                     If Not IsInsideFolder(MediaDir & "PlayLists\", FilePath) OrElse Not glob_FileExists(FilePath) Then
@@ -1940,10 +1940,10 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the TargetSurface
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1).Trim
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1).Trim
 
                     'Set the BG/FG
-                    Dim sLyrNo As String = sArrClose(2)
+                    Dim sLyrNo As String = sCMDSplit(2)
                     If sLyrNo.ToUpper.Trim = "BG" Then
                         RemoteMediaItemOption.BGLayer = True
                     ElseIf sLyrNo.ToUpper.Trim = "FG" Then
@@ -1954,17 +1954,17 @@ Public Class ucExternalCntrl_TCP
                     sLyrNo = Nothing
 
                     'Set the Transition In
-                    If sArrClose.Length >= 4 Then
-                        If Not sArrClose(3) Is Nothing Then
+                    If sCMDSplit.Length >= 4 Then
+                        If Not sCMDSplit(3) Is Nothing Then
 
-                            If Not sArrClose(3).Trim = "" Then
+                            If Not sCMDSplit(3).Trim = "" Then
                                 'Verify teh transition
                                 Dim TransitionName As String = ""
                                 Dim TransValid As Boolean = False
 
                                 For Each tn As String In glob_Transitions
                                     TransitionName = tn
-                                    If String.Equals(tn, sArrClose(3), StringComparison.OrdinalIgnoreCase) Then
+                                    If String.Equals(tn, sCMDSplit(3), StringComparison.OrdinalIgnoreCase) Then
                                         TransValid = True
                                         Exit For
                                     End If
@@ -1985,12 +1985,12 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the Looper
-                    If sArrClose.Length >= 5 Then
-                        If Not sArrClose(4) Is Nothing Then
-                            If Not sArrClose(4).Trim = "" Then
-                                If sArrClose(4).Trim.ToUpper = "T" Then
+                    If sCMDSplit.Length >= 5 Then
+                        If Not sCMDSplit(4) Is Nothing Then
+                            If Not sCMDSplit(4).Trim = "" Then
+                                If sCMDSplit(4).Trim.ToUpper = "T" Then
                                     RemoteMediaItemOption.Looping = True
-                                ElseIf sArrClose(4).Trim.ToUpper = "F" Then
+                                ElseIf sCMDSplit(4).Trim.ToUpper = "F" Then
                                     RemoteMediaItemOption.Looping = False
                                 Else
                                     RemoteMediaItemOption.Looping = False
@@ -2004,14 +2004,14 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the ResizeOption
-                    If sArrClose.Length >= 6 Then
-                        If Not sArrClose(5) Is Nothing Then
-                            If Not sArrClose(5).Trim = "" Then
-                                If sArrClose(5).Trim.ToUpper = "S" Then
+                    If sCMDSplit.Length >= 6 Then
+                        If Not sCMDSplit(5) Is Nothing Then
+                            If Not sCMDSplit(5).Trim = "" Then
+                                If sCMDSplit(5).Trim.ToUpper = "S" Then
                                     RemoteMediaItemOption.ResizeOption = 0
-                                ElseIf sArrClose(5).Trim.ToUpper = "Z" Then
+                                ElseIf sCMDSplit(5).Trim.ToUpper = "Z" Then
                                     RemoteMediaItemOption.ResizeOption = 7
-                                ElseIf sArrClose(5).Trim.ToUpper = "C" Then
+                                ElseIf sCMDSplit(5).Trim.ToUpper = "C" Then
                                     RemoteMediaItemOption.ResizeOption = 6
                                 Else
                                     RemoteMediaItemOption.ResizeOption = 0
@@ -2070,16 +2070,16 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose.Length >= 2 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit.Length >= 2 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing Then
 
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check the File Path
-                    Dim FilePath As String = MediaDir & "PlayLists\" & sArrClose(0)
+                    Dim FilePath As String = MediaDir & "PlayLists\" & sCMDSplit(0)
 
                     'Check that the file exists
                     If Not IsInsideFolder(MediaDir & "PlayLists\", FilePath) OrElse Not glob_FileExists(FilePath) Then
@@ -2120,20 +2120,20 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the TargetSurface
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1).Trim
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1).Trim
 
                     'Set the Transition In
-                    If sArrClose.Length >= 3 Then
-                        If Not sArrClose(2) Is Nothing Then
+                    If sCMDSplit.Length >= 3 Then
+                        If Not sCMDSplit(2) Is Nothing Then
 
-                            If Not sArrClose(2).Trim = "" Then
+                            If Not sCMDSplit(2).Trim = "" Then
                                 'Verify teh transition
                                 Dim TransitionName As String = ""
                                 Dim TransValid As Boolean = False
 
                                 For Each tn As String In glob_Transitions
                                     TransitionName = tn
-                                    If String.Equals(tn, sArrClose(2), StringComparison.OrdinalIgnoreCase) Then
+                                    If String.Equals(tn, sCMDSplit(2), StringComparison.OrdinalIgnoreCase) Then
                                         TransValid = True
                                         Exit For
                                     End If
@@ -2156,12 +2156,12 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the Looper
-                    If sArrClose.Length >= 4 Then
-                        If Not sArrClose(3) Is Nothing Then
-                            If Not sArrClose(3).Trim = "" Then
-                                If sArrClose(3).Trim.ToUpper = "T" Then
+                    If sCMDSplit.Length >= 4 Then
+                        If Not sCMDSplit(3) Is Nothing Then
+                            If Not sCMDSplit(3).Trim = "" Then
+                                If sCMDSplit(3).Trim.ToUpper = "T" Then
                                     RemoteMediaItemOption.Looping = True
-                                ElseIf sArrClose(3).Trim.ToUpper = "F" Then
+                                ElseIf sCMDSplit(3).Trim.ToUpper = "F" Then
                                     RemoteMediaItemOption.Looping = False
                                 Else
                                     RemoteMediaItemOption.Looping = False
@@ -2176,13 +2176,13 @@ Public Class ucExternalCntrl_TCP
                         RemoteMediaItemOption.Looping = False
                     End If
 
-                    If sArrClose.Length > 4 Then
-                        If Not sArrClose(4) = Nothing Then
+                    If sCMDSplit.Length > 4 Then
+                        If Not sCMDSplit(4) = Nothing Then
 
-                            If Not String.IsNullOrEmpty(sArrClose(4)) Then
-                                If sArrClose(4).Trim.ToUpper = "BG" Then
+                            If Not String.IsNullOrEmpty(sCMDSplit(4)) Then
+                                If sCMDSplit(4).Trim.ToUpper = "BG" Then
                                     RemoteMediaItemOption.BGLayer = True
-                                ElseIf sArrClose(4).Trim.ToUpper = "FG" Then
+                                ElseIf sCMDSplit(4).Trim.ToUpper = "FG" Then
                                     RemoteMediaItemOption.BGLayer = False
                                 Else
                                     RemoteMediaItemOption.BGLayer = False
@@ -2243,16 +2243,16 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 2 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 2 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing Then
 
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check the File Path
-                    Dim FilePath As String = MediaDir & "PlayLists\" & sArrClose(0)
+                    Dim FilePath As String = MediaDir & "PlayLists\" & sCMDSplit(0)
 
                     'Check that the file exists
                     If Not IsInsideFolder(MediaDir & "PlayLists\", FilePath) OrElse Not glob_FileExists(FilePath) Then
@@ -2293,10 +2293,10 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Set the Looper
-                    If Not sArrClose(1).Trim = "" Then
-                        If sArrClose(1).Trim.ToUpper = "T" Then
+                    If Not sCMDSplit(1).Trim = "" Then
+                        If sCMDSplit(1).Trim.ToUpper = "T" Then
                             RemoteMediaItemOption.Looping = True
-                        ElseIf sArrClose(1).Trim.ToUpper = "F" Then
+                        ElseIf sCMDSplit(1).Trim.ToUpper = "F" Then
                             RemoteMediaItemOption.Looping = False
                         Else
                             RemoteMediaItemOption.Looping = False
@@ -2346,17 +2346,17 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose Is Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit Is Nothing Then
                 'ERROR Split has failed
                 Return False
             Else
-                If sArrClose.Length >= 1 Then
-                    If sArrClose(0) IsNot Nothing Then
+                If sCMDSplit.Length >= 1 Then
+                    If sCMDSplit(0) IsNot Nothing Then
                         Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                         'Check the File Path
-                        Dim FilePath As String = sArrClose(0)
+                        Dim FilePath As String = sCMDSplit(0)
                         If String.IsNullOrWhiteSpace(FilePath) Then
                             'The file passed is NULL
                             If LOG IsNot Nothing Then LOG.AddMSG("uc ExternalCntrlTCp: ProcessPLAY_Link: FileName Passed is NULL", True)
@@ -2414,35 +2414,35 @@ Public Class ucExternalCntrl_TCP
         If Not sMSG = "" Then
 
             ' Ok we have a proper message from the tcplistener
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 3 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing And sArrClose(2) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 3 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
                     'add the TargetSurfaceName
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     If Not MediaDir.EndsWith("\") Then MediaDir &= "\"
 
                     'Check to ensure the selected Surface is the BG Clip layer
-                    If sArrClose(1).ToUpper.Contains("BG") = True Then
+                    If sCMDSplit(1).ToUpper.Contains("BG") = True Then
                         RemoteMediaItemOption.BGLayer = True
                     Else
                         RemoteMediaItemOption.BGLayer = False
                     End If
 
                     'SurfaceName [1]
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1)
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1)
 
                     'Insert Value
-                    If IsNumeric(sArrClose(2)) = True Then
-                        RemoteMediaItemOption.TargetVariable = sArrClose(2)
+                    If IsNumeric(sCMDSplit(2)) = True Then
+                        RemoteMediaItemOption.TargetVariable = sCMDSplit(2)
                     Else
                         sReply = "ERROR - Target is not numeric"
                         Return False
                     End If
 
                     RemoteMediaItemOption.TimeOnTargetTicks = 0
-                    If sArrClose.Length > 3 AndAlso sArrClose(3) IsNot Nothing Then
-                        Dim sTot As String = sArrClose(3).Trim
+                    If sCMDSplit.Length > 3 AndAlso sCMDSplit(3) IsNot Nothing Then
+                        Dim sTot As String = sCMDSplit(3).Trim
                         Dim nTot As Long = 0
                         If Long.TryParse(sTot, nTot) AndAlso nTot > 0 Then
                             RemoteMediaItemOption.TimeOnTargetTicks = nTot
@@ -2498,11 +2498,11 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 1 Then
-                If sArrClose(0) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 1 Then
+                If sCMDSplit(0) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(1).Trim
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(1).Trim
                     'Message Back
                     sReply = "OK"
                     'Raise Event
@@ -2549,16 +2549,16 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 2 Then
-                If sArrClose(0) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 2 Then
+                If sCMDSplit(0) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
-                    'sArrClose[0] will the the TargetSurfaceName
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(0).Trim
+                    'sCMDSplit[0] will the the TargetSurfaceName
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(0).Trim
 
                     'Check the LayerNumber
-                    Dim sLyrNo As String = sArrClose(1)
+                    Dim sLyrNo As String = sCMDSplit(1)
                     If sLyrNo.ToUpper.Trim = "BG" Then
                         RemoteMediaItemOption.BGLayer = True
                     ElseIf sLyrNo.ToUpper.Trim = "FG" Then
@@ -2617,16 +2617,16 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 2 Then
-                If sArrClose(0) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 2 Then
+                If sCMDSplit(0) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
-                    'sArrClose[0] will the the TargetSurfaceName
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(0).Trim
+                    'sCMDSplit[0] will the the TargetSurfaceName
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(0).Trim
 
                     'Check the LayerNumber
-                    Dim sLyrNo As String = sArrClose(1)
+                    Dim sLyrNo As String = sCMDSplit(1)
                     If sLyrNo.ToUpper.Trim = "BG" Then
                         RemoteMediaItemOption.BGLayer = True
                     ElseIf sLyrNo.ToUpper.Trim = "FG" Then
@@ -2682,15 +2682,15 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.ToUpper.Split(CType("*", Char))
-            If sArrClose.Length >= 2 Then
-                If sArrClose(0) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.ToUpper.Split(CType("*", Char))
+            If sCMDSplit.Length >= 2 Then
+                If sCMDSplit(0) IsNot Nothing Then
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
-                    'sArrClose(0) will be the surface to STOP
-                    RemoteMediaItemOption.sTargetSurfaceName = sArrClose(0).Trim
+                    'sCMDSplit(0) will be the surface to STOP
+                    RemoteMediaItemOption.sTargetSurfaceName = sCMDSplit(0).Trim
 
                     'Determine the Layer
-                    Dim sLyrNo As String = sArrClose(1)
+                    Dim sLyrNo As String = sCMDSplit(1)
                     If sLyrNo.ToUpper.Trim = "BG" Then
                         RemoteMediaItemOption.BGLayer = True
                     ElseIf sLyrNo.ToUpper.Trim = "FG" Then
@@ -2774,22 +2774,22 @@ Public Class ucExternalCntrl_TCP
 
             ' Ok we have a proper message from the tcplistener
 
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
-            If sArrClose.Length >= 3 Then
-                If sArrClose(0) IsNot Nothing And sArrClose(1) IsNot Nothing And sArrClose(2) IsNot Nothing Then
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
+            If sCMDSplit.Length >= 3 Then
+                If sCMDSplit(0) IsNot Nothing And sCMDSplit(1) IsNot Nothing And sCMDSplit(2) IsNot Nothing Then
                     'add the TargetSurfaceName
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     'Check if the TargetVar is a number
-                    If IsNumeric(sArrClose(0)) = True Then
-                        RemoteMediaItemOption.TargetVariable = sArrClose(0).Trim.ToUpper
+                    If IsNumeric(sCMDSplit(0)) = True Then
+                        RemoteMediaItemOption.TargetVariable = sCMDSplit(0).Trim.ToUpper
                     Else
                         sReply = "Variable passed is NOT numeric"
                         If LOG IsNot Nothing Then LOG.AddMSG("ProcessSetVariable->Destination variable was not numeric", True)
                         Return False
                     End If
-                    RemoteMediaItemOption.VariableValue = sArrClose(1).Trim
-                    RemoteMediaItemOption.VariableDescription = sArrClose(2).Trim
+                    RemoteMediaItemOption.VariableValue = sCMDSplit(1).Trim
+                    RemoteMediaItemOption.VariableDescription = sCMDSplit(2).Trim
                     'Message Back
                     sReply = "OK"
                     'Raise Event
@@ -2834,18 +2834,18 @@ Public Class ucExternalCntrl_TCP
         If Not sMSG = "" Then
 
             ' Ok we have a proper message from the tcplistener
-            Dim sArrClose() As String = sMSG.Split(CType("*", Char))
+            Dim sCMDSplit() As String = sMSG.Split(CType("*", Char))
 
-            If Not sArrClose.Length < 3 Then
-                If Not sArrClose(0) Is Nothing AndAlso Not sArrClose(1) Is Nothing AndAlso Not sArrClose(2) Is Nothing Then
+            If Not sCMDSplit.Length < 3 Then
+                If Not sCMDSplit(0) Is Nothing AndAlso Not sCMDSplit(1) Is Nothing AndAlso Not sCMDSplit(2) Is Nothing Then
                     'add the TargetSurfaceName
                     Dim RemoteMediaItemOption As New clsRemoteClipOption
 
                     'Interperate the SurfaceName into the ParserIndex
-                    If Not String.IsNullOrEmpty(sArrClose(0)) Then
-                        If sArrClose(0).Trim.ToUpper = "1" Then
+                    If Not String.IsNullOrEmpty(sCMDSplit(0)) Then
+                        If sCMDSplit(0).Trim.ToUpper = "1" Then
                             RemoteMediaItemOption.sTargetSurfaceName = "1"
-                        ElseIf sArrClose(0).Trim.ToUpper = "2" Then
+                        ElseIf sCMDSplit(0).Trim.ToUpper = "2" Then
                             RemoteMediaItemOption.sTargetSurfaceName = "2"
                         Else
                             sReply = "Parser Index wrong. Default to 1"
@@ -2857,10 +2857,10 @@ Public Class ucExternalCntrl_TCP
                     End If
 
                     'Insert Value
-                    If Not String.IsNullOrEmpty(sArrClose(1)) Then
-                        If sArrClose(1).Trim.ToUpper = "H" Then
+                    If Not String.IsNullOrEmpty(sCMDSplit(1)) Then
+                        If sCMDSplit(1).Trim.ToUpper = "H" Then
                             RemoteMediaItemOption.HeadShotTeam = "H"
-                        ElseIf sArrClose(1).Trim.ToUpper = "G" Then
+                        ElseIf sCMDSplit(1).Trim.ToUpper = "G" Then
                             RemoteMediaItemOption.HeadShotTeam = "G"
                         Else
                             sReply = "TeamName must not be H or G"
@@ -2871,8 +2871,8 @@ Public Class ucExternalCntrl_TCP
                         Return False
                     End If
 
-                    If Not String.IsNullOrEmpty(sArrClose(2)) Then
-                        RemoteMediaItemOption.HeadShotName = sArrClose(2).Trim
+                    If Not String.IsNullOrEmpty(sCMDSplit(2)) Then
+                        RemoteMediaItemOption.HeadShotName = sCMDSplit(2).Trim
                     Else
                         sReply = "PlayerName must not be NULL"
                         Return False
