@@ -60,7 +60,7 @@ Public Class clsExternalControlProtocolCommandBuilder
         ' A blank or whitespace-only surface name is sent as "0". The name must not be
         ' Nothing, since Trim is called on it.
         If clsClip.sTargetSurfaceName.Trim <> "" Then
-            sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+            sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
         Else
             sbCMD.Append("0*")
         End If
@@ -91,7 +91,7 @@ Public Class clsExternalControlProtocolCommandBuilder
 
             sbCMD.Append(clsClip.FilePath).Append("*")
             If clsClip.sTargetSurfaceName.Trim <> "" Then
-                sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+                sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
             Else
                 sbCMD.Append("0*")
             End If
@@ -139,7 +139,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             Dim sbCMD As New System.Text.StringBuilder
             sbCMD.Append(clsClip.FilePath).Append("*")
             If clsClip.sTargetSurfaceName.Trim <> "" Then
-                sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+                sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
             Else
                 sbCMD.Append("0*")
             End If
@@ -216,7 +216,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             Dim sbCMD As New System.Text.StringBuilder
             sbCMD.Append(clsClip.FilePath).Append("*")
             If clsClip.sTargetSurfaceName.Trim <> "" Then
-                sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+                sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
             Else
                 sbCMD.Append("0*")
             End If
@@ -253,7 +253,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             Dim sbCMD As New System.Text.StringBuilder
             sbCMD.Append(clsClip.FilePath).Append("*")
             If clsClip.sTargetSurfaceName.Trim <> "" Then
-                sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+                sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
             Else
                 sbCMD.Append("0*")
             End If
@@ -327,7 +327,7 @@ Public Class clsExternalControlProtocolCommandBuilder
     Public Function BuildStopVideoCMD(clsClip As ucExternalCntrl_TCP.clsRemoteClipOption) As String
         Dim sbCMD As New System.Text.StringBuilder
         If clsClip.sTargetSurfaceName.Trim <> "" Then
-            sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+            sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
         Else
             sbCMD.Append("0*")
         End If
@@ -349,7 +349,7 @@ Public Class clsExternalControlProtocolCommandBuilder
 
         Dim sbCMD As New System.Text.StringBuilder
         If clsClip.sTargetSurfaceName.Trim <> "" Then
-            sbCMD.Append(clsClip.sTargetSurfaceName.ToString.Trim).Append("*")
+            sbCMD.Append(clsClip.sTargetSurfaceName.Trim).Append("*")
         Else
             sbCMD.Append("0*")
         End If

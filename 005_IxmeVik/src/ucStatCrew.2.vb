@@ -2053,8 +2053,8 @@ Public Class ucStatCrew
                     If bHomeTeam Then
                         xpDS.SelectedPlayer_HOME = sPlayerName.Trim.ToString
                         _SelPlyerHome = sPlayerName.Trim.ToString
-                        SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim.ToString)
-                        SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim.ToString)
+                        SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim)
+                        SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim)
 
                         sPlyIMG = ""
 
@@ -2083,8 +2083,8 @@ Public Class ucStatCrew
                         ' trimmed name in its original case for shortcode replacement. The home
                         ' name stays in its original case throughout.
                         _SelPlyerGuest = sPlayerName.Trim.ToUpper.ToString
-                        SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper.ToString)
-                        SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper.ToString)
+                        SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper)
+                        SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper)
 
                         sPlyIMG = ""
 

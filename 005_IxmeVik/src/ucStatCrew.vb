@@ -1740,8 +1740,8 @@ Public Class ucStatCrew
             xpDS.SelectedPlayer_HOME = sPlayerName.Trim.ToString
             _SelPlyerHome = sPlayerName.Trim.ToString
 
-            SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim.ToString)
-            SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim.ToString)
+            SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim)
+            SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim)
 
             Dim sPlyID As String = ""
             ' The roster file is tried first, and its path is used only if that file exists.
@@ -1770,8 +1770,8 @@ Public Class ucStatCrew
             ' the XPath substitution.
             _SelPlyerGuest = sPlayerName.Trim.ToUpper.ToString
 
-            SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper.ToString)
-            SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper.ToString)
+            SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper)
+            SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper)
 
             Dim sPlyID As String = ""
             SearchRosterForThisName(sPlayerName, sPlyID, bHomeTeam)

@@ -2157,8 +2157,8 @@ FileErr:
         If bHomeTeam Then
             xpDS.SelectedPlayer_HOME = sPlayerName.Trim.ToString
             _SelPlyerHome = sPlayerName.Trim.ToString
-            SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim.ToString)
-            SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim.ToString)
+            SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim)
+            SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim)
             Dim _pathstring As String = ""
 
             ' The roster file is tried first, and its path is used only if that file exists;
@@ -2190,8 +2190,8 @@ FileErr:
             ' in its original case for the path placeholder. The home name keeps its case in all
             ' three places.
             _SelPlyerGuest = sPlayerName.Trim.ToUpper.ToString
-            SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper.ToString)
-            SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper.ToString)
+            SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper)
+            SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper)
             Dim _pathstring As String = ""
 
             Call SearchRosterForThisName(sPlayerName, _pathstring, bHomeTeam)
