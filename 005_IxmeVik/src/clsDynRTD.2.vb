@@ -87,26 +87,26 @@ Public Class clsDynRTD
 
         Try
 
-            Dim tt As Type = System.Reflection.Assembly.LoadFrom(Path).GetType("ScoreboardConsole.clsConsole")
-            oObject = Activator.CreateInstance(tt)
+            Dim typDLL As Type = System.Reflection.Assembly.LoadFrom(Path).GetType("ScoreboardConsole.clsConsole")
+            oObject = Activator.CreateInstance(typDLL)
 
-            Dim fi As FieldInfo = tt.GetField("AvailableDataFields")
+            Dim fi As FieldInfo = typDLL.GetField("AvailableDataFields")
             AvailableDataFieldsDescription = fi.GetValue(oObject)
             fi = Nothing
 
-            Dim fi2 As FieldInfo = tt.GetField("Data_Fields")
+            Dim fi2 As FieldInfo = typDLL.GetField("Data_Fields")
             Data_Fields = fi2.GetValue(oObject)
             fi2 = Nothing
 
-            Dim fi3 As FieldInfo = tt.GetField("ConsoleDescription")
+            Dim fi3 As FieldInfo = typDLL.GetField("ConsoleDescription")
             DataSourceDescription = fi3.GetValue(oObject).ToString()
             fi3 = Nothing
 
-            Dim fi4 As FieldInfo = tt.GetField("SerialBaudRate")
+            Dim fi4 As FieldInfo = typDLL.GetField("SerialBaudRate")
             SerialBaudRate = fi4.GetValue(oObject)
             fi4 = Nothing
 
-            Dim fi6 As FieldInfo = tt.GetField("AvailableDataEvents")
+            Dim fi6 As FieldInfo = typDLL.GetField("AvailableDataEvents")
             If Not fi6 Is Nothing Then
                 AvailableDataEvents = fi6.GetValue(oObject)
             Else
@@ -114,11 +114,11 @@ Public Class clsDynRTD
             End If
             fi6 = Nothing
 
-            miPassByte = tt.GetMethod("PassByte")
+            miPassByte = typDLL.GetMethod("PassByte")
 
 
             'Connect DataReady Event
-            Dim EI As EventInfo = tt.GetEvent("DataReady")
+            Dim EI As EventInfo = typDLL.GetEvent("DataReady")
             Dim HandlerType As Type = EI.EventHandlerType
             Dim MI As MethodInfo = GetType(clsDynRTD).GetMethod("HandleDataReady")
             Dim handler As [Delegate] = [Delegate].CreateDelegate(HandlerType, Me, MI)
@@ -127,7 +127,7 @@ Public Class clsDynRTD
             args(0) = handler
             AddHandlerMethod.Invoke(oObject, args)
 
-            Dim fi7 As FieldInfo = tt.GetField("ConsoleDLLID")
+            Dim fi7 As FieldInfo = typDLL.GetField("ConsoleDLLID")
             If Not fi7 Is Nothing Then
                 ConsoleDLLID = fi7.GetValue(oObject).ToString
                 fi7 = Nothing
@@ -135,7 +135,7 @@ Public Class clsDynRTD
                 ConsoleDLLID = String.Empty
             End If
 
-            Dim fi8 As FieldInfo = tt.GetField("ConsoleNotes")
+            Dim fi8 As FieldInfo = typDLL.GetField("ConsoleNotes")
             If Not fi8 Is Nothing Then
                 ConsoleNotes = fi8.GetValue(oObject).ToString
                 fi8 = Nothing
@@ -144,7 +144,7 @@ Public Class clsDynRTD
             End If
 
             'Connect DataEvent Event
-            Dim EI2 As EventInfo = tt.GetEvent("DataEvent")
+            Dim EI2 As EventInfo = typDLL.GetEvent("DataEvent")
             If Not EI2 Is Nothing Then
                 Dim HandlerType2 As Type = EI2.EventHandlerType
                 Dim MI2 As MethodInfo = GetType(clsDynRTD).GetMethod("HandleDataEvent")
@@ -158,7 +158,7 @@ Public Class clsDynRTD
             End If
 
             'Connect ChangeDrawSpeed Event
-            Dim EI3 As EventInfo = tt.GetEvent("ChangeDrawSpeed")
+            Dim EI3 As EventInfo = typDLL.GetEvent("ChangeDrawSpeed")
             If Not EI3 Is Nothing Then
                 Dim HandlerType3 As Type = EI3.EventHandlerType
                 Dim MI3 As MethodInfo = GetType(clsDynRTD).GetMethod("HandleChangeDrawSpeed")
@@ -171,7 +171,7 @@ Public Class clsDynRTD
                 LOG.AddMSG("clsDynRTD.LoadDLL->DLL File does not have ChangeDrawSpeed Defined", False)
             End If
 
-            Dim fi5 As FieldInfo = tt.GetField("WrapPayloadInSTXETX")
+            Dim fi5 As FieldInfo = typDLL.GetField("WrapPayloadInSTXETX")
             If Not fi5 Is Nothing Then
                 WrapPayloadInSTXETX = fi5.GetValue(oObject)
             End If
