@@ -188,7 +188,7 @@ Public Class clsDBLogger
     ''' </summary>
     ''' <returns>An array of table names or Nothing if no tables are found or an error occurs.</returns>
     Public Function GetTables() As String()
-        Dim NoErr As Boolean = False
+        Dim myHaveError As Boolean = False
 
         'Ensure connection
         If Not EnsureConnection() Then Return Nothing
@@ -209,10 +209,10 @@ Public Class clsDBLogger
                 MySQL_Conn.Open()
             Catch ex As Exception
                 Dim errMsg As String = ex.Message
-                NoErr = True
+                myHaveError = True
             End Try
 
-            If NoErr Then Return Nothing
+            If myHaveError Then Return Nothing
 
             Dim readerTablesResult As MySqlDataReader = Nothing
 
@@ -222,11 +222,11 @@ Public Class clsDBLogger
 
             Catch ex As Exception
                 Dim errMsg As String = ex.Message
-                NoErr = True
+                myHaveError = True
                 MySQL_Conn.Close()
             End Try
 
-            If NoErr Then Return Nothing
+            If myHaveError Then Return Nothing
 
             If readerTablesResult Is Nothing Then Return Nothing
 
