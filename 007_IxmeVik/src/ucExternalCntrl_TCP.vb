@@ -2782,14 +2782,14 @@ Public Class ucExternalCntrl_TCP
                     End Select
 
                     Dim iInputNumb As Integer = 0
-                    Dim IsNumeric As Boolean = False
+                    Dim bPositionConversionError As Boolean = False
                     Try
                         iInputNumb = CInt(sInput)
                     Catch ex As Exception
-                        IsNumeric = True
+                        bPositionConversionError = True
                     End Try
 
-                    If (IsNumeric) Or (iInputNumb > 6) Or (iInputNumb < 1) Then
+                    If (bPositionConversionError) Or (iInputNumb > 6) Or (iInputNumb < 1) Then
                         sReply = "ERROR:Not Numeric or out of range"
                         Return False
                     End If
@@ -2810,14 +2810,14 @@ Public Class ucExternalCntrl_TCP
                 Dim myCls As New clsRemoteClipOption
 
                 Dim iInputNumb As Integer = 0
-                Dim IsNumeric As Boolean = False
+                Dim bPositionConversionError As Boolean = False
                 Try
                     iInputNumb = CInt(sCMD)
                 Catch ex As Exception
-                    IsNumeric = True
+                    bPositionConversionError = True
                 End Try
 
-                If (IsNumeric) Or (iInputNumb > 6) Or (iInputNumb < 1) Then
+                If (bPositionConversionError) Or (iInputNumb > 6) Or (iInputNumb < 1) Then
                     sReply = "ERROR:Not Numeric or out of range"
                     Return False
                 End If
