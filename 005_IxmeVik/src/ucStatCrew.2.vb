@@ -1070,7 +1070,7 @@ Public Class ucStatCrew
         End If
 
         Dim request As System.Net.FtpWebRequest = Nothing
-        Dim fie As Boolean = False
+        Dim bError As Boolean = False
 
         Try
             SetLabelText_ThreadSafe(lblStatus, "FTP: Getting Request...")
@@ -1078,10 +1078,10 @@ Public Class ucStatCrew
         Catch ex As Exception
             SetLabelText_ThreadSafe(lblStatus, "FTP: ERROR Getting Request")
             request = Nothing
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1093,7 +1093,7 @@ Public Class ucStatCrew
             End If
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1105,10 +1105,10 @@ Public Class ucStatCrew
         Try
             response = CType(request.GetResponse(), System.Net.FtpWebResponse)
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1153,10 +1153,10 @@ Public Class ucStatCrew
                 responseStream = Nothing
             End If
 
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1337,16 +1337,16 @@ Public Class ucStatCrew
             Return False
         End If
 
-        Dim fie As Boolean = False
+        Dim bError As Boolean = False
         Dim JsonObject As New JObject
         Try
             ' A document whose root is an array fails the cast to JObject and is reported as a
             ' parse failure.
             JsonObject = CType(JsonConvert.DeserializeObject(sJSON), JObject)
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1359,7 +1359,7 @@ Public Class ucStatCrew
         For Each RVar In xpDS.XPathVBL
             If RVar IsNot Nothing Then
                 Dim sXPath As String = RVar.VBLXPathSRC
-                fie = False
+                bError = False
 
                 Try
                     Dim sVAL As String = ""
@@ -1401,18 +1401,18 @@ Public Class ucStatCrew
                         If Not String.IsNullOrEmpty(ex.Message) Then
                         End If
                     End If
-                    fie = True
+                    bError = True
                 Catch ex As Exception
                     If Not ex.Message Is Nothing Then
                         If Not String.IsNullOrEmpty(ex.Message) Then
                         End If
                     End If
-                    fie = True
+                    bError = True
                 End Try
 
                 ' One failing variable stops the parse. Values already written for earlier
                 ' variables stay in StatCrew_Data_Field_Values.
-                If fie Then
+                If bError Then
                     Return False
                 End If
 
@@ -1449,17 +1449,17 @@ Public Class ucStatCrew
         Dim xpNav As XPathNavigator = Nothing
         Dim navResults As XPathNodeIterator
         Dim namespaceMgr As XmlNamespaceManager = Nothing
-        Dim fie As Boolean
+        Dim bError As Boolean
 
-        fie = False
+        bError = False
         Try
             Dim xmlDoc As New XPathDocument(LocalCopyPath)
             xpNav = xmlDoc.CreateNavigator
             namespaceMgr = New XmlNamespaceManager(xpNav.NameTable)
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
-        If fie Then
+        If bError Then
             Return False
         End If
 
@@ -1625,16 +1625,16 @@ Public Class ucStatCrew
                     If Not (RVar.VBL_FormatStringAs.Trim = "") Then
                         If (RVar.VBL_FormatStringAs.Trim.ToUpper = "CURRENCY") And IsNumeric(sVAL.Trim) Then
                             Dim iCur As Double = 0
-                            Dim fieCur As Boolean = False
+                            Dim bErr As Boolean = False
                             Try
                                 iCur = CDbl(sVAL.Trim)
                             Catch ex As Exception
-                                fieCur = True
+                                bErr = True
                             End Try
                             ' Only values above zero are formatted; zero and negative numbers keep
                             ' their source text. FormatCurrency follows the current culture, so
                             ' "1500" becomes "$1,500.00" under en-US.
-                            If Not fieCur And iCur > 0 Then
+                            If Not bErr And iCur > 0 Then
                                 sVAL = FormatCurrency(iCur, , , TriState.True, TriState.True)
                             End If
                         End If
@@ -1663,16 +1663,16 @@ Public Class ucStatCrew
                         If Not String.IsNullOrEmpty(ex.Message) Then
                         End If
                     End If
-                    fie = True
+                    bError = True
                 Catch ex As Exception
                     If Not ex.Message Is Nothing Then
                         If Not String.IsNullOrEmpty(ex.Message) Then
                         End If
                     End If
-                    fie = True
+                    bError = True
                 End Try
 
-                If fie Then
+                If bError Then
                     Return False
                 End If
 
@@ -1725,7 +1725,7 @@ Public Class ucStatCrew
         Dim xpNav As XPathNavigator = Nothing
         Dim navResults As XPathNodeIterator
         Dim namespaceMgr As XmlNamespaceManager = Nothing
-        Dim fie As Boolean = False
+        Dim bError As Boolean = False
 
         If String.IsNullOrEmpty(LocalCopyPath) Then
             Exit Sub
@@ -1741,10 +1741,10 @@ Public Class ucStatCrew
             xpNav = xmlDoc.CreateNavigator
             namespaceMgr = New XmlNamespaceManager(xpNav.NameTable)
         Catch ex As Exception
-            fie = True
+            bError = True
         End Try
 
-        If fie Then
+        If bError Then
             Exit Sub
         End If
 
@@ -1820,11 +1820,11 @@ Public Class ucStatCrew
             Catch ex As XPathException
                 ' On an XPath error, the roster keeps whatever names were added before the
                 ' failure.
-                fie = True
+                bError = True
             Catch ex As Exception
-                fie = True
+                bError = True
             End Try
-            If fie Then
+            If bError Then
 
             Else
                 iCount += 1
