@@ -452,7 +452,7 @@ Public Class frm3DSurfaces
     ''' file with the date in its name.
     ''' </summary>
     Private Sub ParseNodesInto3DDisplayLayout(Optional ByVal bCreateBackUp As Boolean = False)
-        Dim tnODO As New frm3DSurfaces.ExtraNodeInfo
+        Dim exNodeInfo As New frm3DSurfaces.ExtraNodeInfo
         Dim tnChild As TreeNode
 
         ' The layout array is rebuilt from the tree on every save or backup. An empty tree leaves
@@ -461,22 +461,22 @@ Public Class frm3DSurfaces
         myLayouts = Nothing
 
         For Each tnChild In tvSurfaces.Nodes
-            tnODO = DirectCast(tnChild.Tag, frm3DSurfaces.ExtraNodeInfo)
+            exNodeInfo = DirectCast(tnChild.Tag, frm3DSurfaces.ExtraNodeInfo)
 
             If (myLayouts Is Nothing) Then
                 ReDim myLayouts(0)
                 myLayouts(0) = New cls3DDisplayLayout
                 With myLayouts(0)
                     .SurfaceName = tnChild.Name
-                    .SurfaceSize = tnODO.SurfaceSize
-                    .bAllowBGResize = tnODO.AllowBGVideoResize
-                    .bShowLive = tnODO.VideoCapture
-                    .bStretchLive = tnODO.StretchLiveVideo
-                    .bDeInterlaceLive = tnODO.ForceLiveDeInterlace
-                    .ProgramWindowBGColor_ARGB = tnODO.SurfaceBGColorARGB
-                    .iScalerIndex = tnODO.ScalerIndex
-                    .sScalerCom = tnODO.ScalerCom
-                    .RenderToOutput = tnODO.RenderToOutput
+                    .SurfaceSize = exNodeInfo.SurfaceSize
+                    .bAllowBGResize = exNodeInfo.AllowBGVideoResize
+                    .bShowLive = exNodeInfo.VideoCapture
+                    .bStretchLive = exNodeInfo.StretchLiveVideo
+                    .bDeInterlaceLive = exNodeInfo.ForceLiveDeInterlace
+                    .ProgramWindowBGColor_ARGB = exNodeInfo.SurfaceBGColorARGB
+                    .iScalerIndex = exNodeInfo.ScalerIndex
+                    .sScalerCom = exNodeInfo.ScalerCom
+                    .RenderToOutput = exNodeInfo.RenderToOutput
                 End With
 
                 FindSectionNodes(tnChild, 0)
@@ -488,15 +488,15 @@ Public Class frm3DSurfaces
                 myLayouts(myLayouts.Length - 1) = New cls3DDisplayLayout
                 With myLayouts(myLayouts.Length - 1)
                     .SurfaceName = tnChild.Name
-                    .SurfaceSize = tnODO.SurfaceSize
-                    .bAllowBGResize = tnODO.AllowBGVideoResize
-                    .bShowLive = tnODO.VideoCapture
-                    .bStretchLive = tnODO.StretchLiveVideo
-                    .bDeInterlaceLive = tnODO.ForceLiveDeInterlace
-                    .ProgramWindowBGColor_ARGB = tnODO.SurfaceBGColorARGB
-                    .iScalerIndex = tnODO.ScalerIndex
-                    .sScalerCom = tnODO.ScalerCom
-                    .RenderToOutput = tnODO.RenderToOutput
+                    .SurfaceSize = exNodeInfo.SurfaceSize
+                    .bAllowBGResize = exNodeInfo.AllowBGVideoResize
+                    .bShowLive = exNodeInfo.VideoCapture
+                    .bStretchLive = exNodeInfo.StretchLiveVideo
+                    .bDeInterlaceLive = exNodeInfo.ForceLiveDeInterlace
+                    .ProgramWindowBGColor_ARGB = exNodeInfo.SurfaceBGColorARGB
+                    .iScalerIndex = exNodeInfo.ScalerIndex
+                    .sScalerCom = exNodeInfo.ScalerCom
+                    .RenderToOutput = exNodeInfo.RenderToOutput
                 End With
 
                 ' The index passed here must be the slot just filled, so sections land under their
@@ -555,12 +555,12 @@ Public Class frm3DSurfaces
     ''' Appends one section entry for each child node of cn to the layout at iSurfaceIndex.
     ''' </summary>
     Private Sub FindSectionNodes(cn As TreeNode, iSurfaceIndex As Integer)
-        Dim tnODO As New frm3DSurfaces.ExtraNodeInfo
+        Dim exNodeInfo As New frm3DSurfaces.ExtraNodeInfo
         Dim cProgChild As TreeNode
         Dim isLength As Integer
 
         For Each cProgChild In cn.Nodes
-            tnODO = DirectCast(cProgChild.Tag, frm3DSurfaces.ExtraNodeInfo)
+            exNodeInfo = DirectCast(cProgChild.Tag, frm3DSurfaces.ExtraNodeInfo)
             ' ReDim Preserve on a Nothing array creates a one-slot array. Sections are appended in
             ' the child-node order of the tree.
             If (myLayouts(iSurfaceIndex).arSections Is Nothing) Then
@@ -569,9 +569,9 @@ Public Class frm3DSurfaces
                 With myLayouts(iSurfaceIndex).arSections(0)
                     ' The section name comes from the node's tag, not from the node's Text or
                     ' Name.
-                    .SectionName = tnODO.SectionName
-                    .rSRC = tnODO.InRec
-                    .rDST = tnODO.OutRect
+                    .SectionName = exNodeInfo.SectionName
+                    .rSRC = exNodeInfo.InRec
+                    .rDST = exNodeInfo.OutRect
                 End With
             Else
 
@@ -580,9 +580,9 @@ Public Class frm3DSurfaces
                 ReDim Preserve myLayouts(iSurfaceIndex).arSections(isLength)
                 myLayouts(iSurfaceIndex).arSections(isLength) = New cls3DDisplayLayout.clsSection
                 With myLayouts(iSurfaceIndex).arSections(isLength)
-                    .SectionName = tnODO.SectionName
-                    .rSRC = tnODO.InRec
-                    .rDST = tnODO.OutRect
+                    .SectionName = exNodeInfo.SectionName
+                    .rSRC = exNodeInfo.InRec
+                    .rDST = exNodeInfo.OutRect
                 End With
             End If
         Next cProgChild
