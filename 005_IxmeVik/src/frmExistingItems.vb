@@ -200,7 +200,7 @@ Public Class frmExistingItems
             Dim start As Integer = iPageNumber * iThumbsPerPage
             Dim [end] As Integer = iPageNumber * iThumbsPerPage + (iThumbsPerPage - 1)
 
-            Dim TnC As List(Of clsExtItmPicBox) = New List(Of clsExtItmPicBox)
+            Dim ThumbControls As List(Of clsExtItmPicBox) = New List(Of clsExtItmPicBox)
             Dim PictureCache As Dictionary(Of String, Drawing.Image) = New Dictionary(Of String, Drawing.Image)
 
             ' Preload all unique pictures in this range
@@ -256,14 +256,14 @@ Public Class frmExistingItems
                         Catch ex As Exception
                             PicBx._SRCFileName = String.Empty
                         End Try
-                        TnC.Add(PicBx)
+                        ThumbControls.Add(PicBx)
                         AddHandler PicBx.Click, AddressOf IMG_Click
                     End If
                 End If
             Next
 
             ' Draw those controls
-            If TnC.Count > 0 Then flpExisting.Controls.AddRange(TnC.ToArray)
+            If ThumbControls.Count > 0 Then flpExisting.Controls.AddRange(ThumbControls.ToArray)
             flpExisting.ResumeLayout(True)
             flpExisting.Visible = True
 
