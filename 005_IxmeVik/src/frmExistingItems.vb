@@ -400,25 +400,25 @@ Public Class frmExistingItems
                             ' A dot at position 0 or no dot at all leaves no stem to build a
                             ' thumbnail name from, so the add is abandoned.
                             If iFirstDot <= 0 Then Exit Sub
-                            Dim ThumbPath As String = String.Empty
+                            Dim MediaName As String = String.Empty
                             Try
-                                ThumbPath = FIIMG.Name.Substring(0, iFirstDot)
+                                MediaName = FIIMG.Name.Substring(0, iFirstDot)
                             Catch ex As Exception
-                                ThumbPath = String.Empty
+                                MediaName = String.Empty
                             End Try
 
-                            If String.IsNullOrEmpty(ThumbPath) Then Exit Sub
+                            If String.IsNullOrEmpty(MediaName) Then Exit Sub
 
-                            Select Case ThumbPath
+                            Select Case MediaName
                                 Case Else
                                     ' MediaDir is joined without a separator, so it must end with
                                     ' a backslash. The .jpg check comes second, so when both files
                                     ' exist the .jpg wins.
-                                    If glob_FileExists(MediaDir & "Thumbs\" & ThumbPath & ".bmp") Then
-                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & ThumbPath & ".bmp"
+                                    If glob_FileExists(MediaDir & "Thumbs\" & MediaName & ".bmp") Then
+                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".bmp"
                                     End If
-                                    If glob_FileExists(MediaDir & "Thumbs\" & ThumbPath & ".jpg") Then
-                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & ThumbPath & ".jpg"
+                                    If glob_FileExists(MediaDir & "Thumbs\" & MediaName & ".jpg") Then
+                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".jpg"
                                     End If
                             End Select
 
@@ -467,22 +467,22 @@ Public Class frmExistingItems
                                 iFirstDot = -1
                             End Try
                             If iFirstDot <= 0 Then Exit Sub
-                            Dim ThumbPath As String = String.Empty
+                            Dim MediaName As String = String.Empty
                             Try
-                                ThumbPath = FIIMG.Name.Substring(0, iFirstDot)
+                                MediaName = FIIMG.Name.Substring(0, iFirstDot)
                             Catch ex As Exception
-                                ThumbPath = String.Empty
+                                MediaName = String.Empty
                             End Try
 
-                            If String.IsNullOrEmpty(ThumbPath) Then Exit Sub
+                            If String.IsNullOrEmpty(MediaName) Then Exit Sub
 
-                            Select Case ThumbPath
+                            Select Case MediaName
                                 Case Else
-                                    If glob_FileExists(MediaDir & "Thumbs\" & ThumbPath & ".bmp") Then
-                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & ThumbPath & ".bmp"
+                                    If glob_FileExists(MediaDir & "Thumbs\" & MediaName & ".bmp") Then
+                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".bmp"
                                     End If
-                                    If glob_FileExists(MediaDir & "Thumbs\" & ThumbPath & ".jpg") Then
-                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & ThumbPath & ".jpg"
+                                    If glob_FileExists(MediaDir & "Thumbs\" & MediaName & ".jpg") Then
+                                        NwBtn.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".jpg"
                                     End If
                             End Select
                         End If
