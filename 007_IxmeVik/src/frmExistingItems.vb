@@ -122,10 +122,10 @@ Public Class frmExistingItems
                 ' found. A name that is only an extension gives an empty base name, which the next
                 ' test drops.
                 Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim sFirstChar As String = fi.Name.Substring(0, isFirstChar)
-                If sFirstChar = "" = False And sFirstChar.Length > 0 Then
+                Dim FileNameNoExt As String = fi.Name.Substring(0, isFirstChar)
+                If FileNameNoExt = "" = False And FileNameNoExt.Length > 0 Then
                     If lstAlphabet.SelectedItem.ToString.ToUpper = "#" Then
-                        Dim iAsc As Integer = Asc(CChar(sFirstChar.Substring(0, 1)))
+                        Dim iAsc As Integer = Asc(CChar(FileNameNoExt.Substring(0, 1)))
                         ' In VB And binds tighter than Or, so this reads as three ranges: 32–64
                         ' (space, digits, punctuation), 91–96 and 123–126. "#" therefore keeps
                         ' names whose first character is not an ASCII letter.
@@ -136,7 +136,7 @@ Public Class frmExistingItems
                         'show all
                         FLT.Add(sIn)
                     Else
-                        If sFirstChar.ToUpper.StartsWith(lstAlphabet.SelectedItem.ToString.ToUpper) Then
+                        If FileNameNoExt.ToUpper.StartsWith(lstAlphabet.SelectedItem.ToString.ToUpper) Then
                             FLT.Add(sIn)
                         End If
                     End If
@@ -166,12 +166,12 @@ Public Class frmExistingItems
                 If FilteredList(iThumbs) Is Nothing Then Exit For
                 Dim fi As New FileInfo(FilteredList(iThumbs))
                 Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim sFirstChar As String = fi.Name.Substring(0, isFirstChar)
+                Dim FileNameNoExt As String = fi.Name.Substring(0, isFirstChar)
                 fi = Nothing
                 ' Thumbnails are looked up by base name only, so "clip.mpg" and "clip.avi" share
                 ' one thumbnail. MediaDir must end with a path separator for this concatenation to
                 ' work.
-                If File.Exists(MediaDir & "Thumbs\" & sFirstChar & ".bmp") = True Then
+                If File.Exists(MediaDir & "Thumbs\" & FileNameNoExt & ".bmp") = True Then
                     Dim PBx As New clsExtItmPicBox
                     With PBx
                         .Name = "PBx" & iThumbs.ToString
@@ -182,8 +182,8 @@ Public Class frmExistingItems
                         .Height = DefaultThumbSize.Height * ThumbZoom
                         .BackgroundImageLayout = ImageLayout.Stretch
                         ._BorderColor = Color.Transparent
-                        ._ThumbNailPath = MediaDir & "Thumbs\" & sFirstChar & ".bmp"
-                        ._SRCFileName = sFirstChar
+                        ._ThumbNailPath = MediaDir & "Thumbs\" & FileNameNoExt & ".bmp"
+                        ._SRCFileName = FileNameNoExt
                         ._SRCFilePath = FilteredList(iThumbs)
                     End With
                     Me.flpExisting.Controls.Add(PBx)
@@ -191,7 +191,7 @@ Public Class frmExistingItems
                 Else
                     ' The .bmp thumbnail is preferred here; the .jpg is used only when no .bmp
                     ' exists.
-                    If File.Exists(MediaDir & "Thumbs\" & sFirstChar & ".jpg") = True Then
+                    If File.Exists(MediaDir & "Thumbs\" & FileNameNoExt & ".jpg") = True Then
                         Dim PBx As New clsExtItmPicBox
                         With PBx
                             .Name = "PBx" & iThumbs.ToString
@@ -200,8 +200,8 @@ Public Class frmExistingItems
                             .Height = DefaultThumbSize.Height * ThumbZoom
                             .BackgroundImageLayout = ImageLayout.Stretch
                             ._BorderColor = Color.Transparent
-                            ._ThumbNailPath = MediaDir & "Thumbs\" & sFirstChar & ".jpg"
-                            ._SRCFileName = sFirstChar
+                            ._ThumbNailPath = MediaDir & "Thumbs\" & FileNameNoExt & ".jpg"
+                            ._SRCFileName = FileNameNoExt
                             ._SRCFilePath = FilteredList(iThumbs)
                         End With
                         Me.flpExisting.Controls.Add(PBx)
