@@ -432,18 +432,18 @@ Public Class frmExistingItems
                             fiVideo = Nothing
                         End Try
                         If fiVideo Is Nothing Then Exit Sub
-                        Dim lCopyBytesPos As Integer = -1
+                        Dim iLastDot As Integer = -1
                         Try
-                            lCopyBytesPos = CInt(fiVideo.Name.LastIndexOf("."))
+                            iLastDot = CInt(fiVideo.Name.LastIndexOf("."))
                         Catch ex As Exception
-                            lCopyBytesPos = -1
+                            iLastDot = -1
                         End Try
                         ' "<= 0" also rejects a name that starts with its only dot, because its
                         ' base name would be empty.
-                        If lCopyBytesPos <= 0 Then Exit Sub
+                        If iLastDot <= 0 Then Exit Sub
                         Dim sName As String = String.Empty
                         Try
-                            sName = fiVideo.Name.Substring(0, CInt(lCopyBytesPos))
+                            sName = fiVideo.Name.Substring(0, CInt(iLastDot))
                         Catch ex As Exception
                             sName = String.Empty
                         End Try
@@ -493,16 +493,16 @@ Public Class frmExistingItems
                             fiImage = Nothing
                         End Try
                         If fiImage Is Nothing Then Exit Sub
-                        Dim lCopyBytesPos As Integer = -1
+                        Dim iLastDot As Integer = -1
                         Try
-                            lCopyBytesPos = CInt(fiImage.Name.LastIndexOf("."))
+                            iLastDot = CInt(fiImage.Name.LastIndexOf("."))
                         Catch ex As Exception
-                            lCopyBytesPos = -1
+                            iLastDot = -1
                         End Try
-                        If lCopyBytesPos <= 0 Then Exit Sub
+                        If iLastDot <= 0 Then Exit Sub
                         Dim sName As String = String.Empty
                         Try
-                            sName = fiImage.Name.Substring(0, CInt(lCopyBytesPos))
+                            sName = fiImage.Name.Substring(0, CInt(iLastDot))
                         Catch ex As Exception
                             sName = String.Empty
                         End Try
@@ -675,16 +675,16 @@ Public Class frmExistingItems
                                 fiVideo = Nothing
                             End Try
                             If fiVideo Is Nothing Then Exit Sub
-                            Dim lCopyBytesPos As Integer = -1
+                            Dim iLastDot As Integer = -1
                             Try
-                                lCopyBytesPos = CInt(fiVideo.Name.LastIndexOf("."))
+                                iLastDot = CInt(fiVideo.Name.LastIndexOf("."))
                             Catch ex As Exception
-                                lCopyBytesPos = -1
+                                iLastDot = -1
                             End Try
-                            If lCopyBytesPos <= 0 Then Exit Sub
+                            If iLastDot <= 0 Then Exit Sub
                             Dim sName As String = String.Empty
                             Try
-                                sName = fiVideo.Name.Substring(0, CInt(lCopyBytesPos))
+                                sName = fiVideo.Name.Substring(0, CInt(iLastDot))
                             Catch ex As Exception
                                 sName = String.Empty
                             End Try

@@ -134,18 +134,18 @@ Public Class frmExistingItems
                     FI = Nothing
                 End Try
                 If Not (FI Is Nothing) Then
-                    Dim iFirstDot As Integer = -1
+                    Dim iLastDot As Integer = -1
                     Try
-                        iFirstDot = FI.Name.LastIndexOf(".")
+                        iLastDot = FI.Name.LastIndexOf(".")
                     Catch ex As Exception
-                        iFirstDot = -1
+                        iLastDot = -1
                     End Try
                     ' Names with no dot are skipped. A name like ".mp4" gives an empty stem and is
                     ' skipped too.
-                    If iFirstDot >= 0 Then
+                    If iLastDot >= 0 Then
                         Dim FileNameNoExt As String = String.Empty
                         Try
-                            FileNameNoExt = FI.Name.Substring(0, iFirstDot)
+                            FileNameNoExt = FI.Name.Substring(0, iLastDot)
                         Catch ex As Exception
                             FileNameNoExt = String.Empty
                         End Try
@@ -391,18 +391,18 @@ Public Class frmExistingItems
                             Exit Sub
                         Else
                             ' Make the thumb name
-                            Dim iFirstDot As Integer = -1
+                            Dim iLastDot As Integer = -1
                             Try
-                                iFirstDot = FIIMG.Name.LastIndexOf(".")
+                                iLastDot = FIIMG.Name.LastIndexOf(".")
                             Catch ex As Exception
-                                iFirstDot = -1
+                                iLastDot = -1
                             End Try
                             ' A dot at position 0 or no dot at all leaves no stem to build a
                             ' thumbnail name from, so the add is abandoned.
-                            If iFirstDot <= 0 Then Exit Sub
+                            If iLastDot <= 0 Then Exit Sub
                             Dim MediaName As String = String.Empty
                             Try
-                                MediaName = FIIMG.Name.Substring(0, iFirstDot)
+                                MediaName = FIIMG.Name.Substring(0, iLastDot)
                             Catch ex As Exception
                                 MediaName = String.Empty
                             End Try
@@ -460,16 +460,16 @@ Public Class frmExistingItems
                             Exit Sub
                         Else
                             ' Make the thumb name
-                            Dim iFirstDot As Integer = -1
+                            Dim iLastDot As Integer = -1
                             Try
-                                iFirstDot = FIIMG.Name.LastIndexOf(".")
+                                iLastDot = FIIMG.Name.LastIndexOf(".")
                             Catch ex As Exception
-                                iFirstDot = -1
+                                iLastDot = -1
                             End Try
-                            If iFirstDot <= 0 Then Exit Sub
+                            If iLastDot <= 0 Then Exit Sub
                             Dim MediaName As String = String.Empty
                             Try
-                                MediaName = FIIMG.Name.Substring(0, iFirstDot)
+                                MediaName = FIIMG.Name.Substring(0, iLastDot)
                             Catch ex As Exception
                                 MediaName = String.Empty
                             End Try

@@ -121,8 +121,8 @@ Public Class frmExistingItems
                 ' GetFiles only returned names matching an extension pattern, so a dot is always
                 ' found. A name that is only an extension gives an empty base name, which the next
                 ' test drops.
-                Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim FileNameNoExt As String = fi.Name.Substring(0, isFirstChar)
+                Dim iLastDot As Integer = fi.Name.LastIndexOf(".")
+                Dim FileNameNoExt As String = fi.Name.Substring(0, iLastDot)
                 If FileNameNoExt = "" = False And FileNameNoExt.Length > 0 Then
                     If lstAlphabet.SelectedItem.ToString.ToUpper = "#" Then
                         Dim iAsc As Integer = Asc(CChar(FileNameNoExt.Substring(0, 1)))
@@ -165,8 +165,8 @@ Public Class frmExistingItems
             If FilteredList.Count >= iThumbs + 1 Then
                 If FilteredList(iThumbs) Is Nothing Then Exit For
                 Dim fi As New FileInfo(FilteredList(iThumbs))
-                Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim FileNameNoExt As String = fi.Name.Substring(0, isFirstChar)
+                Dim iLastDot As Integer = fi.Name.LastIndexOf(".")
+                Dim FileNameNoExt As String = fi.Name.Substring(0, iLastDot)
                 fi = Nothing
                 ' Thumbnails are looked up by base name only, so "clip.mpg" and "clip.avi" share
                 ' one thumbnail. MediaDir must end with a path separator for this concatenation to
@@ -285,8 +285,8 @@ Public Class frmExistingItems
                 NewMediaButton.SRC_Type = clsMediaButton.SRCTypes.Image
 
                 Dim fi As New FileInfo(sSelectedButton_SourceMediaPath)
-                Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim MediaName As String = fi.Name.Substring(0, isFirstChar)
+                Dim iLastDot As Integer = fi.Name.LastIndexOf(".")
+                Dim MediaName As String = fi.Name.Substring(0, iLastDot)
                 If MediaName IsNot Nothing Then
                     If File.Exists(MediaDir & "Thumbs\" & MediaName & ".bmp") Then
                         NewMediaButton.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".bmp"
@@ -321,8 +321,8 @@ Public Class frmExistingItems
                 NewMediaButton.SRC_Type = clsMediaButton.SRCTypes.Video
 
                 Dim fi As New FileInfo(sSelectedButton_SourceMediaPath)
-                Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim MediaName As String = fi.Name.Substring(0, isFirstChar)
+                Dim iLastDot As Integer = fi.Name.LastIndexOf(".")
+                Dim MediaName As String = fi.Name.Substring(0, iLastDot)
                 If MediaName IsNot Nothing Then
                     If File.Exists(MediaDir & "Thumbs\" & MediaName & ".bmp") Then
                         NewMediaButton.ThumbnailPath = MediaDir & "Thumbs\" & MediaName & ".bmp"
@@ -455,8 +455,8 @@ Public Class frmExistingItems
                 If FailedToMoveImage Then Exit Sub
 
                 Dim fi As New FileInfo(sSelectedButton_SourceMediaPath)
-                Dim isFirstChar As Integer = fi.Name.LastIndexOf(".")
-                Dim MediaName As String = fi.Name.Substring(0, isFirstChar)
+                Dim iLastDot As Integer = fi.Name.LastIndexOf(".")
+                Dim MediaName As String = fi.Name.Substring(0, iLastDot)
                 'Kill the thumbnail
                 If MediaName IsNot Nothing Then
                     If File.Exists(MediaDir & "Thumbs\" & MediaName & ".bmp") Then
