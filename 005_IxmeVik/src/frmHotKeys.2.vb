@@ -32,11 +32,11 @@ Public Class frmHotKeys
                                 If (IO.File.Exists(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim) Or _
                                  glob_ButtonPage.MediaButtons(ii).SRC_Path.EndsWith(".lnk")) Then
                                     ' All good, add it in
-                                    Dim iFileinfo As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
-                                    If iFileinfo IsNot Nothing Then
+                                    Dim ButtonFile As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
+                                    If ButtonFile IsNot Nothing Then
                                         ' ii is the position in MediaButtons, and the edit handler
                                         ' parses it back out of this text.
-                                        lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & iFileinfo.Name)
+                                        lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & ButtonFile.Name)
                                     End If
                                 End If
                             End If
@@ -54,9 +54,9 @@ Public Class frmHotKeys
                             If glob_ButtonPage.MediaButtons(ii).RTD1_Subscription <> "" AndAlso _
                             glob_ButtonPage.MediaButtons(ii).RTD1_Subscription.Trim.ToUpper = sSelectedKey Then
                                 ' Add it to the list
-                                Dim iFileinfo As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
-                                If iFileinfo IsNot Nothing Then
-                                    lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & iFileinfo.Name)
+                                Dim ButtonFile As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
+                                If ButtonFile IsNot Nothing Then
+                                    lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & ButtonFile.Name)
                                 End If
                             End If
                         End If
@@ -73,9 +73,9 @@ Public Class frmHotKeys
                             If glob_ButtonPage.MediaButtons(ii).RTD2_Subscription <> "" AndAlso _
                             glob_ButtonPage.MediaButtons(ii).RTD2_Subscription.Trim.ToUpper = sSelectedKey Then
                                 ' Add it to the list
-                                Dim iFileinfo As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
-                                If iFileinfo IsNot Nothing Then
-                                    lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & iFileinfo.Name)
+                                Dim ButtonFile As New IO.FileInfo(glob_ButtonPage.MediaButtons(ii).SRC_Path.Trim)
+                                If ButtonFile IsNot Nothing Then
+                                    lstCurrentButtons.Items.Add("Item[" & ii.ToString & "] SourceFile: " & ButtonFile.Name)
                                 End If
                             End If
                         End If
@@ -137,32 +137,32 @@ Public Class frmHotKeys
                                     ' types open diaMediaBtnOptions.
                                     If glob_ButtonPage.MediaButtons(iNum).SRC_Type = clsMediaButton.SRCTypes.Linked Then
                                         'Linked File
-                                        Using iMediaBtnProperties As New diaLinkedProperties
+                                        Using dia As New diaLinkedProperties
                                             'Pass in the select item
-                                            iMediaBtnProperties.Initialize(iNum)
-                                            iMediaBtnProperties.ShowDialog(Me)
-                                            iMediaBtnProperties.Dispose()
+                                            dia.Initialize(iNum)
+                                            dia.ShowDialog(Me)
+                                            dia.Dispose()
                                         End Using
                                     Else
                                         'Item is not linked File
-                                        Using iMediaBtnProperties As New diaMediaBtnOptions
+                                        Using dia As New diaMediaBtnOptions
                                             ' iSelectedBtn and SelectedType are set before
                                             ' MatchToButton and ShowDialog.
-                                            iMediaBtnProperties.iSelectedBtn = iNum
-                                            iMediaBtnProperties.SelectedType = glob_ButtonPage.MediaButtons(iNum).SRC_Type
-                                            iMediaBtnProperties.MatchToButton()
-                                            iMediaBtnProperties.ShowDialog(Me)
-                                            iMediaBtnProperties.Dispose()
+                                            dia.iSelectedBtn = iNum
+                                            dia.SelectedType = glob_ButtonPage.MediaButtons(iNum).SRC_Type
+                                            dia.MatchToButton()
+                                            dia.ShowDialog(Me)
+                                            dia.Dispose()
                                         End Using
                                     End If
                                 End If
                             ElseIf rbRTD1_Events.Checked Then
                                 ' Confirm
-                                Dim iQuestion As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
-                                Dim iResult As DialogResult = iQuestion.ShowDialog(Me)
-                                iQuestion.Dispose()
+                                Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
+                                Dim result As DialogResult = dia.ShowDialog(Me)
+                                dia.Dispose()
                                 ' Both OK and Yes count as confirming the clear.
-                                If iResult = Windows.Forms.DialogResult.OK Or iResult = Windows.Forms.DialogResult.Yes Then
+                                If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
                                     ' Clear the subscription
                                     If Not glob_ButtonPage Is Nothing AndAlso _
                                         Not glob_ButtonPage.MediaButtons Is Nothing AndAlso _
@@ -175,10 +175,10 @@ Public Class frmHotKeys
                                 End If
                             ElseIf rbRTD2_Events.Checked Then
                                 ' Confirm
-                                Dim iQuestion As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
-                                Dim iResult As DialogResult = iQuestion.ShowDialog(Me)
-                                iQuestion.Dispose()
-                                If iResult = Windows.Forms.DialogResult.OK Or iResult = Windows.Forms.DialogResult.Yes Then
+                                Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
+                                Dim result As DialogResult = dia.ShowDialog(Me)
+                                dia.Dispose()
+                                If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
                                     ' Clear the subscription
                                     If Not glob_ButtonPage Is Nothing AndAlso _
                                         Not glob_ButtonPage.MediaButtons Is Nothing AndAlso _
@@ -267,10 +267,10 @@ Public Class frmHotKeys
         If frmUI.UcExternalData1 IsNot Nothing AndAlso _
         frmUI.UcExternalData1.Available_Data_Events IsNot Nothing AndAlso _
         frmUI.UcExternalData1.Available_Data_Events.Length > 0 Then
-            Dim iData As String = ""
-            For Each iData In frmUI.UcExternalData1.Available_Data_Events
+            Dim s As String = ""
+            For Each s In frmUI.UcExternalData1.Available_Data_Events
                 Try
-                    lstAvailableHotKeys.Items.Add(iData)
+                    lstAvailableHotKeys.Items.Add(s)
                 Catch ex As Exception
                     'Do not add it
                 End Try
@@ -284,10 +284,10 @@ Public Class frmHotKeys
         If frmUI.UcExternalData2 IsNot Nothing AndAlso _
         frmUI.UcExternalData2.Available_Data_Events IsNot Nothing AndAlso _
         frmUI.UcExternalData2.Available_Data_Events.Length > 0 Then
-            Dim iData As String = ""
-            For Each iData In frmUI.UcExternalData2.Available_Data_Events
+            Dim s As String = ""
+            For Each s In frmUI.UcExternalData2.Available_Data_Events
                 Try
-                    lstAvailableHotKeys.Items.Add(iData)
+                    lstAvailableHotKeys.Items.Add(s)
                 Catch ex As Exception
                     'Do not add it
                 End Try
