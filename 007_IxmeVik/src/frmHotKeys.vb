@@ -113,12 +113,12 @@ Public Class frmHotKeys
             Dim lngStr As String
             Dim iPos As Integer
             Dim iEndPos As Integer
-            Dim lngSelectedBtn As Integer
+            Dim iSelected_Button As Integer
             Dim rslt_ As DialogResult
 
             iPos = -1
             iEndPos = -1
-            lngSelectedBtn = -1
+            iSelected_Button = -1
             oStr = lstCurrentButtons.Items(lstCurrentButtons.SelectedIndex).ToString.Trim
             If oStr.Contains(cBrackL) And oStr.Contains(cBrackR) Then
                 ' For "Item[12] SourceFile: a.mp4", iPos is 5 and iEndPos is 7, so lngStr is "12".
@@ -129,27 +129,27 @@ Public Class frmHotKeys
                     iEndPos = oStr.IndexOf(cBrackR, iPos)
                     If iEndPos > iPos Then
                         lngStr = oStr.Substring(iPos, iEndPos - iPos)
-                        ' Text that is not a number leaves lngSelectedBtn at -1 and nothing is
+                        ' Text that is not a number leaves iSelected_Button at -1 and nothing is
                         ' done.
                         If IsNumeric(lngStr) Then
-                            lngSelectedBtn = CInt(lngStr)
+                            iSelected_Button = CInt(lngStr)
                             If rbHotKeys.Checked Then
                                 If glob_ButtonPage IsNot Nothing Then
                                     If glob_ButtonPage.MediaButtons IsNot Nothing Then
-                                        If glob_ButtonPage.MediaButtons(lngSelectedBtn) IsNot Nothing Then
+                                        If glob_ButtonPage.MediaButtons(iSelected_Button) IsNot Nothing Then
                                             ' Linked buttons have their own properties dialog;
                                             ' every other source type uses diaMediaBtnOptions.
-                                            If glob_ButtonPage.MediaButtons(lngSelectedBtn).SRC_Type = clsMediaButton.SRCTypes.Linked Then
+                                            If glob_ButtonPage.MediaButtons(iSelected_Button).SRC_Type = clsMediaButton.SRCTypes.Linked Then
                                                 Using linkedProps As New diaLinkedProperties
-                                                    linkedProps.Initialize(lngSelectedBtn)
+                                                    linkedProps.Initialize(iSelected_Button)
                                                     linkedProps.ShowDialog(Me)
                                                     linkedProps.Dispose()
                                                 End Using
 
                                             Else
                                                 Using MBO As New diaMediaBtnOptions
-                                                    MBO.iSelectedBtn = lngSelectedBtn
-                                                    MBO.SelectedType = glob_ButtonPage.MediaButtons(lngSelectedBtn).SRC_Type
+                                                    MBO.iSelectedBtn = iSelected_Button
+                                                    MBO.SelectedType = glob_ButtonPage.MediaButtons(iSelected_Button).SRC_Type
                                                     MBO.MatchToButton()
                                                     rslt_ = MBO.ShowDialog(Me)
                                                     MBO.Dispose()
@@ -165,8 +165,8 @@ Public Class frmHotKeys
                                 _msgbox.Dispose()
                                 ' Either OK or Yes counts as confirmation.
                                 If rslt_ = DialogResult.OK Or rslt_ = DialogResult.Yes Then
-                                    If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(lngSelectedBtn) IsNot Nothing Then
-                                        glob_ButtonPage.MediaButtons(lngSelectedBtn).RTD1_Subscription = ""
+                                    If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(iSelected_Button) IsNot Nothing Then
+                                        glob_ButtonPage.MediaButtons(iSelected_Button).RTD1_Subscription = ""
                                     End If
                                 End If
                             ElseIf rbRTD2_Events.Checked Then
@@ -175,8 +175,8 @@ Public Class frmHotKeys
                                 rslt_ = _msgbox.ShowDialog(Me)
                                 _msgbox.Dispose()
                                 If rslt_ = DialogResult.OK Or rslt_ = DialogResult.Yes Then
-                                    If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(lngSelectedBtn) IsNot Nothing Then
-                                        glob_ButtonPage.MediaButtons(lngSelectedBtn).RTD2_Subscription = ""
+                                    If glob_ButtonPage IsNot Nothing AndAlso glob_ButtonPage.MediaButtons IsNot Nothing AndAlso glob_ButtonPage.MediaButtons(iSelected_Button) IsNot Nothing Then
+                                        glob_ButtonPage.MediaButtons(iSelected_Button).RTD2_Subscription = ""
                                     End If
                                 End If
                             End If
