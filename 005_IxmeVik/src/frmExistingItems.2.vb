@@ -434,7 +434,7 @@ Public Class frmExistingItems
                         If fiVideo Is Nothing Then Exit Sub
                         Dim iLastDot As Integer = -1
                         Try
-                            iLastDot = CInt(fiVideo.Name.LastIndexOf("."))
+                            iLastDot = fiVideo.Name.LastIndexOf(".")
                         Catch ex As Exception
                             iLastDot = -1
                         End Try
@@ -443,7 +443,7 @@ Public Class frmExistingItems
                         If iLastDot <= 0 Then Exit Sub
                         Dim sName As String = String.Empty
                         Try
-                            sName = fiVideo.Name.Substring(0, CInt(iLastDot))
+                            sName = fiVideo.Name.Substring(0, iLastDot)
                         Catch ex As Exception
                             sName = String.Empty
                         End Try
@@ -495,14 +495,14 @@ Public Class frmExistingItems
                         If fiImage Is Nothing Then Exit Sub
                         Dim iLastDot As Integer = -1
                         Try
-                            iLastDot = CInt(fiImage.Name.LastIndexOf("."))
+                            iLastDot = fiImage.Name.LastIndexOf(".")
                         Catch ex As Exception
                             iLastDot = -1
                         End Try
                         If iLastDot <= 0 Then Exit Sub
                         Dim sName As String = String.Empty
                         Try
-                            sName = fiImage.Name.Substring(0, CInt(iLastDot))
+                            sName = fiImage.Name.Substring(0, iLastDot)
                         Catch ex As Exception
                             sName = String.Empty
                         End Try
@@ -677,14 +677,14 @@ Public Class frmExistingItems
                             If fiVideo Is Nothing Then Exit Sub
                             Dim iLastDot As Integer = -1
                             Try
-                                iLastDot = CInt(fiVideo.Name.LastIndexOf("."))
+                                iLastDot = fiVideo.Name.LastIndexOf(".")
                             Catch ex As Exception
                                 iLastDot = -1
                             End Try
                             If iLastDot <= 0 Then Exit Sub
                             Dim sName As String = String.Empty
                             Try
-                                sName = fiVideo.Name.Substring(0, CInt(iLastDot))
+                                sName = fiVideo.Name.Substring(0, iLastDot)
                             Catch ex As Exception
                                 sName = String.Empty
                             End Try
