@@ -119,10 +119,10 @@ Public Class frmPlayListEdit
     ''' Removes the selected entry at the same index from both lst_PlayList and PlayItems.
     ''' </summary>
     Private Sub DeleteSelectedItem()
-        Dim CompareID As Integer = CInt(Me.lst_PlayList.SelectedIndex)
+        Dim CompareID As Integer = Me.lst_PlayList.SelectedIndex
         Dim strItem As String
         If CompareID < 0 Then Exit Sub
-        strItem = Me.lst_PlayList.Items(CInt(CompareID)).ToString
+        strItem = Me.lst_PlayList.Items(CompareID).ToString
         If CompareID > -1 Then
             ' One slot smaller than PlayItems: 4 items give upper bound 2, which is 3 slots.
             ' Deleting the only item leaves an empty array, which save treats as nothing to save.
@@ -337,7 +337,7 @@ Public Class frmPlayListEdit
                         If tmpPlXML.TimingRole = clsPlayFile2XML.PlaylistTimingRole.ListenToLocalMaster Then
                             Me.cbox_TimeSynchTo.Enabled = Me.Enabled
                             Me.lblTimingSRC.Visible = True
-                            Me.cbox_TimeSynchTo.SelectedIndex = If(CInt(tmpPlXML.TimingSrcChannel) < Me.cbox_TimeSynchTo.Items.Count, CInt(tmpPlXML.TimingSrcChannel), -1)
+                            Me.cbox_TimeSynchTo.SelectedIndex = If(tmpPlXML.TimingSrcChannel < Me.cbox_TimeSynchTo.Items.Count, tmpPlXML.TimingSrcChannel, -1)
                             Me.cbox_TimeSynchTo.Refresh()
                         Else
                             Me.cbox_TimeSynchTo.SelectedIndex = -1
