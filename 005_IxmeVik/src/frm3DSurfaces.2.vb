@@ -348,29 +348,29 @@ Public Class frm3DSurfaces
                 ' parts. Otherwise the surface keeps its previous colour.
                 Dim s() As String = txtSurfaceBGColor.Text.Split(",")
                 If s.Length = 3 Then
-                    Dim ii As Integer = 0
+                    Dim bgr As Integer = 0
                     If IsNumeric(s(0)) Then
-                        ii = CInt(s(0))
+                        bgr = CInt(s(0))
                         ' A component outside 0..255 becomes 0.
-                        If (ii) < 0 Or ii > 255 Then ii = 0
+                        If (bgr) < 0 Or bgr > 255 Then bgr = 0
                     End If
-                    Dim iii As Integer = 0
+                    Dim bgg As Integer = 0
                     If IsNumeric(s(1)) Then
-                        iii = CInt(s(1))
-                        If (iii) < 0 Or iii > 255 Then iii = 0
+                        bgg = CInt(s(1))
+                        If (bgg) < 0 Or bgg > 255 Then bgg = 0
                     End If
-                    Dim iv As Integer = 0
+                    Dim bgb As Integer = 0
                     If IsNumeric(s(2)) Then
-                        iv = CInt(s(2))
-                        If (iv) < 0 Or iv > 255 Then iv = 0
+                        bgb = CInt(s(2))
+                        If (bgb) < 0 Or bgb > 255 Then bgb = 0
                     End If
 
                     ' Alpha is always forced to 255. For example, "255,128,0" is stored as
                     ' FromArgb(255, 255, 128, 0).
-                    ei.SurfaceBGColorARGB = System.Drawing.Color.FromArgb(255, ii, iii, iv).ToArgb
-                    ii = 0
-                    iii = 0
-                    iv = 0
+                    ei.SurfaceBGColorARGB = System.Drawing.Color.FromArgb(255, bgr, bgg, bgb).ToArgb
+                    bgr = 0
+                    bgg = 0
+                    bgb = 0
 
                     s = Nothing
                 End If
