@@ -544,9 +544,9 @@ Public Class frm3DSurfaces
                 MsgBox("Backup Layout file [" + sfnFN.Trim + "] has been created.", MsgBoxStyle.Information, "Backup Complete")
             End If
         Else
-            Dim misFN As String = MediaDir.Trim + "DisplayLayouts\" + sfnFN.Trim
-            If (System.IO.File.Exists(misFN)) Then
-                System.IO.File.Delete(misFN)
+            Dim sfn As String = MediaDir.Trim + "DisplayLayouts\" + sfnFN.Trim
+            If (System.IO.File.Exists(sfn)) Then
+                System.IO.File.Delete(sfn)
             End If
         End If
     End Sub
