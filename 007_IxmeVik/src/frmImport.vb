@@ -1369,13 +1369,13 @@ Public Class frmImport
                                 ' - 90) / 2 = 115. CInt rounds halves to even, so a 321-wide frame
                                 ' gives 115.5, which becomes 116.
                                 Dim _leftbound As Integer = CInt((newframeA.Width - _SampleFrameSize.Width) / 2)
-                                Dim _SrcRect As New Rectangle(0, 0, _SampleFrameSize.Width, _SampleFrameSize.Height)
-                                Dim _DstRect As New Rectangle(_leftbound, 0, _SampleFrameSize.Width, _SampleFrameSize.Height)
+                                Dim desRect As New Rectangle(0, 0, _SampleFrameSize.Width, _SampleFrameSize.Height)
+                                Dim srcRect As New Rectangle(_leftbound, 0, _SampleFrameSize.Width, _SampleFrameSize.Height)
                                 ' Graphics.DrawImage takes the destination rectangle before the
-                                ' source rectangle. So the frame is read from _DstRect and written
-                                ' to _SrcRect: for a 320-wide frame, columns 115 to 204 and rows 0
+                                ' source rectangle. So the frame is read from srcRect and written
+                                ' to desRect: for a 320-wide frame, columns 115 to 204 and rows 0
                                 ' to 80 land at 0,0 of the 90x81 thumbnail.
-                                gA.DrawImage(newframeA, _SrcRect, _DstRect, GraphicsUnit.Pixel)
+                                gA.DrawImage(newframeA, desRect, srcRect, GraphicsUnit.Pixel)
                             Else
                                 '   _SampleFrameSize.Width is wider than the screen
                                 gA.DrawImage(newframeA, 0, 0, _SampleFrameSize.Width, _SampleFrameSize.Height)
@@ -1456,11 +1456,11 @@ Public Class frmImport
                         .PixelOffsetMode = PixelOffsetMode.HighSpeed
                     End With
 
-                    Dim _SrcRect As New Rectangle(0, 0, bmpCombine.Width, bmpCombine.Height)
-                    Dim _DstRect As New Rectangle(0, 0, _HoldBMP.Width, _HoldBMP.Height)
+                    Dim desRect As New Rectangle(0, 0, bmpCombine.Width, bmpCombine.Height)
+                    Dim srcRect As New Rectangle(0, 0, _HoldBMP.Width, _HoldBMP.Height)
                     ' Source and destination rectangles are passed in DrawImage's order
                     ' (destination first), so the whole original is drawn into bmpCombine.
-                    _gtemp.DrawImage(_HoldBMP, _SrcRect, _DstRect, GraphicsUnit.Pixel)
+                    _gtemp.DrawImage(_HoldBMP, desRect, srcRect, GraphicsUnit.Pixel)
                     _gtemp.Dispose()
                     _gtemp = Nothing
                 End If
@@ -1487,9 +1487,9 @@ Public Class frmImport
                     .CompositingMode = CompositingMode.SourceOver
                     .PixelOffsetMode = PixelOffsetMode.HighSpeed
                 End With
-                Dim _SrcRect As New Rectangle(0, 0, _Size.Width, _Size.Height)
-                Dim _DstRect As New Rectangle(_LeftBound, 0, _Size.Width, _Size.Height)
-                g.DrawImage(_HoldBMP, _SrcRect, _DstRect, GraphicsUnit.Pixel)
+                Dim desRect As New Rectangle(0, 0, _Size.Width, _Size.Height)
+                Dim srcRect As New Rectangle(_LeftBound, 0, _Size.Width, _Size.Height)
+                g.DrawImage(_HoldBMP, desRect, srcRect, GraphicsUnit.Pixel)
                 g.Dispose()
                 g = Nothing
             End If
@@ -1653,7 +1653,7 @@ Public Class frmImport
 
         If tmpg Is Nothing Then Exit Sub
 
-        Dim _SrcRect As New Rectangle(0, 0, picCap.Width, picCap.Height)
+        Dim desRect As New Rectangle(0, 0, picCap.Width, picCap.Height)
 
         With tmpg
             .CompositingQuality = CompositingQuality.HighSpeed
@@ -1683,9 +1683,9 @@ Public Class frmImport
                 .CompositingMode = CompositingMode.SourceOver
                 .PixelOffsetMode = PixelOffsetMode.HighSpeed
             End With
-            Dim _AdjSrcRect As New Rectangle(0, 0, _DstWide, _DstHigh)
-            Dim _AdjDestRect As New Rectangle(0, 0, picBoxWide.Image.Width, picBoxWide.Image.Height)
-            _gtemp.DrawImage(picBoxWide.Image, _AdjSrcRect, _AdjDestRect, GraphicsUnit.Pixel)
+            Dim _AdjDestRect As New Rectangle(0, 0, _DstWide, _DstHigh)
+            Dim _AdjSrcRect As New Rectangle(0, 0, picBoxWide.Image.Width, picBoxWide.Image.Height)
+            _gtemp.DrawImage(picBoxWide.Image, _AdjDestRect, _AdjSrcRect, GraphicsUnit.Pixel)
 
             _gtemp.Dispose()
             _gtemp = Nothing
@@ -1694,15 +1694,15 @@ Public Class frmImport
         Dim _DMTop As Integer = picCap.Location.Y - picBoxWide.Location.Y
         Dim _DMLeft As Integer = picCap.Location.X - picBoxWide.Location.X
 
-        Dim _DstRect As Rectangle
+        Dim srcRect As Rectangle
         If iScaleRatio > 0 Then
-            _DstRect = New Rectangle(_DMLeft, _DMTop, picCap.Width, picCap.Height)
+            srcRect = New Rectangle(_DMLeft, _DMTop, picCap.Width, picCap.Height)
         Else
-            _DstRect = New Rectangle(0, 0, picCap.Width, picCap.Height)
+            srcRect = New Rectangle(0, 0, picCap.Width, picCap.Height)
         End If
-        ' DrawImage takes the destination first, so picTmp is read at _DstRect. With the box at X
+        ' DrawImage takes the destination first, so picTmp is read at srcRect. With the box at X
         ' = -323 and picCap at X = 280, that means columns 603 to 692.
-        tmpg.DrawImage(picTmp, _SrcRect, _DstRect, GraphicsUnit.Pixel)
+        tmpg.DrawImage(picTmp, desRect, srcRect, GraphicsUnit.Pixel)
 
         tmpg.Dispose()
         tmpg = Nothing
