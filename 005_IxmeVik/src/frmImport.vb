@@ -1796,9 +1796,9 @@ Public Class frmImport
                                 g.CompositingMode = Drawing2D.CompositingMode.SourceOver
                                 g.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
 
-                                Dim step2pointer As Integer = (bmpGrabFullsize.Width - scaleSize.Width) / 2
+                                Dim iLeftBound As Integer = (bmpGrabFullsize.Width - scaleSize.Width) / 2
                                 Dim desRect As New Rectangle(0, 0, scaleSize.Width, scaleSize.Height)
-                                Dim srcRect As New Rectangle(step2pointer, 0, scaleSize.Width, scaleSize.Height)
+                                Dim srcRect As New Rectangle(iLeftBound, 0, scaleSize.Width, scaleSize.Height)
 
                                 Try
                                     g.DrawImage(bmpGrabFullsize, desRect, srcRect, GraphicsUnit.Pixel)
