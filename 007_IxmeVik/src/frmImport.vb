@@ -314,7 +314,7 @@ Public Class frmImport
 
                             If Displays(_DisplayIndex).Sign_Width > 0 And Displays(_DisplayIndex).Sign_Height > 0 Then
                                 '[x] CHECK IF THE SIZE IS VALID BEFORE CROPPING
-                                Dim _RECT As New Size(Displays(_DisplayIndex).Sign_Width, Displays(_DisplayIndex).Sign_Height)
+                                Dim thumbsize As New Size(Displays(_DisplayIndex).Sign_Width, Displays(_DisplayIndex).Sign_Height)
 
                                 For Each sHold2Thumb In sFiles
 
