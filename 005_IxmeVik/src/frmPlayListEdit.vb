@@ -218,12 +218,12 @@ Public Class frmPlayListEdit
                         ' update all address PlayItems through this value.
                         dgv_PlayList.Rows(ri).Cells("Index").Value = ix
 
-                        Dim sFileName As FileInfo = Nothing
+                        Dim fInfo As FileInfo = Nothing
                         Try
                             ' FileInfo throws on malformed paths, so the raw SrcPath is shown
                             ' instead.
-                            sFileName = New FileInfo(PlayItems(ix).SrcPath)
-                            dgv_PlayList.Rows(ri).Cells("FileName").Value = sFileName.Name
+                            fInfo = New FileInfo(PlayItems(ix).SrcPath)
+                            dgv_PlayList.Rows(ri).Cells("FileName").Value = fInfo.Name
                         Catch ex As Exception
                             dgv_PlayList.Rows(ri).Cells("FileName").Value = PlayItems(ix).SrcPath
                         End Try
