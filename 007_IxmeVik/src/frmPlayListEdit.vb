@@ -580,8 +580,8 @@ Public Class frmPlayListEdit
             ' The button gets the new path, type, output and the playlist file name as thumbnail.
             ' Its other settings are copied from the button at TargetButtonIdx, which must be a
             ' valid index into glob_ButtonPage.MediaButtons.
-            Dim nuMbut As New clsMediaButton
-            With nuMbut
+            Dim mbtn As New clsMediaButton
+            With mbtn
                 .ButtonItemNumber = TargetButtonIdx
                 .SRC_Type = _PLType
                 .SRC_Path = newPf.PlayFilePath
@@ -598,8 +598,8 @@ Public Class frmPlayListEdit
                 .ButtonDescription = glob_ButtonPage.MediaButtons(TargetButtonIdx).ButtonDescription
             End With
 
-            Call glob_ButtonAvailable(nuMbut, True)
-            nuMbut = Nothing
+            Call glob_ButtonAvailable(mbtn, True)
+            mbtn = Nothing
         End If
         fi = Nothing
         newPf = Nothing
