@@ -304,7 +304,7 @@ Public Class frmCreateExternalCMD
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim FILE_CMD As New clsExternalTcpCmd
 
-        Dim encoding As IO.StreamReader = Nothing
+        Dim reader As IO.StreamReader = Nothing
         Dim serializer As XmlSerializer = Nothing
 
         Dim path As String = "D:\Clips\ExternalCmds\a.ext"
@@ -313,17 +313,17 @@ Public Class frmCreateExternalCMD
             Try
                 serializer = New XmlSerializer(FILE_CMD.GetType())
 
-                encoding = New System.IO.StreamReader(path)
-                FILE_CMD = DirectCast(serializer.Deserialize(encoding), clsExternalTcpCmd)
-                encoding.Close()
-                encoding.Dispose()
+                reader = New System.IO.StreamReader(path)
+                FILE_CMD = DirectCast(serializer.Deserialize(reader), clsExternalTcpCmd)
+                reader.Close()
+                reader.Dispose()
             Catch ex As Exception
-                If encoding IsNot Nothing Then encoding.Dispose()
+                If reader IsNot Nothing Then reader.Dispose()
                 LOG.AddMSG("Error Deserializing SDI Settings: " + ex.Message, True)
             End Try
         End If
 
-        encoding = Nothing
+        reader = Nothing
         serializer = Nothing
 
         FILE_CMD = Nothing
@@ -344,18 +344,18 @@ Public Class frmCreateExternalCMD
         sExistingFileLoaded = sPath
         Dim FILE_CMD As New clsExternalTcpCmd
 
-        Dim encoding As IO.StreamReader = Nothing
+        Dim reader As IO.StreamReader = Nothing
         Dim serializer As XmlSerializer = Nothing
 
         Try
             serializer = New XmlSerializer(FILE_CMD.GetType())
 
-            encoding = New System.IO.StreamReader(sPath)
-            FILE_CMD = DirectCast(serializer.Deserialize(encoding), clsExternalTcpCmd)
-            encoding.Close()
-            encoding.Dispose()
+            reader = New System.IO.StreamReader(sPath)
+            FILE_CMD = DirectCast(serializer.Deserialize(reader), clsExternalTcpCmd)
+            reader.Close()
+            reader.Dispose()
         Catch ex As Exception
-            If encoding IsNot Nothing Then encoding.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
             LOG.AddMSG("Error Deserializing External Command: " + ex.Message, True)
             Exit Sub
         End Try
@@ -438,7 +438,7 @@ Public Class frmCreateExternalCMD
             txtHEX4.Text = sText
         End If
 
-        encoding = Nothing
+        reader = Nothing
         serializer = Nothing
 
         FILE_CMD = Nothing
