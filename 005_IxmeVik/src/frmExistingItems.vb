@@ -268,9 +268,9 @@ Public Class frmExistingItems
             flpExisting.Visible = True
 
             ' Destroy the images
-            For Each kvP As Drawing.Image In PictureCache.Values
-                If kvP IsNot Nothing Then
-                    kvP.Dispose()
+            For Each Pic As Drawing.Image In PictureCache.Values
+                If Pic IsNot Nothing Then
+                    Pic.Dispose()
                 End If
             Next
             PictureCache.Clear()
