@@ -19,26 +19,26 @@ Public Class clsVirScrBrd_Soccer
 
 
         Registry.CurrentUser.CreateSubKey("Software\\Launchpad\\Vir_Soccer").Close()
-        Dim Regists As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", False)
-        Data_Fields(0) = CStr(Regists.GetValue("H_Score", "00"))
-        Data_Fields(1) = CStr(Regists.GetValue("H_Shots", "00"))
-        Data_Fields(2) = CStr(Regists.GetValue("H_Saves", "00"))
-        Data_Fields(3) = CStr(Regists.GetValue("H_CK", "00"))
-        Data_Fields(4) = CStr(Regists.GetValue("H_Fouls", "00"))
-        Data_Fields(5) = CStr(Regists.GetValue("G_Score", "00"))
-        Data_Fields(6) = CStr(Regists.GetValue("G_Shots", "00"))
-        Data_Fields(7) = CStr(Regists.GetValue("G_Saves", "00"))
-        Data_Fields(8) = CStr(Regists.GetValue("G_CK", "00"))
-        Data_Fields(9) = CStr(Regists.GetValue("G_Fouls", "00"))
-        Data_Fields(10) = CStr(Regists.GetValue("Half", "0"))
-        Regists.Close()
+        Dim rkSBData As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", False)
+        Data_Fields(0) = CStr(rkSBData.GetValue("H_Score", "00"))
+        Data_Fields(1) = CStr(rkSBData.GetValue("H_Shots", "00"))
+        Data_Fields(2) = CStr(rkSBData.GetValue("H_Saves", "00"))
+        Data_Fields(3) = CStr(rkSBData.GetValue("H_CK", "00"))
+        Data_Fields(4) = CStr(rkSBData.GetValue("H_Fouls", "00"))
+        Data_Fields(5) = CStr(rkSBData.GetValue("G_Score", "00"))
+        Data_Fields(6) = CStr(rkSBData.GetValue("G_Shots", "00"))
+        Data_Fields(7) = CStr(rkSBData.GetValue("G_Saves", "00"))
+        Data_Fields(8) = CStr(rkSBData.GetValue("G_CK", "00"))
+        Data_Fields(9) = CStr(rkSBData.GetValue("G_Fouls", "00"))
+        Data_Fields(10) = CStr(rkSBData.GetValue("Half", "0"))
+        rkSBData.Close()
 
 
     End Sub
 
     Public Sub GetClock()
-        Dim nClockRunning As Boolean
-        Dim nIncreasing As Boolean
+        Dim bRunning As Boolean
+        Dim bIncrease As Boolean
         Dim ClockVal As String
 
         Dim KeyVirScrBrd As Microsoft.Win32.RegistryKey = Nothing
@@ -58,24 +58,24 @@ Public Class clsVirScrBrd_Soccer
         sTemp = CStr(KeyVirScrBrd.GetValue("ClockRunning", "FALSE"))
         If sTemp <> "" Then
             If UCase(sTemp) = "TRUE" Then
-                nClockRunning = True
+                bRunning = True
             Else
-                nClockRunning = False
+                bRunning = False
             End If
         End If
         sTemp = ""
         sTemp = CStr(KeyVirScrBrd.GetValue("ClockIncrease", "FALSE"))
         If sTemp <> "" Then
             If UCase(sTemp) = "TRUE" Then
-                nIncreasing = True
+                bIncrease = True
             Else
-                nIncreasing = False
+                bIncrease = False
             End If
         End If
 
         ClockVal = CStr(KeyVirScrBrd.GetValue("ClockValue", "00:00"))
         If ClockVal <> "" Then
-            ClockVal = CalculateNewClockValue(ClockVal, nClockRunning, nIncreasing)
+            ClockVal = CalculateNewClockValue(ClockVal, bRunning, bIncrease)
             Data_Fields(11) = ClockVal
             KeyVirScrBrd.Close()
             KeyVirScrBrd = Registry.CurrentUser.OpenSubKey("Software\\Launchpad\\Vir_Soccer", True)
