@@ -226,21 +226,21 @@ Public Class clsGifAnimator
 
         If _GifPath.Trim <> "" And _GIFReSizeTo.Width > 0 And _GIFReSizeTo.Height > 0 Then
             Dim bOK As Boolean
-            Dim ErrNum As Integer = -1
+            Dim nNumReadFrames As Integer = -1
             Dim bAlreadyLoaded_SoDeleteAndReload As Boolean = False
             bOK = False
             ' If reading the frame count of the old object throws, that object is kept and reused
             ' for the new load instead of being disposed.
             Try
-                ErrNum = myPNG.NumEmbeddedPNG
+                nNumReadFrames = myPNG.NumEmbeddedPNG
             Catch ex As Exception
                 bAlreadyLoaded_SoDeleteAndReload = True
             End Try
-            If ErrNum > -1 Or bAlreadyLoaded_SoDeleteAndReload = False Then
-                If ErrNum > -1 Then
+            If nNumReadFrames > -1 Or bAlreadyLoaded_SoDeleteAndReload = False Then
+                If nNumReadFrames > -1 Then
                     ' Each embedded image is disposed before the old object is dropped, so the
                     ' frames of a previous load are released before the reload.
-                    For i As Integer = 0 To ErrNum - 1
+                    For i As Integer = 0 To nNumReadFrames - 1
                         myPNG.Item(i).Dispose()
                     Next
                 End If
