@@ -440,7 +440,7 @@ Public Class clsGifAnimator
 
                 If Not myPNG Is Nothing Then
                     If myPNG.NumEmbeddedPNG > 0 Then
-                        Dim Error2 As Boolean = False
+                        Dim bError As Boolean = False
 
                         Try
 
@@ -470,14 +470,14 @@ Public Class clsGifAnimator
 
                                 g.Dispose()
                                 g = Nothing
-                                Error2 = False
+                                bError = False
                             Else
-                                Error2 = True
+                                bError = True
                             End If
                         Catch ex As Exception
-                            Error2 = True
+                            bError = True
                         End Try
-                        If Error2 = False Then
+                        If bError = False Then
 
                             Return True
                         Else
@@ -531,7 +531,7 @@ Public Class clsGifAnimator
                             _GifState = clsGifAnimator.GifPlayingStates.Playing
 
 
-                            Dim Error2 As Boolean = False
+                            Dim bError As Boolean = False
 
                             Try
 
@@ -559,10 +559,10 @@ Public Class clsGifAnimator
 
                                 End If
                             Catch ex As Exception
-                                Error2 = True
+                                bError = True
 
                             End Try
-                            If Error2 = False And Not bmpRetPNGFrame Is Nothing Then
+                            If bError = False And Not bmpRetPNGFrame Is Nothing Then
 
                                 If CalledByucPlayCntrl = True Then
                                     'We were called by the user control so
@@ -592,7 +592,7 @@ Public Class clsGifAnimator
                             ' restarts at frame 0, while other callers stay on the last frame.
                             iCurrentFrame = myPNG.NumEmbeddedPNG - 1
 
-                            Dim Error2 As Boolean = False
+                            Dim bError As Boolean = False
 
                             Try
 
@@ -618,13 +618,13 @@ Public Class clsGifAnimator
 
                                 End If
                             Catch ex As Exception
-                                Error2 = True
+                                bError = True
 
                             End Try
                             If CalledByucPlayCntrl = True Then
                                 iCurrentFrame = 0
                             End If
-                            If Error2 = False Then
+                            If bError = False Then
 
 
                                 _GifState = clsGifAnimator.GifPlayingStates.Playing
@@ -645,7 +645,7 @@ Public Class clsGifAnimator
                             ' stays on the last frame, so later calls repeat it.
                             _GifState = clsGifAnimator.GifPlayingStates.EndReached
 
-                            Dim Error2 As Boolean = False
+                            Dim bError As Boolean = False
 
                             Try
 
@@ -671,10 +671,10 @@ Public Class clsGifAnimator
 
                                 End If
                             Catch ex As Exception
-                                Error2 = True
+                                bError = True
 
                             End Try
-                            If Error2 = False Then
+                            If bError = False Then
 
 
                                 Return True
