@@ -14,29 +14,29 @@ Public Class clsPieChart
 
         Dim r2 As RectangleF = New RectangleF(PieChartRec.ChartSize.X, PieChartRec.ChartSize.Y, PieChartRec.ChartSize.Width, PieChartRec.ChartSize.Height)
 
-        Dim X As Single
-        Dim X_StartAngle As Single = 0
+        Dim SliceAngle As Single
+        Dim StartAngle As Single = 0
 
         Dim i As Integer
         For i = 0 To Slices.Length - 1
             ' The first Nothing slice ends the loop, so any slices after it are never drawn.
             If Slices(i) Is Nothing Then Exit For
             'calculate length of slice's arc
-            X = 360 * (Slices(i).SliceValuePercentage / 100)
+            SliceAngle = 360 * (Slices(i).SliceValuePercentage / 100)
 
             'display slice's arc
-            g.DrawPie(Pens.Transparent, r2, X_StartAngle, X)
+            g.DrawPie(Pens.Transparent, r2, StartAngle, SliceAngle)
             Dim brush2 As SolidBrush = New SolidBrush(Slices(i).SliceColor)
-            g.FillPie(brush2, PieChartRec.ChartSize, X_StartAngle, X)
+            g.FillPie(brush2, PieChartRec.ChartSize, StartAngle, SliceAngle)
             brush2.Dispose()
-            X_StartAngle += X
+            StartAngle += SliceAngle
         Next
         ' Any unallocated remainder is filled black, so slices totalling 80 percent leave a
         ' 72-degree black wedge. Totals over 100 percent overlap, because nothing clamps them.
-        If X_StartAngle < 360 Then
-            Dim lastX As Single = 360 - X_StartAngle
-            g.DrawPie(Pens.Transparent, r2, X_StartAngle, lastX)
-            g.FillPie(Brushes.Black, PieChartRec.ChartSize, X_StartAngle, lastX)
+        If StartAngle < 360 Then
+            Dim lastAngle As Single = 360 - StartAngle
+            g.DrawPie(Pens.Transparent, r2, StartAngle, lastAngle)
+            g.FillPie(Brushes.Black, PieChartRec.ChartSize, StartAngle, lastAngle)
         End If
 
         g.Dispose()
