@@ -93,23 +93,23 @@ Public Class ucRegKeyWatcher
     ''' </summary>
     Public Sub SetVariable(ByVal sDestinationVariable As String, ByVal VariableTextValue As String, ByVal VariableDescription As String)
         If IsNumeric(sDestinationVariable) Then
-            Dim iBoothDesignation As Integer = -1
+            Dim iVariableNumber As Integer = -1
             Dim sVBLValue As String = "NULL"
             Dim VBLdesc As String = ""
             Dim bError As Boolean = False
             Try
-                iBoothDesignation = CInt(sDestinationVariable.Trim)
+                iVariableNumber = CInt(sDestinationVariable.Trim)
                 sVBLValue = VariableTextValue.Trim
                 VBLdesc = VariableDescription.Trim
             Catch ex As Exception
                 bError = True
             End Try
-            If Not bError And iBoothDesignation >= 0 And sVBLValue <> "NULL" Then
+            If Not bError And iVariableNumber >= 0 And sVBLValue <> "NULL" Then
                 Dim oVBL As New clsWebVBLs.classVBL
                 oVBL.VBLValue = sVBLValue
                 oVBL.VBLType = clsWebVBLs.VblType.TextMSG
                 oVBL.VBLDesc = VBLdesc
-                oVBL.SaveVBL(iBoothDesignation, oVBL)
+                oVBL.SaveVBL(iVariableNumber, oVBL)
                 oVBL = Nothing
                 ' Rereads immediately so listeners see the saved text without waiting for the next
                 ' tick.
