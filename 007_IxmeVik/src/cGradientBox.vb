@@ -66,9 +66,9 @@ Public Class cGradientBox
                 gPth.AddArc(rect2, 180, 90)
                 ' Width 100 gives x = 100 - 15 - 3 = 82, so the arc ends at 97 and leaves room for
                 ' the 3 px pen.
-                rect2.X = CInt(rect2.X + (Rect1.Width - iPolyGonDia - 3))
+                rect2.X = rect2.X + (Rect1.Width - iPolyGonDia - 3)
                 gPth.AddArc(rect2, 270, 90)
-                rect2.Y = CInt(rect2.Y + (Rect1.Height - iPolyGonDia - 3))
+                rect2.Y = rect2.Y + (Rect1.Height - iPolyGonDia - 3)
                 gPth.AddArc(rect2, 0, 90)
                 rect2.X = 0
                 gPth.AddArc(rect2, 90, 90)
