@@ -19,10 +19,10 @@ Public Class clsStatCrewRoster
         ''' </summary>
         Public Property Team() As String
             Get
-                Return _Team.Trim.ToString
+                Return _Team.Trim
             End Get
             Set(ByVal value As String)
-                _Team = value.Trim.ToString
+                _Team = value.Trim
             End Set
         End Property
         ''' <summary>
@@ -31,10 +31,10 @@ Public Class clsStatCrewRoster
         ''' </summary>
         Public Property PlayerName() As String
             Get
-                Return _PlayerName.Trim.ToString
+                Return _PlayerName.Trim
             End Get
             Set(ByVal value As String)
-                _PlayerName = value.Trim.ToString
+                _PlayerName = value.Trim
             End Set
         End Property
         ''' <summary>

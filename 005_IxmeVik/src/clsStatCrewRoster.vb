@@ -24,10 +24,10 @@
         ''' </summary>
         Public Property Team() As String
             Get
-                Return _Team.Trim.ToString
+                Return _Team.Trim
             End Get
             Set(ByVal value As String)
-                _Team = value.Trim.ToString
+                _Team = value.Trim
             End Set
         End Property
         ''' <summary>
@@ -37,10 +37,10 @@
         Private _PlayerName As String = ""
         Public Property PlayerName() As String
             Get
-                Return _PlayerName.Trim.ToString
+                Return _PlayerName.Trim
             End Get
             Set(ByVal value As String)
-                _PlayerName = value.Trim.ToString
+                _PlayerName = value.Trim
             End Set
         End Property
         Private _HeadshotImagePath As String = ""
