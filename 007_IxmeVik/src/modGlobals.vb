@@ -423,9 +423,7 @@ Public Module modGlobals
             End If
             glob_RemoteServerCollectionPath = glob_RemoteServerCollectionPath & "\servers.svr"
         End If
-        Dim bTmp As Boolean = False
-        bTmp = SerializeXmlData(glob_RemoteServerCollectionPath, glob_RemoteServersCollection)
-        Return bTmp
+        Return SerializeXmlData(glob_RemoteServerCollectionPath, glob_RemoteServersCollection)
     End Function
     ''' <summary>
     ''' True only when servers.svr was read. A Nothing result still returns True but keeps the old
@@ -728,9 +726,7 @@ Public Module modGlobals
             Directory.CreateDirectory(sFolderPath)
         End If
         sFolderPath = sFolderPath & "\BrightnessColor.clr"
-        Dim bTmp As Boolean = False
-        bTmp = SerializeXmlData(sFolderPath, clsTmp)
-        Return bTmp
+        Return SerializeXmlData(sFolderPath, clsTmp)
     End Function
     ''' <summary>
     ''' DriveInfo takes the root of ClipDirectory, so only the drive is checked; a missing folder on
