@@ -14,8 +14,8 @@ Public Class ucLinkedItemDesc
         Get
             Return (myTarget)
         End Get
-        Set(ByVal av_Integer As Integer)
-            myTarget = av_Integer
+        Set(ByVal value As Integer)
+            myTarget = value
         End Set
     End Property
 
@@ -23,8 +23,8 @@ Public Class ucLinkedItemDesc
         Get
             Return (myIndex)
         End Get
-        Set(ByVal av_Integer As String)
-            myIndex = av_Integer
+        Set(ByVal value As String)
+            myIndex = value
         End Set
     End Property
 
