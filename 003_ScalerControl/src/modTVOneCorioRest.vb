@@ -363,11 +363,11 @@ Module modTVOneCorioRest
 
             ' The division gives a Double, so the sum is rounded, not truncated, when it is stored
             ' in the Integer.
-            Dim XYCY As Integer = CType(Y, Int32) + CType(sHeight, Int32) / 2
-            YCenter = XYCY.ToString()
+            Dim iY As Integer = CType(Y, Int32) + CType(sHeight, Int32) / 2
+            YCenter = iY.ToString()
 
-            Dim XXCY As Integer = CType(X, Int32) + CType(sWidth, Int32) / 2
-            XCenter = XXCY.ToString()
+            Dim iX As Integer = CType(X, Int32) + CType(sWidth, Int32) / 2
+            XCenter = iX.ToString()
 
             Return True
 
