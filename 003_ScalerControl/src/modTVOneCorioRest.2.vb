@@ -85,8 +85,8 @@ End Sub
 ''' </summary>
 Private Sub AnimateWindow(ByVal CurrentWindow As clsCorioWindowAPI, ByVal DesiredWindow As clsCorioWindowAPI, ByRef CMDs As List(Of String), ByVal UseJSON As Boolean)
     Dim AnimationTime As Integer = 1000
-    Dim SleepyTime As Integer = MySleepTime
-    Dim TotalSteps As Integer = AnimationTime / SleepyTime
+    Dim SleepTime As Integer = MySleepTime
+    Dim TotalSteps As Integer = AnimationTime / SleepTime
     Debug.Print("AnimateWindow @ " & Now.Ticks.ToString)
     ' SplitByEqual can return Nothing, and in VB Nothing = "" is True, so a missing or unparsable
     ' field also ends here. CMDs stays empty, and CLI_SET_WindowStatus then sends nothing.
