@@ -103,8 +103,7 @@ Public Class WinAPI
 	''' Appends a line break so each message shows on its own line in a debug viewer.
 	''' </summary>
 	Public Shared Sub OutputDebugStringEx(ByVal lpOutputString As String)
-		Dim msg As String = lpOutputString & vbCrLf
-		OutputDebugString(msg)
+		OutputDebugString(lpOutputString & vbCrLf)
 	End Sub
 
 	''' <summary>
