@@ -734,7 +734,7 @@ Public Class Display_Settings
                 ' only stages the change in the registry, so nothing happens on screen until the
                 ' calls further down.
                 Dim DetachResult As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Disp.DeviceName, DEV, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY Or WinAPI.DeviceFlags.CDS_NORESET, 0)
-                RaiseEvent DebugMSG(" -UpdateSettings \ NotAttached \ Device= " & Disp.DeviceName.ToString & " " & DetachResult.ToString())
+                RaiseEvent DebugMSG(" -UpdateSettings \ NotAttached \ Device= " & Disp.DeviceName & " " & DetachResult.ToString())
                 If DetachResult <> WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL Then Result = DetachResult
             Else
                 Dim DEV As New WinAPI.DEVMODE
@@ -773,7 +773,7 @@ Public Class Display_Settings
             DisplaySettingsp.dmSize = CType(Runtime.InteropServices.Marshal.SizeOf(DisplaySettingsp), Short)
             Dim Resultsp As WinAPI.DisplaySetting_Results = WinAPI.ChangeDisplaySettingsEx(Displays(c).DeviceName, DisplaySettingsp, 0, WinAPI.DeviceFlags.CDS_UPDATEREGISTRY, 0)
             WinAPI.OutputDebugString(Resultsp.ToString() & vbCrLf)
-            RaiseEvent DebugMSG(" -UpdateSettings \ Other \ Device= " & Displays(c).DeviceName.ToString & " " & Resultsp.ToString())
+            RaiseEvent DebugMSG(" -UpdateSettings \ Other \ Device= " & Displays(c).DeviceName & " " & Resultsp.ToString())
             If Resultsp <> WinAPI.DisplaySetting_Results.DISP_CHANGE_SUCCESSFUL Then Result = Resultsp
         Next
         ' The devices are enumerated again so that the component reflects what Windows actually
