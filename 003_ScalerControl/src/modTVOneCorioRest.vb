@@ -895,10 +895,10 @@ Module modTVOneCorioRest
 
         Dim GET_Error As Boolean = False
 
-        Dim jobjOriginally As New Newtonsoft.Json.Linq.JObject
+        Dim oJSON As New Newtonsoft.Json.Linq.JObject
 
         Try
-            jobjOriginally = JsonConvert.DeserializeObject(sJSON)
+            oJSON = JsonConvert.DeserializeObject(sJSON)
         Catch ex As Exception
             GET_Error = True
         End Try
@@ -915,7 +915,7 @@ Module modTVOneCorioRest
                 Dim myvalue As String = ""
 
                 'Single Result
-                myvalue = CType(jobjOriginally.SelectToken(sSearchFor), String)
+                myvalue = CType(oJSON.SelectToken(sSearchFor), String)
 
                 If IsNumeric(myvalue) Then
                     'Found, Parse As Integer
