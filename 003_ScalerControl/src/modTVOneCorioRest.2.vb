@@ -237,10 +237,8 @@ End Sub
 Private Function ConvertArgsToSettings(ByVal Args() As String, ByRef clsCorioSettings As clsTVOne_Corio, ByRef clsReturnAPIWindow As clsCorioWindowAPI) As Boolean
     If Args IsNot Nothing Then
         If Args.Length > 0 Then
-            Dim br As Boolean = False
             Dim sReturnedArg As String = ""
-            br = ReturnProperARG(Args, sReturnedArg)
-            If br Then
+            If ReturnProperARG(Args, sReturnedArg) Then
                 Console.WriteLine("Passed:  " & sReturnedArg)
                 If Not sReturnedArg.Trim = "" Then
                     Try
@@ -340,12 +338,8 @@ Private Const TV1_IPPORT As Integer = 10001
 ''' </summary>
 Private Const MySleepTime As Integer = 25
 Private Function GetEncodeHeader() As String
-    Dim sEncodeHeader As String
-
     ' Basic authentication value: base64 of "user:password" in ISO-8859-1.
-    sEncodeHeader = Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1").GetBytes(ArgValues.sUsername & ":" & ArgValues.sPassword))
-
-    Return sEncodeHeader
+    Return Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1").GetBytes(ArgValues.sUsername & ":" & ArgValues.sPassword))
 End Function
 
 
