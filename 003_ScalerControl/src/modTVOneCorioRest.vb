@@ -440,8 +440,8 @@ Module modTVOneCorioRest
                 numBytesRead = 0
 
                 'Send CMD
-                Dim mmessage As String = "login(" & ArgValues.sUsername & "," & ArgValues.sPassword & ")" & vbCr
-                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(mmessage)
+                Dim sCMD As String = "login(" & ArgValues.sUsername & "," & ArgValues.sPassword & ")" & vbCr
+                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(sCMD)
                 stream.Write(writeBytes, 0, writeBytes.Length)
 
                 'Get Response
@@ -496,8 +496,8 @@ Module modTVOneCorioRest
                 numBytesRead = 0
 
                 'Send CMD
-                Dim mmessage As String = "logout" & vbCr
-                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(mmessage)
+                Dim sCMD As String = "logout" & vbCr
+                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(sCMD)
                 stream.Write(writeBytes, 0, writeBytes.Length)
 
                 'Get Response
@@ -553,8 +553,8 @@ Module modTVOneCorioRest
                 numBytesRead = 0
 
                 'Send CMD
-                Dim mmessage As String = ArgValues.WindowName & vbCr
-                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(mmessage)
+                Dim sCMD As String = ArgValues.WindowName & vbCr
+                Dim writeBytes As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(sCMD)
                 stream.Write(writeBytes, 0, writeBytes.Length)
 
                 'Get Response
