@@ -75,8 +75,7 @@ Public Class NetworkDataTests
             Assert.Contains("clip.png", Ask(19401, "[B]"))
             Assert.Equal("HB-OK" & vbLf, Ask(19401, "heartbeat"))
             Dim rco As New ucExternalCntrl_TCP.clsRemoteClipOption With {.FilePath = "clip.png", .sTargetSurfaceName = "Main", .BGLayer = True, .AutoStart = True, .TransitionName = "Crossfade", .TransitionCurve = "Linear", .TransitionDuration = 0.5}
-            Dim sPlay As String = New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)
-            Assert.Equal("OK" & vbLf, Ask(19401, sPlay))
+            Assert.Equal("OK" & vbLf, Ask(19401, New clsExternalControlProtocolCommandBuilder().BuildPlayClipCMD(rco)))
             ' The event reaches the main window's thread, whose engine plays it on the BG clip layer.
             Dim bg As Func(Of mvplay25Engine.Clip) = Function() Engine().Signs(0).Layers(2).Current
             WaitFor(Function() bg() IsNot Nothing)
