@@ -42,8 +42,7 @@ Public Class ImportAndLinkTests
         Dim seen As List(Of String) = ButtonPageTests.Answered(Sub() Run(ui, sHandler, Nothing, EventArgs.Empty),
             Sub(f)
                 If TypeOf f Is frmPlayListEdit Then
-                    Dim dgv As DataGridView = CType(Member(f, "dgv_Avail"), DataGridView)
-                    dgv.SelectAll()
+                    CType(Member(f, "dgv_Avail"), DataGridView).SelectAll()
                     CType(Member(f, "btnAdd"), Button).PerformClick()
                     CType(Member(f, "btnSave"), Button).PerformClick()
                 ElseIf TypeOf f Is diaSelectDisplay Then
