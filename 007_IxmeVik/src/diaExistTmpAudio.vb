@@ -106,8 +106,8 @@ Public Class diaExistTmpAudio
 
         While i <= lFullFileList.Count - 1
             If lFullFileList(i) IsNot Nothing Then 'if there's still something at this point..
-                Dim ita As FileEntry = lFullFileList(i)
-                dgvFileList.Rows.Add(ita.sFileName, ita.dFileDate)
+                Dim fe As FileEntry = lFullFileList(i)
+                dgvFileList.Rows.Add(fe.sFileName, fe.dFileDate)
             End If
             i += 1
         End While
@@ -135,13 +135,13 @@ Public Class diaExistTmpAudio
             Dim i As Integer = 0
 
             While i <= SystemTemplates.Length - 1
-                Dim ifi As New System.IO.FileInfo(SystemTemplates(i))
-                Dim ita As New FileEntry
+                Dim fi As New System.IO.FileInfo(SystemTemplates(i))
+                Dim fe As New FileEntry
 
-                ita.sFileName = ifi.Name
-                ita.dFileDate = ifi.LastWriteTime
+                fe.sFileName = fi.Name
+                fe.dFileDate = fi.LastWriteTime
 
-                lFullFileList.Add(ita)
+                lFullFileList.Add(fe)
 
                 i += 1
             End While
@@ -182,13 +182,13 @@ Public Class diaExistTmpAudio
             Dim i As Integer = 0
 
             While i <= SystemAudio.Length - 1
-                Dim ifi As New System.IO.FileInfo(SystemAudio(i))
-                Dim ita As New FileEntry
+                Dim fi As New System.IO.FileInfo(SystemAudio(i))
+                Dim fe As New FileEntry
 
-                ita.sFileName = ifi.Name
-                ita.dFileDate = ifi.LastWriteTime
+                fe.sFileName = fi.Name
+                fe.dFileDate = fi.LastWriteTime
 
-                lFullFileList.Add(ita)
+                lFullFileList.Add(fe)
 
                 i += 1
             End While
@@ -226,13 +226,13 @@ Public Class diaExistTmpAudio
             Dim i As Integer = 0
 
             While i <= SystemCmdFiles.Length - 1
-                Dim ifi As New System.IO.FileInfo(SystemCmdFiles(i))
-                Dim ita As New FileEntry
+                Dim fi As New System.IO.FileInfo(SystemCmdFiles(i))
+                Dim fe As New FileEntry
 
-                ita.sFileName = ifi.Name
-                ita.dFileDate = ifi.LastWriteTime
+                fe.sFileName = fi.Name
+                fe.dFileDate = fi.LastWriteTime
 
-                lFullFileList.Add(ita)
+                lFullFileList.Add(fe)
 
                 i += 1
             End While
@@ -258,13 +258,13 @@ Public Class diaExistTmpAudio
             Dim i As Integer = 0
 
             While i <= SystemPages.Length - 1
-                Dim ifi As New System.IO.FileInfo(SystemPages(i))
-                Dim ita As New FileEntry
+                Dim fi As New System.IO.FileInfo(SystemPages(i))
+                Dim fe As New FileEntry
 
-                ita.sFileName = ifi.Name
-                ita.dFileDate = ifi.LastWriteTime
+                fe.sFileName = fi.Name
+                fe.dFileDate = fi.LastWriteTime
 
-                lFullFileList.Add(ita)
+                lFullFileList.Add(fe)
 
                 i += 1
             End While
