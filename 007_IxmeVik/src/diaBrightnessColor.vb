@@ -174,7 +174,7 @@ Public Class diaBrightnessColor
     Private Sub txtKelvin_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtKelvin.TextChanged
 
         If IsNumeric(txtKelvin.Text.Trim) Then
-            Dim er As Boolean = False
+            Dim hadError As Boolean = False
             Dim r As Long, g As Long, b As Long, k As Long
             Try
                 k = CLng(txtKelvin.Text.Trim)
@@ -182,9 +182,9 @@ Public Class diaBrightnessColor
 
                 sbRed.Value = CInt(r) : sbGreen.Value = CInt(g) : sbBlue.Value = CInt(b)
             Catch ex As Exception
-                er = True
+                hadError = True
             End Try
-            If er = True Then Exit Sub
+            If hadError = True Then Exit Sub
         End If
 
 
@@ -235,25 +235,25 @@ Public Class diaBrightnessColor
                 If Not glob_BrightnessColorsettings Is Nothing AndAlso Not glob_BrightnessColorsettings.clsBC Is Nothing AndAlso glob_BrightnessColorsettings.clsBC.Length > i Then
                     'set the color controls to represent the current settings of the selected canvas
                     If bDayTimeMode Then
-                        Dim sC As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(i).clrDayColorCorrection_ARGB)
+                        Dim newC As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(i).clrDayColorCorrection_ARGB)
                         ' Setting the sliders runs the text handlers. Those write the same values
                         ' back and re-apply the mask, so selecting a canvas also re-sends its
                         ' colour to the player.
-                        If sC.R > -1 And sC.R <= 255 Then sbRed.Value = CInt(sC.R)
+                        If newC.R > -1 And newC.R <= 255 Then sbRed.Value = CInt(newC.R)
 
-                        If sC.G > -1 And sC.G <= 255 Then sbGreen.Value = CInt(sC.G)
+                        If newC.G > -1 And newC.G <= 255 Then sbGreen.Value = CInt(newC.G)
 
-                        If sC.B > -1 And sC.B <= 255 Then sbBlue.Value = CInt(sC.B)
+                        If newC.B > -1 And newC.B <= 255 Then sbBlue.Value = CInt(newC.B)
 
                         ' The stored value is rounded to two decimals and converted to text. It is
                         ' selected only if it matches a list item exactly, such as "50".
                         cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sDayBrightnessPercentage, 2).ToString
 
                     Else
-                        Dim sC As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(i).clrNightColorCorrection_ARGB)
-                        If sC.R > -1 And sC.R <= 255 Then sbRed.Value = CInt(sC.R)
-                        If sC.G > -1 And sC.G <= 255 Then sbGreen.Value = CInt(sC.G)
-                        If sC.B > -1 And sC.B <= 255 Then sbBlue.Value = CInt(sC.B)
+                        Dim newC As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(i).clrNightColorCorrection_ARGB)
+                        If newC.R > -1 And newC.R <= 255 Then sbRed.Value = CInt(newC.R)
+                        If newC.G > -1 And newC.G <= 255 Then sbGreen.Value = CInt(newC.G)
+                        If newC.B > -1 And newC.B <= 255 Then sbBlue.Value = CInt(newC.B)
                         cboxBright.SelectedItem = Math.Round(glob_BrightnessColorsettings.clsBC(i).sNightBrightnessPercentage, 2).ToString
 
                     End If
@@ -270,17 +270,17 @@ Public Class diaBrightnessColor
     Private Sub cboxBright_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboxBright.SelectedIndexChanged
         If IsNumeric(cboxBright.Text.Trim) Then
             Dim failed As Boolean = False
-            Dim f As Single = 0
+            Dim newBr As Single = 0
             Try
-                f = CSng(cboxBright.Text.Trim)
-                f = f / 100
-                If f >= 0 And f <= 1.25 Then
+                newBr = CSng(cboxBright.Text.Trim)
+                newBr = newBr / 100
+                If newBr >= 0 And newBr <= 1.25 Then
                     If lstCanvases.Items.Count > 0 AndAlso lstCanvases.SelectedIndex >= 0 Then
                         Dim idx As Short = lstCanvases.SelectedIndex
                         If frmUI.aborting Then Exit Sub
                         ' The player is updated first and the settings second. If the player call
                         ' throws, nothing is stored and the exception is logged.
-                        Dim b As Boolean = frmUI.mvp.setSignBrightness(idx, f)
+                        Dim b As Boolean = frmUI.mvp.setSignBrightness(idx, newBr)
                         If bDayTimeMode = True Then 'daytime 
                             ' The exact percentage is stored, so 12.5 stays 12.5 and 6.25 stays
                             ' 6.25.
@@ -316,15 +316,15 @@ Public Class diaBrightnessColor
                     If lstCanvases.Items.Count > 0 AndAlso lstCanvases.SelectedIndex >= 0 Then
                         If bDayTimeMode = True Then
 
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, CByte(r), C.G, C.B)
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, CByte(r), oldColor.G, oldColor.B)
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         Else
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, CByte(r), C.G, C.B)
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, CByte(r), oldColor.G, oldColor.B)
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         End If
@@ -352,15 +352,15 @@ Public Class diaBrightnessColor
                     If lstCanvases.Items.Count > 0 AndAlso lstCanvases.SelectedIndex >= 0 Then
                         If bDayTimeMode = True Then
 
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, C.R, CByte(r), C.B)
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, oldColor.R, CByte(r), oldColor.B)
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         Else
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, C.R, CByte(r), C.B)
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, oldColor.R, CByte(r), oldColor.B)
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         End If
@@ -388,15 +388,15 @@ Public Class diaBrightnessColor
                     If lstCanvases.Items.Count > 0 AndAlso lstCanvases.SelectedIndex >= 0 Then
                         If bDayTimeMode = True Then
 
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, C.R, C.G, CByte(r))
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, oldColor.R, oldColor.G, CByte(r))
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrDayColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         Else
-                            Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
-                            Dim D As Color = Color.FromArgb(255, C.R, C.G, CByte(r))
-                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = D.ToArgb
+                            Dim oldColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB)
+                            Dim newColor As Color = Color.FromArgb(255, oldColor.R, oldColor.G, CByte(r))
+                            glob_BrightnessColorsettings.clsBC(lstCanvases.SelectedIndex).clrNightColorCorrection_ARGB = newColor.ToArgb
 
                             ApplyNewColorMask()
                         End If
@@ -420,15 +420,15 @@ Public Class diaBrightnessColor
             Dim idx As Short = lstCanvases.SelectedIndex
             If bDayTimeMode = True Then
 
-                Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(idx).clrDayColorCorrection_ARGB)
+                Dim tmpColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(idx).clrDayColorCorrection_ARGB)
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setSignColorMask(idx, C.R, C.G, C.B, CByte(255))
-                C = Nothing
+                frmUI.mvp.setSignColorMask(idx, tmpColor.R, tmpColor.G, tmpColor.B, CByte(255))
+                tmpColor = Nothing
             Else
-                Dim C As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(idx).clrNightColorCorrection_ARGB)
+                Dim tmpColor As Color = Color.FromArgb(glob_BrightnessColorsettings.clsBC(idx).clrNightColorCorrection_ARGB)
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setSignColorMask(idx, C.R, C.G, C.B, CByte(255))
-                C = Nothing
+                frmUI.mvp.setSignColorMask(idx, tmpColor.R, tmpColor.G, tmpColor.B, CByte(255))
+                tmpColor = Nothing
             End If
         End If
     End Sub
