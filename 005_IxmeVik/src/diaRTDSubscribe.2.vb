@@ -67,12 +67,12 @@ Public Class diaRTDSubscribe
                 If Not String.IsNullOrEmpty(tmpMdaBtn.RTD1_Subscription.Trim()) Then
                     ' Runs after ShowExternalOptions has filled the lists, because the selection
                     ' can only match an item already added.
-                    cbox_Data1.SelectedItem = CStr(tmpMdaBtn.RTD1_Subscription.Trim())
+                    cbox_Data1.SelectedItem = tmpMdaBtn.RTD1_Subscription.Trim()
                 End If
 
                 'Show the media buttons current subscription to RTD2
                 If Not String.IsNullOrEmpty(tmpMdaBtn.RTD2_Subscription.Trim()) Then
-                    cbox_Data2.SelectedItem = CStr(tmpMdaBtn.RTD2_Subscription.Trim())
+                    cbox_Data2.SelectedItem = tmpMdaBtn.RTD2_Subscription.Trim()
                 End If
 
             End If
