@@ -120,7 +120,7 @@ Public Class diaExistTmpAudio
                 LoadAudioClip(txtFilterNames.Text.Trim)
             Case FileType_.ExternalCmd
                 lblFilter.Text = "Filter Command Files"
-                LoadCommands(txtFIlterNames.Text.Trim)
+                LoadCommands(txtFilterNames.Text.Trim)
             Case FileType_.ButtonPage
                 lblFilter.Text = "Filter Button Pages"
                 LoadButtonPages(txtFilterNames.Text.Trim)
