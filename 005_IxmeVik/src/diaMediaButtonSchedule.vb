@@ -34,22 +34,22 @@ Public Class diaMediaButtonSchedule
     Private Sub OK_Button_Click_1(sender As Object, e As EventArgs) Handles OK_Button.Click
 
         If chkItemIsScheduled.Checked Then
-            Dim dla As New diaMsgBox("Are you sure you want to schedule this button to run automatically?", "Confirm",
+            Dim msg As New diaMsgBox("Are you sure you want to schedule this button to run automatically?", "Confirm",
                                True, True, False, True, False, 1.0F, diaMsgBox.FontSize.Font_16)
-            Dim drla = dla.ShowDialog(Me)
-            dla.Dispose()
+            Dim dr = msg.ShowDialog(Me)
+            msg.Dispose()
             ' Any other answer leaves this dialog open for changes.
-            If drla = DialogResult.OK Or drla = DialogResult.Yes Then
+            If dr = DialogResult.OK Or dr = DialogResult.Yes Then
                 CollectScheduleInfo()
                 Me.DialogResult = DialogResult.OK
                 Me.Close()
             End If
         Else
-            Dim dla As New diaMsgBox("Remove item schedule?", "Confirm",
+            Dim msg As New diaMsgBox("Remove item schedule?", "Confirm",
                                True, True, False, True, False, 1.0F, diaMsgBox.FontSize.Font_16)
-            Dim drla = dla.ShowDialog(Me)
-            dla.Dispose()
-            If drla = DialogResult.OK Or drla = DialogResult.Yes Then
+            Dim dr = msg.ShowDialog(Me)
+            msg.Dispose()
+            If dr = DialogResult.OK Or dr = DialogResult.Yes Then
                 ' Only the flag is reset. Dates, time and recur code keep their values, so callers
                 ' should check Selected_IsScheduled first.
                 Me.Selected_IsScheduled = False
