@@ -263,21 +263,21 @@ Public Class diaRemoteBuilder
                     End If
                 Else
                     If Not Me Is Nothing And Not Me.IsDisposed Then
-                        Dim nd As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
-                        nd.ShowDialog(Me)
-                        If nd IsNot Nothing Then nd.Dispose()
+                        Dim diaMsg As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
+                        diaMsg.ShowDialog(Me)
+                        If diaMsg IsNot Nothing Then diaMsg.Dispose()
                     End If
                 End If
             Else
-                Dim nd As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
-                nd.ShowDialog(Me)
-                If nd IsNot Nothing Then nd.Dispose()
+                Dim diaMsg As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
+                diaMsg.ShowDialog(Me)
+                If diaMsg IsNot Nothing Then diaMsg.Dispose()
             End If
         Else
             If Not Me Is Nothing And Not Me.IsDisposed Then
-                Dim nd As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
-                nd.ShowDialog(Me)
-                If nd IsNot Nothing Then nd.Dispose()
+                Dim diaMsg As New diaMsgBox("Remote server IP has not been setup. Enter the Server Name or IP in System Settings", "No Remote Setup!", True, True, False, True, False, 1.0, IxmeVik.diaMsgBox.FontSize.Font_16)
+                diaMsg.ShowDialog(Me)
+                If diaMsg IsNot Nothing Then diaMsg.Dispose()
             End If
         End If
     End Sub
