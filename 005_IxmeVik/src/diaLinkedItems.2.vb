@@ -21,15 +21,15 @@ Public Class diaLinkedItems
     ''' the row shows that button's SRC_Path.
     ''' </summary>
     Private Class LinkLookup
-        Private myLinkBtmNum As Integer
+        Private myLinkBtnNum As Integer
         Private myLnkName As String
 
         Property LinkBtnNumber As Integer
             Get
-                Return myLinkBtmNum
+                Return myLinkBtnNum
             End Get
             Set(value As Integer)
-                myLinkBtmNum = value
+                myLinkBtnNum = value
             End Set
         End Property
         Property LinkName As String

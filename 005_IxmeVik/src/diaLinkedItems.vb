@@ -5,7 +5,7 @@ Public Class diaLinkedItems
     ''' Pairs a linked button's index on the page with the name shown in the grid.
     ''' </summary>
     Private Class LinkLookup
-        Private myLinkBtmNum As Integer
+        Private myLinkBtnNum As Integer
         Private myLnkName As String
         ''' <summary>
         ''' This is used as part of a table to enumerate linked button names
@@ -16,10 +16,10 @@ Public Class diaLinkedItems
         End Sub
         Public Property LinkBtnNumber() As Integer
             Get
-                Return myLinkBtmNum
+                Return myLinkBtnNum
             End Get
             Set(value As Integer)
-                myLinkBtmNum = value
+                myLinkBtnNum = value
             End Set
         End Property
         Public Property LinkName() As String

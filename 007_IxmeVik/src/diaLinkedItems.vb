@@ -6,15 +6,15 @@ Public Class diaLinkedItems
     ''' </summary>
     Private Class LinkLookup
 
-        Private myLinkBtmNum As Integer
+        Private myLinkBtnNum As Integer
         Private myLnkName As String
 
         Public Property LinkBtnNumber As Integer
             Get
-                Return myLinkBtmNum
+                Return myLinkBtnNum
             End Get
             Set(value As Integer)
-                myLinkBtmNum = value
+                myLinkBtnNum = value
             End Set
         End Property
 
