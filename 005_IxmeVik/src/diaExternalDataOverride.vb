@@ -111,7 +111,7 @@ Public Class diaExternalDataOverride
                 row(4) = New String("Clear")
                 dgvRTDValues.Rows.Add(row)
             Catch ex As Exception
-                Dim badstring As String = ex?.Message
+                Dim errorText As String = ex?.Message
             End Try
         Next
 
