@@ -17,7 +17,7 @@ Public Class diaMediaBtnOptions
     ''' </summary>
     Public SelectedType As ucMediaBtn.SRCTypes
     Public sCurrentBitmap As String = ""
-    Dim bTransitioWindowInitialized As Boolean
+    Dim bTransitionWindowInitialized As Boolean
 #Region "Control Events"
 
     ''' <summary>

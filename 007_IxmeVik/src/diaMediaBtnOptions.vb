@@ -12,7 +12,7 @@ Public Class diaMediaBtnOptions
     Private tmpMdaBtn As clsMediaButton
     Public SelectedType As ucMediaBtn.SRCTypes
     Public sCurrentBitmap As String = ""
-    Private bTransitioWindowInitialized As Boolean
+    Private bTransitionWindowInitialized As Boolean
 
     ''' <summary>
     ''' Update_PublicClasses reads tmpMdaBtn and checks iSelectedBtn for -255, so it must run before
