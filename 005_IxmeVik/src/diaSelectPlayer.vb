@@ -102,13 +102,13 @@ Public Class diaSelectPlayer
     ''' </summary>
     Private Function FindMyString(searchString As String) As Integer
 
-        Dim myType As Object = (From it In lFullRoster Where Not String.IsNullOrEmpty(it) AndAlso it.ToString().IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0 Order By it)
+        Dim listResults As Object = (From it In lFullRoster Where Not String.IsNullOrEmpty(it) AndAlso it.ToString().IndexOf(searchString, StringComparison.CurrentCultureIgnoreCase) >= 0 Order By it)
 
         lstRosterNames.BeginUpdate()
         lstRosterNames.Items.Clear()
 
         Dim current As Object
-        For Each current In myType
+        For Each current In listResults
             lstRosterNames.Items.Add(current.ToString())
         Next
         lstRosterNames.EndUpdate()
