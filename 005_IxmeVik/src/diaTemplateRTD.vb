@@ -33,9 +33,9 @@ Public Class diaTemplateRTD
                                                                                                 btnAddDynamicText4.Click
         ' The feed number is chosen by the button's Name string, so renaming a button in the
         ' designer makes its click fall silently into Case Else.
-        Dim tag As String = CType(sender, Control).Name
+        Dim btnName As String = CType(sender, Control).Name
 
-        Select Case (tag)
+        Select Case (btnName)
             Case "btnAddDynamicText1"
                 'ensure we have a valid selection from the listbox
                 If cbox_Data1.SelectedIndex = -1 Then Return
