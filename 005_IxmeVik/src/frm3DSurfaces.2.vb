@@ -180,7 +180,7 @@ Public Class frm3DSurfaces
                 Dim SurfNodeIndex As Integer = tvSurfaces.Nodes.Count - 1
                 Dim numSec As Integer = -1
                 If (frmUI.aborting()) Then Exit Sub
-                numSec = frmUI.mvp.getNumSections(x, 0)
+                numSec = frmUI.mvp.getNumSections(x, _3DLayers.CanvasWallpaper)
                 If numSec > 0 Then
                     Dim y As Integer = 0
 
@@ -188,13 +188,13 @@ Public Class frm3DSurfaces
                         Dim SectInRec As New Drawing.Rectangle
                         If (frmUI.aborting()) Then Exit Sub
                         ' A failed input- or output-rect read stops the whole load after logging.
-                        If Not frmUI.mvp.getSectionInRect(x, 1, y, SectInRec.X, SectInRec.Y, SectInRec.Width, SectInRec.Height) Then
+                        If Not frmUI.mvp.getSectionInRect(x, _3DLayers.LIVE, y, SectInRec.X, SectInRec.Y, SectInRec.Width, SectInRec.Height) Then
                             LOG.AddMSG("frm3DSurfaces->getSectionInRect Failed", True)
                             Exit Sub
                         End If
                         Dim SectOutRec As New Drawing.Rectangle
                         If (frmUI.aborting()) Then Exit Sub
-                        If Not frmUI.mvp.getSectionOutRect(x, 1, y, SectOutRec.X, SectOutRec.Y, SectOutRec.Width, SectOutRec.Height) Then
+                        If Not frmUI.mvp.getSectionOutRect(x, _3DLayers.LIVE, y, SectOutRec.X, SectOutRec.Y, SectOutRec.Width, SectOutRec.Height) Then
                             LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
                             Exit Sub
                         End If

@@ -201,7 +201,7 @@ Public Class frm3DSurfaces
                 Dim iSectionCount As Integer = -1
 
                 If frmUI.aborting Then Exit Sub
-                iSectionCount = frmUI.mvp.getNumSections(i, 0)
+                iSectionCount = frmUI.mvp.getNumSections(i, _3DLayers.CanvasWallpaper)
 
                 If iSectionCount > 0 Then
 
@@ -211,13 +211,13 @@ Public Class frm3DSurfaces
                         Dim rrOut As New Rectangle 'Section Output Rect
                         If frmUI.aborting Then Exit Sub
                         ' A failed input or output rectangle stops the whole load.
-                        If frmUI.mvp.getSectionInRect(i, 1, i2, rrInc.X, rrInc.Y, rrInc.Width, rrInc.Height) = False Then
+                        If frmUI.mvp.getSectionInRect(i, _3DLayers.LIVE, i2, rrInc.X, rrInc.Y, rrInc.Width, rrInc.Height) = False Then
                             LOG.AddMSG("frm3DSurfaces->getSectionInRect Failed", True)
                             Exit Sub
                         End If
 
                         If frmUI.aborting Then Exit Sub
-                        If frmUI.mvp.getSectionOutRect(i, 1, i2, rrOut.X, rrOut.Y, rrOut.Width, rrOut.Height) = False Then
+                        If frmUI.mvp.getSectionOutRect(i, _3DLayers.LIVE, i2, rrOut.X, rrOut.Y, rrOut.Width, rrOut.Height) = False Then
                             LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
                             Exit Sub
                         End If

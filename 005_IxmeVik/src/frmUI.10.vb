@@ -675,13 +675,13 @@ Partial Public Class frmUI
             Dim i As Integer = 0
             If NumberOfschannels > -1 Then
                 For i = 0 To NumberOfschannels - 1
-                    mvp.playClip(i, 2)
+                    mvp.playClip(i, _3DLayers.BG_ClipLayer)
 
                     'new logic for playing items that the Sign output audio to live
                     'do this on pre-play clip
 
-                    mvp.playClip(i, 6)
-                    mvp.playClip(i, 7)
+                    mvp.playClip(i, _3DLayers.FG_Bug)
+                    mvp.playClip(i, _3DLayers.FG_ClipLayer)
                 Next
             End If
 

@@ -131,7 +131,7 @@ Partial Public Class frmUI
                     Do
                         'CUT!
                         Try
-                            Me.mvp.closeClip(lEaseID, 1)
+                            Me.mvp.closeClip(lEaseID, _3DLayers.LIVE)
                         Catch ex As Exception
 
                         End Try
@@ -152,7 +152,7 @@ Partial Public Class frmUI
                     For i As Short = 0 To MinID
 
                         Try
-                            mvp.closeClip(i, 1)
+                            mvp.closeClip(i, _3DLayers.LIVE)
                         Catch ex As Exception
 
                         End Try

@@ -175,7 +175,7 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting Then Exit Sub
             ' When nothing is loaded on layer 6, the label is cleared and the sub returns. The
             ' template, playlist and timers are left untouched.
-            If String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, 6).Trim) Then
+            If String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_Bug).Trim) Then
                 SetLabelText_ThreadSafe(cLblMBtn_Stop_FGBug, "")
                 Exit Sub
             End If
@@ -219,13 +219,13 @@ Partial Public Class uc_PlayCntrl
                                 ' The transition and easing are set before the Zero bitmap that
                                 ' takes the bug off. This path uses 0.3, while the other paths use
                                 ' 0.25.
-                                If Not frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.3) Then
+                                If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3) Then
                                     LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipTransition returned FALSE", True)
                                     bError = True
                                 End If
 
                                 If frmUI.aborting Then Exit Sub
-                                If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) Then
+                                If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) Then
                                     LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextBitmap returned FALSE", True)
                                     bError = True
                                 End If
@@ -300,7 +300,7 @@ Partial Public Class uc_PlayCntrl
                             If frmUI.aborting Then Exit Sub
                             ' The section count is read from layer 7, but the rects are moved on
                             ' layers 1 to 4. With zero or fewer sections no rect is moved.
-                            Dim iNumFGSections As Int16 = frmUI.mvp.getNumSections(_3DIndex, 7)
+                            Dim iNumFGSections As Int16 = frmUI.mvp.getNumSections(_3DIndex, _3DLayers.FG_ClipLayer)
                             If iNumFGSections > 0 Then
                                 Dim ii As Integer = 0
                                 ' When bByPassResizeWindow is True, the section rects are neither
@@ -315,7 +315,7 @@ Partial Public Class uc_PlayCntrl
                                         ' A failed read or an out-of-range rect ends the sub
                                         ' part-way through the loop, before layer 0 is stopped and
                                         ' closed; later sections are skipped.
-                                        If Not frmUI.mvp.getSectionOutRect(_3DIndex, 7, ii, r.X, r.Y, r.Width, r.Height) Then
+                                        If Not frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, ii, r.X, r.Y, r.Width, r.Height) Then
                                             LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True)
                                             Exit Sub
                                         Else
@@ -329,29 +329,29 @@ Partial Public Class uc_PlayCntrl
                                                 ' Each section on layers 1 to 4 gets an InCubic
                                                 ' curve and is then moved to the rect just read for
                                                 ' that section index from layer 7.
-                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 1, ii, "InCubic", 1, 1, 0)
+                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.LIVE, ii, "InCubic", 1, 1, 0)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 2, ii, "InCubic", 1, 1, 0)
+                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_ClipLayer, ii, "InCubic", 1, 1, 0)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 3, ii, "InCubic", 1, 1, 0)
+                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_BugIntro, ii, "InCubic", 1, 1, 0)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 4, ii, "InCubic", 1, 1, 0)
+                                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_Bug, ii, "InCubic", 1, 1, 0)
 
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.moveSectionOutRect(_3DIndex, 1, ii, r.X, r.Y, r.Width, r.Height, 1)
+                                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.LIVE, ii, r.X, r.Y, r.Width, r.Height, 1)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.moveSectionOutRect(_3DIndex, 2, ii, r.X, r.Y, r.Width, r.Height, 1)
+                                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_ClipLayer, ii, r.X, r.Y, r.Width, r.Height, 1)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.moveSectionOutRect(_3DIndex, 3, ii, r.X, r.Y, r.Width, r.Height, 1)
+                                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_BugIntro, ii, r.X, r.Y, r.Width, r.Height, 1)
 
                                                 If frmUI.aborting Then Exit Sub
-                                                frmUI.mvp.moveSectionOutRect(_3DIndex, 4, ii, r.X, r.Y, r.Width, r.Height, 1)
+                                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_Bug, ii, r.X, r.Y, r.Width, r.Height, 1)
 
 
                                             Else
@@ -369,9 +369,9 @@ Partial Public Class uc_PlayCntrl
                             End If
                             ' stopClip and closeClip on layer 0 run once, after any sections have been moved.
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.closeClip(_3DIndex, 0)
+                            frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
 
                         Else
                             tmrDraw_FGOverlay.Enabled = False
@@ -380,14 +380,14 @@ Partial Public Class uc_PlayCntrl
                                 sLastUsedFGBugTransition = "Crossfade"
                             End If
                             If frmUI.aborting Then Exit Sub
-                            If Not frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.25) Then
+                            If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.25) Then
                                 LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipTransition 2 returned FALSE", True)
                                 Exit Sub
                             End If
 
                             ' The easing curve is set only on this path and in Hide_BGBug; the
                             ' live-window path sets a transition but no curve on layer 6.
-                            If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, 6, "InCubic", 0, 0, 0) Then
+                            If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.FG_Bug, "InCubic", 0, 0, 0) Then
                                 LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipEasingCurve 2 returned FALSE", True)
                                 Exit Sub
                             End If
@@ -396,7 +396,7 @@ Partial Public Class uc_PlayCntrl
                             Dim biError As Boolean = False
                             Try
                                 If frmUI.aborting Then Exit Sub
-                                If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) Then
+                                If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) Then
                                     LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextBitmap 2 returned FALSE", True)
                                     biError = True
                                 End If
@@ -468,12 +468,12 @@ Partial Public Class uc_PlayCntrl
 
                             ' Unlike the live-window path, failures of stopClip and closeClip here
                             ' are logged and end the sub.
-                            If Not frmUI.mvp.stopClip(_3DIndex, 0) Then
+                            If Not frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper) Then
                                 LOG.AddMSG("ucPLayCntrl->Hide_FGBug-> stopClip 2 Failed", True)
                                 Exit Sub
                             End If
                             If frmUI.aborting Then Exit Sub
-                            If Not frmUI.mvp.closeClip(_3DIndex, 0) Then
+                            If Not frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper) Then
                                 LOG.AddMSG("ucPLayCntrl->Hide_FGBug-> closeClip 2 Failed", True)
                                 Exit Sub
                             End If
@@ -485,10 +485,10 @@ Partial Public Class uc_PlayCntrl
                     ' Waits 500 ms on the calling thread before closing layer 5. When called from
                     ' the button, this is the UI thread, so the panel processes no messages during
                     ' the wait.
-                    If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim <> "" Then
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then
                         Threading.Thread.Sleep(500)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.closeClip(_3DIndex, 5)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
                     End If
 
                     ' RunningPlaylistMode was already set to False above. This check only acts if
@@ -527,7 +527,7 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting Then Exit Sub
             ' The name is not trimmed here, so a whitespace-only name counts as a loaded clip.
             ' Hide_FGBug trims before checking.
-            If String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, 4)) Then
+            If String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_Bug)) Then
                 SetLabelText_ThreadSafe(cLblMBtn_Stop_BGBug, "")
                 Exit Sub
             End If
@@ -554,13 +554,13 @@ Partial Public Class uc_PlayCntrl
                         End If
 
                         If frmUI.aborting Then Exit Sub
-                        If Not frmUI.mvp.setNextClipTransition(_3DIndex, 4, sLastUsedBGBugTransition, 0.25) Then
+                        If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_Bug, sLastUsedBGBugTransition, 0.25) Then
                             LOG.AddMSG("ucPLayCntrl->Hide_BGBug->setNextClipTransition returned FALSE", True)
                             Exit Sub
                         End If
 
                         If frmUI.aborting Then Exit Sub
-                        If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, 4, "InCubic", 0, 0, 0) Then
+                        If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.BG_Bug, "InCubic", 0, 0, 0) Then
                             LOG.AddMSG("ucPLayCntrl->Hide_BGBug->setNextClipEasingCurve returned FALSE", True)
                             Exit Sub
                         End If
@@ -569,7 +569,7 @@ Partial Public Class uc_PlayCntrl
                         Dim bError As Boolean = False
                         Try
                             If frmUI.aborting Then Exit Sub
-                            If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, IntPtr.Zero.ToInt64) Then
+                            If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) Then
                                 LOG.AddMSG("usPlayCntrl->Hide_BGBug setNextBitmap Failed", True)
                                 bError = True
                             End If
@@ -637,9 +637,9 @@ Partial Public Class uc_PlayCntrl
                     If frmUI.aborting Then Exit Sub
                     ' Same 500 ms wait as in Hide_FGBug, this time before closing layer 3. It
                     ' blocks the calling thread.
-                    If frmUI.mvp.getClipFileName(_3DIndex, 3).Trim <> "" Then
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_BugIntro).Trim <> "" Then
                         Threading.Thread.Sleep(500)
-                        frmUI.mvp.closeClip(_3DIndex, 3)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_BugIntro)
                     End If
 
                     If BG_BugPlaylist.RunningPlaylistMode Then

@@ -140,20 +140,20 @@ Partial Public Class uc_PlayCntrl
 
         ' Layer 2 is used for every background call in this file, and layer 7 for every foreground
         ' call.
-        TmpLoopCount = frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+        TmpLoopCount = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
         If TmpLoopCount <> -255 Then 'THIS IS AN ERROR
 
             ' This is a toggle. A loop count of 0 becomes 1, and any other count goes back to 0.
             ' If the set call fails, it is logged and nothing else changes.
             If TmpLoopCount = 0 Then
                 If aborting() Then Return
-                If frmUI.mvp.setClipNumLoops(_3DIndex, 2, 1) = False Then
+                If frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer, 1) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops=0 FAILED", True)
                     Return
                 End If
             Else
                 If aborting() Then Return
-                If frmUI.mvp.setClipNumLoops(_3DIndex, 2, 0) = False Then
+                If frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer, 0) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops<>0 FAILED", True)
                     Return
                 End If
@@ -167,18 +167,18 @@ Partial Public Class uc_PlayCntrl
         If aborting() Then Return
         ' Same toggle as the background loop button, but on layer 7. Here the Locked check runs
         ' before aborting(), which is the reverse of the background handler.
-        TmpLoopCount = frmUI.mvp.getClipNumLoops(_3DIndex, 7)
+        TmpLoopCount = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer)
         If TmpLoopCount <> -255 Then 'THIS IS AN ERROR
 
             If TmpLoopCount = 0 Then
                 If aborting() Then Return
-                If frmUI.mvp.setClipNumLoops(_3DIndex, 7, 1) = False Then
+                If frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer, 1) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops=0 FAILED", True)
                     Return
                 End If
             Else
                 If aborting() Then Return
-                If frmUI.mvp.setClipNumLoops(_3DIndex, 7, 0) = False Then
+                If frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer, 0) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops<>0 FAILED", True)
                     Return
                 End If
@@ -212,7 +212,7 @@ Partial Public Class uc_PlayCntrl
             End If
         End If
         If aborting() Then Return
-        Dim playerstate As _PlayerState = CType(frmUI.mvp.getNextClipStatus(_3DIndex, 2), _PlayerState)
+        Dim playerstate As _PlayerState = CType(frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.BG_ClipLayer), _PlayerState)
         ' A hard stop (stopClip, then closeClip) is used when the stop method is Cut, chroma is
         ' enabled, bNoFade is passed, or the next clip is still Initializing. Any other case takes
         ' the fade path.
@@ -220,11 +220,11 @@ Partial Public Class uc_PlayCntrl
 
             'STOP Calls CLOSE 
             If aborting() Then Return
-            If frmUI.mvp.stopClip(_3DIndex, 2) = False Then
+            If frmUI.mvp.stopClip(_3DIndex, _3DLayers.BG_ClipLayer) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV stopClip FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.closeClip(_3DIndex, 2) = False Then
+            If frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_ClipLayer) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV stopClip FAILED", True)
             End If
         Else
@@ -232,15 +232,15 @@ Partial Public Class uc_PlayCntrl
             ' Crossfade transition are set, then a zero bitmap handle is loaded, so the transition
             ' runs from the current clip to it.
             If aborting() Then Return
-            If frmUI.mvp.setNextClipResizeOption(_3DIndex, 2, 1, 0) = False Then
+            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.setNextClipTransition(_3DIndex, 2, "Crossfade", 0.25) = False Then
+            If frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_ClipLayer, "Crossfade", 0.25) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.setBitmap(_3DIndex, 2, IntPtr.Zero.ToInt64) = False Then
+            If frmUI.mvp.setBitmap(_3DIndex, _3DLayers.BG_ClipLayer, IntPtr.Zero.ToInt64) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
 
             End If
@@ -288,29 +288,29 @@ Partial Public Class uc_PlayCntrl
             End If
         End If
         If aborting() Then Return
-        Dim playerstate As _PlayerState = CType(frmUI.mvp.getNextClipStatus(_3DIndex, 7), _PlayerState)
+        Dim playerstate As _PlayerState = CType(frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.FG_ClipLayer), _PlayerState)
 
         ' Same cut-or-fade rule as the background layer, using the foreground stop method.
         If (_FGStop2Level = StopClipMethod.Cut Or Displays(_3DIndex).EnableChroma Or bNoFade) Or playerstate = _PlayerState.Initializing Then
             If aborting() Then Return
-            If frmUI.mvp.stopClip(_3DIndex, 7) = False Then
+            If frmUI.mvp.stopClip(_3DIndex, _3DLayers.FG_ClipLayer) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV stopClip FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.closeClip(_3DIndex, 7) = False Then
+            If frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_ClipLayer) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV closeClip FAILED", True)
             End If
         Else
             If aborting() Then Return
-            If frmUI.mvp.setNextClipResizeOption(_3DIndex, 7, 1, 0) = False Then
+            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, 1, 0) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipResizeOption FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.setNextClipTransition(_3DIndex, 7, "Crossfade", 0.25) = False Then
+            If frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipTransition FAILED", True)
             End If
             If aborting() Then Return
-            If frmUI.mvp.setBitmap(_3DIndex, 7, IntPtr.Zero.ToInt64) = False Then
+            If frmUI.mvp.setBitmap(_3DIndex, _3DLayers.FG_ClipLayer, IntPtr.Zero.ToInt64) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV setBitmap FAILED", True)
             End If
         End If
@@ -345,7 +345,7 @@ Partial Public Class uc_PlayCntrl
     ''' </summary>
     Public Sub PauseBGV()
         If Locked Then Return
-        Dim playerstate As _PlayerState = CType(frmUI.mvp.getCurrentClipStatus(_3DIndex, 2), _PlayerState)
+        Dim playerstate As _PlayerState = CType(frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.BG_ClipLayer), _PlayerState)
 
         ' In playlist mode the playlist timer is toggled separately from the clip. It is not
         ' matched to the player state, so the timer and the clip can get out of step if one of
@@ -363,10 +363,10 @@ Partial Public Class uc_PlayCntrl
         ' Only Paused resumes. Every other state, including stopped or initializing, sends
         ' pauseClip. The button is then set to show the opposite action.
         If playerstate = _PlayerState.Paused Then 'PAUSED = 2
-            If frmUI.mvp.playClip(_3DIndex, 2) = False Then LOG.AddMSG("ucPlayCntrl->PauseBGV->playClip Returned FALSE ", True)
+            If frmUI.mvp.playClip(_3DIndex, _3DLayers.BG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PauseBGV->playClip Returned FALSE ", True)
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
         Else
-            If frmUI.mvp.pauseClip(_3DIndex, 2) = False Then LOG.AddMSG("ucPlayCntrl->PauseBGV->pauseClip Returned FALSE ", True)
+            If frmUI.mvp.pauseClip(_3DIndex, _3DLayers.BG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PauseBGV->pauseClip Returned FALSE ", True)
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
         End If
     End Sub
@@ -381,7 +381,7 @@ Partial Public Class uc_PlayCntrl
 
     Public Sub PauseFGV()
         If Locked Then Return
-        Dim playerstate As _PlayerState = CType(frmUI.mvp.getCurrentClipStatus(_3DIndex, 7), _PlayerState)
+        Dim playerstate As _PlayerState = CType(frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.FG_ClipLayer), _PlayerState)
 
         If FGVPlaylist IsNot Nothing Then
             If FGVPlaylist.RunningPlaylistMode Then
@@ -396,10 +396,10 @@ Partial Public Class uc_PlayCntrl
 
         If aborting() Then Return
         If playerstate = _PlayerState.Paused Then
-            If frmUI.mvp.playClip(_3DIndex, 7) = False Then LOG.AddMSG("ucPlayCntrl->PauseFGV->playClip Returned FALSE", True)
+            If frmUI.mvp.playClip(_3DIndex, _3DLayers.FG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PauseFGV->playClip Returned FALSE", True)
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
         Else
-            If frmUI.mvp.pauseClip(_3DIndex, 7) = False Then LOG.AddMSG("ucPlayCntrl->PauseFGV->pauseClip Returned FALSE", True)
+            If frmUI.mvp.pauseClip(_3DIndex, _3DLayers.FG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PauseFGV->pauseClip Returned FALSE", True)
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
         End If
     End Sub
@@ -422,7 +422,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If aborting() Then Return
-        If frmUI.mvp.playClip(_3DIndex, 2) = False Then LOG.AddMSG("ucPlayCntrl->PlayBGV->playClip Returned FALSE", True)
+        If frmUI.mvp.playClip(_3DIndex, _3DLayers.BG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PlayBGV->playClip Returned FALSE", True)
         cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
     End Sub
 
@@ -439,7 +439,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If aborting() Then Return
-        If frmUI.mvp.playClip(_3DIndex, 7) = False Then LOG.AddMSG("ucPlayCntrl->PlayFGV->playClip Returned FALSE", True)
+        If frmUI.mvp.playClip(_3DIndex, _3DLayers.FG_ClipLayer) = False Then LOG.AddMSG("ucPlayCntrl->PlayFGV->playClip Returned FALSE", True)
         cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
 
     End Sub

@@ -85,9 +85,9 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting Then Exit Sub
             ' Transition and easing must be set before the next clip is queued, so the switch
             ' fades over 0.3 rather than cutting.
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
             Dim bm As System.Drawing.Bitmap
             ' A blank 5x5 bitmap is queued as the next clip, so the crossfade goes to an empty
             ' frame.
@@ -104,11 +104,11 @@ Partial Public Class uc_PlayCntrl
                 ' are made once shutdown has begun.
                 If frmUI.aborting Then Exit Sub
                 If hBitmap <> System.IntPtr.Zero Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 1, hBitmap)
+                    frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, hBitmap)
                 End If
             Else
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.closeClip(_3DIndex, 1)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.LIVE)
             End If
             bm.Dispose()
             bm = Nothing
@@ -123,9 +123,9 @@ Partial Public Class uc_PlayCntrl
 
         If bOn = True And lblLiveSrcDesc.Text <> "" Then
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
 
             If (glob_OutputSettings.IsCardInstalled = True And glob_OutputSettings.AreAnyDevicesIn_InLineMode = True) Then
 
@@ -136,28 +136,28 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting Then Exit Sub
                         Dim sPath As String = picLive_GetDeviceNameFromAvailableInputs("1")
                         If Not String.IsNullOrEmpty(sPath) Then
-                            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                         End If
 
                     Case Live_Sources.Input2
                         If frmUI.aborting Then Exit Sub
                         Dim sPath As String = picLive_GetDeviceNameFromAvailableInputs("2")
                         If Not String.IsNullOrEmpty(sPath) Then
-                            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                         End If
 
                     Case Live_Sources.Input3
                         If frmUI.aborting Then Exit Sub
                         Dim sPath As String = picLive_GetDeviceNameFromAvailableInputs("3")
                         If Not String.IsNullOrEmpty(sPath) Then
-                            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                         End If
 
                     Case Live_Sources.Input4
                         If frmUI.aborting Then Exit Sub
                         Dim sPath As String = picLive_GetDeviceNameFromAvailableInputs("4")
                         If Not String.IsNullOrEmpty(sPath) Then
-                            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sPath, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                         End If
 
                     Case Live_Sources.PGM
@@ -220,7 +220,7 @@ Partial Public Class uc_PlayCntrl
                 If glob_OutputSettings.lstAvailableInputDeviceNames.Count > 0 Then
                     If glob_OutputSettings.lstAvailableInputDeviceNames(0) <> "" Then
 
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                         '------------------------------------------------------------------------------------------
                         'STORE NEW STATE GLOBALLY
@@ -252,9 +252,9 @@ Partial Public Class uc_PlayCntrl
                         ' channel text.
                         If IsNumeric(sInputChannel.Trim) Then
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setNextClipTransition(_3DIndex, 1, sTransitionName, 0.3)
+                            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, sTransitionName, 0.3)
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+                            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
 
                             ' When live stretching is off, a different resize option is used.
                             If Displays(_3DIndex).bStretchLive = True Then
@@ -262,15 +262,15 @@ Partial Public Class uc_PlayCntrl
                                 ' The resize option is set on both the next clip and the current
                                 ' clip, so the current picture and the incoming source share the
                                 ' same sizing.
-                                frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 0, 1)
+                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setClipResizeOption(_3DIndex, 1, 0, 1)
+                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
 
                             Else
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 6, 1)
+                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setClipResizeOption(_3DIndex, 1, 6, 1)
+                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
                             End If
 
                             Dim lLiveSelectInput As Integer = CType(sInputChannel, Integer)
@@ -302,7 +302,7 @@ Partial Public Class uc_PlayCntrl
                                             End Try
                                             If frmUI.aborting Then Exit Sub
                                             If hBitmap <> System.IntPtr.Zero Then
-                                                bOK = frmUI.mvp.setNextBitmap(_3DIndex, 1, hBitmap.ToInt64)
+                                                bOK = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, hBitmap.ToInt64)
                                             End If
                                             bm.Dispose()
                                             bm = Nothing
@@ -351,7 +351,7 @@ Partial Public Class uc_PlayCntrl
                                             End Try
                                             If frmUI.aborting Then Exit Sub
                                             If hBitmap <> System.IntPtr.Zero Then
-                                                bOK = frmUI.mvp.setNextBitmap(_3DIndex, 1, hBitmap.ToInt64)
+                                                bOK = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, hBitmap.ToInt64)
                                             End If
                                             bm.Dispose()
                                             bm = Nothing
@@ -390,7 +390,7 @@ Partial Public Class uc_PlayCntrl
                                             ' sItemx still holds the last name in the list.
                                             If bFound = True And sItemx.Trim <> "" Then
 
-                                                bOK = frmUI.mvp.openVideoDevice2(_3DIndex, 1, sItemx, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                                                bOK = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sItemx, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                                                 If bOK = True Then
                                                     ' The full device name is stored so the PGM branch
@@ -437,7 +437,7 @@ Partial Public Class uc_PlayCntrl
 
                 Dim sLiveInput4 As String = picLive_GetDeviceNameFromAvailableInputs("4")
                 If Not String.IsNullOrEmpty(sLiveInput4) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, sLiveInput4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sLiveInput4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("4")
                 End If
 
@@ -447,7 +447,7 @@ Partial Public Class uc_PlayCntrl
                 '-----------------------------------------
                 Dim sLiveInput3 As String = picLive_GetDeviceNameFromAvailableInputs("3")
                 If Not String.IsNullOrEmpty(sLiveInput3) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, sLiveInput3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sLiveInput3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("3")
                 End If
 
@@ -457,7 +457,7 @@ Partial Public Class uc_PlayCntrl
                 '-----------------------------------------
                 Dim sLiveInput2 As String = picLive_GetDeviceNameFromAvailableInputs("2")
                 If Not String.IsNullOrEmpty(sLiveInput2) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, sLiveInput2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sLiveInput2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("2")
                 End If
 
@@ -467,7 +467,7 @@ Partial Public Class uc_PlayCntrl
                 '-----------------------------------------
                 Dim sLiveInput1 As String = picLive_GetDeviceNameFromAvailableInputs("1")
                 If Not String.IsNullOrEmpty(sLiveInput1) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, sLiveInput1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sLiveInput1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("1")
                 End If
 
@@ -522,7 +522,7 @@ Partial Public Class uc_PlayCntrl
         ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
             SwitchLiveInput(sSel, "Crossfade")
         Else
-            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
         End If
         SetpicLiveBGImages("PGM")
 

@@ -135,10 +135,10 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting Then Exit Sub
 
             'SET TRANSITION FOR FADE
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting Then Exit Sub
 
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0, 0, 0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0, 0, 0)
             'FADE LAYER 1 TO BLACK
             Dim bmp As Bitmap = Nothing
             ' A new 5x5 bitmap with an alpha channel starts fully transparent. Loading it as the
@@ -149,7 +149,7 @@ Partial Public Class uc_PlayCntrl
                 Try
                     GetPointerFromBMP(bmpptr, bmp)
                     If Not bmpptr = IntPtr.Zero Then
-                        frmUI.mvp.setNextBitmap(_3DIndex, 1, bmpptr.ToInt64)
+                        frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, bmpptr.ToInt64)
                     End If
                 Catch ex As Exception
                     If ex IsNot Nothing Then
@@ -161,7 +161,7 @@ Partial Public Class uc_PlayCntrl
                 CleanupBitmapPointer(bmpptr)
             Else
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.closeClip(_3DIndex, 1)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.LIVE)
             End If
             bmp.Dispose()
             bmp = Nothing
@@ -170,10 +170,10 @@ Partial Public Class uc_PlayCntrl
 
             If frmUI.aborting Then Exit Sub
             'SET TRANSITION FOR FADE
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting Then Exit Sub
 
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0, 0, 0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0, 0, 0)
             ' Without a card or an inline device, _LiveSource is ignored and the first available
             ' input device is opened.
             If glob_OutputSettings.IsCardInstalled And glob_OutputSettings.AreAnyDevicesIn_InLineMode Then
@@ -182,22 +182,22 @@ Partial Public Class uc_PlayCntrl
                     Case Live_Sources.Input1
                         If frmUI.aborting Then Exit Sub
                         Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("1")
-                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input2
                         If frmUI.aborting Then Exit Sub
                         Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("2")
-                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input3
                         If frmUI.aborting Then Exit Sub
                         Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("3")
-                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input4
                         If frmUI.aborting Then Exit Sub
                         Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("4")
-                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        If Not String.IsNullOrEmpty(inputDevice) Then frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.PGM
                         LEDLive.On = True
@@ -249,7 +249,7 @@ Partial Public Class uc_PlayCntrl
                 If glob_OutputSettings.lstAvailableInputDeviceNames IsNot Nothing AndAlso _
                     glob_OutputSettings.lstAvailableInputDeviceNames.Count > 0 AndAlso _
                     Not glob_OutputSettings.lstAvailableInputDeviceNames(0) = "" Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     LEDLive.On = True
                 End If
             End If
@@ -281,21 +281,21 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting Then Exit Sub
                 ' A False return from the player is only logged. The switch still goes on with the
                 ' next steps.
-                If Not frmUI.mvp.setNextClipTransition(_3DIndex, 1, sTransitionName, 0.3) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipTransition Returned FALSE", True)
+                If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, sTransitionName, 0.3) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipTransition Returned FALSE", True)
                 If frmUI.aborting Then Exit Sub
-                If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0, 0, 0) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipEasingCurve Returned FALSE", True)
+                If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0, 0, 0) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipEasingCurve Returned FALSE", True)
                 ' The stretch flag picks resize option 0, otherwise 6. Both the next clip and the
                 ' current clip get it, so the live clip and whatever follows it match.
                 If Displays(_3DIndex).bStretchLive Then
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, 1, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 Else
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, 1, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 End If
 
 
@@ -328,7 +328,7 @@ Partial Public Class uc_PlayCntrl
                                     End Try
                                     If Not layerptr = IntPtr.Zero Then
                                         Try
-                                            bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, 1, layerptr.ToInt64)
+                                            bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, layerptr.ToInt64)
                                         Catch ex As Exception
                                             bTopIsPicture = False
                                         End Try
@@ -376,7 +376,7 @@ Partial Public Class uc_PlayCntrl
                                     End Try
                                     If Not layerptr = IntPtr.Zero Then
                                         Try
-                                            bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, 1, layerptr.ToInt64)
+                                            bTopIsPicture = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, layerptr.ToInt64)
                                         Catch ex As Exception
                                             bTopIsPicture = False
                                         End Try
@@ -420,7 +420,7 @@ Partial Public Class uc_PlayCntrl
                             If bFound = True And inputDevice.Trim <> "" Then
                                 'SWITCH TO PGM INPUT FEED
                                 Try
-                                    bTopIsPicture = frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                                    bTopIsPicture = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                                 Catch ex As Exception
                                     bTopIsPicture = False
                                     If ex IsNot Nothing AndAlso ex.Message IsNot Nothing Then
@@ -466,28 +466,28 @@ Partial Public Class uc_PlayCntrl
                 _LiveSource = Live_Sources.Input4
                 Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("4")
                 If Not String.IsNullOrEmpty(inputDevice) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("4")
                 End If
             ElseIf picBox.Name.Trim.ToLower.Contains("3") Then
                 _LiveSource = Live_Sources.Input3
                 Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("3")
                 If Not String.IsNullOrEmpty(inputDevice) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("3")
                 End If
             ElseIf picBox.Name.Trim.ToLower.Contains("2") Then
                 _LiveSource = Live_Sources.Input2
                 Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("2")
                 If Not String.IsNullOrEmpty(inputDevice) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("2")
                 End If
             ElseIf picBox.Name.Trim.ToLower.Contains("1") Then
                 _LiveSource = Live_Sources.Input1
                 Dim inputDevice As String = picLive_GetDeviceNameFromAvailableInputs("1")
                 If Not String.IsNullOrEmpty(inputDevice) Then
-                    frmUI.mvp.openVideoDevice2(_3DIndex, 1, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                    frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, inputDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                     SetpicLiveBGImages("1")
                 End If
             End If
@@ -527,7 +527,7 @@ Partial Public Class uc_PlayCntrl
         ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
             SwitchLiveInput(sSel, "Crossfade")
         Else
-            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
         End If
         SetpicLiveBGImages("PGM")
     End Sub

@@ -492,14 +492,14 @@ Partial Public Class uc_PlayCntrl
     Private Sub Process_BG_VideoProperties()
         If My.Forms.frmUI.aborting() Then Exit Sub
         If My.Forms.frmUI.aborting() Then Exit Sub
-        My.Forms.frmUI.mvp.getNextClipStatus(_3DIndex, 2)
+        My.Forms.frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
         If My.Forms.frmUI.aborting() Then Exit Sub
 
-        Dim PlayerState As _PlayerState = My.Forms.frmUI.mvp.getCurrentClipStatus(_3DIndex, 2)
+        Dim PlayerState As _PlayerState = My.Forms.frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
         Dim sClipName As String = "NOTSET"
         Dim bError As Boolean = False
         Try
-            sClipName = My.Forms.frmUI.mvp.getClipFileName(_3DIndex, 2)
+            sClipName = My.Forms.frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_ClipLayer)
         Catch ex As Exception
             If ex.Message IsNot Nothing Then
                 LOG.AddMSG("ucPlayCntrl->ProcessBGVideo->BG->getClipName Error:" & ex.Message.ToString(), True)
@@ -515,8 +515,8 @@ Partial Public Class uc_PlayCntrl
         ' A bitmap marker in any letter case makes this code stop and close the clip on this
         ' layer.
         If sClipName IsNot Nothing AndAlso sClipName.ToUpper = "__BITMAP__" Then
-            My.Forms.frmUI.mvp.stopClip(_3DIndex, 2)
-            My.Forms.frmUI.mvp.closeClip(_3DIndex, 2)
+            My.Forms.frmUI.mvp.stopClip(_3DIndex, _3DLayers.BG_ClipLayer)
+            My.Forms.frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_ClipLayer)
         End If
         ' A Nothing or empty name, or the exact bitmap marker, is treated as no clip, so the
         ' thumbnail panel gets an empty name.
@@ -588,7 +588,7 @@ Partial Public Class uc_PlayCntrl
             Return sResult
         End If
 
-        dPosition = My.Forms.frmUI.mvp.getClipPosition(_3DIndex, 2, True)
+        dPosition = My.Forms.frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.BG_ClipLayer, True)
         If dPosition < 0 Then
             sResult = "-/-"
         Else
@@ -597,7 +597,7 @@ Partial Public Class uc_PlayCntrl
                 sResult = ""
                 Return sResult
             End If
-            dDuration = My.Forms.frmUI.mvp.getClipDuration(_3DIndex, 2, True)
+            dDuration = My.Forms.frmUI.mvp.getClipDuration(_3DIndex, _3DLayers.BG_ClipLayer, True)
             If dDuration < 0 Then
                 dDuration = 0
             End If
@@ -644,7 +644,7 @@ Partial Public Class uc_PlayCntrl
         ' unchanged. A count of 0 shows the mobius icon, and any other count shows x1.
         iLoops = -255
         If Not My.Forms.frmUI.aborting() Then
-            iLoops = My.Forms.frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+            iLoops = My.Forms.frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
             If iLoops <> -255 Then
                 If iLoops = 0 Then
                     Try
@@ -685,7 +685,7 @@ Partial Public Class uc_PlayCntrl
         lblLoopBV.Visible = True
         iLoops = -255
         If Not My.Forms.frmUI.aborting() Then
-            iLoops = My.Forms.frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+            iLoops = My.Forms.frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
             If iLoops <> -255 Then
                 If iLoops = 0 Then
                     Try

@@ -27,7 +27,7 @@ Partial Public Class uc_PlayCntrl
 
         If (bThisIsANewFGBug = True) OrElse (TemplateHasDynamicVariables(_ForegroundGfxTemplate) = True) Then
 
-            frmUI.mvp.setClipOptions(_3DIndex, 6, True, 0, True, False, False)
+            frmUI.mvp.setClipOptions(_3DIndex, _3DLayers.FG_Bug, True, 0, True, False, False)
             Dim sbmp As System.Drawing.Bitmap = Nothing
 
             Draw_FG_BMP(sbmp)
@@ -48,9 +48,9 @@ Partial Public Class uc_PlayCntrl
                 ' A new bug is queued with setNextBitmap; later redraws of the same bug use
                 ' setBitmap.
                 If (bThisIsANewFGBug = True) Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 6, aptr.ToInt64)
+                    frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, aptr.ToInt64)
                 Else
-                    frmUI.mvp.setBitmap(_3DIndex, 6, aptr.ToInt64)
+                    frmUI.mvp.setBitmap(_3DIndex, _3DLayers.FG_Bug, aptr.ToInt64)
                 End If
             Catch ex As Exception
                 bErr = True
@@ -199,7 +199,7 @@ Partial Public Class uc_PlayCntrl
 
             ' Unlike the foreground, clip options for layer 4 are set only when the bug is new.
             If bThisIsANewBGBug = True Then
-                frmUI.mvp.setClipOptions(_3DIndex, 4, True, 0, True, False, False)
+                frmUI.mvp.setClipOptions(_3DIndex, _3DLayers.BG_Bug, True, 0, True, False, False)
             End If
 
             Dim sbmp As System.Drawing.Bitmap = Nothing
@@ -223,9 +223,9 @@ Partial Public Class uc_PlayCntrl
                     Return
                 End If
                 If (bThisIsANewBGBug = True) Then
-                    frmUI.mvp.setNextBitmap(_3DIndex, 4, aptr.ToInt64)
+                    frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, aptr.ToInt64)
                 Else
-                    frmUI.mvp.setBitmap(_3DIndex, 4, aptr.ToInt64)
+                    frmUI.mvp.setBitmap(_3DIndex, _3DLayers.BG_Bug, aptr.ToInt64)
                 End If
             Catch ex As Exception
                 bErr = True
@@ -353,7 +353,7 @@ Partial Public Class uc_PlayCntrl
         ' playlist.
         If Not Locked Then
             If frmUI.aborting() Then Exit Sub
-            If frmUI.mvp.getClipFileName(_3DIndex, 6) <> "" Then
+            If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_Bug) <> "" Then
                 If _ForegroundGfxTemplate Is Nothing = False AndAlso _ForegroundGfxTemplate.GfxElements Is Nothing = False Then
                     ' The playlist timer is stopped and playlist mode ended first, so no tick
                     ' fires while the layer is being cleared; the 500 ms interval applies the next
@@ -384,12 +384,12 @@ Partial Public Class uc_PlayCntrl
                                 ' The transition is set before the empty bitmap is queued so that
                                 ' the bug leaves with this transition; a zero handle to
                                 ' setNextBitmap is what clears layer 6.
-                                frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.3)
+                                frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3)
 
                                 If (frmUI.aborting()) Then
                                     Return
                                 End If
-                                If frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) = False Then
+                                If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) = False Then
                                     LOG.AddMSG("usPlayCntrl->Hide_FGBug SetBMP Failed", True)
                                     bErr = True
                                 End If
@@ -439,7 +439,7 @@ Partial Public Class uc_PlayCntrl
                                 Return
                             End If
                             ' With no sections on layer 7 no rect is moved.
-                            Dim nsect As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
+                            Dim nsect As Short = frmUI.mvp.getNumSections(_3DIndex, _3DLayers.FG_ClipLayer)
                             If nsect > 0 Then
                                 Dim si As Integer = 0
                                 ' When bByPassResizeWindow is True the windows are left where they
@@ -458,7 +458,7 @@ Partial Public Class uc_PlayCntrl
                                         ' rectangle with negative position or zero size ends the
                                         ' hide here, leaving layer 5 open and the stop button
                                         ' unchanged.
-                                        If frmUI.mvp.getSectionOutRect(_3DIndex, 7, si, r.X, r.Y, r.Width, r.Height) = False Then
+                                        If frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, si, r.X, r.Y, r.Width, r.Height) = False Then
                                             LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True)
                                             Exit Sub
                                         End If
@@ -469,35 +469,35 @@ Partial Public Class uc_PlayCntrl
                                             End If
                                             ' Layers 1 to 4 each get the same easing before the
                                             ' move, so all four windows move together.
-                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, 1, si, "InCubic", 1, 1, 0)
+                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.LIVE, si, "InCubic", 1, 1, 0)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, 2, si, "InCubic", 1, 1, 0)
+                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_ClipLayer, si, "InCubic", 1, 1, 0)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, 3, si, "InCubic", 1, 1, 0)
+                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_BugIntro, si, "InCubic", 1, 1, 0)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, 4, si, "InCubic", 1, 1, 0)
+                                            frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_Bug, si, "InCubic", 1, 1, 0)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.moveSectionOutRect(_3DIndex, 1, si, r.X, r.Y, r.Width, r.Height, 1)
+                                            frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.LIVE, si, r.X, r.Y, r.Width, r.Height, 1)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.moveSectionOutRect(_3DIndex, 2, si, r.X, r.Y, r.Width, r.Height, 1)
+                                            frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_ClipLayer, si, r.X, r.Y, r.Width, r.Height, 1)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.moveSectionOutRect(_3DIndex, 3, si, r.X, r.Y, r.Width, r.Height, 1)
+                                            frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_BugIntro, si, r.X, r.Y, r.Width, r.Height, 1)
                                             If (frmUI.aborting()) Then
                                                 Return
                                             End If
-                                            frmUI.mvp.moveSectionOutRect(_3DIndex, 4, si, r.X, r.Y, r.Width, r.Height, 1)
+                                            frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_Bug, si, r.X, r.Y, r.Width, r.Height, 1)
                                         Else
                                             LOG.AddMSG("ucPlayCntrl->Hide_FGBug->Axmvplay2.getSectionOutRect Returned Invalid size and or position information", True)
                                             Exit Sub
@@ -513,11 +513,11 @@ Partial Public Class uc_PlayCntrl
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            frmUI.mvp.closeClip(_3DIndex, 0)
+                            frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                         Else
                             tmrDraw_FGOverlay.Enabled = False
                             SetLabelText_ThreadSafe(cLblMBtn_Stop_FGBug, "")
@@ -528,15 +528,15 @@ Partial Public Class uc_PlayCntrl
                             End If
                             ' The plain overlay leaves with a 0.25 transition and InCubic easing,
                             ' against 0.3 for the live-window path.
-                            frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.25)
+                            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.25)
 
-                            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 6, "InCubic", 0, 0, 0)
+                            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.FG_Bug, "InCubic", 0, 0, 0)
                             Dim bErr As Boolean = False
                             Try
                                 If (frmUI.aborting()) Then
                                     Return
                                 End If
-                                If frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) = False Then
+                                If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) = False Then
                                     LOG.AddMSG("usPlayCntrl->Hide_FGBug setBMP Failed", True)
                                     bErr = True
                                 End If
@@ -576,23 +576,23 @@ Partial Public Class uc_PlayCntrl
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                             If (frmUI.aborting()) Then
                                 Return
                             End If
-                            frmUI.mvp.closeClip(_3DIndex, 0)
+                            frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                         End If
                     End If
 
                     ' Layer 5 is closed only if a clip is loaded on it.
-                    If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim <> "" Then
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then
                         ' This sleep blocks the calling thread for 500 ms before layer 5 is
                         ' closed; from the stop button that is the UI thread.
                         Threading.Thread.Sleep(500)
                         If (frmUI.aborting()) Then
                             Return
                         End If
-                        frmUI.mvp.closeClip(_3DIndex, 5)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
                     End If
 
                     ' The playlist is cleared again at the end, covering any restart between the

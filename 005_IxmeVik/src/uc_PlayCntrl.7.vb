@@ -75,17 +75,17 @@ Partial Public Class uc_PlayCntrl
 
         If frmUI.aborting = False Then
 
-            If frmUI.aborting = False Then frmUI.mvp.getNextClipStatus(_3DIndex, 2)
+            If frmUI.aborting = False Then frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
 
             If frmUI.aborting = False Then
 
 
-                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 2)
+                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
 
                 sClip = "NOTSET"
                 Dim bErrorCatch As Boolean = False
                 Try
-                    sClip = frmUI.mvp.getClipFileName(_3DIndex, 2)
+                    sClip = frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_ClipLayer)
                 Catch ex As Exception
                     If ex.Message IsNot Nothing Then
                         LOG.AddMSG("ucPlayCntrl->ProcessBGVideo->BG->getClipName Error:" & ex.Message.ToString(), True)
@@ -103,9 +103,9 @@ Partial Public Class uc_PlayCntrl
 
                     If sClip IsNot Nothing AndAlso sClip.ToUpper = "__BITMAP__" Then
 
-                        frmUI.mvp.stopClip(_3DIndex, 2)
+                        frmUI.mvp.stopClip(_3DIndex, _3DLayers.BG_ClipLayer)
 
-                        frmUI.mvp.closeClip(_3DIndex, 2)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_ClipLayer)
 
                     End If
 
@@ -206,7 +206,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
 
-        dblClipPosition = frmUI.mvp.getClipPosition(_3DIndex, 2, True)
+        dblClipPosition = frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.BG_ClipLayer, True)
 
         If dblClipPosition >= 0 Then
             'clip position message
@@ -224,7 +224,7 @@ Partial Public Class uc_PlayCntrl
                 Return sClipPosition
             End If
 
-            dblDuration = frmUI.mvp.getClipDuration(_3DIndex, 2, True)
+            dblDuration = frmUI.mvp.getClipDuration(_3DIndex, _3DLayers.BG_ClipLayer, True)
             If dblDuration < 0 Then dblDuration = 0
 
             Dim dblRemainingTime As Double = 0
@@ -269,7 +269,7 @@ Partial Public Class uc_PlayCntrl
         ' When aborting, this returns after the name and position are set, and the loop icon keeps
         ' its previous image.
         If frmUI.aborting = True Then Exit Sub
-        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
 
         ' -255 is the local value meaning the loop count was not read. A count of 0 shows the
         ' mobius icon, and any other count shows the x1 icon.
@@ -321,7 +321,7 @@ Partial Public Class uc_PlayCntrl
         lblLoopBV.Visible = True
         Dim iloops As Integer = -255
         If frmUI.aborting = True Then Exit Sub
-        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
 
         If iloops <> -255 Then
             If iloops = 0 Then
@@ -467,16 +467,16 @@ Partial Public Class uc_PlayCntrl
         If frmUI.aborting = False Then
 
 
-            frmUI.mvp.getNextClipStatus(_3DIndex, 7)
+            frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.FG_ClipLayer)
 
             If frmUI.aborting = False Then
-                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 7)
+                Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.FG_ClipLayer)
 
                 sClip = "NOTSET"
                 Dim bErrorCatch As Boolean = False
                 Try
                     If frmUI.aborting = True Then Exit Sub
-                    sClip = frmUI.mvp.getClipFileName(_3DIndex, 7)
+                    sClip = frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_ClipLayer)
                 Catch ex As Exception
                     If ex.Message IsNot Nothing Then
                         LOG.AddMSG("ucPlayCntrl->ProcessBGVideo->FG->getClipName Error:" & ex.Message.ToString(), True)
@@ -492,9 +492,9 @@ Partial Public Class uc_PlayCntrl
 
                     If sClip IsNot Nothing AndAlso sClip.ToUpper = "__BITMAP__" Then
 
-                        frmUI.mvp.stopClip(_3DIndex, 7)
+                        frmUI.mvp.stopClip(_3DIndex, _3DLayers.FG_ClipLayer)
 
-                        frmUI.mvp.closeClip(_3DIndex, 7)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_ClipLayer)
 
 
                     End If
@@ -547,7 +547,7 @@ Partial Public Class uc_PlayCntrl
             Return sClipPosition
         End If
 
-        dblClipPosition = frmUI.mvp.getClipPosition(_3DIndex, 7, True)
+        dblClipPosition = frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.FG_ClipLayer, True)
 
         If dblClipPosition >= 0 Then
             'clip position message
@@ -565,7 +565,7 @@ Partial Public Class uc_PlayCntrl
                 Return sClipPosition
             End If
 
-            dblDuration = frmUI.mvp.getClipDuration(_3DIndex, 7, True)
+            dblDuration = frmUI.mvp.getClipDuration(_3DIndex, _3DLayers.FG_ClipLayer, True)
 
             If dblDuration < 0 Then dblDuration = 0
 
@@ -606,7 +606,7 @@ Partial Public Class uc_PlayCntrl
         lblLoopNBV.Visible = True
         Dim iloops As Integer = -255
         If frmUI.aborting = True Then Exit Sub
-        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, 7)
+        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer)
 
 
         If iloops <> -255 Then
@@ -649,7 +649,7 @@ Partial Public Class uc_PlayCntrl
         lblLoopNBV.Visible = True
         Dim iloops As Integer = -255
         If frmUI.aborting = True Then Exit Sub
-        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, 7)
+        iloops = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer)
 
         If iloops <> -255 Then
             If iloops = 0 Then

@@ -16,7 +16,7 @@ Partial Public Class uc_PlayCntrl
         If frmUI.aborting = True Then Exit Sub
         ' An empty file name on layer 4 means nothing is showing, so the method returns before any
         ' label, clip or playlist cleanup.
-        If frmUI.mvp.getClipFileName(_3DIndex, 4) = "" Then Exit Sub
+        If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_Bug) = "" Then Exit Sub
         If _BackgroundGfxTemplate Is Nothing = True Then Exit Sub
         If _BackgroundGfxTemplate.GfxElements Is Nothing = True Then Exit Sub
         If _BackgroundGfxTemplate.GfxElements.Length > 0 Then
@@ -29,9 +29,9 @@ Partial Public Class uc_PlayCntrl
 
             If frmUI.aborting = True Then Exit Sub
 
-            frmUI.mvp.setNextClipTransition(_3DIndex, 4, sLastUsedBGBugTransition, 0.25)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_Bug, sLastUsedBGBugTransition, 0.25)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 4, "InCubic", 0, 0, 0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.BG_Bug, "InCubic", 0, 0, 0)
 
             Dim sErr As Boolean = False
             Try
@@ -39,7 +39,7 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting = True Then Exit Sub
                 ' Layer 4 is handed an empty bitmap (pointer zero) so the bug fades out over 0.25
                 ' s instead of vanishing.
-                If frmUI.mvp.setNextBitmap(_3DIndex, 4, IntPtr.Zero.ToInt64) = False Then
+                If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) = False Then
                     LOG.AddMSG("usPlayCntrl->Hide_FGBug setBMP Failed", True)
                     sErr = True
                 End If
@@ -87,11 +87,11 @@ Partial Public Class uc_PlayCntrl
         If frmUI.aborting = True Then Exit Sub
 
         'now close all clips
-        If frmUI.mvp.getClipFileName(_3DIndex, 3).Trim <> "" Then
+        If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_BugIntro).Trim <> "" Then
             ' Blocks the calling thread for 500 ms, which is longer than the 0.25 s transition set
             ' above, before layer 3 is closed.
             System.Threading.Thread.Sleep(500)
-            frmUI.mvp.closeClip(_3DIndex, 3)
+            frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_BugIntro)
         End If
 
         If BG_BugPlaylist.RunningPlaylistMode = True Then
@@ -114,17 +114,17 @@ Partial Public Class uc_PlayCntrl
         Dim tmp As Integer = -255
         ' -255 is both the starting value and the failure value from getClipNumLoops, so a failed
         ' read leaves the loop count unchanged.
-        tmp = frmUI.mvp.getClipNumLoops(Me._3DIndex, 2)
+        tmp = frmUI.mvp.getClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer)
         If tmp <> -255 Then
             ' The count is flipped between 0 and 1: 0 becomes 1, and any other value becomes 0.
             If tmp = 0 Then
                 If frmUI.aborting = True Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 2, 1) = False Then
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer, 1) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops=0 FAILED", True)
                 End If
             Else
                 If frmUI.aborting = True Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 2, 0) = False Then
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer, 0) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops<>0 FAILED", True)
                 End If
             End If
@@ -142,16 +142,16 @@ Partial Public Class uc_PlayCntrl
 
         Dim tmp As Integer = -255
         If frmUI.aborting = True Then Exit Sub
-        tmp = frmUI.mvp.getClipNumLoops(Me._3DIndex, 7)
+        tmp = frmUI.mvp.getClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer)
         If tmp <> -255 Then
             If tmp = 0 Then
                 If frmUI.aborting = True Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 7, 1) = False Then
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer, 1) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops=0 FAILED", True)
                 End If
             Else
                 If frmUI.aborting = True Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 7, 0) = False Then
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer, 0) = False Then
                     LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops<>0 FAILED", True)
                 End If
             End If
@@ -181,7 +181,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting = True Then Exit Sub
-        Dim iGetStatus As _PlayerState = frmUI.mvp.getNextClipStatus(Me._3DIndex, 2)
+        Dim iGetStatus As _PlayerState = frmUI.mvp.getNextClipStatus(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
 
         ' A hard stop and close is used when the stop method is Cut, chroma is enabled, the caller
@@ -191,19 +191,19 @@ Partial Public Class uc_PlayCntrl
             'hard cut because cutting is fast
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.stopClip(Me._3DIndex, 2)
+            frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.closeClip(Me._3DIndex, 2)
+            frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
 
         Else
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(_3DIndex, 2, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipTransition(_3DIndex, 2, "Crossfade", 0.25)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setBitmap(Me._3DIndex, 2, IntPtr.Zero.ToInt64)
+            frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.BG_ClipLayer, IntPtr.Zero.ToInt64)
         End If
 
         '#####RESET POB HERE 
@@ -246,25 +246,25 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting = True Then Exit Sub
-        Dim iGetStatus As _PlayerState = frmUI.mvp.getNextClipStatus(Me._3DIndex, 7)
+        Dim iGetStatus As _PlayerState = frmUI.mvp.getNextClipStatus(Me._3DIndex, _3DLayers.FG_ClipLayer)
 
         If _FGStop2Level = StopClipMethod.Cut Or Displays(Me._3DIndex).EnableChroma = True Or bNoFade = True Or iGetStatus = _PlayerState.Initializing Then
             'hard cut because cutting is fast
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.stopClip(Me._3DIndex, 7)
+            frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.closeClip(Me._3DIndex, 7)
+            frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
 
 
         Else
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 7, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, 1, 0)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipTransition(Me._3DIndex, 7, "Crossfade", 0.25)
+            frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setBitmap(Me._3DIndex, 7, IntPtr.Zero.ToInt64)
+            frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.FG_ClipLayer, IntPtr.Zero.ToInt64)
         End If
 
         '#####RESET POB HERE
@@ -297,7 +297,7 @@ Partial Public Class uc_PlayCntrl
     Sub PauseBGV()
         If Locked = True Then Exit Sub
 
-        Dim eStatus As _PlayerState = frmUI.mvp.getCurrentClipStatus(Me._3DIndex, 2)
+        Dim eStatus As _PlayerState = frmUI.mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
         ' With a playlist running, each press flips the playlist timer on its own Enabled state,
         ' so the timer and the clip toggle together only while both start out in step.
@@ -312,10 +312,10 @@ Partial Public Class uc_PlayCntrl
         'if paused -> play it
         If frmUI.aborting = True Then Exit Sub
         If eStatus = _PlayerState.Paused Then
-            frmUI.mvp.playClip(Me._3DIndex, 2)
+            frmUI.mvp.playClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
         Else
-            frmUI.mvp.pauseClip(Me._3DIndex, 2)
+            frmUI.mvp.pauseClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
         End If
     End Sub
@@ -334,7 +334,7 @@ Partial Public Class uc_PlayCntrl
     Sub PauseFGV()
         If Locked = True Then Exit Sub
 
-        Dim eStatus As _PlayerState = frmUI.mvp.getCurrentClipStatus(Me._3DIndex, 7)
+        Dim eStatus As _PlayerState = frmUI.mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.FG_ClipLayer)
 
         If FGVPlaylist.RunningPlaylistMode = True Then
             If tmr_FG_ClipPlaylist.Enabled = True Then
@@ -347,10 +347,10 @@ Partial Public Class uc_PlayCntrl
         'if paused -> play it
         If frmUI.aborting = True Then Exit Sub
         If eStatus = _PlayerState.Paused Then
-            frmUI.mvp.playClip(Me._3DIndex, 7)
+            frmUI.mvp.playClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
         Else
-            frmUI.mvp.pauseClip(Me._3DIndex, 7)
+            frmUI.mvp.pauseClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
         End If
     End Sub
@@ -366,7 +366,7 @@ Partial Public Class uc_PlayCntrl
             tmr_BG_ClipPlaylist.Start()
         End If
         If frmUI.aborting = True Then Exit Sub
-        frmUI.mvp.playClip(Me._3DIndex, 2)
+        frmUI.mvp.playClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
         cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
     End Sub
 
@@ -379,7 +379,7 @@ Partial Public Class uc_PlayCntrl
             tmr_FG_ClipPlaylist.Start()
         End If
         If frmUI.aborting = True Then Exit Sub
-        frmUI.mvp.playClip(Me._3DIndex, 7)
+        frmUI.mvp.playClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
         cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
     End Sub
 

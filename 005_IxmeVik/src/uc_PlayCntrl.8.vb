@@ -544,12 +544,12 @@ Partial Public Class uc_PlayCntrl
                     If Not frmUI.aborting Then
                         ' With no wallpaper, any clip still on layer 0 is stopped and then closed.
                         ' Nothing is done when that layer has no file name.
-                        If frmUI.mvp.getClipFileName(_3DIndex, 0).Trim <> "" Then
+                        If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.CanvasWallpaper).Trim <> "" Then
                             If Not frmUI.aborting Then
-                                frmUI.mvp.stopClip(_3DIndex, 0)
+                                frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                                 If Not frmUI.aborting Then
                                     '' this should close the old clip, in the cliplayer (bg layer)
-                                    frmUI.mvp.closeClip(_3DIndex, 0)
+                                    frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                                 End If
                             End If
                         End If
@@ -560,12 +560,12 @@ Partial Public Class uc_PlayCntrl
 
                 '' no wall paper
                 If Not frmUI.aborting Then
-                    If frmUI.mvp.getClipFileName(_3DIndex, 0).Trim <> "" Then
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.CanvasWallpaper).Trim <> "" Then
                         If Not frmUI.aborting Then
-                            frmUI.mvp.stopClip(_3DIndex, 0)
+                            frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                             If Not frmUI.aborting Then
                                 '' this should close the old clip, in the cliplayer (bg layer)
-                                frmUI.mvp.closeClip(_3DIndex, 0)
+                                frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                             End If
                         End If
                     End If
@@ -596,7 +596,7 @@ Partial Public Class uc_PlayCntrl
                     Dim tmpSBounds As Rectangle
 
                     If Not frmUI.aborting Then
-                        For iSectIndex = 0 To frmUI.mvp.getNumSections(_3DIndex, 2) - 1
+                        For iSectIndex = 0 To frmUI.mvp.getNumSections(_3DIndex, _3DLayers.BG_ClipLayer) - 1
 
 
                             If glob_Debug Then
@@ -604,7 +604,7 @@ Partial Public Class uc_PlayCntrl
                             End If
 
                             If frmUI.aborting Then Exit Sub
-                            If frmUI.mvp.getSectionOutRect(_3DIndex, 7, CShort(iSectIndex), tmpSRect.X, tmpSRect.Y, tmpSRect.Width, tmpSRect.Height) Then
+                            If frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, CShort(iSectIndex), tmpSRect.X, tmpSRect.Y, tmpSRect.Width, tmpSRect.Height) Then
                                 tmpSBounds = tmpSRect
 
                                 If tmpSBounds.Width <= 0 Or tmpSBounds.Height <= 0 Then
@@ -715,7 +715,7 @@ Partial Public Class uc_PlayCntrl
                 If Displays(_3DIndex).bAllowBGResize And tmpBGVideoBounds.Width > 0 Then
                     If Not frmUI.aborting Then
                         Dim iSectIndex As Integer = 0
-                        For iSectIndex = 0 To frmUI.mvp.getNumSections(_3DIndex, 2) - 1
+                        For iSectIndex = 0 To frmUI.mvp.getNumSections(_3DIndex, _3DLayers.BG_ClipLayer) - 1
 
                             If glob_Debug Then
                                 LOG.AddMSG("[DEBUG] Index: " + _3DIndex.ToString + " ucPlayCntrl->PassTemplateXML->frmui.mvp.getSectionOutRect", False)
@@ -726,7 +726,7 @@ Partial Public Class uc_PlayCntrl
 
                             If frmUI.aborting Then Exit Sub
 
-                            If frmUI.mvp.getSectionOutRect(_3DIndex, 7, CShort(iSectIndex), tmpSRect.X, tmpSRect.Y, tmpSRect.Width, tmpSRect.Height) Then
+                            If frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, CShort(iSectIndex), tmpSRect.X, tmpSRect.Y, tmpSRect.Width, tmpSRect.Height) Then
 
                                 tmpSBounds = tmpSRect
 
@@ -763,9 +763,9 @@ Partial Public Class uc_PlayCntrl
                                     End If
 
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, 2, CShort(iSectIndex), "InCubic", 1, 1, 0)
+                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_ClipLayer, CShort(iSectIndex), "InCubic", 1, 1, 0)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.moveSectionOutRect(_3DIndex, 2, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
+                                    frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_ClipLayer, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
 
 
                                     ' When this setting is on, sections 3 and 4 get exactly the
@@ -774,14 +774,14 @@ Partial Public Class uc_PlayCntrl
 
                                         '' Resize backdrop and trim
                                         If frmUI.aborting Then Exit Sub
-                                        frmUI.mvp.setSectionEasingCurve(_3DIndex, 3, CShort(iSectIndex), "InCubic", 1, 1, 0)
+                                        frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_BugIntro, CShort(iSectIndex), "InCubic", 1, 1, 0)
                                         If frmUI.aborting Then Exit Sub
-                                        frmUI.mvp.moveSectionOutRect(_3DIndex, 3, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
+                                        frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_BugIntro, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
 
                                         If frmUI.aborting Then Exit Sub
-                                        frmUI.mvp.setSectionEasingCurve(_3DIndex, 4, CShort(iSectIndex), "InCubic", 1, 1, 0)
+                                        frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_Bug, CShort(iSectIndex), "InCubic", 1, 1, 0)
                                         If frmUI.aborting Then Exit Sub
-                                        frmUI.mvp.moveSectionOutRect(_3DIndex, 4, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
+                                        frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_Bug, CShort(iSectIndex), iBG_X, iBG_Y, iBG_W, iBG_H, 1)
 
                                     End If
                                 End If

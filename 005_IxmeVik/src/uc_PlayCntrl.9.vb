@@ -17,8 +17,8 @@ Partial Public Class uc_PlayCntrl
 
                 If frmUI.aborting = False Then
                     'Close any Clips currently loaded in Bug 2 Video Layer
-                    If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim() <> "" Then
-                        frmUI.mvp.closeClip(_3DIndex, 5)
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim() <> "" Then
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
                     End If
 
                     If modGlobals.glob_FileExists(tmpGFX.BugIntroVideo.Trim) Then
@@ -26,7 +26,7 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting = False Then
 
                             'Set Click to Fit for the Video Bug
-                            frmUI.mvp.setNextClipResizeOption(_3DIndex, 5, 0, 0)
+                            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_BugIntro, 0, 0)
 
                             'Set Play To End behavior for the Bug2 Layer.
                             Dim iBUg2LoopMode As Integer = 0
@@ -37,33 +37,33 @@ Partial Public Class uc_PlayCntrl
                             End If
 
                             If Not frmUI.aborting() Then
-                                frmUI.mvp.setNextClipOptions(_3DIndex, 5, True, iBUg2LoopMode, True, False, False)
+                                frmUI.mvp.setNextClipOptions(_3DIndex, _3DLayers.FG_BugIntro, True, iBUg2LoopMode, True, False, False)
 
                                 'Open the Clip. 
-                                frmUI.mvp.openClip(_3DIndex, 5, tmpGFX.BugIntroVideo)
+                                frmUI.mvp.openClip(_3DIndex, _3DLayers.FG_BugIntro, tmpGFX.BugIntroVideo)
 
                                 'Prepare to Wait until the Clip is finished loading. Wait a maximum of 5 seconds.
                                 Dim dtStartOpenWait As DateTime = Now
                                 ' DoEvents keeps the UI pumping during the wait, and the abort
                                 ' flag is checked about every 50 ms. At most 5 s are spent waiting
                                 ' for the status value 5 that the check below expects.
-                                Do Until (Now >= dtStartOpenWait.AddSeconds(5)) Or (frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = _PlayerState.Running) Or frmUI.aborting
+                                Do Until (Now >= dtStartOpenWait.AddSeconds(5)) Or (frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.FG_BugIntro) = _PlayerState.Running) Or frmUI.aborting
                                     Thread.Sleep(50)
                                     Application.DoEvents()
                                 Loop
 
                                 If frmUI.aborting = False Then
-                                    If frmUI.mvp.getCurrentClipStatus(_3DIndex, 5) = _PlayerState.Running Then
+                                    If frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.FG_BugIntro) = _PlayerState.Running Then
                                         'The media was opened. Run it to completion if IT's IS NOT MEANT TO LOOP
                                         If tmpGFX.BugIntroVideoLoop = False Then
                                             Dim dblLength As Double = 0
                                             Dim dblPosition As Double = 0
                                             If frmUI.aborting = False Then
-                                                dblLength = frmUI.mvp.getClipDuration(_3DIndex, 5, True)
+                                                dblLength = frmUI.mvp.getClipDuration(_3DIndex, _3DLayers.FG_BugIntro, True)
 
                                                 If dblLength > 0 Then
                                                     If frmUI.aborting = False Then
-                                                        dblPosition = frmUI.mvp.getClipPosition(_3DIndex, 5, True)
+                                                        dblPosition = frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.FG_BugIntro, True)
 
                                                         Dim dtStartPlayWait As DateTime = Now
 
@@ -78,7 +78,7 @@ Partial Public Class uc_PlayCntrl
                                                             End If
 
                                                             'Wait for Clip to Complete
-                                                            dblPosition = frmUI.mvp.getClipPosition(_3DIndex, 5, True)
+                                                            dblPosition = frmUI.mvp.getClipPosition(_3DIndex, _3DLayers.FG_BugIntro, True)
                                                             Application.DoEvents()
                                                             Thread.Sleep(50)
                                                         Loop
@@ -104,8 +104,8 @@ Partial Public Class uc_PlayCntrl
                 ' A template with no intro video still closes any clip left on layer 5, so a
                 ' previous template's intro does not keep playing.
                 If frmUI.aborting = False Then
-                    If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim() <> "" Then
-                        frmUI.mvp.closeClip(_3DIndex, 5)
+                    If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim() <> "" Then
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
                     End If
                 End If
             End If
@@ -202,7 +202,7 @@ Partial Public Class uc_PlayCntrl
 
             Try
                 If frmUI.aborting = False Then
-                    frmUI.mvp.setNextClipTransition(_3DIndex, 4, sLastUsedBGBugTransition, 0.3)
+                    frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_Bug, sLastUsedBGBugTransition, 0.3)
                 Else
                     ' An abort exits before the element bitmaps are released and before the
                     ' template field is cleared.
@@ -212,7 +212,7 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting = False Then
                     ' A zero handle is sent as the next bitmap so nothing from the old bug stays
                     ' on layer 4.
-                    If frmUI.mvp.setNextBitmap(_3DIndex, 4, IntPtr.Zero.ToInt64) = False Then
+                    If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) = False Then
                         LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", True)
                     End If
                 Else
@@ -440,7 +440,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         'Make Sure Bug2 Clip Loops (this code doesn't exist until a call from bug player. may move to actual call locations)
-        frmUI.mvp.setClipOptions(_3DIndex, 6, True, 0, True, False, False)
+        frmUI.mvp.setClipOptions(_3DIndex, _3DLayers.FG_Bug, True, 0, True, False, False)
 
         'Make sure my Private/Friend appropriate sized Bitmap is available to the Function at hand.
         Dim iBMPW As Int32 = Displays(_3DIndex).Sign_Width
@@ -468,9 +468,9 @@ Partial Public Class uc_PlayCntrl
                 ' The first frame of a newly loaded bug goes through setNextBitmap; later frames
                 ' replace it in place with setBitmap.
                 If bThisIsANewFGBug = True Then
-                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, zIntPtr.ToInt64) Then bFailed = True
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, zIntPtr.ToInt64) Then bFailed = True
                 Else
-                    frmUI.mvp.setBitmap(_3DIndex, 6, zIntPtr.ToInt64)
+                    frmUI.mvp.setBitmap(_3DIndex, _3DLayers.FG_Bug, zIntPtr.ToInt64)
                 End If
             Else
                 bFailed = True
@@ -855,7 +855,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         'Make Sure Bug2 Clip Loops (this code doesn't exist until a call from bug player. may move to actual call locations)
-        frmUI.mvp.setClipOptions(_3DIndex, 4, True, 0, True, False, False)
+        frmUI.mvp.setClipOptions(_3DIndex, _3DLayers.BG_Bug, True, 0, True, False, False)
 
         'Make sure my Private/Friend appropriate sized Bitmap is available to the Function at hand.
         Dim iBMPW As Int32 = Displays(_3DIndex).Sign_Width
@@ -875,9 +875,9 @@ Partial Public Class uc_PlayCntrl
 
             If zIntPtr = IntPtr.Zero = False Then
                 If bThisIsANewBGBug = True Then
-                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, zIntPtr.ToInt64) Then bFailed = True
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, zIntPtr.ToInt64) Then bFailed = True
                 Else
-                    frmUI.mvp.setBitmap(_3DIndex, 4, zIntPtr.ToInt64)
+                    frmUI.mvp.setBitmap(_3DIndex, _3DLayers.BG_Bug, zIntPtr.ToInt64)
                 End If
             Else
                 bFailed = True

@@ -20,7 +20,7 @@ Partial Public Class uc_PlayCntrl_2
         End If
 
         ' Layer 4 is the same layer the bitmap is sent to below.
-        frmUI.mvp.setClipOptions(_3DIndex, 4, True, 0, True, False, False)
+        frmUI.mvp.setClipOptions(_3DIndex, _3DLayers.BG_Bug, True, 0, True, False, False)
 
 
         Dim nWidth As Integer = Displays(_3DIndex).Sign_Width
@@ -47,9 +47,9 @@ Partial Public Class uc_PlayCntrl_2
                 ' A new background bug is queued as the next bitmap on layer 4. Later redraws of
                 ' the same bug replace the bitmap in place through setBitmap.
                 If bThisIsANewBGBug Then
-                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, _3DImageBufferPtr.ToInt64) Then ExceptionOccurred = True
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, _3DImageBufferPtr.ToInt64) Then ExceptionOccurred = True
                 Else
-                    frmUI.mvp.setBitmap(_3DIndex, 4, _3DImageBufferPtr.ToInt64)
+                    frmUI.mvp.setBitmap(_3DIndex, _3DLayers.BG_Bug, _3DImageBufferPtr.ToInt64)
                 End If
             Else
                 ExceptionOccurred = True
@@ -214,7 +214,7 @@ Partial Public Class uc_PlayCntrl_2
 
         If frmUI.aborting Then Exit Sub
 
-        If Not String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, 6).Trim) Then
+        If Not String.IsNullOrEmpty(frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_Bug).Trim) Then
 
             ' A missing template exits without clearing the label or stopping the playlist.
             If _ForegroundGfxTemplate Is Nothing Then Exit Sub
@@ -253,14 +253,14 @@ Partial Public Class uc_PlayCntrl_2
                         ' undone.
                         If frmUI.aborting Then Exit Sub
 
-                        If Not frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.3) Then
+                        If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3) Then
                             If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipTransition returned FALSE", True)
                             ExceptionOccurred = True
                         End If
 
                         If frmUI.aborting Then Exit Sub
 
-                        If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) Then
+                        If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) Then
                             If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextBitmap returned FALSE", True)
                             ExceptionOccurred = True
                         End If
@@ -320,7 +320,7 @@ Partial Public Class uc_PlayCntrl_2
 
                     ' Layer 7's section rectangles are read back, and the same sections on layers
                     ' 1 to 4 are moved to them. With no sections there is nothing to realign.
-                    Dim SectionCount As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
+                    Dim SectionCount As Short = frmUI.mvp.getNumSections(_3DIndex, _3DLayers.FG_ClipLayer)
 
 
                     ' bByPassResizeWindow True skips the section realignment and only stops and
@@ -332,7 +332,7 @@ Partial Public Class uc_PlayCntrl_2
 
                             If glob_Debug AndAlso LOG IsNot Nothing Then LOG.AddMSG("[DEBUG] Index: " & _3DIndex.ToString & " uc_PlayCntrl->Hide_FGBug->frmui.mvp.getSectionOutRect", False)
                             If frmUI.aborting Then Exit Sub
-                            If Not frmUI.mvp.getSectionOutRect(_3DIndex, 7, CShort(m), CurrentRect.X, CurrentRect.Y,
+                            If Not frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, CShort(m), CurrentRect.X, CurrentRect.Y,
                                                                CurrentRect.Width, CurrentRect.Height) Then
                                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True)
                                 Exit Sub
@@ -344,28 +344,28 @@ Partial Public Class uc_PlayCntrl_2
 
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 1, CShort(m), "InCubic", 1.0, 1.0, 0.0)
+                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.LIVE, CShort(m), "InCubic", 1.0, 1.0, 0.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 2, CShort(m), "InCubic", 1.0, 1.0, 0.0)
+                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_ClipLayer, CShort(m), "InCubic", 1.0, 1.0, 0.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 3, CShort(m), "InCubic", 1.0, 1.0, 0.0)
+                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_BugIntro, CShort(m), "InCubic", 1.0, 1.0, 0.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setSectionEasingCurve(_3DIndex, 4, CShort(m), "InCubic", 1.0, 1.0, 0.0)
+                                frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_Bug, CShort(m), "InCubic", 1.0, 1.0, 0.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.moveSectionOutRect(_3DIndex, 1, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
+                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.LIVE, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.moveSectionOutRect(_3DIndex, 2, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
+                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_ClipLayer, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.moveSectionOutRect(_3DIndex, 3, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
+                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_BugIntro, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
 
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.moveSectionOutRect(_3DIndex, 4, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
+                                frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_Bug, CShort(m), CurrentRect.X, CurrentRect.Y, CurrentRect.Width, CurrentRect.Height, 1.0)
                             Else
                                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->Hide_FGBug->Axmvplay2.getSectionOutRect Returned Invalid size and or position information", True)
                                 Exit Sub
@@ -379,9 +379,9 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting Then Exit Sub
                     ' This stop and close of clip 0 runs once, after any sections have been
                     ' realigned.
-                    frmUI.mvp.stopClip(_3DIndex, 0)
+                    frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.closeClip(_3DIndex, 0)
+                    frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
 
                 Else
 
@@ -393,11 +393,11 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting Then Exit Sub
                     ' This path uses a 0.25 transition with an InCubic curve. If either setting is
                     ' refused, the method exits before the bitmap is cleared.
-                    If Not frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.25) Then
+                    If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.25) Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipTransition 2 returned FALSE", True)
                         Exit Sub
                     End If
-                    If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, 6, "InCubic", 0.0, 0.0, 0.0) Then
+                    If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.FG_Bug, "InCubic", 0.0, 0.0, 0.0) Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextClipEasingCurve 2 returned FALSE", True)
                         Exit Sub
                     End If
@@ -406,7 +406,7 @@ Partial Public Class uc_PlayCntrl_2
                     Try
                         If frmUI.aborting Then Exit Sub
 
-                        If Not frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) Then
+                        If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) Then
                             If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug->setNextBitmap 2 returned FALSE", True)
                             ExceptionOccurred = True
                         End If
@@ -465,12 +465,12 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting Then Exit Sub
                     ' Unlike the video path, the stop and close results are checked here and
                     ' logged on failure.
-                    If Not frmUI.mvp.stopClip(_3DIndex, 0) Then
+                    If Not frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper) Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug-> stopClip 2 Failed", True)
                         Exit Sub
                     End If
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.closeClip(_3DIndex, 0) Then
+                    If Not frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper) Then
                         If LOG IsNot Nothing Then LOG.AddMSG("ucPLayCntrl->Hide_FGBug-> closeClip 2 Failed", True)
                         Exit Sub
                     End If
@@ -480,9 +480,9 @@ Partial Public Class uc_PlayCntrl_2
             End If
 
             ' Layer 5 is closed only if it still holds a clip.
-            If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim <> "" Then
+            If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.closeClip(_3DIndex, 5)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
             End If
 
 

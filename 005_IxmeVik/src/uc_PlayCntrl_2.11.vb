@@ -15,7 +15,7 @@ Partial Public Class uc_PlayCntrl_2
         If frmUI.aborting() Then Exit Sub
         ' An empty file name on index 4 means nothing is shown there. Only the stop label is
         ' cleared, and index 3 is left alone.
-        If Not frmUI.mvp.getClipFileName(_3DIndex, 4) = "" Then
+        If Not frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_Bug) = "" Then
             If _BackgroundGfxTemplate Is Nothing Then Exit Sub
             If _BackgroundGfxTemplate.TemplateName IsNot Nothing Then
                 _BackgroundGfxTemplate.TemplateName = String.Empty
@@ -40,7 +40,7 @@ Partial Public Class uc_PlayCntrl_2
                 If frmUI.aborting Then Exit Sub
                 ' The transition and easing must be set before the zero bitmap is sent. If either
                 ' call fails, the method exits with the template and its bitmaps untouched.
-                If Not frmUI.mvp.setNextClipTransition(_3DIndex, 4, sLastUsedBGBugTransition, 0.25) Then
+                If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_Bug, sLastUsedBGBugTransition, 0.25) Then
                     If LOG IsNot Nothing Then
                         LOG.AddMSG("ucPLayCntrl->Hide_BGBug->setNextClipTransition returned FALSE", True)
                     End If
@@ -48,7 +48,7 @@ Partial Public Class uc_PlayCntrl_2
                 End If
 
                 If frmUI.aborting Then Exit Sub
-                If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, 4, "InCubic", 0, 0, 0) Then
+                If Not frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.BG_Bug, "InCubic", 0, 0, 0) Then
                     If LOG IsNot Nothing Then
                         LOG.AddMSG("ucPLayCntrl->Hide_BGBug->setNextClipEasingCurve returned FALSE", True)
                     End If
@@ -61,7 +61,7 @@ Partial Public Class uc_PlayCntrl_2
                     ' A zero pointer as the next bitmap is what starts the fade-out of the overlay
                     ' on index 4. On failure or exception the element bitmaps are kept and index 3
                     ' is not closed.
-                    If Not frmUI.mvp.setNextBitmap(_3DIndex, 4, IntPtr.Zero.ToInt64()) Then
+                    If Not frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64()) Then
                         If LOG IsNot Nothing Then LOG.AddMSG("usPlayCntrl->Hide_BGBug setNextBitmap Failed", True)
                         bWasError = True
                     End If
@@ -118,9 +118,9 @@ Partial Public Class uc_PlayCntrl_2
             End If
 
             If frmUI.aborting Then Exit Sub
-            Dim s As String = frmUI.mvp.getClipFileName(_3DIndex, 3).Trim()
+            Dim s As String = frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.BG_BugIntro).Trim()
             If Not s = "" Then
-                frmUI.mvp.closeClip(_3DIndex, 3)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_BugIntro)
             End If
             ' The playlist is cleared here too, for the case where the element block above was
             ' skipped.
@@ -145,7 +145,7 @@ Partial Public Class uc_PlayCntrl_2
         If Me.Locked Then Exit Sub
 
         Dim currentLoop As Integer = -255
-        currentLoop = frmUI.mvp.getClipNumLoops(_3DIndex, 2)
+        currentLoop = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer)
 
         ' -255 is the starting value and is treated as no answer from the player. In that case the
         ' click changes nothing.
@@ -157,12 +157,12 @@ Partial Public Class uc_PlayCntrl_2
         ' becomes 0.
         If currentLoop = 0 Then
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setClipNumLoops(_3DIndex, 2, 1) Then
+            If Not frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer, 1) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops=0 FAILED", True)
             End If
         Else
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setClipNumLoops(_3DIndex, 2, 0) Then
+            If Not frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.BG_ClipLayer, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops<>0 FAILED", True)
             End If
         End If
@@ -173,7 +173,7 @@ Partial Public Class uc_PlayCntrl_2
         If Me.Locked Then Exit Sub
         Dim currentLoop As Integer = -255
         If frmUI.aborting Then Exit Sub
-        currentLoop = frmUI.mvp.getClipNumLoops(_3DIndex, 7)
+        currentLoop = frmUI.mvp.getClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer)
 
         If currentLoop = -255 Then
             Exit Sub
@@ -181,13 +181,13 @@ Partial Public Class uc_PlayCntrl_2
 
         If currentLoop = 0 Then
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setClipNumLoops(_3DIndex, 7, 1) Then
+            If Not frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer, 1) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops=0 FAILED", True)
             End If
         Else
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setClipNumLoops(_3DIndex, 7, 0) Then
+            If Not frmUI.mvp.setClipNumLoops(_3DIndex, _3DLayers.FG_ClipLayer, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops<>0 FAILED", True)
             End If
         End If
@@ -226,28 +226,28 @@ Partial Public Class uc_PlayCntrl_2
             Exit Sub
         End If
 
-        Dim PlayerState As _PlayerState = frmUI.mvp.getNextClipStatus(_3DIndex, 2)
+        Dim PlayerState As _PlayerState = frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
 
         ' Or does not short-circuit in VB, so Displays(_3DIndex).EnableChroma and PlayerState are
         ' both evaluated on every call. Any one true condition picks the hard stop and close;
         ' otherwise the clip fades out.
         If _BGStop2Level = StopClipMethod.Cut Or Displays(_3DIndex).EnableChroma Or bNoFade Or PlayerState = _PlayerState.Initializing Then
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.stopClip(_3DIndex, 2) Then
+            If Not frmUI.mvp.stopClip(_3DIndex, _3DLayers.BG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV stopClip FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.closeClip(_3DIndex, 2) Then
+            If Not frmUI.mvp.closeClip(_3DIndex, _3DLayers.BG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV stopClip FAILED", True)
             End If
         Else
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, 2, 1, 0) Then
+            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipTransition(_3DIndex, 2, "Crossfade", 0.25) Then
+            If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_ClipLayer, "Crossfade", 0.25) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
 
@@ -255,7 +255,7 @@ Partial Public Class uc_PlayCntrl_2
             ' The fade-out path neither stops nor closes the clip. The resize option and the 0.25
             ' crossfade set just above govern how this zero bitmap replaces the picture, so those
             ' two calls must come first.
-            If Not frmUI.mvp.setBitmap(_3DIndex, 2, IntPtr.Zero.ToInt64()) Then
+            If Not frmUI.mvp.setBitmap(_3DIndex, _3DLayers.BG_ClipLayer, IntPtr.Zero.ToInt64()) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
 
@@ -308,31 +308,31 @@ Partial Public Class uc_PlayCntrl_2
 
 
         If frmUI.aborting Then Exit Sub
-        Dim PlayerState As _PlayerState = frmUI.mvp.getNextClipStatus(_3DIndex, 7)
+        Dim PlayerState As _PlayerState = frmUI.mvp.getNextClipStatus(_3DIndex, _3DLayers.FG_ClipLayer)
 
         ' The same rules as StopBGV apply, on index 7 with _FGStop2Level.
         If _FGStop2Level = StopClipMethod.Cut Or Displays(_3DIndex).EnableChroma Or bNoFade Or PlayerState = _PlayerState.Initializing Then
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.stopClip(_3DIndex, 7) Then
+            If Not frmUI.mvp.stopClip(_3DIndex, _3DLayers.FG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV stopClip FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.closeClip(_3DIndex, 7) Then
+            If Not frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV closeClip FAILED", True)
             End If
         Else
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, 7, 1, 0) Then
+            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, 1, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipResizeOption FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipTransition(_3DIndex, 7, "Crossfade", 0.25) Then
+            If Not frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipTransition FAILED", True)
             End If
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setBitmap(_3DIndex, 7, IntPtr.Zero.ToInt64()) Then
+            If Not frmUI.mvp.setBitmap(_3DIndex, _3DLayers.FG_ClipLayer, IntPtr.Zero.ToInt64()) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV setBitmap FAILED", True)
             End If
 
@@ -365,7 +365,7 @@ Partial Public Class uc_PlayCntrl_2
         If Me.Locked Then Exit Sub
         ' The status is read before any toggle. A Paused clip is played, and every other state,
         ' including stopped or initializing, gets a pause call.
-        Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 2)
+        Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.BG_ClipLayer)
         ' The playlist countdown is paused or resumed in step with the clip. It toggles on its own
         ' IsPaused flag, not on the clip state read above.
         If BGVPlaylist.RunningPlaylistMode Then
@@ -379,7 +379,7 @@ Partial Public Class uc_PlayCntrl_2
         If frmUI.aborting Then Exit Sub
 
         If PlayerState = _PlayerState.Paused Then
-            If Not frmUI.mvp.playClip(_3DIndex, 2) Then
+            If Not frmUI.mvp.playClip(_3DIndex, _3DLayers.BG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PauseBGV->playClip Returned FALSE ", True)
             End If
             ' The button shows the action the next press will take: Pause while playing, Play
@@ -387,7 +387,7 @@ Partial Public Class uc_PlayCntrl_2
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
 
         Else
-            If Not frmUI.mvp.pauseClip(_3DIndex, 2) Then
+            If Not frmUI.mvp.pauseClip(_3DIndex, _3DLayers.BG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PauseBGV->pauseClip Returned FALSE ", True)
             End If
             cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
@@ -405,7 +405,7 @@ Partial Public Class uc_PlayCntrl_2
 
     Public Sub PauseFGV()
         If Me.Locked Then Exit Sub
-        Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, 7)
+        Dim PlayerState As _PlayerState = frmUI.mvp.getCurrentClipStatus(_3DIndex, _3DLayers.FG_ClipLayer)
         If FGVPlaylist IsNot Nothing Then
             If FGVPlaylist.RunningPlaylistMode Then
                 If _PlayListCountdown_FGVideo.IsPaused Then
@@ -419,13 +419,13 @@ Partial Public Class uc_PlayCntrl_2
         If frmUI.aborting Then Exit Sub
 
         If PlayerState = _PlayerState.Paused Then
-            If Not frmUI.mvp.playClip(_3DIndex, 7) Then
+            If Not frmUI.mvp.playClip(_3DIndex, _3DLayers.FG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PauseFGV->playClip Returned FALSE", True)
             End If
 
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
         Else
-            If Not frmUI.mvp.pauseClip(_3DIndex, 7) Then
+            If Not frmUI.mvp.pauseClip(_3DIndex, _3DLayers.FG_ClipLayer) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PauseFGV->pauseClip Returned FALSE", True)
             End If
             cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PlayButton
@@ -452,7 +452,7 @@ Partial Public Class uc_PlayCntrl_2
 
 
         If frmUI.aborting Then Exit Sub
-        If Not frmUI.mvp.playClip(_3DIndex, 2) Then
+        If Not frmUI.mvp.playClip(_3DIndex, _3DLayers.BG_ClipLayer) Then
             If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PlayBGV->playClip Returned FALSE", True)
         End If
         cLblMBtn_PlayPauseBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton
@@ -474,7 +474,7 @@ Partial Public Class uc_PlayCntrl_2
         End If
 
         If frmUI.aborting Then Exit Sub
-        If Not frmUI.mvp.playClip(_3DIndex, 7) Then
+        If Not frmUI.mvp.playClip(_3DIndex, _3DLayers.FG_ClipLayer) Then
             If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->PlayFGV->playClip Returned FALSE", True)
         End If
         cLblMBtn_PlayPauseNBV.ButtonType = cLblMediaButton.MediaButtonType.PauseButton

@@ -48,46 +48,46 @@ Partial Public Class uc_PlayCntrl_2
         ' not stay up, unless aborting or cancelled.
         If tmpGFX.BugIntroVideo.Trim = "" Then
             If frmUI.aborting = False AndAlso ct.IsCancellationRequested = False Then
-                If frmUI.Mvp.getClipFileName(Me._3DIndex, 3).Trim <> "" Then frmUI.Mvp.closeClip(Me._3DIndex, 3)
+                If frmUI.Mvp.getClipFileName(Me._3DIndex, _3DLayers.BG_BugIntro).Trim <> "" Then frmUI.Mvp.closeClip(Me._3DIndex, _3DLayers.BG_BugIntro)
             End If
             Exit Function
         End If
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function
         ' The old clip is closed before the file check, so a missing intro file still leaves layer
         ' 3 empty.
-        If Not frmUI.Mvp.getClipFileName(Me._3DIndex, 3).Trim = "" Then frmUI.Mvp.closeClip(Me._3DIndex, 3)
+        If Not frmUI.Mvp.getClipFileName(Me._3DIndex, _3DLayers.BG_BugIntro).Trim = "" Then frmUI.Mvp.closeClip(Me._3DIndex, _3DLayers.BG_BugIntro)
         If glob_FileExists(tmpGFX.BugIntroVideo.Trim) = False Then Exit Function
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function
-        frmUI.Mvp.setNextClipResizeOption(Me._3DIndex, 3, 0, 0)
+        frmUI.Mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.BG_BugIntro, 0, 0)
         Dim iLoop As Integer = 0
         If tmpGFX.BugIntroVideoLoop = False Then iLoop = 1
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function
-        frmUI.Mvp.setNextClipOptions(Me._3DIndex, 3, True, iLoop, True, False, False)
-        frmUI.Mvp.openClip(Me._3DIndex, 3, tmpGFX.BugIntroVideo)
+        frmUI.Mvp.setNextClipOptions(Me._3DIndex, _3DLayers.BG_BugIntro, True, iLoop, True, False, False)
+        frmUI.Mvp.openClip(Me._3DIndex, _3DLayers.BG_BugIntro, tmpGFX.BugIntroVideo)
         Dim dNow As Date = Now
         ' Polls every 50 ms for at most 5 s until the layer reports status 5. Abort or
         ' cancellation ends the wait early.
-        While (Now < dNow.AddSeconds(5)) = True And frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> ClipStatus.PlayingClip And frmUI.aborting = False And ct.IsCancellationRequested = False
+        While (Now < dNow.AddSeconds(5)) = True And frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.BG_BugIntro) <> ClipStatus.PlayingClip And frmUI.aborting = False And ct.IsCancellationRequested = False
             Await Task.Delay(50)
         End While
         ' A looping intro is not waited for. An intro that did not reach status 5 within the
         ' window is also not waited for.
-        If frmUI.aborting = True OrElse ct.IsCancellationRequested = True OrElse frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, 3) <> ClipStatus.PlayingClip OrElse tmpGFX.BugIntroVideoLoop = True Then Exit Function
+        If frmUI.aborting = True OrElse ct.IsCancellationRequested = True OrElse frmUI.Mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.BG_BugIntro) <> ClipStatus.PlayingClip OrElse tmpGFX.BugIntroVideoLoop = True Then Exit Function
         Dim dbClipDur As Double = 0
         Dim dbClipPos As Double = 0
         If frmUI.aborting = True OrElse ct.IsCancellationRequested Then Exit Function
-        dbClipDur = frmUI.Mvp.getClipDuration(Me._3DIndex, 3, True)
+        dbClipDur = frmUI.Mvp.getClipDuration(Me._3DIndex, _3DLayers.BG_BugIntro, True)
         ' A zero or negative duration means the end is not waited for.
         If dbClipDur <= 0 Then Exit Function
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function
-        dbClipPos = frmUI.Mvp.getClipPosition(Me._3DIndex, 3, True)
+        dbClipPos = frmUI.Mvp.getClipPosition(Me._3DIndex, _3DLayers.BG_BugIntro, True)
         Dim dBegin As Date = Now
         ' Stops within 0.5 s of the end, or after the clip's full duration in wall time, whichever
         ' comes first. For example, with a duration of 10 and a position of 2, it waits until the
         ' position reaches 9.5 or 10 s have passed.
         While (dbClipDur - dbClipPos) >= 0.5 And Now <= (dBegin.AddSeconds(dbClipDur)) And frmUI.aborting = False And ct.IsCancellationRequested = False
             If frmUI.aborting = True OrElse ct.IsCancellationRequested Then Exit Function
-            dbClipPos = frmUI.Mvp.getClipPosition(Me._3DIndex, 3, True)
+            dbClipPos = frmUI.Mvp.getClipPosition(Me._3DIndex, _3DLayers.BG_BugIntro, True)
             Await Task.Delay(50)
         End While
     End Function

@@ -1,5 +1,5 @@
 ' Names that uc_PlayCntrl_2 uses and no file defines. The values are the engine's layer,
-' status and resize numbers that the sibling code passes as plain numbers: layers 2/4/6/7 for
+' status and resize numbers, as _3DLayers and the sibling code have them: layers 2/4/6/7 for
 ' background clip, background bug, foreground bug and foreground clip, 5 for the foreground
 ' intro video (uc_PlayCntrl.9.vb; PlayIntroVideo_BG uses 3), status 5 for a playing clip, and
 ' resize 0 (stretch) or 6 (fill) within the parent (1) as in uc_PlayCntrl.3.vb SwitchLiveInput.

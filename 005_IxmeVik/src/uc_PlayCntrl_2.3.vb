@@ -120,8 +120,8 @@ Partial Public Class uc_PlayCntrl_2
             Try
                 'Turn off the LIVE
                 '/*'LIVE--------------------------------------------------------------------------------------------------------------
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 1, sTransName, 0.3)
-                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.LIVE, sTransName, 0.3)
+                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
                 '*********************************************************************************************************
                 ' Note: The bitmap may be just minimum dimensions (such as 5 x 5)
                 ' The display's native scaling function will resize the bitmap to take up the entire native viewing surface
@@ -133,7 +133,7 @@ Partial Public Class uc_PlayCntrl_2
                     Try
                         GetPointerFromBMP(pPointer, bBitmap)
                         If pPointer <> IntPtr.Zero Then
-                            frmUI.mvp.setNextBitmap(Me._3DIndex, 1, pPointer.ToInt64())  'Issuing "setBitmap" 
+                            frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.LIVE, pPointer.ToInt64())  'Issuing "setBitmap" 
                         End If
                     Catch ex As Exception
                         If ex IsNot Nothing Then
@@ -147,7 +147,7 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting() Then
                         Exit Sub
                     End If
-                    frmUI.mvp.closeClip(Me._3DIndex, 1)
+                    frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.LIVE)
                     '*'*********************************************************************************************************
                 End If
                 bBitmap.Dispose()
@@ -163,8 +163,8 @@ Partial Public Class uc_PlayCntrl_2
             '*'*********************************************************************************************************
             If glob_OutputSettings Is Nothing OrElse Not glob_OutputSettings.IsCardInstalled Then Exit Sub
             Try
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 1, sTransName, 0.3)
-                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.LIVE, sTransName, 0.3)
+                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
             Catch ex As Exception
                 ' If the transition cannot be set, live is not started, and the LED is cleared to
                 ' match.
@@ -189,23 +189,23 @@ Partial Public Class uc_PlayCntrl_2
                         ' The LED is already on at this point. When no available input contains
                         ' the digit, no device is opened but the LED stays lit.
                         If String.IsNullOrEmpty(sDevice) Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input2
 
                         Dim sDevice As String = picLive_GetDeviceNameFromAvailableInputs("2")
                         If String.IsNullOrEmpty(sDevice) Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input3
                         Dim sDevice As String = picLive_GetDeviceNameFromAvailableInputs("3")
                         If String.IsNullOrEmpty(sDevice) Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input4
                         Dim sDevice As String = picLive_GetDeviceNameFromAvailableInputs("4")
                         If String.IsNullOrEmpty(sDevice) Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.PGM
                         ' Note: If SOURCE selected in Switcher is PGM
@@ -256,7 +256,7 @@ Partial Public Class uc_PlayCntrl_2
                     If glob_OutputSettings.lstAvailableInputDeviceNames IsNot Nothing AndAlso _
                                 glob_OutputSettings.lstAvailableInputDeviceNames.Count > 0 AndAlso _
                                     glob_OutputSettings.lstAvailableInputDeviceNames(0) <> "" Then
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_OutputSettings.lstAvailableInputDeviceNames(0), Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                         LEDLive.On = True
                     End If
                 End If
@@ -286,25 +286,25 @@ Partial Public Class uc_PlayCntrl_2
         '/*'       SETUP TRANSITION: CUT OR TRANS                    */
         '/*'*********************************************************/
         If LEDLive.On Then
-            If Not frmUI.mvp.setNextClipTransition(Me._3DIndex, 1, sTransitionName, 0.3) Then
+            If Not frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.LIVE, sTransitionName, 0.3) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipTransition Returned FALSE", True)
             End If
-            If Not frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, 1, "Linear", 0.0, 0.0, 0.0) Then
+            If Not frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipEasingCurve Returned FALSE", True)
             End If
             'Setup SCALING
             If Displays(_3DIndex).bStretchLive Then
-                If Not frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 1, clsMediaView2.Resize_Aspect.Resize_STRETCH, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
+                If Not frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.LIVE, clsMediaView2.Resize_Aspect.Resize_STRETCH, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
                     If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                 End If
-                If Not frmUI.mvp.setClipResizeOption(Me._3DIndex, 1, clsMediaView2.Resize_Aspect.Resize_STRETCH, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
+                If Not frmUI.mvp.setClipResizeOption(Me._3DIndex, _3DLayers.LIVE, clsMediaView2.Resize_Aspect.Resize_STRETCH, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
                     If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 End If
             Else
-                If Not frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 1, clsMediaView2.Resize_Aspect.Resize_FILL, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
+                If Not frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.LIVE, clsMediaView2.Resize_Aspect.Resize_FILL, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
                     If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                 End If
-                If Not frmUI.mvp.setClipResizeOption(Me._3DIndex, 1, clsMediaView2.Resize_Aspect.Resize_FILL, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
+                If Not frmUI.mvp.setClipResizeOption(Me._3DIndex, _3DLayers.LIVE, clsMediaView2.Resize_Aspect.Resize_FILL, clsMediaView2.Resize_Mode.Resize_WithinParent) Then
                     If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 End If
             End If
@@ -349,7 +349,7 @@ Partial Public Class uc_PlayCntrl_2
                                 End Try
                                 If pPointer <> IntPtr.Zero Then
                                     Try
-                                        frmUI.mvp.setNextBitmap(Me._3DIndex, 1, pPointer.ToInt64())  'Issuing "setBitmap" 
+                                        frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.LIVE, pPointer.ToInt64())  'Issuing "setBitmap" 
                                     Catch ex As Exception
                                         If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextBitmap: " & ex.Message, True)
                                     End Try
@@ -411,7 +411,7 @@ Partial Public Class uc_PlayCntrl_2
                                 End Try
                                 If pPointer <> IntPtr.Zero Then
                                     Try
-                                        frmUI.mvp.setNextBitmap(Me._3DIndex, 1, pPointer.ToInt64())  'Issuing "setBitmap" 
+                                        frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.LIVE, pPointer.ToInt64())  'Issuing "setBitmap" 
                                     Catch ex As Exception
                                         If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextBitmap: " & ex.Message, True)
                                     End Try
@@ -460,7 +460,7 @@ Partial Public Class uc_PlayCntrl_2
                             ' A failed device open is only logged. The description is still set to
                             ' the device name afterwards.
                             Try
-                                frmUI.mvp.openVideoDevice2(_3DIndex, 1, SDI, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                                frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, SDI, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                             Catch ex As Exception
                                 If ex IsNot Nothing AndAlso ex.Message IsNot Nothing Then
                                     If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl:SwitchLiveInput -> " & ex.Message, True)
@@ -555,7 +555,7 @@ Partial Public Class uc_PlayCntrl_2
         ElseIf sDevice = "BLK" OrElse sDevice = "CLR" Then
             SwitchLiveInput(sDevice, "Crossfade")
         ElseIf LEDLive.On Then
-            frmUI.mvp.openVideoDevice2(_3DIndex, 1, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+            frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sDevice, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
         End If
         SetpicLiveBGImages("PGM")
     End Sub

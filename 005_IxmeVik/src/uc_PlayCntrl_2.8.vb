@@ -44,7 +44,7 @@ Partial Public Class uc_PlayCntrl_2
 
         ' Aborting here leaves the position and name shown but skips the loop icon.
         If frmUI.aborting Then Exit Sub 'abort check
-        iNumLoops = frmUI.mvp.getClipNumLoops(Me._3DIndex, 7)
+        iNumLoops = frmUI.mvp.getClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer)
 
         ' -255 stays when no loop count comes back, and the loop icon is left as it was. A count
         ' of 0 shows the mobius icon, and any other count shows the x1 icon.
@@ -279,12 +279,12 @@ Partial Public Class uc_PlayCntrl_2
                 If frmUI.aborting Then Exit Sub 'abort check
                 ' The transition is set before the empty bitmap is sent, so the bug on layer 6
                 ' leaves with the last used transition, Crossfade when none was recorded.
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 6, sLastUsedFGBugTransition, 0.3)
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3)
 
                 If frmUI.aborting Then Exit Sub 'abort check
                 ' A zero pointer clears the bug bitmap. Failures are only logged, so the element
                 ' cleanup below still runs.
-                If frmUI.mvp.setNextBitmap(Me._3DIndex, 6, IntPtr.Zero.ToInt64) = False Then
+                If frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) = False Then
                     If LOG IsNot Nothing Then LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", True)
                 End If
             Catch ex As Exception
@@ -388,24 +388,24 @@ Partial Public Class uc_PlayCntrl_2
                     ' With no wallpaper named, any clip on layer 0 is stopped and closed. An empty
                     ' layer is left alone.
                     If frmUI.aborting Then Exit Sub 'abort check
-                    If ((frmUI.mvp.getClipFileName(Me._3DIndex, 0).Trim <> "")) Then
+                    If ((frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.CanvasWallpaper).Trim <> "")) Then
 
                         If frmUI.aborting Then Exit Sub 'abort check
-                        frmUI.mvp.stopClip(Me._3DIndex, 0)
+                        frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
 
                         If frmUI.aborting Then Exit Sub 'abort check
-                        frmUI.mvp.closeClip(Me._3DIndex, 0)
+                        frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
                     End If
                 End If
             Else
                 If frmUI.aborting Then Exit Sub 'abort check
-                If (frmUI.mvp.getClipFileName(Me._3DIndex, 0).Trim <> "") Then
+                If (frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.CanvasWallpaper).Trim <> "") Then
 
                     If frmUI.aborting Then Exit Sub 'abort check
-                    frmUI.mvp.stopClip(Me._3DIndex, 0)
+                    frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
 
                     If frmUI.aborting Then Exit Sub 'abort check
-                    frmUI.mvp.closeClip(Me._3DIndex, 0)
+                    frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
                 End If
             End If
         End If
@@ -424,10 +424,10 @@ Partial Public Class uc_PlayCntrl_2
                     If frmUI.aborting Then Exit Sub 'abort check
                     ' The loop bound is evaluated once, so sections added or removed during the
                     ' loop are not seen.
-                    For i = 0 To frmUI.mvp.getNumSections(Me._3DIndex, 2) - 1
+                    For i = 0 To frmUI.mvp.getNumSections(Me._3DIndex, _3DLayers.BG_ClipLayer) - 1
                         If glob_Debug Then If LOG IsNot Nothing Then LOG.AddMSG("[DEBUG] Index: " & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.getSectionOutRect", False)
                         If frmUI.aborting Then Exit Sub 'abort check
-                        If frmUI.mvp.getSectionOutRect(Me._3DIndex, 7, i, sigSECTION_Rect.X, sigSECTION_Rect.Y, sigSECTION_Rect.Width, sigSECTION_Rect.Height) Then
+                        If frmUI.mvp.getSectionOutRect(Me._3DIndex, _3DLayers.FG_ClipLayer, i, sigSECTION_Rect.X, sigSECTION_Rect.Y, sigSECTION_Rect.Width, sigSECTION_Rect.Height) Then
                             ' A section with zero width or height ends the loop and leaves later
                             ' sections unchanged. A failed getSectionOutRect or a bad sign size
                             ' ends the whole method.
@@ -454,8 +454,8 @@ Partial Public Class uc_PlayCntrl_2
 
                                         If frmUI.aborting Then Exit Sub 'abort check
                                         ' The easing is set before the move so the move uses it.
-                                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 1, i, "InCubic", 1, 1, 0)
-                                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, 1, i, newLiveLayer_X, newLiveLayer_Y, newLiveLayer_W, newLiveLayer_H, 1)
+                                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.LIVE, i, "InCubic", 1, 1, 0)
+                                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.LIVE, i, newLiveLayer_X, newLiveLayer_Y, newLiveLayer_W, newLiveLayer_H, 1)
                                     End If
                                     ' Resets the rectangle so the next section is read into an
                                     ' empty value.

@@ -26,13 +26,13 @@ Partial Public Class uc_PlayCntrl_2
         If Displays(Me._3DIndex).bAllowBGResize = True And FirstBGVideoRect.Width > 0 Then
             If Not frmUI.aborting Then
                 Dim x As Integer
-                For x = 0 To frmUI.mvp.getNumSections(Me._3DIndex, 2) - 1
+                For x = 0 To frmUI.mvp.getNumSections(Me._3DIndex, _3DLayers.BG_ClipLayer) - 1
                     Dim SectionSz As New Rectangle
                     If glob_Debug = True Then If LOG Is Nothing = False Then LOG.AddMSG("[DEBUG] Index: " & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.getSectionOutRect", 0)
                     ' Aborting is checked before every player call, so a shutdown can stop partway
                     ' and leave some sections or layers moved and others not.
                     If frmUI.aborting Then Exit Sub
-                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, 7, x, SectionSz.X, SectionSz.Y, SectionSz.Width, SectionSz.Height) = False Then Exit Sub
+                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, _3DLayers.FG_ClipLayer, x, SectionSz.X, SectionSz.Y, SectionSz.Width, SectionSz.Height) = False Then Exit Sub
                     ' The first section reporting a non-positive size ends the loop, so later
                     ' sections are not resized.
                     If SectionSz.Width <= 0 Or SectionSz.Height <= 0 Then Exit For
@@ -68,22 +68,22 @@ Partial Public Class uc_PlayCntrl_2
                         If frmUI.aborting Then Exit Sub
                         ' The easing curve is set before the move on the same layer and section so
                         ' the move uses it.
-                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 2, x, "InCubic", 1, 1, 0)
+                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_ClipLayer, x, "InCubic", 1, 1, 0)
                         If frmUI.aborting Then Exit Sub
-                        Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, 2, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
+                        Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_ClipLayer, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
 
                         ' Layers 3 and 4 follow the BG video rectangle only when this setting is
                         ' on. Layer 2 is always moved.
                         If glob_ProgramSettings.BGBug_ResizeToBGVideo = True Then
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 3, x, "InCubic", 1, 1, 0)
+                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_BugIntro, x, "InCubic", 1, 1, 0)
                             If frmUI.aborting Then Exit Sub
-                            Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, 3, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
+                            Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_BugIntro, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
 
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 4, x, "InCubic", 1, 1, 0)
+                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_Bug, x, "InCubic", 1, 1, 0)
                             If frmUI.aborting Then Exit Sub
-                            Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, 4, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
+                            Call frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_Bug, x, tmpX, tmpY, tmpWidth, tmpHeight, 1)
                         End If
                     End If
                     '2-7-2016
@@ -123,10 +123,10 @@ Partial Public Class uc_PlayCntrl_2
             Try
                 If frmUI.aborting Then Exit Sub
                 ' The transition is queued before the empty bitmap so the hide on layer 4 uses it.
-                Call frmUI.mvp.setNextClipTransition(Me._3DIndex, 4, Me.sLastUsedBGBugTransition, 0.3)
+                Call frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.BG_Bug, Me.sLastUsedBGBugTransition, 0.3)
                 If frmUI.aborting Then Exit Sub
                 ' Passing a zero handle as the next bitmap is how layer 4 is cleared.
-                If frmUI.mvp.setNextBitmap(Me._3DIndex, 4, IntPtr.Zero.ToInt64) = False Then If LOG Is Nothing = False Then LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", 1)
+                If frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) = False Then If LOG Is Nothing = False Then LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", 1)
             Catch ex As Exception
                 If ex.Message Is Nothing = False Then If LOG Is Nothing = False Then LOG.AddMSG("usPlayCntrl->PassTemplateXML SetBMP Failed " & ex.Message.ToString, 1)
                 If ex.Message Is Nothing = True Then If LOG Is Nothing = False Then LOG.AddMSG("usPlayCntrl->PassTemplateXML SetBMP Failed", 1)
@@ -252,7 +252,7 @@ Partial Public Class uc_PlayCntrl_2
             Return
         End If
         Me.bBusyDrawingFG = True
-        frmUI.mvp.setClipOptions(Me._3DIndex, 6, True, 0, True, False, False)
+        frmUI.mvp.setClipOptions(Me._3DIndex, _3DLayers.FG_Bug, True, 0, True, False, False)
         Dim nW As Integer = Displays(Me._3DIndex).Sign_Width
         Dim nH As Integer = Displays(Me._3DIndex).Sign_Height
         ' --- B10: Bitmap pooling — reuse cached bitmap
@@ -271,9 +271,9 @@ Partial Public Class uc_PlayCntrl_2
                 ' A new bug goes through setNextBitmap so it gets a transition. Later redraws of
                 ' the same bug replace it in place with setBitmap.
                 If Me.bThisIsANewFGBug Then
-                    If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 6, bmp.ToInt64) Then [error] = True
+                    If Not frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.FG_Bug, bmp.ToInt64) Then [error] = True
                 Else
-                    frmUI.mvp.setBitmap(Me._3DIndex, 6, bmp.ToInt64)
+                    frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.FG_Bug, bmp.ToInt64)
                 End If
             Else
                 [error] = True

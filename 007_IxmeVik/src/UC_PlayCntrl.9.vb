@@ -82,25 +82,25 @@ Partial Public Class uc_PlayCntrl
         ' Every call into frmUI.mvp is preceded by an abort check, so a shutdown partway through
         ' makes no further player calls.
         If frmUI.aborting Then Exit Sub
-        Dim state As _PlayerState = CType(frmUI.mvp.getNextClipStatus(Me._3DIndex, 7), _PlayerState)
+        Dim state As _PlayerState = CType(frmUI.mvp.getNextClipStatus(Me._3DIndex, _3DLayers.FG_ClipLayer), _PlayerState)
 
         ' Cuts the clip at once for the Cut method, when chroma is on, when bNoFade is set, or
         ' while the player is still initializing. Otherwise it crossfades the layer over 0.25 s to
         ' an empty bitmap and leaves the clip loaded.
         If _FGStop2Level = StopClipMethod.Cut Or Displays(Me._3DIndex).EnableChroma Or bNoFade Or state = _PlayerState.Initializing Then
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.stopClip(Me._3DIndex, 7)
+            frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.closeClip(Me._3DIndex, 7) ' NBV
+            frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_ClipLayer) ' NBV
 
         Else
 
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 7, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, 1, 0)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipTransition(Me._3DIndex, 7, "Crossfade", 0.25)
+            frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setBitmap(Me._3DIndex, 7, IntPtr.Zero)
+            frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.FG_ClipLayer, IntPtr.Zero)
 
         End If
 
@@ -169,7 +169,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting Then Exit Sub
-        frmUI.mvp.pauseClip(Me._3DIndex, 2)
+        frmUI.mvp.pauseClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
         Me.cLblMBtn_PauseBV.Visible = False
         Me.cLblMBtn_PlayBV.Visible = True
     End Sub
@@ -189,7 +189,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting Then Exit Sub
-        frmUI.mvp.pauseClip(Me._3DIndex, 7)
+        frmUI.mvp.pauseClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
         Me.cLblMBtn_PauseNBV.Visible = False
         Me.cLblMBtn_PlayNBV.Visible = True
     End Sub
@@ -209,7 +209,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting Then Exit Sub
-        frmUI.mvp.playClip(Me._3DIndex, 2)
+        frmUI.mvp.playClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
         Me.cLblMBtn_PlayBV.Visible = False
         Me.cLblMBtn_PauseBV.Visible = True
     End Sub
@@ -225,7 +225,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         If frmUI.aborting Then Exit Sub
-        frmUI.mvp.playClip(Me._3DIndex, 7)
+        frmUI.mvp.playClip(Me._3DIndex, _3DLayers.FG_ClipLayer)
         Me.cLblMBtn_PlayNBV.Visible = False
         Me.cLblMBtn_PauseNBV.Visible = True
     End Sub

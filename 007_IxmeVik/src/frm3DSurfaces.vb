@@ -146,7 +146,7 @@ Public Class frm3DSurfaces
 
                 numSections = -1
                 If frmUI.aborting Then Exit Sub
-                numSections = frmUI.mvp.getNumSections(iSurfaces, 0)
+                numSections = frmUI.mvp.getNumSections(iSurfaces, _3DLayers.CanvasWallpaper)
 
                 If (numSections > 0) Then
                     Dim iRenderSection As Integer
@@ -156,14 +156,14 @@ Public Class frm3DSurfaces
                         ' A failed input- or output-rect read logs the error and ends Load. Surfaces and
                         ' sections already added stay in the tree, and later ones are never
                         ' loaded.
-                        If (frmUI.mvp.getSectionInRect(iSurfaces, 1, iRenderSection, incRect.X, incRect.Y, incRect.Width, incRect.Height) = False) Then
+                        If (frmUI.mvp.getSectionInRect(iSurfaces, _3DLayers.LIVE, iRenderSection, incRect.X, incRect.Y, incRect.Width, incRect.Height) = False) Then
                             LOG.AddMSG("frm3DSurfaces->getSectionInRect Failed", True)
                             Exit Sub
                         End If
 
                         outRect = New Rectangle
                         If frmUI.aborting Then Exit Sub
-                        If (frmUI.mvp.getSectionOutRect(iSurfaces, 1, iRenderSection, outRect.X, outRect.Y, outRect.Width, outRect.Height) = False) Then
+                        If (frmUI.mvp.getSectionOutRect(iSurfaces, _3DLayers.LIVE, iRenderSection, outRect.X, outRect.Y, outRect.Width, outRect.Height) = False) Then
                             LOG.AddMSG("frm3DSurfaces->getSectionOutRect Failed", True)
                             Exit Sub
                         End If

@@ -340,9 +340,9 @@ Partial Public Class frmUI
             ' Send the First Loop for all Media 1 and 2
 
             For iLoop = 0 To sigNum - 1 Step +1
-                mvp.playClip(iLoop, 2)
-                mvp.playClip(iLoop, 6)
-                mvp.playClip(iLoop, 7)
+                mvp.playClip(iLoop, _3DLayers.BG_ClipLayer)
+                mvp.playClip(iLoop, _3DLayers.FG_Bug)
+                mvp.playClip(iLoop, _3DLayers.FG_ClipLayer)
             Next
         End If
 

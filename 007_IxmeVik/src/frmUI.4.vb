@@ -152,7 +152,7 @@ Partial Public Class frmUI
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
                 LOG.AddMSG("Setting Wallpaper Section Color-> SignIndex=" & sIndx.ToString & " Layer= '0' Section=" & sectIndex.ToString & " RGBA=" & BugColor.R.ToString & "," & BugColor.G.ToString & "," & BugColor.B.ToString & "," & BugColor.A.ToString, False)
-                bl = mvp.setSectionBkColor(sIndx, 0, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.CanvasWallpaper, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
                 LOG.AddMSG("me.mvp.setSectionBkColor Returned " & bl.ToString, False)
 
             Next
@@ -172,7 +172,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 1, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.LIVE, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add BG_ClipLayer***********************
@@ -190,7 +190,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 2, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.BG_ClipLayer, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add BG_BugIntro***********************
@@ -208,7 +208,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 3, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.BG_BugIntro, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add BG_Bug Layer****************
@@ -226,7 +226,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 4, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.BG_Bug, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add FG_BugIntro Layer****************
@@ -244,7 +244,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 5, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.FG_BugIntro, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add FG_Bug Layer****************
@@ -262,7 +262,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 6, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.FG_Bug, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Add FG_ClipLayer Layer****************
@@ -280,7 +280,7 @@ Partial Public Class frmUI
                 bl = mvp.setSectionName(sIndx, sSectIndex, sectIndex, SecName)
                 LOG.AddMSG("me.mvp.setSectionName Returned " & bl.ToString, False)
 
-                bl = mvp.setSectionBkColor(sIndx, 7, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
+                bl = mvp.setSectionBkColor(sIndx, _3DLayers.FG_ClipLayer, sectIndex, BugColor.R, BugColor.G, BugColor.B, BugColor.A)
             Next
 
             '*********************Set Program Windows****************

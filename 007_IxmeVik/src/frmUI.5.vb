@@ -73,7 +73,7 @@ Partial Public Class frmUI
                             If glob_BlackmagicSetings.Switcher_SelectedInput = "" Then glob_BlackmagicSetings.Switcher_SelectedInput = glob_BlackmagicSetings.Switcher_Input1
                             LOG.AddMSG("Opening SDI v2.0 for DVI rendering from " & glob_BlackmagicSetings.Switcher_SelectedInput & " for SignIndex " & k.ToString & " Layer = LIVE", False)
                             LOG.AddMSG("modGlobals->Opening Video Device. DeInterlacing = [" & pOfLayouts.bDeInterlaceLive.ToString & "]", False)
-                            ret = mvp.openVideoDevice2(k, 1, glob_BlackmagicSetings.Switcher_SelectedInput, pOfLayouts.bDeInterlaceLive, 0, 0)
+                            ret = mvp.openVideoDevice2(k, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_SelectedInput, pOfLayouts.bDeInterlaceLive, 0, 0)
 
 
                         Else
@@ -81,7 +81,7 @@ Partial Public Class frmUI
                             LOG.AddMSG("modGlobals->Opening Video Device. DeInterlacing = [" & pOfLayouts.bDeInterlaceLive.ToString & "]", False)
 
                             '#### [LIVE VIDEO LAYER 2]
-                            ret = mvp.openVideoDevice2(k, 1, glob_BlackmagicSetings.Switcher_Input1, pOfLayouts.bDeInterlaceLive, 0, 0)
+                            ret = mvp.openVideoDevice2(k, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input1, pOfLayouts.bDeInterlaceLive, 0, 0)
 
                         End If
 

@@ -31,9 +31,9 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting() Then Exit Sub
             ' Transition and easing are set before the bitmap or device change so that they apply
             ' to that change.
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting() Then Exit Sub
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
 
             ' A small blank 32bpp ARGB bitmap replaces the live feed on layer 1, so the crossfade
             ' set above runs to this image rather than to a closed clip.
@@ -42,10 +42,10 @@ Partial Public Class uc_PlayCntrl
                 Dim bitmapPtr As IntPtr = IntPtr.Zero
                 bitmapPtr = b.GetHbitmap
                 If frmUI.aborting() Then Exit Sub
-                frmUI.mvp.setNextBitmap(_3DIndex, 1, bitmapPtr)
+                frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, bitmapPtr)
             Else
                 If frmUI.aborting() Then Exit Sub
-                frmUI.mvp.closeClip(_3DIndex, 1)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.LIVE)
             End If
 
             b.Dispose()
@@ -62,9 +62,9 @@ Partial Public Class uc_PlayCntrl
             LEDLive.On = True
 
             If frmUI.aborting() Then Exit Sub
-            frmUI.mvp.setNextClipTransition(_3DIndex, 1, "Crossfade", 0.3)
+            frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, "Crossfade", 0.3)
             If frmUI.aborting() Then Exit Sub
-            frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+            frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
 
             If glob_BlackmagicSetings.IsSwitcherModeSupported And glob_BlackmagicSetings.EnableSwitcherMode Then
                 '... put the FG live layer into proper switcher mode state.....
@@ -73,19 +73,19 @@ Partial Public Class uc_PlayCntrl
 
                     Case Live_Sources.Input1
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input2
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input3
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.Input4
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                        frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
                     Case Live_Sources.PGM
                         ' PGM goes back to the last input that opened. The Select compares names,
@@ -116,7 +116,7 @@ Partial Public Class uc_PlayCntrl
                 '------ we want to play the live source into the FG live layer.....this is always done when NOT in Switcher mode....
                 If frmUI.aborting() Then Exit Sub
                 ' Outside switcher mode, input 1 is always opened, whatever _LiveSource holds.
-                frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
             End If
         End If
 
@@ -143,28 +143,28 @@ Partial Public Class uc_PlayCntrl
                     'setup the FG layer with proper shift offsets, Live Opacity, etc as specified in the Display Settings.......(a clip is assigned to the FG layer and this code handles it....)
                     'need to select an input for the FG clip.....
                     If frmUI.aborting() Then Exit Sub
-                    frmUI.mvp.setNextClipTransition(_3DIndex, 1, sTransitionName, 0.3)
+                    frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.LIVE, sTransitionName, 0.3)
                     If frmUI.aborting() Then Exit Sub
-                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, 1, "Linear", 0.0, 0.0, 0.0)
+                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.LIVE, "Linear", 0.0, 0.0, 0.0)
 
                     ' Both the next-clip and current-clip resize options are set, so the live
                     ' layer keeps the same resize whether or not a new source opens below.
                     If Displays(_3DIndex).bStretchLive Then
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 0, 1)
+                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setClipResizeOption(_3DIndex, 1, 0, 1)
+                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
                     Else
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setNextClipResizeOption(_3DIndex, 1, 6, 1)
+                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setClipResizeOption(_3DIndex, 1, 6, 1)
+                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
                     End If
 
                     Select Case sInputChannel.Trim().ToUpper()
                         Case "1"
                             If frmUI.aborting() Then Exit Sub
-                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                             ' The selection and description change only when the device opens, so
                             ' after a failed open PGM still reopens the previous input.
                             If bolSuccess Then
@@ -173,21 +173,21 @@ Partial Public Class uc_PlayCntrl
                             End If
                         Case "2"
                             If frmUI.aborting() Then Exit Sub
-                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                             If bolSuccess Then
                                 glob_BlackmagicSetings.Switcher_SelectedInput = glob_BlackmagicSetings.Switcher_Input2
                                 SetLiveDesc(glob_BlackmagicSetings.Switcher_SelectedInput, True)
                             End If
                         Case "3"
                             If frmUI.aborting() Then Exit Sub
-                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                             If bolSuccess Then
                                 glob_BlackmagicSetings.Switcher_SelectedInput = glob_BlackmagicSetings.Switcher_Input3
                                 SetLiveDesc(glob_BlackmagicSetings.Switcher_SelectedInput, True)
                             End If
                         Case "4"
                             If frmUI.aborting() Then Exit Sub
-                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+                            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
                             If bolSuccess Then
                                 glob_BlackmagicSetings.Switcher_SelectedInput = glob_BlackmagicSetings.Switcher_Input4
                                 SetLiveDesc(glob_BlackmagicSetings.Switcher_SelectedInput, True)
@@ -211,7 +211,7 @@ Partial Public Class uc_PlayCntrl
                                 b = Nothing
 
                                 If frmUI.aborting() Then Exit Sub
-                                bolSuccess = frmUI.mvp.setNextBitmap(_3DIndex, 1, bitmapPtr.ToInt64)
+                                bolSuccess = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, bitmapPtr.ToInt64)
                                 If bolSuccess = True Then
                                     glob_BlackmagicSetings.Switcher_SelectedInput = "BLK"
                                     SetLiveDesc("Black", True)
@@ -235,7 +235,7 @@ Partial Public Class uc_PlayCntrl
                                 b = Nothing
 
                                 If frmUI.aborting() Then Exit Sub
-                                bolSuccess = frmUI.mvp.setNextBitmap(_3DIndex, 1, bitmapPtr.ToInt64)
+                                bolSuccess = frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.LIVE, bitmapPtr.ToInt64)
                                 If bolSuccess = True Then
                                     glob_BlackmagicSetings.Switcher_SelectedInput = "CLR"
                                     SetLiveDesc("Color Bars", True)
@@ -261,7 +261,7 @@ Partial Public Class uc_PlayCntrl
         Dim bolSuccess As Boolean = False
 
         If frmUI.aborting() Then Exit Sub
-        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input1, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
         ' The icon turns green whether or not the device opened.
         SetpicLiveBGImages("1")
@@ -274,7 +274,7 @@ Partial Public Class uc_PlayCntrl
         Dim bolSuccess As Boolean = False
 
         If frmUI.aborting() Then Exit Sub
-        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input2, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
         SetpicLiveBGImages("2")
 
@@ -286,7 +286,7 @@ Partial Public Class uc_PlayCntrl
         Dim bolSuccess As Boolean = False
 
         If frmUI.aborting() Then Exit Sub
-        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input3, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
         SetpicLiveBGImages("3")
 
@@ -298,7 +298,7 @@ Partial Public Class uc_PlayCntrl
         Dim bolSuccess As Boolean = False
 
         If frmUI.aborting() Then Exit Sub
-        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+        bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, glob_BlackmagicSetings.Switcher_Input4, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
 
         SetpicLiveBGImages("4")
 
@@ -318,7 +318,7 @@ Partial Public Class uc_PlayCntrl
         ElseIf sSel = "BLK" OrElse sSel = "CLR" Then
             SwitchLiveInput(sSel, "Crossfade")
         Else
-            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, 1, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
+            bolSuccess = frmUI.mvp.openVideoDevice2(_3DIndex, _3DLayers.LIVE, sSel, Displays(_3DIndex).bDeInterlaceLive, 0, 0)
         End If
 
         SetpicLiveBGImages("PGM")

@@ -517,11 +517,11 @@ Partial Public Class uc_PlayCntrl
                     If frmUI.aborting() Then Return
                     ' The transition and easing curve are set before the template is passed, so
                     ' they apply to this template.
-                    frmUI.mvp.setNextClipTransition(_3DIndex, 4, BG_BugTransitionName, BG_BugTransitionDuration)
+                    frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_Bug, BG_BugTransitionName, BG_BugTransitionDuration)
                     ' The trimmed name is kept as the last transition used on this layer.
                     sLastUsedBGBugTransition = BG_BugTransitionName.Trim
                     If frmUI.aborting() Then Return
-                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, 4, BG_BugTransitionCurve, 0, 0, 0)
+                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.BG_Bug, BG_BugTransitionCurve, 0, 0, 0)
 
                     ' The second argument is True for the background bug here and False for the
                     ' foreground bug.
@@ -593,10 +593,10 @@ Partial Public Class uc_PlayCntrl
                 If FG_BugPlaylist.PlayList_Cancel = False Then
                     CurrentMediaType = MediaType.Picture
                     If frmUI.aborting() Then Return
-                    frmUI.mvp.setNextClipTransition(_3DIndex, 6, FG_BugTransitionName, FG_BugTransitionDuration)
+                    frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, FG_BugTransitionName, FG_BugTransitionDuration)
                     sLastUsedFGBugTransition = FG_BugTransitionName.Trim
                     If frmUI.aborting() Then Return
-                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, 6, FG_BugTransitionCurve, 0, 0, 0)
+                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.FG_Bug, FG_BugTransitionCurve, 0, 0, 0)
 
                     PassTemplateXML(strSrcPath, False, True)
 

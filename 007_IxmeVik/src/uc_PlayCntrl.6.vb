@@ -270,9 +270,9 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting Then Exit Sub
                 ' If aborting is seen here, the sub returns before the element bitmaps are
                 ' disposed, and _ForegroundGfxTemplate stays set.
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 6, sLastUsedFGBugTransition, 0.3)
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3)
                 If frmUI.aborting Then Exit Sub
-                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 6, IntPtr.Zero.ToInt64) Then
+                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) Then
                     LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", True)
                     bHasError = True
                 End If
@@ -386,23 +386,23 @@ Partial Public Class uc_PlayCntrl
                 Dim sTempString As String
                 ' With no wallpaper named, any clip on layer 0 is stopped and then closed. When
                 ' the layer is already empty, nothing is called.
-                sTempString = frmUI.mvp.getClipFileName(Me._3DIndex, 0)
+                sTempString = frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.CanvasWallpaper)
                 If Not sTempString.Trim = "" Then
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.stopClip(Me._3DIndex, 0)
+                    frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.closeClip(Me._3DIndex, 0)
+                    frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
                 End If
             End If
         Else
             If frmUI.aborting Then Exit Sub
             Dim sTempString As String
-            sTempString = frmUI.mvp.getClipFileName(Me._3DIndex, 0)
+            sTempString = frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.CanvasWallpaper)
             If Not sTempString.Trim = "" Then
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.stopClip(Me._3DIndex, 0)
+                frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.closeClip(Me._3DIndex, 0)
+                frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.CanvasWallpaper)
             End If
         End If
 
@@ -431,14 +431,14 @@ Partial Public Class uc_PlayCntrl
                 ' The section count comes from layer 2 and the output rectangles from layer 7,
                 ' while the layer actually moved is layer 1. Keep these indices in step with the
                 ' player.
-                sectionsCountF = frmUI.mvp.getNumSections(Me._3DIndex, 2)
+                sectionsCountF = frmUI.mvp.getNumSections(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
                 For i1 = 0 To sectionsCountF - 1
                     If glob_Debug = True Then LOG.AddMSG("[DEBUG] Index: " & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.getSectionOutRect", False)
                     If frmUI.aborting Then Exit Sub
                     ' If reading a rectangle fails, the whole resize stops. A section with zero
                     ' size ends the loop, so the sections after it are not moved.
-                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, 7, CShort(i1), r.X, r.Y, r.Width, r.Height) = False Then
+                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, _3DLayers.FG_ClipLayer, CShort(i1), r.X, r.Y, r.Width, r.Height) = False Then
                         Exit Sub
                     Else
                         If r.Width <= 0 Or r.Height <= 0 Then
@@ -479,8 +479,8 @@ Partial Public Class uc_PlayCntrl
                     If pxWMN > 0 And pxHMN > 0 Then
                         If glob_Debug = True Then LOG.AddMSG("[DEBUG] Index:" & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.setSectionOutRect: LiveLayer X: " & pxLTN.ToString & " Y: " & pxTTN.ToString & " W: " & pxWMN.ToString & " H: " & pxHMN.ToString, False)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 1, CShort(i1), "InCubic", 1, 1, 0)
-                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, 1, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
+                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.LIVE, CShort(i1), "InCubic", 1, 1, 0)
+                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.LIVE, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
                     End If
                     r = New Rectangle
                     xVSize = 0
@@ -534,7 +534,7 @@ Partial Public Class uc_PlayCntrl
             ' moved.
             If Displays(_3DIndex).bAllowBGResize = True And sourceR.Width > 0 Then
                 If frmUI.aborting Then Exit Sub
-                sectionsCountF = frmUI.mvp.getNumSections(Me._3DIndex, 2)
+                sectionsCountF = frmUI.mvp.getNumSections(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
                 For i1 = 0 To sectionsCountF - 1
 
@@ -542,7 +542,7 @@ Partial Public Class uc_PlayCntrl
 
                     If glob_Debug = True Then LOG.AddMSG("[DEBUG] Index: " & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.getSectionOutRect", False)
                     If frmUI.aborting Then Exit Sub
-                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, 7, CShort(i1), r.X, r.Y, r.Width, r.Height) = False Then
+                    If frmUI.mvp.getSectionOutRect(Me._3DIndex, _3DLayers.FG_ClipLayer, CShort(i1), r.X, r.Y, r.Width, r.Height) = False Then
                         Exit Sub
                     Else
                         If r.Width <= 0 Or r.Height <= 0 Then
@@ -572,22 +572,22 @@ Partial Public Class uc_PlayCntrl
                     If pxWMN > 0 And pxHMN > 0 Then
                         If glob_Debug = True Then LOG.AddMSG("[DEBUG] Index:" & Me._3DIndex.ToString & " ucPlayCntrl->PassTemplateXML->frmui.mvp.setSectionOutRect: BGVideo X: " & pxLTN.ToString & " Y: " & pxTTN.ToString & " W: " & pxWMN.ToString & " H: " & pxHMN.ToString, False)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 2, CShort(i1), "InCubic", 1, 1, 0)
+                        frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_ClipLayer, CShort(i1), "InCubic", 1, 1, 0)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, 2, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
+                        frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_ClipLayer, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
 
                         ' With BGBug_ResizeToBGVideo on, layers 3 and 4 take exactly the same
                         ' rectangle as the BG video on layer 2.
                         If glob_ProgramSettings.BGBug_ResizeToBGVideo = True Then
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 3, CShort(i1), "InCubic", 1, 1, 0)
+                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_BugIntro, CShort(i1), "InCubic", 1, 1, 0)
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.moveSectionOutRect(Me._3DIndex, 3, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
+                            frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_BugIntro, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
 
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, 4, CShort(i1), "InCubic", 1, 1, 0)
+                            frmUI.mvp.setSectionEasingCurve(Me._3DIndex, _3DLayers.BG_Bug, CShort(i1), "InCubic", 1, 1, 0)
                             If frmUI.aborting Then Exit Sub
-                            frmUI.mvp.moveSectionOutRect(Me._3DIndex, 4, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
+                            frmUI.mvp.moveSectionOutRect(Me._3DIndex, _3DLayers.BG_Bug, CShort(i1), pxLTN, pxTTN, pxWMN, pxHMN, 1)
 
                         End If
 

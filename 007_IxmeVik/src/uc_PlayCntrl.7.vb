@@ -15,10 +15,10 @@ Partial Public Class uc_PlayCntrl
             If frmUI.aborting Then Exit Sub
             ' Any clip already on layer 5 is closed before the new one is opened. If the file
             ' below is missing, the layer is left empty.
-            If frmUI.mvp.getClipFileName(Me._3DIndex, 5).Trim <> "" Then frmUI.mvp.closeClip(Me._3DIndex, 5)
+            If frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_BugIntro)
             If IO.File.Exists(tmpGFX.BugIntroVideo.Trim) = True Then
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 5, 0, 0) 'x and y at zero scales it to the full screen.
+                frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_BugIntro, 0, 0) 'x and y at zero scales it to the full screen.
                 Dim tmStart As DateTime
 
                 Dim i_Loops As Integer = 0
@@ -29,21 +29,21 @@ Partial Public Class uc_PlayCntrl
                 End If
 
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setNextClipOptions(Me._3DIndex, 5, True, i_Loops, True, False, False)
+                frmUI.mvp.setNextClipOptions(Me._3DIndex, _3DLayers.FG_BugIntro, True, i_Loops, True, False, False)
 
-                frmUI.mvp.openClip(Me._3DIndex, 5, tmpGFX.BugIntroVideo)
+                frmUI.mvp.openClip(Me._3DIndex, _3DLayers.FG_BugIntro, tmpGFX.BugIntroVideo)
 
                 tmStart = Now()
                 Dim s1 As String = ""
                 ' Waits at most 5 seconds for the clip to reach PLAYING, polling every 50 ms
                 ' (about 100 checks). DoEvents keeps the UI responsive while waiting and lets the
                 ' aborting flag change.
-                Do Until Now() >= tmStart.AddSeconds(5) Or frmUI.mvp.getCurrentClipStatus(Me._3DIndex, 5) = clsTVPClipBaseStates.PLAYING Or frmUI.aborting 'Wait for start.
+                Do Until Now() >= tmStart.AddSeconds(5) Or frmUI.mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.FG_BugIntro) = clsTVPClipBaseStates.PLAYING Or frmUI.aborting 'Wait for start.
                     Threading.Thread.Sleep(50)
                     Windows.Forms.Application.DoEvents()
                 Loop
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.getCurrentClipStatus(Me._3DIndex, 5) = clsTVPClipBaseStates.PLAYING Then
+                If frmUI.mvp.getCurrentClipStatus(Me._3DIndex, _3DLayers.FG_BugIntro) = clsTVPClipBaseStates.PLAYING Then
                     ' A looping intro returns as soon as it starts playing. A single-play intro
                     ' holds the caller here until it is nearly over. If the clip never reached
                     ' PLAYING, the sub returns without waiting.
@@ -51,11 +51,11 @@ Partial Public Class uc_PlayCntrl
                         Dim d_CurrentDuration As Double = 0
                         Dim d_Position As Double = 0
                         If frmUI.aborting Then Exit Sub
-                        d_CurrentDuration = frmUI.mvp.getClipDuration(Me._3DIndex, 5, True)
+                        d_CurrentDuration = frmUI.mvp.getClipDuration(Me._3DIndex, _3DLayers.FG_BugIntro, True)
                         ' A duration of zero or less skips the wait entirely.
                         If d_CurrentDuration > 0 Then
                             If frmUI.aborting Then Exit Sub
-                            d_Position = frmUI.mvp.getClipPosition(Me._3DIndex, 5, True)
+                            d_Position = frmUI.mvp.getClipPosition(Me._3DIndex, _3DLayers.FG_BugIntro, True)
                             tmStart = DateTime.Now()
                             ' Ends when less than 0.5 s remains, or when wall-clock time since
                             ' this point passes the full duration. For example, with duration 8.0
@@ -64,7 +64,7 @@ Partial Public Class uc_PlayCntrl
                             Do Until (d_CurrentDuration - d_Position) < 0.5 Or Now() > tmStart.AddSeconds(d_CurrentDuration) Or frmUI.aborting
 
                                 If frmUI.aborting Then Exit Sub
-                                d_Position = frmUI.mvp.getClipPosition(Me._3DIndex, 5, True)
+                                d_Position = frmUI.mvp.getClipPosition(Me._3DIndex, _3DLayers.FG_BugIntro, True)
 
                                 Windows.Forms.Application.DoEvents()
                                 Threading.Thread.Sleep(50)
@@ -76,7 +76,7 @@ Partial Public Class uc_PlayCntrl
         Else
             ' With no intro configured, any leftover clip on layer 5 is still closed.
             If frmUI.aborting Then Exit Sub
-            If frmUI.mvp.getClipFileName(Me._3DIndex, 5).Trim <> "" Then frmUI.mvp.closeClip(Me._3DIndex, 5)
+            If frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_BugIntro)
         End If
     End Sub
 
@@ -132,9 +132,9 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting Then Exit Sub
                 ' The transition must be set before the empty bitmap is sent, so that the clear
                 ' uses it. The layer is only cleared when the template has an intro video.
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 4, sLastUsedBGBugTransition, 0.3) 'Clear bitmap by defined transition
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.BG_Bug, sLastUsedBGBugTransition, 0.3) 'Clear bitmap by defined transition
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.setNextBitmap(Me._3DIndex, 4, IntPtr.Zero.ToInt64) = False Then
+                If frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) = False Then
                     LOG.AddMSG("usPlayCntrl->PassTemplateXML-> Hide RunningBug Failed", True)
                     isError = True
                 End If
@@ -296,7 +296,7 @@ Partial Public Class uc_PlayCntrl
         End If
 
         'Am I tricking it into thinking it holds the bitmap for the first state?
-        frmUI.mvp.setClipOptions(Me._3DIndex, 6, True, 0, True, False, False)
+        frmUI.mvp.setClipOptions(Me._3DIndex, _3DLayers.FG_Bug, True, 0, True, False, False)
 
         Draw_FG_BMP(BMP)
         Dim BMP_Pointer As IntPtr = Nothing
@@ -316,9 +316,9 @@ Partial Public Class uc_PlayCntrl
             ' A new template is sent with setNextBitmap. A redraw of the same template replaces
             ' the current bitmap with setBitmap.
             If bThisIsANewFGBug = True Then
-                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 6, BMP_Pointer.ToInt64) Then IsBugError = True
+                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.FG_Bug, BMP_Pointer.ToInt64) Then IsBugError = True
             Else
-                frmUI.mvp.setBitmap(Me._3DIndex, 6, BMP_Pointer.ToInt64)
+                frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.FG_Bug, BMP_Pointer.ToInt64)
             End If
 
         Catch ex As Exception
@@ -450,7 +450,7 @@ Partial Public Class uc_PlayCntrl
         If frmUI.aborting Then Me.bBusyDrawingBG = False : Exit Sub
         ' Clip options for layer 4 are set only for a new template, not on redraws.
         If bThisIsANewBGBug Then
-            frmUI.mvp.setClipOptions(Me._3DIndex, 4, True, 0, True, False, False)
+            frmUI.mvp.setClipOptions(Me._3DIndex, _3DLayers.BG_Bug, True, 0, True, False, False)
         End If
 
         Draw_BG_BMP(BMP)
@@ -471,9 +471,9 @@ Partial Public Class uc_PlayCntrl
             ' As with the foreground, a new template goes through setNextBitmap and a redraw
             ' through setBitmap.
             If bThisIsANewBGBug = True Then
-                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, 4, BMP_Pointer.ToInt64) Then IsBugError = True
+                If Not frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.BG_Bug, BMP_Pointer.ToInt64) Then IsBugError = True
             Else
-                frmUI.mvp.setBitmap(Me._3DIndex, 4, BMP_Pointer.ToInt64)
+                frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.BG_Bug, BMP_Pointer.ToInt64)
             End If
 
         Catch ex As Exception

@@ -27,7 +27,7 @@ Partial Public Class uc_PlayCntrl
         Dim path As String = ""
 
         If frmUI.aborting Then Exit Sub
-        path = frmUI.mvp.getClipFileName(_3DIndex, 6)
+        path = frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_Bug)
         If path <> "" Then
             If _ForegroundGfxTemplate Is Nothing Then Exit Sub
             If _ForegroundGfxTemplate.GfxElements Is Nothing Then Exit Sub
@@ -54,7 +54,7 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting Then Exit Sub
                         ' Section 0 of layer 7 gives the full-screen rectangle for the external
                         ' scaler. If it cannot be read, nothing is hidden.
-                        If frmUI.mvp.getSectionOutRect(_3DIndex, 7, 0, iX, iY, iWidth, iHeight) = False Then
+                        If frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, 0, iX, iY, iWidth, iHeight) = False Then
                             LOG.AddMSG("uc_PlayCntrl:ReturnScaler To FullScreen: Failed getting output section 0 from _3D Index " & Me._3DIndex.ToString, False)
                             Exit Sub
                         Else
@@ -76,11 +76,11 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting Then Exit Sub
                         ' This branch uses a 0.3 second transition and sets no easing curve. The
                         ' other branch uses 0.25 seconds with InCubic easing.
-                        frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.3)
+                        frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.3)
                         If frmUI.aborting Then Exit Sub
                         ' A zero handle is queued as the next bitmap on layer 6, under the
                         ' transition set just above.
-                        If frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) = False Then
+                        If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) = False Then
                             LOG.AddMSG("usPlayCntrl->Hide_FGBug SetBMP Failed", True)
                             bFail = True
                         End If
@@ -125,7 +125,7 @@ Partial Public Class uc_PlayCntrl
                     If frmUI.aborting Then Exit Sub
                     ' With zero sections on layer 7 only layer 0 is stopped and closed before
                     ' layer 5, the playlist reset and the stop button below are handled.
-                    Dim n As Short = frmUI.mvp.getNumSections(_3DIndex, 7)
+                    Dim n As Short = frmUI.mvp.getNumSections(_3DIndex, _3DLayers.FG_ClipLayer)
                     Dim i As Integer = 0
                     If n > 0 Then
                         If bByPassResizeWindow = False Then
@@ -135,26 +135,26 @@ Partial Public Class uc_PlayCntrl
                                 ' Each section's output rectangle on layer 7 is copied onto layers
                                 ' 1 to 4 with InCubic easing. A failure partway through leaves
                                 ' earlier sections already moved.
-                                If frmUI.mvp.getSectionOutRect(_3DIndex, 7, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height) = False Then LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True) : Exit Sub
+                                If frmUI.mvp.getSectionOutRect(_3DIndex, _3DLayers.FG_ClipLayer, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height) = False Then LOG.AddMSG("ucPlayCntrl->getSectionOutRect Failed", True) : Exit Sub
                                 ' A section is only moved if its position is non-negative and its
                                 ' size is positive. Any other result ends the whole hide.
                                 If rcSourceSect.X >= 0 And rcSourceSect.Y >= 0 And rcSourceSect.Height > 0 And rcSourceSect.Width > 0 Then
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, 1, i, "InCubic", 1, 1, 0)
+                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.LIVE, i, "InCubic", 1, 1, 0)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, 2, i, "InCubic", 1, 1, 0)
+                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_ClipLayer, i, "InCubic", 1, 1, 0)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, 3, i, "InCubic", 1, 1, 0)
+                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_BugIntro, i, "InCubic", 1, 1, 0)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, 4, i, "InCubic", 1, 1, 0)
+                                    frmUI.mvp.setSectionEasingCurve(_3DIndex, _3DLayers.BG_Bug, i, "InCubic", 1, 1, 0)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.moveSectionOutRect(_3DIndex, 1, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
+                                    frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.LIVE, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.moveSectionOutRect(_3DIndex, 2, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
+                                    frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_ClipLayer, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.moveSectionOutRect(_3DIndex, 3, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
+                                    frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_BugIntro, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
                                     If frmUI.aborting Then Exit Sub
-                                    frmUI.mvp.moveSectionOutRect(_3DIndex, 4, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
+                                    frmUI.mvp.moveSectionOutRect(_3DIndex, _3DLayers.BG_Bug, i, rcSourceSect.X, rcSourceSect.Y, rcSourceSect.Width, rcSourceSect.Height, 1)
                                 Else
                                     LOG.AddMSG("ucPlayCntrl->Hide_FGBug->Axmvplay2.getSectionOutRect Returned Invalid size and or position information", True)
                                     Exit Sub
@@ -165,14 +165,14 @@ Partial Public Class uc_PlayCntrl
                         ' Layer 0 is stopped and closed once, after every section has been
                         ' moved; when resizing is bypassed the sections are left untouched.
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.stopClip(_3DIndex, 0)
+                        frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.closeClip(_3DIndex, 0)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                     Else
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.stopClip(_3DIndex, 0)
+                        frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                         If frmUI.aborting Then Exit Sub
-                        frmUI.mvp.closeClip(_3DIndex, 0)
+                        frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                     End If
                     i = 0
                     n = 0
@@ -182,12 +182,12 @@ Partial Public Class uc_PlayCntrl
                     SetLabelText_ThreadSafe(cLblMBtn_Stop_FGBug, "")
                     If Me.sLastUsedFGBugTransition.Trim = "" Then Me.sLastUsedFGBugTransition = "Crossfade"
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.setNextClipTransition(_3DIndex, 6, sLastUsedFGBugTransition, 0.25)
-                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, 6, "InCubic", 0, 0, 0)
+                    frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.FG_Bug, sLastUsedFGBugTransition, 0.25)
+                    frmUI.mvp.setNextClipEasingCurve(_3DIndex, _3DLayers.FG_Bug, "InCubic", 0, 0, 0)
                     Dim bFail As Boolean = False
                     Try
                         If frmUI.aborting Then Exit Sub
-                        If frmUI.mvp.setNextBitmap(_3DIndex, 6, IntPtr.Zero.ToInt64) = False Then
+                        If frmUI.mvp.setNextBitmap(_3DIndex, _3DLayers.FG_Bug, IntPtr.Zero.ToInt64) = False Then
                             LOG.AddMSG("usPlayCntrl->Hide_FGBug setBMP Failed", True)
                             bFail = True
                         End If
@@ -222,18 +222,18 @@ Partial Public Class uc_PlayCntrl
                     Next
                     _ForegroundGfxTemplate.GfxElements = Nothing
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.stopClip(_3DIndex, 0)
+                    frmUI.mvp.stopClip(_3DIndex, _3DLayers.CanvasWallpaper)
                     If frmUI.aborting Then Exit Sub
-                    frmUI.mvp.closeClip(_3DIndex, 0)
+                    frmUI.mvp.closeClip(_3DIndex, _3DLayers.CanvasWallpaper)
                 End If
             End If
 
-            If frmUI.mvp.getClipFileName(_3DIndex, 5).Trim <> "" Then
+            If frmUI.mvp.getClipFileName(_3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then
                 ' Thread.Sleep blocks the calling thread for 500 ms, which is longer than the 0.25
                 ' or 0.3 second transition queued above.
                 Thread.Sleep(500)
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.closeClip(_3DIndex, 5)
+                frmUI.mvp.closeClip(_3DIndex, _3DLayers.FG_BugIntro)
             End If
             If FG_BugPlaylist.RunningPlaylistMode = True Then
                 FG_BugPlaylist.RunningPlaylistMode = False
@@ -254,7 +254,7 @@ Partial Public Class uc_PlayCntrl
 
         If glob_Debug Then LOG.AddMSG("[DEBUG] Index:" & Me._3DIndex.ToString & " uc_PlayCntrl->HideBug->frmui.mvp.getClipFileName", False)
         If frmUI.aborting Then Exit Sub
-        path = frmUI.mvp.getClipFileName(Me._3DIndex, 4)
+        path = frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.BG_Bug)
         If path <> "" Then
             ' A missing template or element array means there is nothing to hide, so the layer 3
             ' clip and the playlist are left as they are.
@@ -269,13 +269,13 @@ Partial Public Class uc_PlayCntrl
                 If frmUI.aborting Then Exit Sub
                 ' An empty last-used transition name falls back to Crossfade, and layer 4 is
                 ' cleared with a 0.25 second InCubic transition.
-                frmUI.mvp.setNextClipTransition(Me._3DIndex, 4, Me.sLastUsedBGBugTransition, 0.25)
+                frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.BG_Bug, Me.sLastUsedBGBugTransition, 0.25)
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, 4, "InCubic", 0, 0, 0)
+                frmUI.mvp.setNextClipEasingCurve(Me._3DIndex, _3DLayers.BG_Bug, "InCubic", 0, 0, 0)
                 Dim bFail As Boolean = False
                 Try
                     If frmUI.aborting Then Exit Sub
-                    If frmUI.mvp.setNextBitmap(Me._3DIndex, 4, IntPtr.Zero.ToInt64) = False Then
+                    If frmUI.mvp.setNextBitmap(Me._3DIndex, _3DLayers.BG_Bug, IntPtr.Zero.ToInt64) = False Then
                         LOG.AddMSG("usPlayCntrl->Hide_FGBug setBMP Failed", True)
                         bFail = True
                     End If
@@ -312,9 +312,9 @@ Partial Public Class uc_PlayCntrl
 
             If frmUI.aborting Then Exit Sub
             ' Layer 3 is closed only when it holds a clip, after a 500 ms blocking wait.
-            If frmUI.mvp.getClipFileName(Me._3DIndex, 3).Trim <> "" Then
+            If frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.BG_BugIntro).Trim <> "" Then
                 Thread.Sleep(500)
-                frmUI.mvp.closeClip(Me._3DIndex, 3)
+                frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.BG_BugIntro)
             End If
             If BG_BugPlaylist.RunningPlaylistMode = True Then
                 BG_BugPlaylist.RunningPlaylistMode = False
@@ -330,16 +330,16 @@ Partial Public Class uc_PlayCntrl
         ' unchanged.
         Dim iNumloops As Integer = -255
         If frmUI.aborting Then Exit Sub
-        iNumloops = frmUI.mvp.getClipNumLoops(Me._3DIndex, 2)
+        iNumloops = frmUI.mvp.getClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer)
 
         If iNumloops <> -255 Then
             ' Toggles between 0 and 1. Any non-zero count, such as 3, becomes 0.
             If iNumloops = 0 Then
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 2, 1) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops=0 FAILED", True)
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer, 1) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops=0 FAILED", True)
             Else
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 2, 0) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops<>0 FAILED", True)
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.BG_ClipLayer, 0) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopBV(Click) setLoops<>0 FAILED", True)
             End If
         End If
     End Sub
@@ -350,14 +350,14 @@ Partial Public Class uc_PlayCntrl
 
         If frmUI.aborting Then Exit Sub
         ' Same toggle as the other loop label, but on layer 7.
-        iNumloops = frmUI.mvp.getClipNumLoops(Me._3DIndex, 7)
+        iNumloops = frmUI.mvp.getClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer)
         If iNumloops <> -255 Then
             If iNumloops = 0 Then
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 7, 1) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops=0 FAILED", True)
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer, 1) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops=0 FAILED", True)
             Else
                 If frmUI.aborting Then Exit Sub
-                If frmUI.mvp.setClipNumLoops(Me._3DIndex, 7, 0) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops<>0 FAILED", True)
+                If frmUI.mvp.setClipNumLoops(Me._3DIndex, _3DLayers.FG_ClipLayer, 0) = False Then LOG.AddMSG("ucPlayCntrl->lblLoopNBV(Click) setLoops<>0 FAILED", True)
             End If
         End If
 
@@ -390,18 +390,18 @@ Partial Public Class uc_PlayCntrl
         ' A hard stop and close is used for the Cut method, for a clip still initializing, with
         ' chroma enabled, or when the caller asks for no fade. Otherwise layer 2 crossfades to an
         ' empty bitmap over 0.25 s and is not closed here.
-        If _BGStop2Level = StopClipMethod.Cut Or frmUI.mvp.getNextClipStatus(Me._3DIndex, 2) = _PlayerState.Initializing Or Displays(Me._3DIndex).EnableChroma = True Or bNoFade = True Then
+        If _BGStop2Level = StopClipMethod.Cut Or frmUI.mvp.getNextClipStatus(Me._3DIndex, _3DLayers.BG_ClipLayer) = _PlayerState.Initializing Or Displays(Me._3DIndex).EnableChroma = True Or bNoFade = True Then
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.stopClip(Me._3DIndex, 2)
+            frmUI.mvp.stopClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.closeClip(Me._3DIndex, 2)
+            frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.BG_ClipLayer)
         Else
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, 2, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.BG_ClipLayer, 1, 0)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipTransition(Me._3DIndex, 2, "Crossfade", 0.25)
+            frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.BG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setBitmap(Me._3DIndex, 2, IntPtr.Zero)
+            frmUI.mvp.setBitmap(Me._3DIndex, _3DLayers.BG_ClipLayer, IntPtr.Zero)
 
         End If
         pnl_BVprogram.BackgroundImageLayout = ImageLayout.Tile

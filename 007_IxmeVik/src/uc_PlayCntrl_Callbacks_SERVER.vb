@@ -134,13 +134,13 @@ showme_again:
         End If
         ' aborting is checked again after each player call, so a shutdown that begins during the
         ' call stops further player access.
-        Dim l_Duration As Double = frmUI.mvp.getClipDuration(Me._3DIndex, 2, True)
+        Dim l_Duration As Double = frmUI.mvp.getClipDuration(Me._3DIndex, _3DLayers.BG_ClipLayer, True)
         If frmUI.aborting Then
             Exit Sub
         End If
         Dim l_Position As Double
 
-        l_Position = frmUI.mvp.getClipPosition(Me._3DIndex, 2, True)
+        l_Position = frmUI.mvp.getClipPosition(Me._3DIndex, _3DLayers.BG_ClipLayer, True)
         ' Both duration and position must be positive. If either is zero or negative, the item
         ' never advances here.
         If l_Duration > 0 And l_Position > 0 Then
@@ -377,13 +377,13 @@ showme_again:
             Exit Sub
         End If
         ' The surface argument 7 must match the one used by ProcessPlayList for this playlist.
-        Dim l_Duration As Double = frmUI.mvp.getClipDuration(Me._3DIndex, 7, True)
+        Dim l_Duration As Double = frmUI.mvp.getClipDuration(Me._3DIndex, _3DLayers.FG_ClipLayer, True)
         If frmUI.aborting Then
             Exit Sub
         End If
         Dim l_Position As Double
 
-        l_Position = frmUI.mvp.getClipPosition(Me._3DIndex, 7, True)
+        l_Position = frmUI.mvp.getClipPosition(Me._3DIndex, _3DLayers.FG_ClipLayer, True)
         ' Both values must be positive before the clip can count as ended.
         If l_Duration > 0 And l_Position > 0 Then
             If l_Position >= l_Duration Then
