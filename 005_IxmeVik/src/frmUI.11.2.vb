@@ -363,7 +363,7 @@ Partial Public Class frmUI
 							Dim iStatus As Short = -1
 							iStatus = ucPlayCntrl(X).GetNextClipStatus(_3DLayers.BG_ClipLayer)
 							If iStatus > 0 Then
-								If iStatus >= 4 And Not iStatus = 6 Then
+								If iStatus >= _PlayerState.Paused And Not iStatus = _PlayerState.ClipError Then
 									tMediaButton.ShowOnBackgroundLayer = True
 									ucPlayCntrl(X).PlayNextClip(tMediaButton, False)
 								Else
@@ -373,7 +373,7 @@ Partial Public Class frmUI
 							iStatus = -1
 							iStatus = ucPlayCntrl(X).GetNextClipStatus(_3DLayers.FG_ClipLayer)
 							If iStatus > 0 Then
-								If iStatus >= 4 And Not iStatus = 6 Then
+								If iStatus >= _PlayerState.Paused And Not iStatus = _PlayerState.ClipError Then
 									tMediaButton.ShowOnBackgroundLayer = False
 									ucPlayCntrl(X).PlayNextClip(tMediaButton, False)
 								Else

@@ -658,7 +658,7 @@ Partial Public Class frmUI
                                 '5=BUSY BUFFERING -- 1 =EMPTY
                                 '2PRELOADEDNEXTCLIP = 5, 3PRELOADEDPLAYNEXT = 6
                                 If sNextClipStatus > 0 Then
-                                    If (sNextClipStatus >= 4) And (sNextClipStatus <> 6) Then
+                                    If (sNextClipStatus >= _PlayerState.Paused) And (sNextClipStatus <> _PlayerState.ClipError) Then
                                         MediaBtn.ShowOnBackgroundLayer = True
                                         ucPlayCntrl(Index255).PlayNextClip(MediaBtn, False)
                                     Else
@@ -670,7 +670,7 @@ Partial Public Class frmUI
                                 '5=BUSY BUFFERING -- 1 =EMPTY
                                 '2PRELOADEDNEXTCLIP = 5, 3PRELOADEDPLAYNEXT = 6
                                 If sNextClipStatus > 0 Then
-                                    If (sNextClipStatus >= 4) And (sNextClipStatus <> 6) Then
+                                    If (sNextClipStatus >= _PlayerState.Paused) And (sNextClipStatus <> _PlayerState.ClipError) Then
                                         MediaBtn.ShowOnBackgroundLayer = False
                                         ucPlayCntrl(Index255).PlayNextClip(MediaBtn, False)
                                     Else

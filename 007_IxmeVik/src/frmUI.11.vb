@@ -126,7 +126,7 @@ Partial Public Class frmUI
                                     ' on a preload failure, or at once when the display is locked.
                                     ' DoEvents keeps the form and the player control's events
                                     ' running while this polls on the UI thread.
-                                    Do Until Now > dtStartLoop.AddSeconds(2) Or nStatus = 4 Or nStatus = 2 Or nStatus = 6 Or bfound3 = True
+                                    Do Until Now > dtStartLoop.AddSeconds(2) Or nStatus = _PlayerState.Paused Or nStatus = _PlayerState.Ready Or nStatus = _PlayerState.ClipError Or bfound3 = True
                                         nStatus = mvp.getNextClipStatus(nDisplayIndex, nLayer)
                                         If nStatus = dataClipStatus.CLIPSTATUS_ERROR_PRELOAD_FAILED Then
                                             LOG.AddMSG("[" & (Now.TimeOfDay.TotalMilliseconds).ToString & " ms] > frmUI->ProcessLinkList->Clip Error on Sign " & nDisplayIndex.ToString & " Status = " & nStatus.ToString, False)
@@ -153,7 +153,7 @@ Partial Public Class frmUI
                                     ' Status 0 after the first wait gets one more preload and a
                                     ' further wait of up to 3 seconds, so one clip can hold this
                                     ' pass for about 5 seconds.
-                                    If nStatus = 0 And bfound3 = False Then
+                                    If nStatus = _PlayerState.Uninitialized And bfound3 = False Then
                                         'The clip is not done loading 
                                         dtStartLoop = Now
                                         'Preload the clip
@@ -166,7 +166,7 @@ Partial Public Class frmUI
                                         End If
 
                                         'Wait up to 3 seconds for the preload to finish
-                                        Do Until Now > dtStartLoop.AddSeconds(3) Or nStatus = 4 Or nStatus = 2 Or nStatus = 6 Or bfound3 = True
+                                        Do Until Now > dtStartLoop.AddSeconds(3) Or nStatus = _PlayerState.Paused Or nStatus = _PlayerState.Ready Or nStatus = _PlayerState.ClipError Or bfound3 = True
                                             nStatus = mvp.getNextClipStatus(nDisplayIndex, nLayer)
                                             If nStatus = dataClipStatus.CLIPSTATUS_ERROR_PRELOAD_FAILED Then
                                                 '6 = error, 2 = PRELOADED

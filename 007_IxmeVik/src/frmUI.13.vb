@@ -230,10 +230,10 @@ Partial Public Class frmUI
                         Dim iPlayStatus As Int16 = -1
                         iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(_3DLayers.BG_ClipLayer)
                         If iPlayStatus > 0 Then
-                            If iPlayStatus >= 4 And iPlayStatus <> 6 Then
+                            If iPlayStatus >= _PlayerState.Paused And iPlayStatus <> _PlayerState.ClipError Then
                                 tempClip.ShowOnBackgroundLayer = True
                                 ucPlayCntrl(i).PlayNextClip(tempClip, False)
-                            ElseIf iPlayStatus = 6 Then
+                            ElseIf iPlayStatus = _PlayerState.ClipError Then
                                 'this is a loading clip, so dont play anything 
                                 'and dont play it again
                             End If
@@ -241,10 +241,10 @@ Partial Public Class frmUI
                         iPlayStatus = -1
                         iPlayStatus = ucPlayCntrl(i).GetNextClipStatus(_3DLayers.FG_ClipLayer)
                         If iPlayStatus > 0 Then
-                            If iPlayStatus >= 4 And iPlayStatus <> 6 Then
+                            If iPlayStatus >= _PlayerState.Paused And iPlayStatus <> _PlayerState.ClipError Then
                                 tempClip.ShowOnBackgroundLayer = False
                                 ucPlayCntrl(i).PlayNextClip(tempClip, False)
-                            ElseIf iPlayStatus = 6 Then
+                            ElseIf iPlayStatus = _PlayerState.ClipError Then
                                 'this is a loading clip, so dont play anything 
                                 'and dont play it again
                             End If
