@@ -17,7 +17,7 @@ Public Class frmEMPTY
         Dim bReturn As Boolean = False
         ' The results of these three setup calls are overwritten, so only openHTML's result
         ' reaches the label.
-        bReturn = frmUI.mvp.setClipResizeOption(sSignIDX, sLayer, 0, 1)
+        bReturn = frmUI.mvp.setClipResizeOption(sSignIDX, sLayer, _ResizeOptions._Stretch, 1)
         bReturn = frmUI.mvp.setNextClipTransition(sSignIDX, sLayer, "Crossfade", 0.5)
         bReturn = frmUI.mvp.setNextClipEasingCurve(sSignIDX, sLayer, "InCubic", 0.0R, 0.0R, 0.0R)
 

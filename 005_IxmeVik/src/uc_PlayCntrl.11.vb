@@ -232,7 +232,7 @@ Partial Public Class uc_PlayCntrl
             ' Crossfade transition are set, then a zero bitmap handle is loaded, so the transition
             ' runs from the current clip to it.
             If aborting() Then Return
-            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0) = False Then
+            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, _ResizeOptions._TileBestFit, 0) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
             If aborting() Then Return
@@ -302,7 +302,7 @@ Partial Public Class uc_PlayCntrl
             End If
         Else
             If aborting() Then Return
-            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, 1, 0) = False Then
+            If frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, _ResizeOptions._TileBestFit, 0) = False Then
                 LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipResizeOption FAILED", True)
             End If
             If aborting() Then Return

@@ -262,15 +262,15 @@ Partial Public Class uc_PlayCntrl
                                 ' The resize option is set on both the next clip and the current
                                 ' clip, so the current picture and the incoming source share the
                                 ' same sizing.
-                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
+                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
+                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
 
                             Else
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
+                                frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                                 If frmUI.aborting Then Exit Sub
-                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
+                                frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                             End If
 
                             Dim lLiveSelectInput As Integer = CType(sInputChannel, Integer)

@@ -315,7 +315,7 @@ Partial Public Class uc_PlayCntrl
 
         Try
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(_3DIndex, myCO.Layer, 3, 0)
+            frmUI.mvp.setNextClipResizeOption(_3DIndex, myCO.Layer, _ResizeOptions._NoResize, 0)
 
             If frmUI.aborting Then Exit Sub
             frmUI.mvp.setNextClipTransition(_3DIndex, myCO.Layer, TransitionName, TransitionDuration)

@@ -288,14 +288,14 @@ Partial Public Class uc_PlayCntrl
                 ' current clip get it, so the live clip and whatever follows it match.
                 If Displays(_3DIndex).bStretchLive Then
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 Else
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setNextClipResizeOption Returned FALSE", True)
                     If frmUI.aborting Then Exit Sub
-                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
+                    If Not frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1) Then LOG.AddMSG("ucPlayCntrl->SwitchLiveInput setClipResizeOption Returned FALSE", True)
                 End If
 
 

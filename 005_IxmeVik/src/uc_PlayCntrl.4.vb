@@ -330,7 +330,7 @@ Partial Public Class uc_PlayCntrl
             End If
 
             ' 0 is Nearest Neighbor - when nonreal time
-            If frmUI.mvp.setNextClipResizeOption(_3DIndex, myCO.Layer, 3, 0) = False Then
+            If frmUI.mvp.setNextClipResizeOption(_3DIndex, myCO.Layer, _ResizeOptions._NoResize, 0) = False Then
                 LOG.AddMSG("uc_playcntrl[" & _3DIndex.ToString() & "]->Process_Template->setNextClipResizeOption Returned FALSE " & sMediaPath, False)
             End If
 

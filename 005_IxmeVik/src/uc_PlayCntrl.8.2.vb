@@ -199,7 +199,7 @@ Partial Public Class uc_PlayCntrl
         Else
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, _ResizeOptions._TileBestFit, 0)
             If frmUI.aborting = True Then Exit Sub
             frmUI.mvp.setNextClipTransition(_3DIndex, _3DLayers.BG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting = True Then Exit Sub
@@ -260,7 +260,7 @@ Partial Public Class uc_PlayCntrl
         Else
 
             If frmUI.aborting = True Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, _ResizeOptions._TileBestFit, 0)
             If frmUI.aborting = True Then Exit Sub
             frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting = True Then Exit Sub

@@ -26,7 +26,7 @@ Partial Public Class uc_PlayCntrl
                         If frmUI.aborting = False Then
 
                             'Set Click to Fit for the Video Bug
-                            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_BugIntro, 0, 0)
+                            frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_BugIntro, _ResizeOptions._Stretch, 0)
 
                             'Set Play To End behavior for the Bug2 Layer.
                             Dim iBUg2LoopMode As Integer = 0

@@ -243,7 +243,7 @@ Partial Public Class uc_PlayCntrl_2
         Else
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, 1, 0) Then
+            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.BG_ClipLayer, _ResizeOptions._TileBestFit, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopBGV setNextClipResizeOption FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub
@@ -323,7 +323,7 @@ Partial Public Class uc_PlayCntrl_2
         Else
 
             If frmUI.aborting Then Exit Sub
-            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, 1, 0) Then
+            If Not frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.FG_ClipLayer, _ResizeOptions._TileBestFit, 0) Then
                 If LOG IsNot Nothing Then LOG.AddMSG("ucPlayCntrl->StopFGV setNextClipResizeOption FAILED", True)
             End If
             If frmUI.aborting Then Exit Sub

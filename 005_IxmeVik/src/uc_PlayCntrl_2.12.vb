@@ -300,7 +300,7 @@ OPEN_CLIP:
         If frmUI.aborting Then Exit Function
         If ct.IsCancellationRequested Then Exit Function
 
-        frmUI.mvp.setNextClipResizeOption(_3DIndex, _MediaFileType.VideoFile, 0, 0)
+        frmUI.mvp.setNextClipResizeOption(_3DIndex, _MediaFileType.VideoFile, _ResizeOptions._Stretch, 0)
         Dim loopstate As Integer = 0
         ' loopstate is 0 when the intro loops and 1 when it plays once.
         If tmpGFX.BugIntroVideoLoop = False Then loopstate = 1

@@ -58,7 +58,7 @@ Partial Public Class uc_PlayCntrl_2
         If Not frmUI.Mvp.getClipFileName(Me._3DIndex, _3DLayers.BG_BugIntro).Trim = "" Then frmUI.Mvp.closeClip(Me._3DIndex, _3DLayers.BG_BugIntro)
         If glob_FileExists(tmpGFX.BugIntroVideo.Trim) = False Then Exit Function
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function
-        frmUI.Mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.BG_BugIntro, 0, 0)
+        frmUI.Mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.BG_BugIntro, _ResizeOptions._Stretch, 0)
         Dim iLoop As Integer = 0
         If tmpGFX.BugIntroVideoLoop = False Then iLoop = 1
         If frmUI.aborting OrElse ct.IsCancellationRequested Then Exit Function

@@ -96,7 +96,7 @@ Partial Public Class uc_PlayCntrl
         Else
 
             If frmUI.aborting Then Exit Sub
-            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, 1, 0)
+            frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_ClipLayer, _ResizeOptions._TileBestFit, 0)
             If frmUI.aborting Then Exit Sub
             frmUI.mvp.setNextClipTransition(Me._3DIndex, _3DLayers.FG_ClipLayer, "Crossfade", 0.25)
             If frmUI.aborting Then Exit Sub

@@ -151,14 +151,14 @@ Partial Public Class uc_PlayCntrl
                     ' layer keeps the same resize whether or not a new source opens below.
                     If Displays(_3DIndex).bStretchLive Then
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
+                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 0, 1)
+                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._Stretch, 1)
                     Else
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
+                        frmUI.mvp.setNextClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                         If frmUI.aborting() Then Exit Sub
-                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, 6, 1)
+                        frmUI.mvp.setClipResizeOption(_3DIndex, _3DLayers.LIVE, _ResizeOptions._ZoomAndCrop, 1)
                     End If
 
                     Select Case sInputChannel.Trim().ToUpper()

@@ -18,7 +18,7 @@ Partial Public Class uc_PlayCntrl
             If frmUI.mvp.getClipFileName(Me._3DIndex, _3DLayers.FG_BugIntro).Trim <> "" Then frmUI.mvp.closeClip(Me._3DIndex, _3DLayers.FG_BugIntro)
             If IO.File.Exists(tmpGFX.BugIntroVideo.Trim) = True Then
                 If frmUI.aborting Then Exit Sub
-                frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_BugIntro, 0, 0) 'x and y at zero scales it to the full screen.
+                frmUI.mvp.setNextClipResizeOption(Me._3DIndex, _3DLayers.FG_BugIntro, _ResizeOptions._Stretch, 0) 'x and y at zero scales it to the full screen.
                 Dim tmStart As DateTime
 
                 Dim i_Loops As Integer = 0
