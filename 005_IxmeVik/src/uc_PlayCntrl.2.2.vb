@@ -419,18 +419,18 @@ Partial Public Class uc_PlayCntrl
     ''' name, checking 4 first.
     ''' </summary>
     Private Sub picLive_4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picLive_1.MouseUp, picLive_2.MouseUp, picLive_3.MouseUp, picLive_4.MouseUp
-        Dim allHotShotsAFP As PictureBox = Nothing
+        Dim picBox As PictureBox = Nothing
 
         Try
-            allHotShotsAFP = CType(sender, PictureBox)
+            picBox = CType(sender, PictureBox)
         Catch ex As Exception
-            allHotShotsAFP = Nothing
+            picBox = Nothing
         End Try
-        If allHotShotsAFP Is Nothing = False Then
+        If picBox Is Nothing = False Then
 
             ' _LiveSource is set even if no device is found, but the green highlight only moves
             ' after a device name was returned.
-            If allHotShotsAFP.Name.Trim.ToLower.Contains("4") Then
+            If picBox.Name.Trim.ToLower.Contains("4") Then
                 '-----------------------------------------
                 _LiveSource = Live_Sources.Input4
                 '-----------------------------------------
@@ -441,7 +441,7 @@ Partial Public Class uc_PlayCntrl
                     SetpicLiveBGImages("4")
                 End If
 
-            ElseIf allHotShotsAFP.Name.Trim.ToLower.Contains("3") Then
+            ElseIf picBox.Name.Trim.ToLower.Contains("3") Then
                 '-----------------------------------------
                 _LiveSource = Live_Sources.Input3
                 '-----------------------------------------
@@ -451,7 +451,7 @@ Partial Public Class uc_PlayCntrl
                     SetpicLiveBGImages("3")
                 End If
 
-            ElseIf allHotShotsAFP.Name.Trim.ToLower.Contains("2") Then
+            ElseIf picBox.Name.Trim.ToLower.Contains("2") Then
                 '-----------------------------------------
                 _LiveSource = Live_Sources.Input2
                 '-----------------------------------------
@@ -461,7 +461,7 @@ Partial Public Class uc_PlayCntrl
                     SetpicLiveBGImages("2")
                 End If
 
-            ElseIf allHotShotsAFP.Name.Trim.ToLower.Contains("1") Then
+            ElseIf picBox.Name.Trim.ToLower.Contains("1") Then
                 '-----------------------------------------
                 _LiveSource = Live_Sources.Input1
                 '-----------------------------------------
