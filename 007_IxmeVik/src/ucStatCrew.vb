@@ -1828,18 +1828,18 @@ FileErr:
         Dim _tmpFirstName As String = ""
 
         If sSearchName.Contains(",") Then
-            Dim _TokenLPX = sSearchName.Split(",")
-            If Not _TokenLPX Is Nothing Then
-                If _TokenLPX.Length >= 2 Then
-                    FN = _TokenLPX(1).Trim
-                    LN = _TokenLPX(0).Trim
+            Dim parts = sSearchName.Split(",")
+            If Not parts Is Nothing Then
+                If parts.Length >= 2 Then
+                    FN = parts(1).Trim
+                    LN = parts(0).Trim
                 End If
             End If
         ElseIf sSearchName.Contains(" ") Then
-            Dim _TokenLPX2 = sSearchName.Split(" ")
-            If Not _TokenLPX2 Is Nothing AndAlso _TokenLPX2.Length >= 2 Then
-                FN = _TokenLPX2(0).Trim
-                LN = _TokenLPX2(1).Trim
+            Dim parts = sSearchName.Split(" ")
+            If Not parts Is Nothing AndAlso parts.Length >= 2 Then
+                FN = parts(0).Trim
+                LN = parts(1).Trim
             End If
         End If
 
