@@ -227,16 +227,16 @@ Public Class clsGifAnimator
         If _GifPath.Trim <> "" And _GIFReSizeTo.Width > 0 And _GIFReSizeTo.Height > 0 Then
             Dim bOK As Boolean
             Dim nNumReadFrames As Integer = -1
-            Dim bAlreadyLoaded_SoDeleteAndReload As Boolean = False
+            Dim bIsErr As Boolean = False
             bOK = False
             ' If reading the frame count of the old object throws, that object is kept and reused
             ' for the new load instead of being disposed.
             Try
                 nNumReadFrames = myPNG.NumEmbeddedPNG
             Catch ex As Exception
-                bAlreadyLoaded_SoDeleteAndReload = True
+                bIsErr = True
             End Try
-            If nNumReadFrames > -1 Or bAlreadyLoaded_SoDeleteAndReload = False Then
+            If nNumReadFrames > -1 Or bIsErr = False Then
                 If nNumReadFrames > -1 Then
                     ' Each embedded image is disposed before the old object is dropped, so the
                     ' frames of a previous load are released before the reload.
