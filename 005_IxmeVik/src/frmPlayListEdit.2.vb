@@ -389,7 +389,7 @@ Public Class frmPlayListEdit
         End If
         Dim pItem As New clsPlayFile2XML.PlayListItem
         Dim tmpPlayItem() As clsPlayFile2XML.PlayListItem = Nothing
-        Dim bAllArePermanent As Boolean = True
+        Dim bAllScheduled As Boolean = True
         'MAKE SURE ALL ITEMS ARE PERAMNANTLY OR THEMPORARILY SCHEDULED
         For Each pItem In Me.PlayItems
             ' A Nothing entry ends the save with no message.
@@ -423,12 +423,12 @@ Public Class frmPlayListEdit
                 End If
             End If
             If pItem.Scheduled = False Then
-                bAllArePermanent = False
+                bAllScheduled = False
             End If
         Next
         ' Returns without saving and leaves the form open. The check covered every item, including
         ' those dropped for a missing file.
-        If bAllArePermanent Then
+        If bAllScheduled Then
             Dim msgWarning As New diaMsgBox("Warning: At least one (1) item needs to be unScheduled. It will be the default when scheduled items expire",
                                             "Schedule Warning",
                                             True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
