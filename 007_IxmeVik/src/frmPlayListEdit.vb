@@ -426,7 +426,7 @@ Public Class frmPlayListEdit
         'save out the playfile
 
 
-        Dim bUnscheduled As Boolean = True
+        Dim bAllScheduled As Boolean = True
         Dim aborted As Boolean = False
         If PlayItems Is Nothing Then
             plDialogResult = Windows.Forms.DialogResult.Cancel
@@ -473,14 +473,14 @@ Public Class frmPlayListEdit
                 End If
             End If
 
-            ' bUnscheduled starts True and flips to False at the first unscheduled item, so it
+            ' bAllScheduled starts True and flips to False at the first unscheduled item, so it
             ' stays True only when every item is scheduled.
             If pItem.Scheduled = False Then
-                bUnscheduled = False ' a schedule can expire. if that happens, the default is the unscheduled item
+                bAllScheduled = False ' a schedule can expire. if that happens, the default is the unscheduled item
             End If
         Next
 
-        If bUnscheduled = True Then
+        If bAllScheduled = True Then
             'at least one (1) item must NOt be scheduled
             Dim u As New diaMsgBox("Warning: At least one (1) item needs to be unScheduled. It will be the default when scheduled items expire", "Schedule Warning", True, True, False, True, False, 1)
             u.ShowDialog(Me)
