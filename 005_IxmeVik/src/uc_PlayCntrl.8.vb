@@ -282,7 +282,7 @@ Partial Public Class uc_PlayCntrl
 
                 With Template
 
-                    Dim arpf_Elem As New List(Of clsGFXElement)
+                    Dim ValidElementsToKeep As New List(Of clsGFXElement)
 
                     Dim iLoopIt As Integer = 0
 
@@ -301,13 +301,13 @@ Partial Public Class uc_PlayCntrl
                         End If
 
                         If bAddElem Then
-                            arpf_Elem.Add(.GfxElements(iLoopIt))
+                            ValidElementsToKeep.Add(.GfxElements(iLoopIt))
                         End If
                     Next
                     ' The array is rebuilt without the dropped elements, so later elements shift
                     ' down. ResizeLivelayer_FG reads index 0, and ResizeBGVideo_FG reads indexes 0
                     ' and 1, so dropping an early element changes which elements they see.
-                    .GfxElements = arpf_Elem.ToArray
+                    .GfxElements = ValidElementsToKeep.ToArray
                 End With
 
             End If
