@@ -379,7 +379,7 @@ Partial Public Class frmUI
     ''' lookup throws, so callers must initialise all three.
     ''' </summary>
     Private Sub BackupServer_CheckLastBackup(ByRef bDoesBackupExist As Boolean, ByRef bShowWarning As Boolean, ByRef sSincelastBackup As String)
-        Dim bLookIsNg As Boolean = False
+        Dim bError As Boolean = False
         Dim LRPath As String = glob_ProgramSettings.ClipDirectory
         If (LRPath.EndsWith("\") = False) Then LRPath = LRPath & "\"
         LRPath = LRPath & "_LaunchpadRoot.sys"
@@ -392,10 +392,10 @@ Partial Public Class frmUI
                 Try
                     LastModDate = File.GetLastWriteTime(LRPath)
                 Catch ex As Exception
-                    bLookIsNg = True
+                    bError = True
                 End Try
 
-                If (bLookIsNg = False) Then
+                If (bError = False) Then
 
                     ' A year before 2000 is treated as no usable date and suppresses the warning,
                     ' for example the 1601 value File.GetLastWriteTime returns for a missing file.
@@ -415,10 +415,10 @@ Partial Public Class frmUI
                         ' gives 2, which does not.
                         DaysDiff = DateDiff(DateInterval.Day, LastModDate, Now)
                     Catch ex As Exception
-                        bLookIsNg = True
+                        bError = True
                     End Try
 
-                    If (bLookIsNg = False) Then
+                    If (bError = False) Then
                         If (DaysDiff > 2) Then
                             bShowWarning = True
                             sSincelastBackup = DaysDiff.ToString
@@ -427,7 +427,7 @@ Partial Public Class frmUI
                         End If 'daysdiff
                     End If
 
-                End If 'bLookIsNg
+                End If 'bError
             Else
                 bShowWarning = False
             End If
