@@ -363,7 +363,7 @@ Partial Public Class frmExternalDataSettings
                 OpenFileDialog1.InitialDirectory = "C:\"
                 OpenFileDialog1.Filter = "RealTime Data Libraries|*.dll"
                 OpenFileDialog1.RestoreDirectory = True
-                Dim bxit As Boolean = False
+                Dim bExit As Boolean = False
                 If Not Me Is Nothing And Me.IsDisposed = False Then
                     Dim dr2 As System.Windows.Forms.DialogResult = OpenFileDialog1.ShowDialog(Me)
                     ' Only OK or Yes accepts the chosen file. Any other result leaves the settings
@@ -380,11 +380,11 @@ Partial Public Class frmExternalDataSettings
                                     System.IO.Directory.CreateDirectory(RTDFile)
                                 Catch ex As Exception
                                     If LOG IsNot Nothing Then LOG.AddMSG("Could Not create DLL folder. " & ex.Message, True)
-                                    bxit = True
+                                    bExit = True
                                 End Try
                                 ' If the RTD folder cannot be created, the handler leaves without
                                 ' changing any setting.
-                                If bxit = True Then Exit Sub
+                                If bExit = True Then Exit Sub
                             End If
                             ' SafeFileName is only the name and extension, so DLLs with the same
                             ' name from different folders end up in the same media-folder file.
@@ -401,7 +401,7 @@ Partial Public Class frmExternalDataSettings
                                 _lblCurrRTDDesc(nIndex).Text = OpenFileDialog1.SafeFileName
                             Catch ex As Exception
                                 If LOG IsNot Nothing Then LOG.AddMSG("Could Not copy DLL file. " & ex.Message, True)
-                                bxit = True
+                                bExit = True
                             End Try
 
                         End If
