@@ -32,7 +32,7 @@ Partial Public Class frmUI
             Exit Sub
         End If
 
-        Dim cSP5 As clsStartProcess = New clsStartProcess
+        Dim objStartProcess As clsStartProcess = New clsStartProcess
         ' Stays Nothing if the StreamReader constructor throws, which is why the Catch checks it
         ' before closing.
         Dim objStreamReaderEXT1 As StreamReader
@@ -40,9 +40,9 @@ Partial Public Class frmUI
         Dim bHasError As Boolean = False
 
         Try
-            x1 = New XmlSerializer(cSP5.GetType)
+            x1 = New XmlSerializer(objStartProcess.GetType)
             objStreamReaderEXT1 = New StreamReader(sPath)
-            cSP5 = CType(x1.Deserialize(objStreamReaderEXT1), clsStartProcess)
+            objStartProcess = CType(x1.Deserialize(objStreamReaderEXT1), clsStartProcess)
             x1 = Nothing
             objStreamReaderEXT1.Close()
             objStreamReaderEXT1.Dispose()
@@ -55,15 +55,15 @@ Partial Public Class frmUI
             bHasError = True
         End Try
 
-        If Not cSP5 Is Nothing And Not bHasError Then
+        If Not objStartProcess Is Nothing And Not bHasError Then
             ' Create the Process Object
             Dim newProc1 As Process = New Process
-            newProc1.StartInfo.FileName = cSP5.FilePath
-            newProc1.StartInfo.Arguments = cSP5.Arguments
+            newProc1.StartInfo.FileName = objStartProcess.FilePath
+            newProc1.StartInfo.Arguments = objStartProcess.Arguments
             ' With shell execute on, FilePath can also be a document opened by its associated
             ' program, and WindowStyle is honoured.
             newProc1.StartInfo.UseShellExecute = True
-            newProc1.StartInfo.WindowStyle = cSP5.WindowStyle
+            newProc1.StartInfo.WindowStyle = objStartProcess.WindowStyle
 
             ' Start the Process
             newProc1.Start()
