@@ -1280,15 +1280,15 @@ Public Class clsGFXElement
 
         If ScaledBMP Is Nothing Then
             ' Simply pre-load the image, use it as is.
-            Dim biTest As Image = SafeImageFromFile(myMediaPath)
+            Dim bImage As Image = SafeImageFromFile(myMediaPath)
             ' Without a scaled bitmap the file is loaded and copied every frame, so this path is
             ' slower than the cached one.
-            If biTest Is Nothing = False Then
+            If bImage Is Nothing = False Then
                 ' *****   render image to bitmap that has alpha -----
-                Dim bp As New Bitmap(biTest.Width, biTest.Height, PixelFormat.Format32bppArgb)
+                Dim bp As New Bitmap(bImage.Width, bImage.Height, PixelFormat.Format32bppArgb)
 
                 Try
-                    bp.SetResolution(biTest.HorizontalResolution, biTest.VerticalResolution)
+                    bp.SetResolution(bImage.HorizontalResolution, bImage.VerticalResolution)
                 Catch ex As Exception
                     'not catastrophic - continue
                 End Try
@@ -1308,15 +1308,15 @@ Public Class clsGFXElement
                     gfx.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
 
                     Try
-                        gfx.DrawImageUnscaled(biTest, 0, 0)
+                        gfx.DrawImageUnscaled(bImage, 0, 0)
                         gfx.Dispose()
                     Catch ex As Exception
                     End Try
                     gfx = Nothing
                 End If
-                If Not biTest Is Nothing Then
-                    biTest.Dispose()
-                    biTest = Nothing
+                If Not bImage Is Nothing Then
+                    bImage.Dispose()
+                    bImage = Nothing
                 End If
 
                 Dim myRect As Rectangle
@@ -1953,20 +1953,20 @@ Public Class clsGFXElement
                 Exit Sub
             End If
         ElseIf glob_FileExists(myMediaPath) = True Then
-            Dim biTest As Image = SafeImageFromFile(myMediaPath)
+            Dim bImage As Image = SafeImageFromFile(myMediaPath)
 
-            If biTest Is Nothing = False Then
-                If biTest.Width <= 0 Or biTest.Height <= 0 Then Exit Sub
+            If bImage Is Nothing = False Then
+                If bImage.Width <= 0 Or bImage.Height <= 0 Then Exit Sub
 
                 Dim bp As Bitmap = Nothing
                 Try
-                    bp = New Bitmap(biTest.Width, biTest.Height, PixelFormat.Format32bppArgb)
+                    bp = New Bitmap(bImage.Width, bImage.Height, PixelFormat.Format32bppArgb)
                 Catch ex As Exception
                     bp = Nothing
                 End Try
                 If bp Is Nothing Then Exit Sub
                 Try
-                    bp.SetResolution(biTest.HorizontalResolution, biTest.VerticalResolution)
+                    bp.SetResolution(bImage.HorizontalResolution, bImage.VerticalResolution)
                 Catch ex As Exception
                     'not catastrophic - continue
                 End Try
@@ -1985,16 +1985,16 @@ Public Class clsGFXElement
 
                     gfx.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
                     Try
-                        gfx.DrawImage(biTest, 0, 0)     'write the image data on the port
+                        gfx.DrawImage(bImage, 0, 0)     'write the image data on the port
                         gfx.Dispose()
                     Catch ex As Exception
                     End Try
                     gfx = Nothing
                 End If
 
-                If Not biTest Is Nothing Then
-                    biTest.Dispose()
-                    biTest = Nothing
+                If Not bImage Is Nothing Then
+                    bImage.Dispose()
+                    bImage = Nothing
                 End If
 
                 Dim myRect As Rectangle
