@@ -495,12 +495,12 @@ Partial Public Class frmUI
 
         log_dspl("Checking Backup Server Last Update...")
         Dim b As Boolean = False
-        Dim bRibbon As Boolean = False
+        Dim bBackupServerOK As Boolean = False
         Dim sDays As String = ""
-        ' bRibbon, b and sDays are filled ByRef. When bRibbon is True the reminder depends only on
+        ' bBackupServerOK, b and sDays are filled ByRef. When bBackupServerOK is True the reminder depends only on
         ' b. Otherwise the monthly manual backup reminder applies.
-        BackupServer_CheckLastBackup(bRibbon, b, sDays)
-        If bRibbon = True Then
+        BackupServer_CheckLastBackup(bBackupServerOK, b, sDays)
+        If bBackupServerOK = True Then
             If b = True Then
                 hide_splash()
                 Dim mdia As New diaMsgBox("It has been " & sDays & " days since your content was backed up.", _
