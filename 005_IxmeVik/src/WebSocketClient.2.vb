@@ -131,7 +131,7 @@ ByVal IsError As Boolean)
 
 #Region "client events"
     Private Sub OnOpen()
-        Dim bERr As Boolean = False
+        Dim bErr As Boolean = False
         Dim sErr As String = String.Empty
         If Not String.IsNullOrEmpty(onConnectMessage) Then
             Send(onConnectMessage)
@@ -142,9 +142,9 @@ ByVal IsError As Boolean)
             If ex.Message IsNot Nothing Then
                 sErr = ex.Message
             End If
-            bERr = True
+            bErr = True
         End Try
-        If bERr Then
+        If bErr Then
             RaiseEvent StatusMessage(sErr, True)
         End If
 
