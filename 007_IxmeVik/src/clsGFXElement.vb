@@ -759,13 +759,13 @@ Partial Public Class clsGFXElement
             ' When the stored path does not exist, a file with the same name under
             ' MediaDir\Templates is used instead. The stored folder may differ as long as the file
             ' name matches.
-            Dim bID As New System.IO.FileInfo(myMediaPath)
-            If bID Is Nothing = False Then
+            Dim myImageFile As New System.IO.FileInfo(myMediaPath)
+            If myImageFile Is Nothing = False Then
                 ' This appends the backslash to the shared MediaDir itself, so every later reader
                 ' sees the trailing separator.
                 If MediaDir.EndsWith("\") = False Then MediaDir &= "\"
-                If System.IO.File.Exists(MediaDir & "Templates\" & bID.Name) = True Then
-                    myMediaPath = MediaDir & "Templates\" & bID.Name
+                If System.IO.File.Exists(MediaDir & "Templates\" & myImageFile.Name) = True Then
+                    myMediaPath = MediaDir & "Templates\" & myImageFile.Name
                 End If
             End If
         End If
