@@ -1050,7 +1050,7 @@ Public Class clsGFXElement_OPT1
                                     sMediaDir = sMediaDir & "\"
                                 End If
                                 'LOOK IN ROOT OF CLIP DIR
-                                Dim bFileExits As Boolean = False
+                                Dim isImagePresent As Boolean = False
                                 Dim MatchingFile As String = ""
                                 Dim MatchingFiles() As String = Nothing
                                 Try
@@ -1065,11 +1065,11 @@ Public Class clsGFXElement_OPT1
                                 If Not MatchingFiles Is Nothing Then
                                     If MatchingFiles.Length > 0 Then
                                         ' Empty and unsupported first hits both fall through,
-                                        ' leaving bFileExits False so the next folder is searched.
+                                        ' leaving isImagePresent False so the next folder is searched.
                                         If MatchingFiles(0) Is Nothing Then
                                         ElseIf MatchingFiles(0).Trim = "" Then
                                         ElseIf (MatchingFiles(0).Trim.ToUpper.EndsWith(".BMP") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".PNG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".JPG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".APNG") = True) Then
-                                            bFileExits = True
+                                            isImagePresent = True
                                             MatchingFile = MatchingFiles(0)
                                         Else
 
@@ -1077,7 +1077,7 @@ Public Class clsGFXElement_OPT1
                                     End If
                                 End If
                                 'LOOK IN TEMPLATES DIR
-                                If bFileExits = False And MatchingFile = "" Then
+                                If isImagePresent = False And MatchingFile = "" Then
                                     Try
                                         MatchingFiles = Directory.GetFiles(sMediaDir & "Templates", sMediaBlurb & ".*")
                                     Catch ex As Exception
@@ -1088,7 +1088,7 @@ Public Class clsGFXElement_OPT1
                                             If MatchingFiles(0) Is Nothing Then
                                             ElseIf MatchingFiles(0).Trim = "" Then
                                             ElseIf (MatchingFiles(0).Trim.ToUpper.EndsWith(".BMP") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".PNG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".JPG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".APNG") = True) Then
-                                                bFileExits = True
+                                                isImagePresent = True
                                                 MatchingFile = MatchingFiles(0)
                                             Else
 
@@ -1098,7 +1098,7 @@ Public Class clsGFXElement_OPT1
 
                                 End If
                                 'LOOK IN THE TMP DIR
-                                If bFileExits = False And MatchingFile = "" Then
+                                If isImagePresent = False And MatchingFile = "" Then
                                     ' The last location does not depend on the clip directory
                                     ' setting.
                                     sMediaDir = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\tmpStatCrew\"
@@ -1112,7 +1112,7 @@ Public Class clsGFXElement_OPT1
                                             If MatchingFiles(0) Is Nothing Then
                                             ElseIf MatchingFiles(0).Trim = "" Then
                                             ElseIf (MatchingFiles(0).Trim.ToUpper.EndsWith(".BMP") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".PNG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".JPG") = True) Or (MatchingFiles(0).Trim.ToUpper.EndsWith(".APNG") = True) Then
-                                                bFileExits = True
+                                                isImagePresent = True
                                                 MatchingFile = MatchingFiles(0)
                                             Else
 
@@ -1124,7 +1124,7 @@ Public Class clsGFXElement_OPT1
                                 ' A new match replaces the path directly, bypassing the setter.
                                 ' The scaled cache is dropped and the element marked dirty so the
                                 ' next draw rescales from the new file.
-                                If bFileExits = True And MatchingFile <> "" Then
+                                If isImagePresent = True And MatchingFile <> "" Then
                                     If Not myMediaPath = MatchingFile Then
                                         myMediaPath = MatchingFile
                                         _lastMediaPath = ""
