@@ -2230,7 +2230,7 @@ Public Class clsGFXElement
             End Try
         End If
 
-        Dim bit1 As Image = Nothing
+        Dim myImage As Image = Nothing
         Dim bpCrew As Bitmap = Nothing
         ' When the element's own media file exists, the headshot is taken from the media folder's
         ' headshots subfolder by file name; if it is not there, nothing is drawn.
@@ -2252,16 +2252,16 @@ Public Class clsGFXElement
         End If
 
         If glob_FileExists(PlayerFacePath) = True Then
-            bit1 = SafeImageFromFile(PlayerFacePath)
-            If Not bit1 Is Nothing Then
+            myImage = SafeImageFromFile(PlayerFacePath)
+            If Not myImage Is Nothing Then
                 Try
-                    bpCrew = New Bitmap(bit1.Width, bit1.Height, PixelFormat.Format32bppArgb)
+                    bpCrew = New Bitmap(myImage.Width, myImage.Height, PixelFormat.Format32bppArgb)
                 Catch ex As Exception
                     bpCrew = Nothing
                 End Try
                 If bpCrew Is Nothing Then GoTo CurlyBracket
                 Try
-                    bpCrew.SetResolution(bit1.HorizontalResolution, bit1.VerticalResolution)
+                    bpCrew.SetResolution(myImage.HorizontalResolution, myImage.VerticalResolution)
                 Catch ex As Exception
                     'continue
                 End Try
@@ -2273,21 +2273,21 @@ Public Class clsGFXElement
                 Try
                     Using resHead As Bitmap = My.Resources.HomeHead
                         Using resClone As Bitmap = CType(resHead.Clone, Bitmap)
-                            bit1 = New Bitmap(resClone)
+                            myImage = New Bitmap(resClone)
                         End Using
                     End Using
                 Catch ex As Exception
-                    bit1 = Nothing
+                    myImage = Nothing
                 End Try
-                If bit1 Is Nothing Then GoTo CurlyBracket
+                If myImage Is Nothing Then GoTo CurlyBracket
                 Try
-                    bpCrew = New Bitmap(bit1.Width, bit1.Height, PixelFormat.Format32bppArgb)
+                    bpCrew = New Bitmap(myImage.Width, myImage.Height, PixelFormat.Format32bppArgb)
                 Catch ex As Exception
                     bpCrew = Nothing
                 End Try
                 If bpCrew Is Nothing Then GoTo CurlyBracket
                 Try
-                    bpCrew.SetResolution(bit1.HorizontalResolution, bit1.VerticalResolution)
+                    bpCrew.SetResolution(myImage.HorizontalResolution, myImage.VerticalResolution)
                 Catch ex As Exception
                     'continue
                 End Try
@@ -2295,28 +2295,28 @@ Public Class clsGFXElement
                 Try
                     Using resHead As Bitmap = My.Resources.VisitorHead
                         Using resClone As Bitmap = CType(resHead.Clone, Bitmap)
-                            bit1 = New Bitmap(resClone)
+                            myImage = New Bitmap(resClone)
                         End Using
                     End Using
                 Catch ex As Exception
-                    bit1 = Nothing
+                    myImage = Nothing
                 End Try
-                If bit1 Is Nothing Then GoTo CurlyBracket
+                If myImage Is Nothing Then GoTo CurlyBracket
                 Try
-                    bpCrew = New Bitmap(bit1.Width, bit1.Height, PixelFormat.Format32bppArgb)
+                    bpCrew = New Bitmap(myImage.Width, myImage.Height, PixelFormat.Format32bppArgb)
                 Catch ex As Exception
                     bpCrew = Nothing
                 End Try
                 If bpCrew Is Nothing Then GoTo CurlyBracket
                 Try
-                    bpCrew.SetResolution(bit1.HorizontalResolution, bit1.VerticalResolution)
+                    bpCrew.SetResolution(myImage.HorizontalResolution, myImage.VerticalResolution)
                 Catch ex As Exception
                     'continue
                 End Try
             End If
         End If
 
-        If Not bpCrew Is Nothing And Not bit1 Is Nothing Then
+        If Not bpCrew Is Nothing And Not myImage Is Nothing Then
 
             Dim gfxCrew As Graphics = Nothing
             Try
@@ -2332,16 +2332,16 @@ Public Class clsGFXElement
                 gfxCrew.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
 
                 Try
-                    gfxCrew.DrawImage(bit1, 0, 0)
+                    gfxCrew.DrawImage(myImage, 0, 0)
                     gfxCrew.Dispose()
                 Catch ex As Exception
                 End Try
 
                 gfxCrew = Nothing
             End If
-            If Not bit1 Is Nothing Then
-                bit1.Dispose()
-                bit1 = Nothing
+            If Not myImage Is Nothing Then
+                myImage.Dispose()
+                myImage = Nothing
             End If
 
             Dim myRect As Rectangle
