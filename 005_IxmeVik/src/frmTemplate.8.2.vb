@@ -562,14 +562,14 @@ Partial Public Class frmTemplate
                 ' must not be 0, or CInt of the infinite result throws OverflowException.
                 Dim elPosX As Point
                 elPosX.Y = 0
-                Dim externalHandWG As Integer = pnl_Child.Location.X
+                Dim ChildLeftX As Integer = pnl_Child.Location.X
                 Dim canvHandWG As Integer = (pnl_Child.Width + pnl_Child.Location.X)
                 Dim newCenterPoint As Integer = 0
-                If externalHandWG <= 0 Then
+                If ChildLeftX <= 0 Then
                     If canvHandWG > gbox_parent.Width Then
-                        newCenterPoint = CInt(gbox_parent.Width / 2 + (externalHandWG * -1))
+                        newCenterPoint = CInt(gbox_parent.Width / 2 + (ChildLeftX * -1))
                     Else
-                        newCenterPoint = CInt(canvHandWG / 2 + (externalHandWG * -1))
+                        newCenterPoint = CInt(canvHandWG / 2 + (ChildLeftX * -1))
                     End If
                     elPosX.X = CInt(newCenterPoint / (pnl_Child.ZoomPercent / 100))
                 Else
