@@ -563,18 +563,18 @@ Partial Public Class frmTemplate
                 Dim elPosX As Point
                 elPosX.Y = 0
                 Dim ChildLeftX As Integer = pnl_Child.Location.X
-                Dim canvHandWG As Integer = (pnl_Child.Width + pnl_Child.Location.X)
+                Dim ChildRightX As Integer = (pnl_Child.Width + pnl_Child.Location.X)
                 Dim newCenterPoint As Integer = 0
                 If ChildLeftX <= 0 Then
-                    If canvHandWG > gbox_parent.Width Then
+                    If ChildRightX > gbox_parent.Width Then
                         newCenterPoint = CInt(gbox_parent.Width / 2 + (ChildLeftX * -1))
                     Else
-                        newCenterPoint = CInt(canvHandWG / 2 + (ChildLeftX * -1))
+                        newCenterPoint = CInt(ChildRightX / 2 + (ChildLeftX * -1))
                     End If
                     elPosX.X = CInt(newCenterPoint / (pnl_Child.ZoomPercent / 100))
                 Else
-                    canvHandWG = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
-                    newCenterPoint = CInt(canvHandWG / 2)
+                    ChildRightX = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
+                    newCenterPoint = CInt(ChildRightX / 2)
                     elPosX.X = newCenterPoint
                 End If
                 If replaceSelected = True Then
