@@ -560,8 +560,8 @@ Partial Public Class frmTemplate
                 ' 800 wide, panel at X -400 and 2000 wide at 200% gives (800 / 2 + 400) / 2 = 400.
                 ' Unscrolled example: panel 1000 wide at 50% gives 2000 / 2 = 1000. ZoomPercent
                 ' must not be 0, or CInt of the infinite result throws OverflowException.
-                Dim elPosX As Point
-                elPosX.Y = 0
+                Dim newPoint As Point
+                newPoint.Y = 0
                 Dim ChildLeftX As Integer = pnl_Child.Location.X
                 Dim ChildRightX As Integer = (pnl_Child.Width + pnl_Child.Location.X)
                 Dim newCenterPoint As Integer = 0
@@ -571,16 +571,16 @@ Partial Public Class frmTemplate
                     Else
                         newCenterPoint = CInt(ChildRightX / 2 + (ChildLeftX * -1))
                     End If
-                    elPosX.X = CInt(newCenterPoint / (pnl_Child.ZoomPercent / 100))
+                    newPoint.X = CInt(newCenterPoint / (pnl_Child.ZoomPercent / 100))
                 Else
                     ChildRightX = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
                     newCenterPoint = CInt(ChildRightX / 2)
-                    elPosX.X = newCenterPoint
+                    newPoint.X = newCenterPoint
                 End If
                 If replaceSelected = True Then
                     myGfxTemplate.GfxElements(newLstIndex).GraphicObjLocation = myGfxTemplate.GfxElements(newLstIndex).GraphicObjLocation
                 Else
-                    myGfxTemplate.GfxElements(newLstIndex).GraphicObjLocation = elPosX
+                    myGfxTemplate.GfxElements(newLstIndex).GraphicObjLocation = newPoint
                 End If
                 With myGfxTemplate.GfxElements(newLstIndex)
                     .ShowAntiAlias = False
