@@ -100,15 +100,15 @@ Partial Public Class frmTemplate
                 End If
 
                 If myGfxTemplate.GfxElements(r).GraphicObjType = clsGFXElement.ObjTypes.SystemDateTime Then
-                    Dim funcD As New clsGFXElement
+                    Dim tmpDateTimeGfx As New clsGFXElement
                     ' The row shows the format only when the stored selection is within the format table.
                     ' Otherwise the row shows no format.
-                    If myGfxTemplate.GfxElements(r).SystemDateTimeSelection >= 0 AndAlso funcD.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(r).SystemDateTimeSelection + 1 Then
-                        lstGfxObjs.Items.Add("D/T:" & funcD.SystemDateTimeFormats(myGfxTemplate.GfxElements(r).SystemDateTimeSelection).ToString & OpID)
+                    If myGfxTemplate.GfxElements(r).SystemDateTimeSelection >= 0 AndAlso tmpDateTimeGfx.SystemDateTimeFormats.Length >= myGfxTemplate.GfxElements(r).SystemDateTimeSelection + 1 Then
+                        lstGfxObjs.Items.Add("D/T:" & tmpDateTimeGfx.SystemDateTimeFormats(myGfxTemplate.GfxElements(r).SystemDateTimeSelection).ToString & OpID)
                     Else
                         lstGfxObjs.Items.Add("D/T:" & OpID)
                     End If
-                    funcD = Nothing
+                    tmpDateTimeGfx = Nothing
                 End If
 
                 If myGfxTemplate.GfxElements(r).GraphicObjType = clsGFXElement.ObjTypes.PieChart Then
