@@ -2235,16 +2235,16 @@ Public Class clsGFXElement
         ' When the element's own media file exists, the headshot is taken from the media folder's
         ' headshots subfolder by file name; if it is not there, nothing is drawn.
         If glob_FileExists(myMediaPath) = True And Not PlayerFacePath = "" Then
-            Dim FileNameString As System.IO.FileInfo = Nothing
+            Dim myImageFile As System.IO.FileInfo = Nothing
             Try
-                FileNameString = New System.IO.FileInfo(PlayerFacePath)
+                myImageFile = New System.IO.FileInfo(PlayerFacePath)
             Catch ex As Exception
-                FileNameString = Nothing
+                myImageFile = Nothing
             End Try
-            If Not FileNameString Is Nothing Then
+            If Not myImageFile Is Nothing Then
                 If MediaDir.EndsWith("\") = False Then MediaDir += "\"
-                If glob_FileExists(MediaDir & "headshots\" & FileNameString.Name) = True Then
-                    PlayerFacePath = MediaDir & "headshots\" & FileNameString.Name
+                If glob_FileExists(MediaDir & "headshots\" & myImageFile.Name) = True Then
+                    PlayerFacePath = MediaDir & "headshots\" & myImageFile.Name
                 Else
                     Exit Sub
                 End If
