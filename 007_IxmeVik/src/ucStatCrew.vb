@@ -2065,7 +2065,7 @@ FileErr:
     ''' </summary>
     Private Function SaveRosterFile(ByVal IsHomeTeam As Boolean) As Boolean
         Dim DataDir As String
-        Dim dumpStr As String = ""
+        Dim sHeadshotXML As String = ""
         Dim _RetBool As Boolean = False
 
         DataDir = "headshots"
@@ -2073,14 +2073,14 @@ FileErr:
             DataDir = "\" & DataDir
         End If
         If IsHomeTeam Then
-            dumpStr = MediaDir & DataDir & "\hometeamheads.hds"
+            sHeadshotXML = MediaDir & DataDir & "\hometeamheads.hds"
         Else
-            dumpStr = MediaDir & DataDir & "\visitorteamheads.hds"
+            sHeadshotXML = MediaDir & DataDir & "\visitorteamheads.hds"
         End If
         If IsHomeTeam Then
-            _RetBool = SerializeXmlData(dumpStr, clsHomeHeads)
+            _RetBool = SerializeXmlData(sHeadshotXML, clsHomeHeads)
         Else
-            _RetBool = SerializeXmlData(dumpStr, clsVisitorHeads)
+            _RetBool = SerializeXmlData(sHeadshotXML, clsVisitorHeads)
         End If
 
     End Function
