@@ -665,10 +665,10 @@ Partial Public Class frmUI
     ''' preview sign. Nothing is opened unless VerifyCaptureCard marked a card as installed.
     ''' </summary>
     Private Sub LoadLivePreviews()
-        Dim deviceIntref = 0, StatHandle1 As Int16 = 0
+        Dim numCaptureDevices = 0, StatHandle1 As Int16 = 0
         Dim NumberOfFramesPerSecond As Double = 60
 
-        deviceIntref = mvp.GetNumCaptureDevices()
+        numCaptureDevices = mvp.GetNumCaptureDevices()
 
         If glob_BlackmagicSetings.IsCaptureCardInstalled Then
             Dim programWindowRef As Int16
