@@ -247,10 +247,10 @@ Partial Public Class frmUI
 
                     Dim LineToWrite As String = String.Empty
 
-                    For Each ease As String In glob_Transitions
-                        LineToWrite = ease
+                    For Each Ln As String In glob_Transitions
+                        LineToWrite = Ln
                         If Not LineToWrite.Trim = "" Then WriteList.WriteLine(LineToWrite)
-                    Next ease
+                    Next Ln
 
                     WriteList.Close()
                     WriteList.Dispose()
