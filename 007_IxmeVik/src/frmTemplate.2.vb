@@ -279,26 +279,26 @@ Partial Public Class frmTemplate
         'get the clsFont
         IDFont = New clsGFXElement.clsFont
 
-        Dim g_w As Integer
+        Dim useStartX As Integer
         Dim g_x As Integer
         Dim g_h As Integer
         Dim myLoc As Point
         If Not bIsReplace Then
             'get the location of the child panel
             myLoc.Y = 0
-            g_w = pnl_Child.Location.X
+            useStartX = pnl_Child.Location.X
             g_x = pnl_Child.Width + pnl_Child.Location.X
             g_h = 0
 
             ' A left edge at or below zero means the canvas starts at or beyond the left of the
             ' view. The new item is then centred on the visible part rather than on the whole
             ' canvas. New items always get Y = 0.
-            If g_w <= 0 Then
+            If useStartX <= 0 Then
                 'this shows the left part of the image
                 If g_x > Me.gbox_parent.Width Then
-                    g_h = CInt(Me.gbox_parent.Width / 2 + (g_w * -1))
+                    g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(g_x / 2 + (g_w * -1))
+                    g_h = CInt(g_x / 2 + (useStartX * -1))
                 End If
 
                 ' Converts the centre of the visible area from screen pixels to unscaled template
@@ -521,16 +521,16 @@ Partial Public Class frmTemplate
 
             Dim myLoc As Point
             myLoc.Y = 0
-            Dim g_w As Integer = pnl_Child.Location.X
+            Dim useStartX As Integer = pnl_Child.Location.X
             Dim g_x As Integer = pnl_Child.Width + pnl_Child.Location.X
             Dim g_h As Integer = 0
 
-            If g_w <= 0 Then
+            If useStartX <= 0 Then
                 'this shows the left part of the image
                 If g_x > Me.gbox_parent.Width Then
-                    g_h = CInt(Me.gbox_parent.Width / 2 + (g_w * -1))
+                    g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(g_x / 2 + (g_w * -1))
+                    g_h = CInt(g_x / 2 + (useStartX * -1))
                 End If
 
                 ' This is the same visible-centre calculation as in AddText2; see the worked
