@@ -280,14 +280,14 @@ Partial Public Class frmTemplate
         IDFont = New clsGFXElement.clsFont
 
         Dim useStartX As Integer
-        Dim g_x As Integer
+        Dim useEndX As Integer
         Dim g_h As Integer
         Dim myLoc As Point
         If Not bIsReplace Then
             'get the location of the child panel
             myLoc.Y = 0
             useStartX = pnl_Child.Location.X
-            g_x = pnl_Child.Width + pnl_Child.Location.X
+            useEndX = pnl_Child.Width + pnl_Child.Location.X
             g_h = 0
 
             ' A left edge at or below zero means the canvas starts at or beyond the left of the
@@ -295,27 +295,27 @@ Partial Public Class frmTemplate
             ' canvas. New items always get Y = 0.
             If useStartX <= 0 Then
                 'this shows the left part of the image
-                If g_x > Me.gbox_parent.Width Then
+                If useEndX > Me.gbox_parent.Width Then
                     g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(g_x / 2 + (useStartX * -1))
+                    g_h = CInt(useEndX / 2 + (useStartX * -1))
                 End If
 
                 ' Converts the centre of the visible area from screen pixels to unscaled template
                 ' units. For example, with the panel at X = -200, 1000 wide, in a group box 600
-                ' wide: g_x = 800 is more than 600, so g_h = 300 + 200 = 500, and at ZoomPercent
+                ' wide: useEndX = 800 is more than 600, so g_h = 300 + 200 = 500, and at ZoomPercent
                 ' 50 the item lands at X = 1000. ZoomPercent must not be zero, because a zero
                 ' divisor gives infinity and CInt then throws OverflowException.
                 myLoc.X = CInt(g_h / (pnl_Child.ZoomPercent / 100))
             Else
                 'give the Graphics object the center location of the pnl_Child
                 'because the pnl_Child is smaller than the Graphics parent panel
-                g_x = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
+                useEndX = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
                 ' The panel starts inside the group box, so the whole canvas is visible and its
                 ' own centre is used. For example, a panel 400 pixels wide at ZoomPercent 200
-                ' gives g_x = 200 template units and X = 100. CInt rounds halves to even, so 2.5
+                ' gives useEndX = 200 template units and X = 100. CInt rounds halves to even, so 2.5
                 ' becomes 2.
-                g_h = CInt(g_x / 2)
+                g_h = CInt(useEndX / 2)
                 myLoc.X = g_h
 
             End If
@@ -522,15 +522,15 @@ Partial Public Class frmTemplate
             Dim myLoc As Point
             myLoc.Y = 0
             Dim useStartX As Integer = pnl_Child.Location.X
-            Dim g_x As Integer = pnl_Child.Width + pnl_Child.Location.X
+            Dim useEndX As Integer = pnl_Child.Width + pnl_Child.Location.X
             Dim g_h As Integer = 0
 
             If useStartX <= 0 Then
                 'this shows the left part of the image
-                If g_x > Me.gbox_parent.Width Then
+                If useEndX > Me.gbox_parent.Width Then
                     g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(g_x / 2 + (useStartX * -1))
+                    g_h = CInt(useEndX / 2 + (useStartX * -1))
                 End If
 
                 ' This is the same visible-centre calculation as in AddText2; see the worked
@@ -539,8 +539,8 @@ Partial Public Class frmTemplate
             Else
                 'give the Graphics object the center location of the pnl_Child
                 'because the pnl_Child is smaller than the Graphics parent panel
-                g_x = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
-                g_h = CInt(g_x / 2)
+                useEndX = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
+                g_h = CInt(useEndX / 2)
                 myLoc.X = g_h
 
             End If
