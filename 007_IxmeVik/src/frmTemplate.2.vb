@@ -281,14 +281,14 @@ Partial Public Class frmTemplate
 
         Dim useStartX As Integer
         Dim useEndX As Integer
-        Dim g_h As Integer
+        Dim useDist As Integer
         Dim myLoc As Point
         If Not bIsReplace Then
             'get the location of the child panel
             myLoc.Y = 0
             useStartX = pnl_Child.Location.X
             useEndX = pnl_Child.Width + pnl_Child.Location.X
-            g_h = 0
+            useDist = 0
 
             ' A left edge at or below zero means the canvas starts at or beyond the left of the
             ' view. The new item is then centred on the visible part rather than on the whole
@@ -296,17 +296,17 @@ Partial Public Class frmTemplate
             If useStartX <= 0 Then
                 'this shows the left part of the image
                 If useEndX > Me.gbox_parent.Width Then
-                    g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
+                    useDist = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(useEndX / 2 + (useStartX * -1))
+                    useDist = CInt(useEndX / 2 + (useStartX * -1))
                 End If
 
                 ' Converts the centre of the visible area from screen pixels to unscaled template
                 ' units. For example, with the panel at X = -200, 1000 wide, in a group box 600
-                ' wide: useEndX = 800 is more than 600, so g_h = 300 + 200 = 500, and at ZoomPercent
+                ' wide: useEndX = 800 is more than 600, so useDist = 300 + 200 = 500, and at ZoomPercent
                 ' 50 the item lands at X = 1000. ZoomPercent must not be zero, because a zero
                 ' divisor gives infinity and CInt then throws OverflowException.
-                myLoc.X = CInt(g_h / (pnl_Child.ZoomPercent / 100))
+                myLoc.X = CInt(useDist / (pnl_Child.ZoomPercent / 100))
             Else
                 'give the Graphics object the center location of the pnl_Child
                 'because the pnl_Child is smaller than the Graphics parent panel
@@ -315,8 +315,8 @@ Partial Public Class frmTemplate
                 ' own centre is used. For example, a panel 400 pixels wide at ZoomPercent 200
                 ' gives useEndX = 200 template units and X = 100. CInt rounds halves to even, so 2.5
                 ' becomes 2.
-                g_h = CInt(useEndX / 2)
-                myLoc.X = g_h
+                useDist = CInt(useEndX / 2)
+                myLoc.X = useDist
 
             End If
 
@@ -523,25 +523,25 @@ Partial Public Class frmTemplate
             myLoc.Y = 0
             Dim useStartX As Integer = pnl_Child.Location.X
             Dim useEndX As Integer = pnl_Child.Width + pnl_Child.Location.X
-            Dim g_h As Integer = 0
+            Dim useDist As Integer = 0
 
             If useStartX <= 0 Then
                 'this shows the left part of the image
                 If useEndX > Me.gbox_parent.Width Then
-                    g_h = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
+                    useDist = CInt(Me.gbox_parent.Width / 2 + (useStartX * -1))
                 Else
-                    g_h = CInt(useEndX / 2 + (useStartX * -1))
+                    useDist = CInt(useEndX / 2 + (useStartX * -1))
                 End If
 
                 ' This is the same visible-centre calculation as in AddText2; see the worked
                 ' numbers there.
-                myLoc.X = CInt(g_h / (pnl_Child.ZoomPercent / 100))
+                myLoc.X = CInt(useDist / (pnl_Child.ZoomPercent / 100))
             Else
                 'give the Graphics object the center location of the pnl_Child
                 'because the pnl_Child is smaller than the Graphics parent panel
                 useEndX = CInt(pnl_Child.Width / (pnl_Child.ZoomPercent / 100))
-                g_h = CInt(useEndX / 2)
-                myLoc.X = g_h
+                useDist = CInt(useEndX / 2)
+                myLoc.X = useDist
 
             End If
 
