@@ -98,7 +98,7 @@ Public Class frmPlayListEdit
     Private Sub DeleteSelectedItem()
         Dim i As Integer = lst_Playlist.SelectedIndex
         If i < 0 Then Exit Sub
-        Dim i2p As String = lst_Playlist.Items.Item(i).ToString
+        Dim strItem As String = lst_Playlist.Items.Item(i).ToString
         Dim j As Integer
         If i > -1 Then
             Dim k As Integer
