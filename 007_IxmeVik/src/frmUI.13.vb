@@ -188,15 +188,15 @@ Partial Public Class frmUI
                         End With
                         ucPlayCntrl(cls.shTargetSurface).PreLoadClip(tempClip)
                         Dim stime As Date = Now
-                        Dim ioutpoint As Int16
+                        Dim iLayer As Int16
                         If cls.BGLayer Then
-                            ioutpoint = 2
+                            iLayer = 2
                         Else
-                            ioutpoint = 7
+                            iLayer = 7
                         End If
                         Dim iPlayStatus As Int16 = -1
                         While Not (iPlayStatus >= 2 Or Now > stime.AddSeconds(5))
-                            iPlayStatus = mvp.getNextClipStatus(cls.shTargetSurface, ioutpoint)
+                            iPlayStatus = mvp.getNextClipStatus(cls.shTargetSurface, iLayer)
                             Application.DoEvents()
                         End While
                     Else
