@@ -710,7 +710,7 @@ Partial Public Class frmTemplate
         If IsNumeric(txtImgHeight.Text) = False Then Exit Sub
         If txtImgHeight.Text = "0" Then Exit Sub
         Dim myInt32 As Integer
-        Dim i16Ratio As Decimal
+        Dim aspect As Decimal
         myInt32 = -255
 
         Try
@@ -740,8 +740,8 @@ Partial Public Class frmTemplate
                                     SetObject_Size(liIndex, myNewRect)
                                 End If
                             Case "Zoom Current"
-                                i16Ratio = liCurHeight / liCurWidth
-                                liNewWidth = CInt(myInt32 * i16Ratio)
+                                aspect = liCurHeight / liCurWidth
+                                liNewWidth = CInt(myInt32 * aspect)
                                 If myInt32 <> liCurWidth Then
                                     Dim myNewRect As Rectangle = New Rectangle(lPosA.X, lPosA.Y, liNewWidth, myInt32)
                                     SetObject_Size(liIndex, myNewRect)
@@ -750,15 +750,15 @@ Partial Public Class frmTemplate
                                 ' The width follows the typed height at the fixed ratio. 300 gives
                                 ' 400 at 4:3, and 360 gives 640 at 16:9. CInt rounds halves to
                                 ' even.
-                                i16Ratio = 1.33333333333333D
-                                liNewWidth = CInt(myInt32 * i16Ratio)
+                                aspect = 1.33333333333333D
+                                liNewWidth = CInt(myInt32 * aspect)
                                 If myInt32 <> liCurWidth Then
                                     Dim myNewRect As Rectangle = New Rectangle(lPosA.X, lPosA.Y, liNewWidth, myInt32)
                                     SetObject_Size(liIndex, myNewRect)
                                 End If
                             Case "Lock to 16:9"
-                                i16Ratio = 1.77777777777778D
-                                liNewWidth = CInt(myInt32 * i16Ratio)
+                                aspect = 1.77777777777778D
+                                liNewWidth = CInt(myInt32 * aspect)
                                 If myInt32 <> liCurWidth Then
                                     Dim myNewRect As Rectangle = New Rectangle(lPosA.X, lPosA.Y, liNewWidth, myInt32)
                                     SetObject_Size(liIndex, myNewRect)
