@@ -783,9 +783,9 @@ Partial Public Class frmUI
         OutputDesc = OutputDesc.Trim.ToUpper
 
         Dim out As Boolean = False
-        For Each LaY As cls3DDisplayLayout In tmpLOCntnr.Layouts
-            If LaY Is Nothing = False Then
-                If LaY.RenderToOutput.Trim.ToUpper.Contains(OutputDesc) = True Then
+        For Each lay As cls3DDisplayLayout In tmpLOCntnr.Layouts
+            If lay Is Nothing = False Then
+                If lay.RenderToOutput.Trim.ToUpper.Contains(OutputDesc) = True Then
                     out = True
                     Exit For
                 End If
