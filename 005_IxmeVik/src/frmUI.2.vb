@@ -654,28 +654,28 @@ Partial Public Class frmUI
     End Sub
 
     Private Sub SetupOutputForEachLayout()
-        Dim laycntr As cls3DDisplayLayout
+        Dim layout As cls3DDisplayLayout
         If tmpLOCntnr Is Nothing Then Exit Sub
         If tmpLOCntnr.Layouts Is Nothing Then Exit Sub
         If tmpLOCntnr.Layouts.Length = 0 Then Exit Sub
 
-        For Each laycntr In tmpLOCntnr.Layouts
-            If laycntr Is Nothing = False Then
-                If IsThisOutputEnabled(laycntr) Then
+        For Each layout In tmpLOCntnr.Layouts
+            If layout Is Nothing = False Then
+                If IsThisOutputEnabled(layout) Then
                     ' Outputs are matched by substring on the lowercased name, in the order gfx,
                     ' sdi, ndi, and the first match wins. "SDI 12" resolves to SDI 1, because "1"
                     ' is tested before the other digits.
-                    If laycntr.RenderToOutput.Trim.ToLower.Contains("gfx") Then
+                    If layout.RenderToOutput.Trim.ToLower.Contains("gfx") Then
                         INIT_DVI_Output()
 
                         Dim layer As Short = -1
                         ' GFX layouts pass -1 for both layer arguments. SDI layouts pass the layer
                         ' returned by INIT_addDecklinkVideoOut.
-                        INIT_AddSigns_Layers_Sections_FromLayout(laycntr, layer, layer)
+                        INIT_AddSigns_Layers_Sections_FromLayout(layout, layer, layer)
 
-                    ElseIf laycntr.RenderToOutput.Trim.ToLower.Contains("sdi") Then
+                    ElseIf layout.RenderToOutput.Trim.ToLower.Contains("sdi") Then
                         Dim strSDI_str As String = ""
-                        If laycntr.RenderToOutput.Trim.ToLower.Contains("1") Then
+                        If layout.RenderToOutput.Trim.ToLower.Contains("1") Then
                             log_dspl("Setting SDI Output Resolution #1")
                             If INIT_ReSizeSDI_PgmForm("1") = False Then
                                 log_dspl("[ERROR] Setting SDI #1 output Size")
@@ -685,7 +685,7 @@ Partial Public Class frmUI
                                 strSDI_str = "SDI 1"
                             End If
 
-                        ElseIf laycntr.RenderToOutput.Trim.ToLower.Contains("2") Then
+                        ElseIf layout.RenderToOutput.Trim.ToLower.Contains("2") Then
                             log_dspl("Setting SDI Output Resolution #2")
                             If INIT_ReSizeSDI_PgmForm("2") = False Then
                                 log_dspl("[ERROR] Setting SDI #2 output Size")
@@ -694,7 +694,7 @@ Partial Public Class frmUI
                                 strSDI_str = "SDI 2"
                             End If
 
-                        ElseIf laycntr.RenderToOutput.Trim.ToLower.Contains("3") Then
+                        ElseIf layout.RenderToOutput.Trim.ToLower.Contains("3") Then
                             log_dspl("Setting SDI Output Resolution #3")
                             If INIT_ReSizeSDI_PgmForm("3") = False Then
                                 log_dspl("[ERROR] Setting SDI #3 output size")
@@ -703,7 +703,7 @@ Partial Public Class frmUI
                                 strSDI_str = "SDI 3"
                             End If
 
-                        ElseIf laycntr.RenderToOutput.Trim.ToLower.Contains("4") Then
+                        ElseIf layout.RenderToOutput.Trim.ToLower.Contains("4") Then
                             log_dspl("Setting SDI Output Resolution #4")
                             If INIT_ReSizeSDI_PgmForm("4") = False Then
                                 log_dspl("[ERROR] Setting SDI #4 output size")
@@ -729,21 +729,21 @@ Partial Public Class frmUI
 
                             'Add signs/layers/sections here
                             Dim layer As Short = -1
-                            INIT_AddSigns_Layers_Sections_FromLayout(laycntr, layer, SDI_LayerNum)
+                            INIT_AddSigns_Layers_Sections_FromLayout(layout, layer, SDI_LayerNum)
 
                         End If
 
-                    ElseIf laycntr.RenderToOutput.Trim.ToLower.Contains("ndi") Then
+                    ElseIf layout.RenderToOutput.Trim.ToLower.Contains("ndi") Then
                         log_dspl("Adding NDI Output")
                         Dim strError As String = ""
-                        INIT_NDI_Output(strError, laycntr)
+                        INIT_NDI_Output(strError, layout)
                         If strError.Trim <> "" Then
                             LOG.AddMSG(strError, True)
                         End If
                     End If
                 End If
             End If
-        Next 'laycntr
+        Next 'layout
     End Sub
 
     Private Sub INIT_DVI_Output()
