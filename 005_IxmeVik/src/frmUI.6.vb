@@ -125,20 +125,20 @@ Partial Public Class frmUI
 
                 If glob_OutputSettings.AreAnyDevicesIn_InLineMode = True Then
 
-                    Dim lEaseID As Int32 = 0
-                    lEaseID = 10000
+                    Dim iSignID As Int32 = 0
+                    iSignID = 10000
 
                     Do
                         'CUT!
                         Try
-                            Me.mvp.closeClip(lEaseID, _3DLayers.LIVE)
+                            Me.mvp.closeClip(iSignID, _3DLayers.LIVE)
                         Catch ex As Exception
 
                         End Try
 
-                        lEaseID += 1
+                        iSignID += 1
 
-                    Loop Until lEaseID > 10003
+                    Loop Until iSignID > 10003
 
 
                 End If
