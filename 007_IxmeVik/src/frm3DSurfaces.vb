@@ -48,7 +48,7 @@ Public Class frm3DSurfaces
     Private Sub frm3DSurfaces_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Dim iSurfaces As Integer
         Dim tnSurface As TreeNode
-        Dim iRenderDevices As Integer
+        Dim SurfNodeIndex As Integer
         Dim exNodeInfo As ExtraNodeInfo
         Dim surfaceName_Str As String
         Dim exNodeInfoSection As ExtraNodeInfo
@@ -142,7 +142,7 @@ Public Class frm3DSurfaces
 
                 ' This is the root index of the surface just added, used to hang its sections
                 ' under it.
-                iRenderDevices = tvSurfaces.Nodes.Count - 1
+                SurfNodeIndex = tvSurfaces.Nodes.Count - 1
 
                 numSections = -1
                 If frmUI.aborting Then Exit Sub
@@ -180,7 +180,7 @@ Public Class frm3DSurfaces
                         exNodeInfoSection.SectionName = eventualNodeSection.Name
 
                         eventualNodeSection.Tag = exNodeInfoSection
-                        tvSurfaces.Nodes(iRenderDevices).Nodes.Add(eventualNodeSection)
+                        tvSurfaces.Nodes(SurfNodeIndex).Nodes.Add(eventualNodeSection)
                         tvSurfaces.ExpandAll()
 
                         incRect = Nothing
