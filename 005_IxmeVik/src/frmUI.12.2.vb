@@ -124,12 +124,12 @@ Partial Public Class frmUI
             StopAll()
         ElseIf ChannelNumber = 255 And ClipPath = "STOPBUG" Then
             ' STOPBUG targets the last play control in the array, whichever channel that is.
-            Dim iLayer As Integer = -1
-            iLayer = ucPlayCntrl.Length - 1
+            Dim iShadowCGIdx As Integer = -1
+            iShadowCGIdx = ucPlayCntrl.Length - 1
             ' Length - 1 is -1 only for an empty array, which skips the call.
-            If iLayer <> -1 Then
-                If Not ucPlayCntrl(iLayer) Is Nothing Then
-                    ucPlayCntrl(iLayer).Hide_FGBug(False)
+            If iShadowCGIdx <> -1 Then
+                If Not ucPlayCntrl(iShadowCGIdx) Is Nothing Then
+                    ucPlayCntrl(iShadowCGIdx).Hide_FGBug(False)
                 End If
             End If
 

@@ -446,11 +446,11 @@ Partial Public Class frmUI
             Call StopAll()
         ElseIf ChannelNumber = 255 And ClipPath = "STOPBUG" Then
             'stopallbug'
-            Dim iTmpFGLayer As Integer = -1
-            iTmpFGLayer = ucPlayCntrl.Length - 1
-            If iTmpFGLayer <> -1 Then
-                If ucPlayCntrl(iTmpFGLayer) IsNot Nothing Then
-                    ucPlayCntrl(iTmpFGLayer).Hide_FGBug(False)
+            Dim iShadowCGIdx As Integer = -1
+            iShadowCGIdx = ucPlayCntrl.Length - 1
+            If iShadowCGIdx <> -1 Then
+                If ucPlayCntrl(iShadowCGIdx) IsNot Nothing Then
+                    ucPlayCntrl(iShadowCGIdx).Hide_FGBug(False)
                 End If
             End If
         End If
