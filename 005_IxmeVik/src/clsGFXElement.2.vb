@@ -1127,16 +1127,16 @@ Imports System.IO
         Dim unboundedSize As New Size(Integer.MaxValue, Integer.MaxValue)
         ' The text is measured with an unlimited width, so nothing wraps in the measurement; the
         ' height still counts every explicit line break, such as those made from <br>.
-        Dim MoldSize As SizeF = refGFX.MeasureString(sHTML_Compliant, myFont, unboundedSize.Width)
-        ptSize = MoldSize.ToSize()
+        Dim textSize As SizeF = refGFX.MeasureString(sHTML_Compliant, myFont, unboundedSize.Width)
+        ptSize = textSize.ToSize()
         ' An empty rectangle takes the measured size, and one shorter than the text grows to the
         ' measured height plus 1. It is never shrunk or widened here, and both changes persist on
         ' the element.
         If (Me.myRectangle.Width < 1) Or (Me.myRectangle.Height < 1) Then
             Me.myRectangle.Size = ptSize
         End If
-        If Me.myRectangle.Height < MoldSize.Height Then
-            Me.myRectangle.Height = CInt(MoldSize.Height) + 1
+        If Me.myRectangle.Height < textSize.Height Then
+            Me.myRectangle.Height = CInt(textSize.Height) + 1
         End If
 
         Dim format As StringFormat = StringFormat.GenericTypographic
@@ -1179,8 +1179,8 @@ Imports System.IO
                     iFontSize -= 2.0
                     Dim newFont As New Font(Me.myFont.Name, iFontSize, myFont.Style)
                     Using newFont 'Help prevent memory leaks in GDI
-                        Dim MoldSizeTmp As SizeF = refGFX.MeasureString(sHTML_Compliant, newFont, unboundedSize.Width)
-                        ptSize = MoldSizeTmp.ToSize
+                        Dim newTextSize As SizeF = refGFX.MeasureString(sHTML_Compliant, newFont, unboundedSize.Width)
+                        ptSize = newTextSize.ToSize
                     End Using
                     Try
                         If (newFont Is Nothing) = False Then
