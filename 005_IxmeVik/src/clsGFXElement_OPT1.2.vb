@@ -509,16 +509,16 @@ Imports System.IO
             If myF Is Nothing Then
                 Return 0
             Else
-                Dim mrfs As FileInfo() = Nothing
+                Dim myPNGs As FileInfo() = Nothing
                 Try
-                    mrfs = myF.Directory.GetFiles("*.png")
+                    myPNGs = myF.Directory.GetFiles("*.png")
                 Catch ex As Exception
-                    mrfs = Nothing
+                    myPNGs = Nothing
                 End Try
-                If mrfs Is Nothing Then
+                If myPNGs Is Nothing Then
                     Return 0
                 Else
-                    If mrfs.Length <= 0 Then
+                    If myPNGs.Length <= 0 Then
                         Return 0
                     Else
                         Return 1
