@@ -13,7 +13,7 @@ Public Class clsMediaButton 'this contains all the variables and methods for eac
 
 
     'Checklists are an array of the media button guids that it can fire. by operating one fires the others So if media button one has media button 3 and 5 in its checklist then clicking button 1 will bring button 1 and 3 and 5 into preview. It will also force all files to willing on show as well. Button 1 takes main button focus however.
-    Private myLinkedQuidList As List(Of String) 'Dynamic sized text array
+    Private myLinkedGUIDList As List(Of String) 'Dynamic sized text array
 
 
     'each media button has a unique GUID (globally unique identifier code - same concept as a fingerprint) This ensures that this unique button can be identified as it moves around the app. If it was identified by something like button PositionNumber then you could have five different botton one's moving around the app when in fact they are not the same button
@@ -251,12 +251,12 @@ Public Class clsMediaButton 'this contains all the variables and methods for eac
     Public Property LinkedGUIDList() As List(Of String)
         Get
             ' Returns Nothing until a list is assigned, because the field has no initializer.
-            Return myLinkedQuidList
+            Return myLinkedGUIDList
         End Get
         Set(value As List(Of String))
             ' Stores the caller's list object itself, so later changes the caller makes to
             ' that list are seen through this property.
-            myLinkedQuidList = value
+            myLinkedGUIDList = value
         End Set
     End Property
 

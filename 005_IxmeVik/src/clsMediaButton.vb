@@ -93,13 +93,13 @@ Public Class clsMediaButton
     ''' <summary>
     ''' This stays Nothing until assigned. No empty list is created.
     ''' </summary>
-    Private myLinkedQuidList As List(Of System.String)
+    Private myLinkedGUIDList As List(Of System.String)
     Public Property LinkedGUIDList() As List(Of System.String)
         Get
-            Return myLinkedQuidList
+            Return myLinkedGUIDList
         End Get
         Set(ByVal Value As List(Of System.String))
-            myLinkedQuidList = Value
+            myLinkedGUIDList = Value
         End Set
     End Property
 

@@ -23,7 +23,7 @@ Public Class clsMediaButton
     ''' <summary>
     ''' Not created here, so LinkedGUIDList returns Nothing until a list is assigned.
     ''' </summary>
-    Private myLinkedQuidList As List(Of String)
+    Private myLinkedGUIDList As List(Of String)
     Private myGUID As String = ""
     ''' <summary>
     ''' Starts as Nothing. Assign an array, possibly an empty one, before the first AddPlayListItem
@@ -102,10 +102,10 @@ Public Class clsMediaButton
     End Property
     Public Property LinkedGUIDList() As List(Of String)
         Get
-            Return Me.myLinkedQuidList
+            Return Me.myLinkedGUIDList
         End Get
         Set(ByVal value As List(Of String))
-            Me.myLinkedQuidList = value
+            Me.myLinkedGUIDList = value
         End Set
     End Property
     ''' <summary>
