@@ -433,15 +433,15 @@ Partial Public Class frmTemplate
             Case Windows.Forms.DialogResult.OK
                 If myPicDialog.FileName <> "" Then
                     Dim errBubbleUp As Boolean
-                    Dim myLogoName As String = ""
+                    Dim FileLocation As String = ""
                     Dim loadImg1 As Bitmap = Nothing
                     errBubbleUp = False
-                    myLogoName = myPicDialog.FileName
+                    FileLocation = myPicDialog.FileName
                     myPicDialog.Dispose()
                     myPicDialog = Nothing
                     ' A file that fails to load is ignored without a message.
                     Try
-                        loadImg1 = New Bitmap(myLogoName)
+                        loadImg1 = New Bitmap(FileLocation)
                     Catch ex As Exception
                         errBubbleUp = True
                     End Try
