@@ -576,16 +576,16 @@ Partial Public Class frmTemplate
 
                 'Half Line
 
-                Dim pTBlack As Pen = New Pen(Color.Green, 3)
+                Dim pen_Green As Pen = New Pen(Color.Green, 3)
                 Dim iHalfH As Single = CSng(pnl_Child.Height / 2)
 
                 Try
-                    g.DrawLine(pTBlack, 0, iHalfH, pnl_Child.Width, iHalfH)
+                    g.DrawLine(pen_Green, 0, iHalfH, pnl_Child.Width, iHalfH)
                 Catch ex As Exception
                 End Try
 
-                pTBlack.Dispose()
-                pTBlack = Nothing
+                pen_Green.Dispose()
+                pen_Green = Nothing
 
 
                 'Quarter Line
