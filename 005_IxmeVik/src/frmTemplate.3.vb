@@ -589,11 +589,11 @@ Partial Public Class frmTemplate
 
 
                 'Quarter Line
-                Dim pTBlack2 As Pen = New Pen(Color.LightGreen, 3)
+                Dim pen_GreenLight As Pen = New Pen(Color.LightGreen, 3)
                 Dim iQuart As Single = CSng(pnl_Child.Height * 0.25)
 
                 Try
-                    g.DrawLine(pTBlack2, 0, iQuart, pnl_Child.Width, iQuart)
+                    g.DrawLine(pen_GreenLight, 0, iQuart, pnl_Child.Width, iQuart)
                 Catch ex As Exception
                 End Try
 
@@ -601,13 +601,13 @@ Partial Public Class frmTemplate
                 Dim iThreeQ As Single = CSng(pnl_Child.Height * 0.75)
 
                 Try
-                    g.DrawLine(pTBlack2, 0, iThreeQ, pnl_Child.Width, iThreeQ)
+                    g.DrawLine(pen_GreenLight, 0, iThreeQ, pnl_Child.Width, iThreeQ)
                 Catch ex As Exception
                 End Try
                 iThreeQ = 0
 
-                pTBlack2.Dispose()
-                pTBlack2 = Nothing
+                pen_GreenLight.Dispose()
+                pen_GreenLight = Nothing
 
                 'Vertical grid lines
                 Dim pGray As Pen = New Pen(Color.Gray, 1)
