@@ -628,18 +628,18 @@ Partial Public Class frmTemplate
 
                 iCount = 0
 
-                Dim pTBluE As Pen = New Pen(Color.Blue, 3)
+                Dim pen_Blue As Pen = New Pen(Color.Blue, 3)
                 Dim iHalfW As Single = CSng((pnl_Child.Width / 2))
 
                 Try
-                    g.DrawLine(pTBluE, iHalfW, 0, iHalfW, pnl_Child.Height)
+                    g.DrawLine(pen_Blue, iHalfW, 0, iHalfW, pnl_Child.Height)
                 Catch ex As Exception
                 End Try
 
                 iHalfW = 0
 
-                pTBluE.Dispose()
-                pTBluE = Nothing
+                pen_Blue.Dispose()
+                pen_Blue = Nothing
 
                 'Quarter Line
 
