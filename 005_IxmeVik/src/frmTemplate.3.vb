@@ -643,23 +643,23 @@ Partial Public Class frmTemplate
 
                 'Quarter Line
 
-                Dim pTBluE2 As Pen = New Pen(Color.LightBlue, 3)
+                Dim pen_BlueLight As Pen = New Pen(Color.LightBlue, 3)
                 Dim iQuartW As Single = CSng(pnl_Child.Width * 0.25)
 
                 Try
-                    g.DrawLine(pTBluE2, iQuartW, 0, iQuartW, pnl_Child.Height)
+                    g.DrawLine(pen_BlueLight, iQuartW, 0, iQuartW, pnl_Child.Height)
                 Catch ex As Exception
                 End Try
 
                 Dim iThreeQW As Single = CSng(pnl_Child.Width * 0.75)
 
                 Try
-                    g.DrawLine(pTBluE2, iThreeQW, 0, iThreeQW, pnl_Child.Height)
+                    g.DrawLine(pen_BlueLight, iThreeQW, 0, iThreeQW, pnl_Child.Height)
                 Catch ex As Exception
                 End Try
 
-                pTBluE2.Dispose()
-                pTBluE2 = Nothing
+                pen_BlueLight.Dispose()
+                pen_BlueLight = Nothing
 
                 iQuartW = 0
                 iThreeQW = 0

@@ -670,14 +670,14 @@ Partial Public Class frmTemplate
 
         pen_Blue.Dispose()
         pen_Blue = Nothing
-        Dim pen_BlueLigt As New Pen(Color.LightBlue, 3)
+        Dim pen_BlueLight As New Pen(Color.LightBlue, 3)
         Dim iPX_G1 As Single = pnl_Child.Width * 0.25
 
-        g.DrawLine(pen_BlueLigt, iPX_G1, 0, iPX_G1, pnl_Child.Height)
+        g.DrawLine(pen_BlueLight, iPX_G1, 0, iPX_G1, pnl_Child.Height)
         Dim iPX_G2 As Single = pnl_Child.Width * 0.75
-        g.DrawLine(pen_BlueLigt, iPX_G2, 0, iPX_G2, pnl_Child.Height)
-        pen_BlueLigt.Dispose()
-        pen_BlueLigt = Nothing
+        g.DrawLine(pen_BlueLight, iPX_G2, 0, iPX_G2, pnl_Child.Height)
+        pen_BlueLight.Dispose()
+        pen_BlueLight = Nothing
         iPX_G1 = 0
         iPX_G2 = 0
         g.Dispose()
