@@ -763,14 +763,14 @@ Partial Public Class frmUI
                     ' The menu item's owner is the context menu, and SourceControl is the tab that
                     ' was right-clicked. Any failure here sets bOK to True and skips the save.
                     Dim contMenu As ContextMenuStrip = CType(DirectCast(sender, ToolStripMenuItem).Owner, ContextMenuStrip)
-                    Dim rbTNX As RadioButton = CType(Me.Controls.Find(contMenu.SourceControl.Name, True)(0), RadioButton)
-                    rbTNX.Text = sInput
+                    Dim radbtn As RadioButton = CType(Me.Controls.Find(contMenu.SourceControl.Name, True)(0), RadioButton)
+                    radbtn.Text = sInput
                     ' Names longer than 10 characters use glob_Font_12_Bold, shorter ones
                     ' glob_Font_16_Bold.
                     If sInput.Length > 10 Then
-                        rbTNX.Font = glob_Font_12_Bold
+                        radbtn.Font = glob_Font_12_Bold
                     Else
-                        rbTNX.Font = glob_Font_16_Bold
+                        radbtn.Font = glob_Font_16_Bold
                     End If
                 Catch ex As Exception
                     bOK = True
