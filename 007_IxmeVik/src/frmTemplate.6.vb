@@ -285,8 +285,8 @@ Partial Public Class frmTemplate
 
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 ' Invoke on a delegate runs the handler synchronously on the UI thread.
-                Dim nThread As New pnl_Child_DelegateMouseMove(AddressOf pnl_Child_HandleMouseMove)
-                nThread.Invoke(e)
+                Dim handler As New pnl_Child_DelegateMouseMove(AddressOf pnl_Child_HandleMouseMove)
+                handler.Invoke(e)
 
                 dblLastMoveInMS = Now.TimeOfDay.TotalMilliseconds
 
