@@ -170,8 +170,8 @@ Partial Public Class frmTemplate
         Dim fi As FileInfo = New FileInfo(ImgPath)
         Dim iInputBoxXcoord As Integer = CInt(Me.Location.X + CDbl(Me.Width / 2))
         Dim iInputBoxYcoord As Integer = CInt(Me.Height / 2)
-        Dim newPOINT As New Point(iInputBoxXcoord, iInputBoxYcoord)
-        Dim sName As String = InputBox("Enter a name for this field", "New Image Object", fi.Name, newPOINT.X, newPOINT.Y)
+        Dim newPoint As New Point(iInputBoxXcoord, iInputBoxYcoord)
+        Dim sName As String = InputBox("Enter a name for this field", "New Image Object", fi.Name, newPoint.X, newPoint.Y)
 
         ' InputBox returns an empty string on Cancel too, so cancelling still adds the element
         ' with a default name such as "Pic3". Only typed names go through CleanString4Paths.
@@ -372,8 +372,8 @@ Partial Public Class frmTemplate
             Dim iInputBoxXcoord As Integer = CInt(Me.Location.X + CDbl(Me.Width / 2))
             Dim iInputBoxYcoord As Integer = CInt(Me.Height / 2)
 
-            Dim newPOINT As New Point(iInputBoxXcoord, iInputBoxYcoord)
-            Dim sName As String = InputBox("Enter a name for this field", "New Text Object", fi.Name, newPOINT.X, newPOINT.Y)
+            Dim newPoint As New Point(iInputBoxXcoord, iInputBoxYcoord)
+            Dim sName As String = InputBox("Enter a name for this field", "New Text Object", fi.Name, newPoint.X, newPoint.Y)
 
             If sName = "" Then
                 myGfxTemplate.GfxElements(0).GraphicObjName = "PNG0"
@@ -413,8 +413,8 @@ Partial Public Class frmTemplate
             Dim iInputBoxXcoord As Integer = CInt(Me.Location.X + CDbl(Me.Width / 2))
             Dim iInputBoxYcoord As Integer = CInt(Me.Height / 2)
 
-            Dim newPOINT As New Point(iInputBoxXcoord, iInputBoxYcoord)
-            Dim sName As String = InputBox("Enter a name for this field", "New Text Object", fi.Name, newPOINT.X, newPOINT.Y)
+            Dim newPoint As New Point(iInputBoxXcoord, iInputBoxYcoord)
+            Dim sName As String = InputBox("Enter a name for this field", "New Text Object", fi.Name, newPoint.X, newPoint.Y)
 
             If sName = "" Then
                 myGfxTemplate.GfxElements(NewObjectIndex).GraphicObjName = "PNG" & NewObjectIndex
