@@ -1374,7 +1374,7 @@ Public Class ucExternalCntrl_TCP
                             If LOG IsNot Nothing Then LOG.AddMSG("uc ExternalCntrlTCp: ProcessPLAY_Video: File Could not be found.", True)
                             Return False
                         Else
-                            Dim sFileTypesVideo() As String = {".avi", ".wmv", ".mpg", ".mov", ".mp4", ".bmp", ".jpg", ".png", ".mkv"}
+                            Dim sAllowedExtentions() As String = {".avi", ".wmv", ".mpg", ".mov", ".mp4", ".bmp", ".jpg", ".png", ".mkv"}
                             Dim tFI As FileInfo = Nothing
                             Try
                                 tFI = New FileInfo(FilePath)
@@ -1388,8 +1388,8 @@ Public Class ucExternalCntrl_TCP
 
                             Dim Found As Boolean = False
                             Dim Extention As String = String.Empty
-                            For t As Integer = 0 To sFileTypesVideo.Length - 1
-                                Extention = sFileTypesVideo(t)
+                            For t As Integer = 0 To sAllowedExtentions.Length - 1
+                                Extention = sAllowedExtentions(t)
                                 If Extention Is Nothing = False Then
                                     If Extention.ToUpper = tFI.Extension.ToUpper Then
                                         Found = True
@@ -1786,7 +1786,7 @@ Public Class ucExternalCntrl_TCP
                         Return False
                     Else
 
-                        Dim sFileTypesVideo() As String = {".mp3", ".wav"}
+                        Dim sAllowedExtentions() As String = {".mp3", ".wav"}
                         Dim tFI As FileInfo = Nothing
                         Try
                             tFI = New FileInfo(FilePath)
@@ -1800,8 +1800,8 @@ Public Class ucExternalCntrl_TCP
 
                         Dim Found As Boolean = False
                         Dim Extention As String = String.Empty
-                        For t As Integer = 0 To sFileTypesVideo.Length - 1
-                            Extention = sFileTypesVideo(t)
+                        For t As Integer = 0 To sAllowedExtentions.Length - 1
+                            Extention = sAllowedExtentions(t)
                             If Extention Is Nothing = False Then
                                 If Extention.ToUpper = tFI.Extension.ToUpper Then
                                     Found = True
@@ -1907,7 +1907,7 @@ Public Class ucExternalCntrl_TCP
                         Return False
                     Else
                         'Check the file is a video playlist
-                        Dim sFileTypesVideo() As String = {".plV"}
+                        Dim sAllowedExtentions() As String = {".plV"}
                         Dim tFI As FileInfo = Nothing
                         Try
                             tFI = New FileInfo(FilePath)
@@ -1920,8 +1920,8 @@ Public Class ucExternalCntrl_TCP
 
                         Dim Found As Boolean = False
 
-                        For t As Integer = 0 To sFileTypesVideo.Length - 1
-                            If sFileTypesVideo(t).ToUpper = tFI.Extension.ToUpper Then
+                        For t As Integer = 0 To sAllowedExtentions.Length - 1
+                            If sAllowedExtentions(t).ToUpper = tFI.Extension.ToUpper Then
                                 Found = True
                                 Exit For
                             End If
@@ -2087,7 +2087,7 @@ Public Class ucExternalCntrl_TCP
                         Return False
                     Else
                         'Check the file is a bug playlist
-                        Dim sFileTypesVideo() As String = {".plB"}
+                        Dim sAllowedExtentions() As String = {".plB"}
                         Dim tFI As FileInfo = Nothing
                         Try
                             tFI = New FileInfo(FilePath)
@@ -2100,8 +2100,8 @@ Public Class ucExternalCntrl_TCP
 
                         Dim Found As Boolean = False
 
-                        For t As Integer = 0 To sFileTypesVideo.Length - 1
-                            If sFileTypesVideo(t).ToUpper = tFI.Extension.ToUpper Then
+                        For t As Integer = 0 To sAllowedExtentions.Length - 1
+                            If sAllowedExtentions(t).ToUpper = tFI.Extension.ToUpper Then
                                 Found = True
                                 Exit For
                             End If
@@ -2260,7 +2260,7 @@ Public Class ucExternalCntrl_TCP
                         Return False
                     Else
                         'Check the file is an audio playlist
-                        Dim sFileTypesVideo() As String = {".plA"}
+                        Dim sAllowedExtentions() As String = {".plA"}
                         Dim tFI As FileInfo = Nothing
                         Try
                             tFI = New FileInfo(FilePath)
@@ -2273,8 +2273,8 @@ Public Class ucExternalCntrl_TCP
 
                         Dim Found As Boolean = False
 
-                        For t As Integer = 0 To sFileTypesVideo.Length - 1
-                            If sFileTypesVideo(t).ToUpper = tFI.Extension.ToUpper Then
+                        For t As Integer = 0 To sAllowedExtentions.Length - 1
+                            If sAllowedExtentions(t).ToUpper = tFI.Extension.ToUpper Then
                                 Found = True
                                 Exit For
                             End If
