@@ -1743,16 +1743,16 @@ Public Class ucStatCrew
             SetLabelText_ThreadSafe(lblStatus, "HomePlayer Set to  = " & sPlayerName.Trim)
             SetLabelText_ThreadSafe(lblHomePlayerName, sPlayerName.Trim)
 
-            Dim sPlyID As String = ""
+            Dim sPlyIMG As String = ""
             ' The roster file is tried first, and its path is used only if that file exists.
             ' Otherwise the headshot folders are searched.
-            SearchRosterForThisName(sPlayerName, sPlyID, bHomeTeam)
-            If sPlyID <> "" And glob_FileExists(sPlyID) = True Then
-                SelectedPlayer_Home_HeadShotImagePath = sPlyID
+            SearchRosterForThisName(sPlayerName, sPlyIMG, bHomeTeam)
+            If sPlyIMG <> "" And glob_FileExists(sPlyIMG) = True Then
+                SelectedPlayer_Home_HeadShotImagePath = sPlyIMG
             Else
-                SearchHeadshotDirForThisName(sPlayerName, sPlyID, True)
-                If sPlyID <> "" Then
-                    SelectedPlayer_Home_HeadShotImagePath = sPlyID
+                SearchHeadshotDirForThisName(sPlayerName, sPlyIMG, True)
+                If sPlyIMG <> "" Then
+                    SelectedPlayer_Home_HeadShotImagePath = sPlyIMG
                 Else
                     SelectedPlayer_Home_HeadShotImagePath = ""
                 End If
@@ -1773,14 +1773,14 @@ Public Class ucStatCrew
             SetLabelText_ThreadSafe(lblStatus, "GuestPlayer Set to = " & sPlayerName.Trim.ToUpper)
             SetLabelText_ThreadSafe(lblGuestPlayerName, sPlayerName.Trim.ToUpper)
 
-            Dim sPlyID As String = ""
-            SearchRosterForThisName(sPlayerName, sPlyID, bHomeTeam)
-            If sPlyID <> "" And glob_FileExists(sPlyID) = True Then
-                SelectedPlayer_Guest_HeadShotImagePath = sPlyID
+            Dim sPlyIMG As String = ""
+            SearchRosterForThisName(sPlayerName, sPlyIMG, bHomeTeam)
+            If sPlyIMG <> "" And glob_FileExists(sPlyIMG) = True Then
+                SelectedPlayer_Guest_HeadShotImagePath = sPlyIMG
             Else
-                SearchHeadshotDirForThisName(sPlayerName, sPlyID, False)
-                If sPlyID <> "" Then
-                    SelectedPlayer_Guest_HeadShotImagePath = sPlyID
+                SearchHeadshotDirForThisName(sPlayerName, sPlyIMG, False)
+                If sPlyIMG <> "" Then
+                    SelectedPlayer_Guest_HeadShotImagePath = sPlyIMG
                 Else
                     SelectedPlayer_Guest_HeadShotImagePath = ""
                 End If
