@@ -645,14 +645,14 @@ Public Class ucStatCrew
     Private Function SaveRosterFile(IsHomeTeam As Boolean) As Boolean
         Dim sHeadshotXML As String = ""
         Dim retval As Boolean = False
-        Dim sHSID As String = "headshots"
+        Dim sHSDIR As String = "headshots"
         If MediaDir.EndsWith("\") = False Then
-            sHSID = "\" & sHSID
+            sHSDIR = "\" & sHSDIR
         End If
         If IsHomeTeam = True Then
-            sHeadshotXML = MediaDir & sHSID & "\hometeamheads.hds"
+            sHeadshotXML = MediaDir & sHSDIR & "\hometeamheads.hds"
         Else
-            sHeadshotXML = MediaDir & sHSID & "\visitorteamheads.hds"
+            sHeadshotXML = MediaDir & sHSDIR & "\visitorteamheads.hds"
         End If
         If IsHomeTeam Then
             retval = SerializeXmlData(sHeadshotXML, clsHomeHeads)
