@@ -1944,12 +1944,12 @@ Public Class clsGFXElement
         If glob_FileExists(myMediaPath) = False Then
             'The title or media had been removed from the rotation and is no longer available in the library
             'Put up camera 1 as a failsafe
-            Dim SsPath As String
+            Dim sDefaultMediaPath As String
             ' When the media file is gone, the path is switched to the colour bars image in the
             ' program folder and nothing is drawn this frame; the next frame draws it.
-            SsPath = Application.StartupPath & "\ColorBars_Camera1.png"
-            If glob_FileExists(SsPath) = True Then
-                myMediaPath = SsPath
+            sDefaultMediaPath = Application.StartupPath & "\ColorBars_Camera1.png"
+            If glob_FileExists(sDefaultMediaPath) = True Then
+                myMediaPath = sDefaultMediaPath
                 Exit Sub
             End If
         ElseIf glob_FileExists(myMediaPath) = True Then
