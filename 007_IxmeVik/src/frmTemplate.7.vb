@@ -266,11 +266,11 @@ Partial Public Class frmTemplate
     ''' handlers use Size.
     ''' </summary>
     Private Sub AddStatCrewPlayerHeadShot(IsItHomeTeam As Boolean)
-        Dim sDirPicIDtemplate As String = ""
+        Dim sObjName As String = ""
         If IsItHomeTeam = True Then
-            sDirPicIDtemplate = "HomePlayerHeadshot"
+            sObjName = "HomePlayerHeadshot"
         Else
-            sDirPicIDtemplate = "VisitorPlayerHeadshot"
+            sObjName = "VisitorPlayerHeadshot"
         End If
         Dim TextTmplIndex As Integer
         If myGfxTemplate.GfxElements Is Nothing Then
@@ -288,7 +288,7 @@ Partial Public Class frmTemplate
         myGfxTemplate.GfxElements(TextTmplIndex) = New clsGFXElement
         myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjParentSize = Me.pnl_Child.DisplaySize
         myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjRectangle = New Rectangle(0, 0, 256, 256)
-        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjName = sDirPicIDtemplate
+        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjName = sObjName
 
         myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjLocation = NewLocPoint
         If IsItHomeTeam = True Then
