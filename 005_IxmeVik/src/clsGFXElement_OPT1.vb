@@ -743,13 +743,13 @@ Public Class clsGFXElement_OPT1
 
             Dim myImg As Image = SafeImageFromFile(sImgSrc)
             If Not myImg Is Nothing Then
-                Dim SrcRecr As New Rectangle(0, 0, myImg.Width, myImg.Height)
+                Dim SrcRect As New Rectangle(0, 0, myImg.Width, myImg.Height)
                 Dim DestRect As New Rectangle(0, 0, iDesiredWidth, iDesiredHeight)
                 Dim bError As Boolean
                 Try
                     ' The whole source is stretched onto the target without keeping its aspect
                     ' ratio. A 400x200 image drawn into 100x100 is squeezed horizontally.
-                    gfx.DrawImage(myImg, DestRect, SrcRecr, GraphicsUnit.Pixel)
+                    gfx.DrawImage(myImg, DestRect, SrcRect, GraphicsUnit.Pixel)
                     gfx.Dispose()
                     gfx = Nothing
 
