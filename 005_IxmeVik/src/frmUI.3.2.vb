@@ -151,25 +151,25 @@ Partial Public Class frmUI
 
         For Each sect As cls3DDisplayLayout.clsSection In Layout.arSections
             If sect Is Nothing = False Then
-                Dim sectIdex As Short = mvp.AddSection(signIndex, layerIndex, sect.rSRC.X, sect.rSRC.Y, sect.rSRC.Width, sect.rSRC.Height, sect.rDST.X, sect.rDST.Y, sect.rDST.Width, sect.rDST.Height)
-                If sectIdex = -1 Then
+                Dim secIndex As Short = mvp.AddSection(signIndex, layerIndex, sect.rSRC.X, sect.rSRC.Y, sect.rSRC.Width, sect.rSRC.Height, sect.rDST.X, sect.rDST.Y, sect.rDST.Width, sect.rDST.Height)
+                If secIndex = -1 Then
                     LOG.AddMSG("Adding section Returned -1 EXIT", True)
                     Return False
                 End If
 
                 ' The name is the three indices joined with no separator. For example, sign 1,
                 ' layer 2 and section 0 give "Sec120".
-                Dim strSECname As String = "Sec" & signIndex.ToString & layerIndex.ToString & sectIdex.ToString
+                Dim strSECname As String = "Sec" & signIndex.ToString & layerIndex.ToString & secIndex.ToString
                 ' A failed name or background colour is only logged. The section is kept and the
                 ' loop goes on.
-                If mvp.setSectionName(signIndex, layerIndex, sectIdex, strSECname) = False Then
+                If mvp.setSectionName(signIndex, layerIndex, secIndex, strSECname) = False Then
                     LOG.AddMSG("Adding setSectionName: Returned FALSE", True)
                 End If
 
                 ' Every section starts fully transparent, so the sign background set by
                 ' INIT_SetSignBKColor shows through.
                 Dim backgroundColor As Color = Color.FromArgb(0, 0, 0, 0)
-                If mvp.setSectionBkColor(signIndex, layerIndex, sectIdex, backgroundColor.R, backgroundColor.G, backgroundColor.B, backgroundColor.A) = False Then
+                If mvp.setSectionBkColor(signIndex, layerIndex, secIndex, backgroundColor.R, backgroundColor.G, backgroundColor.B, backgroundColor.A) = False Then
                     LOG.AddMSG("  setSectionBkColor: Returned FALSE", True)
                 End If
 
