@@ -1504,7 +1504,7 @@ Imports System.IO
 
         ' Determines if thes obj is a stat crew obj for headshots, and if so, we need to determine if it can serve this feature
         ' if the selected home and guest players exist in that array...
-        Dim testString As String = ""
+        Dim PlayerNameString As String = ""
         Dim image_PathFile As String = ""
         ' Home and guest are both looked up through UcStatCrew1. The order is the selected
         ' player's headshot path, then the roster, then the headshot folder by name.
@@ -1513,13 +1513,13 @@ Imports System.IO
             If System.IO.File.Exists(frmUI.UcStatCrew1.SelectedPlayer_Home_HeadShotImagePath) Then
                 image_PathFile = frmUI.UcStatCrew1.SelectedPlayer_Home_HeadShotImagePath
             Else
-                testString = frmUI.UcStatCrew1.SelectedPlayer_Home
-                If testString.Trim <> "" Then
+                PlayerNameString = frmUI.UcStatCrew1.SelectedPlayer_Home
+                If PlayerNameString.Trim <> "" Then
 
                     'Does this HOME player exist in the roster containing home and guest players?
-                    frmUI.UcStatCrew1.SearchRosterForThisName(testString, image_PathFile, True)
+                    frmUI.UcStatCrew1.SearchRosterForThisName(PlayerNameString, image_PathFile, True)
                     If image_PathFile.Trim = "" Then
-                        frmUI.UcStatCrew1.SearchHeadshotDirForThisName(testString, image_PathFile, True)
+                        frmUI.UcStatCrew1.SearchHeadshotDirForThisName(PlayerNameString, image_PathFile, True)
                     End If
                 End If
             End If
@@ -1528,13 +1528,13 @@ Imports System.IO
             If System.IO.File.Exists(frmUI.UcStatCrew1.SelectedPlayer_Guest_HeadShotImagePath) Then
                 image_PathFile = frmUI.UcStatCrew1.SelectedPlayer_Guest_HeadShotImagePath
             Else
-                testString = frmUI.UcStatCrew1.SelectedPlayer_Guest
-                If testString.Trim <> "" Then
+                PlayerNameString = frmUI.UcStatCrew1.SelectedPlayer_Guest
+                If PlayerNameString.Trim <> "" Then
 
                     'Does this GUEST player exist in the roster containing home and guest players?
-                    frmUI.UcStatCrew1.SearchRosterForThisName(testString, image_PathFile, False)
+                    frmUI.UcStatCrew1.SearchRosterForThisName(PlayerNameString, image_PathFile, False)
                     If image_PathFile.Trim = "" Then
-                        frmUI.UcStatCrew1.SearchHeadshotDirForThisName(testString, image_PathFile, False)
+                        frmUI.UcStatCrew1.SearchHeadshotDirForThisName(PlayerNameString, image_PathFile, False)
                     End If
 
                 End If
