@@ -318,17 +318,17 @@ Partial Public Class uc_PlayCntrl_2
         Dim I As Integer = 0
 
         For I = 0 To pllXML.arPlayListItems.Length - 1
-            Dim TrueVal As Boolean = True
+            Dim bKeepItem As Boolean = True
             If pllXML.arPlayListItems(I) IsNot Nothing Then
                 If Not String.IsNullOrWhiteSpace(pllXML.arPlayListItems(I).SrcPath) Then
                     If glob_FileExists(pllXML.arPlayListItems(I).SrcPath) = False Then
-                        TrueVal = False
+                        bKeepItem = False
                         badlist.Add(pllXML.arPlayListItems(I).SrcPath)
                     End If
                 End If
             End If
 
-            If TrueVal Then goodlist.Add(pllXML.arPlayListItems(I))
+            If bKeepItem Then goodlist.Add(pllXML.arPlayListItems(I))
         Next
 
         ' When every item is dropped, this is an empty array rather than Nothing. Callers
