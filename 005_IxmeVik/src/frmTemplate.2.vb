@@ -302,14 +302,14 @@ Partial Public Class frmTemplate
                 AddLiveWindow()
                 AddBGVideoWindow()
 
-                Dim tmpPtn As New ucMediaBtn
+                Dim myUCMediaBTn As New ucMediaBtn
                 ' Creation succeeds only when a media button matching iButtonTag is found.
-                If glob_Find_ucMediaButton(tmpPtn, iButtonTag) Then
+                If glob_Find_ucMediaButton(myUCMediaBTn, iButtonTag) Then
                 Else
                     Return False
                 End If
 
-                If tmpPtn Is Nothing Then
+                If myUCMediaBTn Is Nothing Then
                     Return False
                 Else
                     Return True

@@ -271,13 +271,13 @@ Partial Public Class frmTemplate
             'start new env
             AddLiveWindow()
             AddBGVideoWindow()
-            Dim test As ucMediaBtn = Nothing
+            Dim myUCMediaBTn As ucMediaBtn = Nothing
             ' Stops when no media button matches iButtonTag, or when the lookup returns Nothing.
-            If Not glob_Find_ucMediaButton(test, iButtonTag) Then
+            If Not glob_Find_ucMediaButton(myUCMediaBTn, iButtonTag) Then
                 Exit Sub
             End If
 
-            If test Is Nothing Then
+            If myUCMediaBTn Is Nothing Then
                 Exit Sub
             End If
 
