@@ -102,7 +102,7 @@ Partial Public Class frmTemplate
         End With
 
 
-        Dim valNotSeen As Object = False
+        Dim bHasLiveWindow As Object = False
         If myGfxTemplate.GfxElements IsNot Nothing AndAlso myGfxTemplate.GfxElements.Length > 0 Then
             Dim genEle As clsGFXElement
             For Each genEle In myGfxTemplate.GfxElements
@@ -111,9 +111,9 @@ Partial Public Class frmTemplate
                 ' and keeps its size and position. Later live windows are dropped, and every other
                 ' element is appended in its original order. Example: [Text, Live A, Logo, Live B]
                 ' becomes [Live A, Text, Logo].
-                If (genEle.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow) And (valNotSeen = False) Then
+                If (genEle.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow) And (bHasLiveWindow = False) Then
                     nArr(0) = genEle
-                    valNotSeen = True
+                    bHasLiveWindow = True
                 ElseIf (genEle.GraphicObjType <> clsGFXElement.ObjTypes.LiveWindow) Then
                     ReDim Preserve nArr(nArr.Length)
                     nArr(nArr.Length - 1) = genEle
@@ -162,7 +162,7 @@ Partial Public Class frmTemplate
             End With
 
 
-            Dim valNotSeen As Object = False
+            Dim foundVid As Object = False
             If myGfxTemplate.GfxElements IsNot Nothing AndAlso myGfxTemplate.GfxElements.Length > 0 Then
                 Dim genEle As clsGFXElement
                 For Each genEle In myGfxTemplate.GfxElements
@@ -171,9 +171,9 @@ Partial Public Class frmTemplate
                     ' existing BG layer replaces the new default in slot 1. Further BG layers and
                     ' any live window outside index 0 are not copied. Example: [Live, Text, BG]
                     ' becomes [Live, BG, Text].
-                    If (genEle.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer) And (valNotSeen = False) Then
+                    If (genEle.GraphicObjType = clsGFXElement.ObjTypes.BG_VideoLayer) And (foundVid = False) Then
                         nArr(1) = genEle
-                        valNotSeen = True
+                        foundVid = True
                     ElseIf genEle.GraphicObjType <> clsGFXElement.ObjTypes.BG_VideoLayer And genEle.GraphicObjType <> clsGFXElement.ObjTypes.LiveWindow Then
                         ReDim Preserve nArr(nArr.Length)
                         nArr(nArr.Length - 1) = genEle
