@@ -705,40 +705,40 @@ Public Class ucStatCrew
             NameHandler_Brackets(sLN, pNUM)
         End If
 
-        Dim sTxtFile As String = ""
+        Dim sRtnPth As String = ""
         Dim sHeadShotName As String = ""
 
         ' For first John and last Smith, the file names tried are "John Smith", "JohnSmith" and
         ' "Smith_John". If either part is blank, the whole name is tried as it is.
         If sFN.Trim() <> "" And sLN.Trim() <> "" Then
             sHeadShotName = sFN & " " & sLN
-            SearchForName_Literal(sDIR, sHeadShotName, sTxtFile)
-            If sTxtFile.Trim <> "" Then
+            SearchForName_Literal(sDIR, sHeadShotName, sRtnPth)
+            If sRtnPth.Trim <> "" Then
                 ' sReturnPath is set only on a hit. Otherwise it keeps whatever the caller passed
                 ' in.
-                sReturnPath = sTxtFile
+                sReturnPath = sRtnPth
                 Exit Sub
             End If
 
             sHeadShotName = sFN & sLN
-            SearchForName_Literal(sDIR, sHeadShotName, sTxtFile)
-            If sTxtFile.Trim <> "" Then
-                sReturnPath = sTxtFile
+            SearchForName_Literal(sDIR, sHeadShotName, sRtnPth)
+            If sRtnPth.Trim <> "" Then
+                sReturnPath = sRtnPth
                 Exit Sub
             End If
 
             sHeadShotName = sLN & "_" & sFN
-            SearchForName_Literal(sDIR, sHeadShotName, sTxtFile)
-            If sTxtFile.Trim <> "" Then
-                sReturnPath = sTxtFile
+            SearchForName_Literal(sDIR, sHeadShotName, sRtnPth)
+            If sRtnPth.Trim <> "" Then
+                sReturnPath = sRtnPth
                 Exit Sub
             End If
         Else
 
             sHeadShotName = sSearchName
-            SearchForName_Literal(sDIR, sHeadShotName, sTxtFile)
-            If sTxtFile.Trim <> "" Then
-                sReturnPath = sTxtFile
+            SearchForName_Literal(sDIR, sHeadShotName, sRtnPth)
+            If sRtnPth.Trim <> "" Then
+                sReturnPath = sRtnPth
                 Exit Sub
             End If
         End If
