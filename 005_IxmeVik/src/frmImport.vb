@@ -1031,16 +1031,16 @@ Public Class frmImport
             End If
         End If
 
-        Dim vSRC_FileInfo As IO.FileInfo = Nothing
+        Dim vDST_FileInfo As IO.FileInfo = Nothing
         Dim VDST_FileSize As Long
 
         'Check DST file info
         Try
-            vSRC_FileInfo = New IO.FileInfo(MediaDir & oSRC_FileInfo.Name)
+            vDST_FileInfo = New IO.FileInfo(MediaDir & oSRC_FileInfo.Name)
         Catch ex As Exception
-            vSRC_FileInfo = Nothing
+            vDST_FileInfo = Nothing
         End Try
-        If vSRC_FileInfo Is Nothing Then
+        If vDST_FileInfo Is Nothing Then
             Add2_lstStatus("ERROR getting file info for " & MediaDir & oSRC_FileInfo.Name, True)
             Return False
         End If
@@ -1048,7 +1048,7 @@ Public Class frmImport
         'check the file size
         VDST_FileSize = -1
         Try
-            VDST_FileSize = vSRC_FileInfo.Length
+            VDST_FileSize = vDST_FileInfo.Length
         Catch ex As Exception
             VDST_FileSize = -1
         End Try
@@ -1098,14 +1098,14 @@ Public Class frmImport
 
             ' Values of iNumberOfThumbNails other than 10 or 1 skip frame extraction in
             ' CreateThumbnail and still count as success.
-            If Not CreateThumbnail(vSRC_FileInfo.FullName, vSRC_FileInfo.Name, iNumberOfThumbNails) Then
+            If Not CreateThumbnail(vDST_FileInfo.FullName, vDST_FileInfo.Name, iNumberOfThumbNails) Then
                 Add2_lstStatus("Error creating thumbnail.", True)
                 Return False
             End If
 
             VDST_FileSize = 0
-            vSRC_FileInfo = Nothing
-            vSRC_FileInfo = Nothing
+            vDST_FileInfo = Nothing
+            vDST_FileInfo = Nothing
             SRC_FileSize = 0
             oSRC_FileInfo = Nothing
             Return True

@@ -844,8 +844,8 @@ Public Class frmImport
             End Select
         End If
 
-        Dim Thumb As New FileInfo(MediaDir & FI.Name)
-        Dim lThumbSize As Long = Thumb.Length
+        Dim vDST_FileInfo As New FileInfo(MediaDir & FI.Name)
+        Dim lThumbSize As Long = vDST_FileInfo.Length
         Call Add2_lstStatus("New file size is " & lThumbSize.ToString)
 
         ' Success is judged by byte length alone. Here a failed data-rate check fails the import
@@ -874,15 +874,15 @@ Public Class frmImport
                 End If
             End If
             '   Create a thumbail!
-            CreateThumbnail(Thumb.FullName, Thumb.Name)
+            CreateThumbnail(vDST_FileInfo.FullName, vDST_FileInfo.Name)
         Else
             Call Add2_lstStatus("Error making copy of source file.", True)
             Return False
         End If
 
         lThumbSize = 0
-        Thumb = Nothing
-        Thumb = Nothing
+        vDST_FileInfo = Nothing
+        vDST_FileInfo = Nothing
 
         lSourceSize = 0
         FI = Nothing
