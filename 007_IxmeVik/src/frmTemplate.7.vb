@@ -272,29 +272,29 @@ Partial Public Class frmTemplate
         Else
             sObjName = "VisitorPlayerHeadshot"
         End If
-        Dim TextTmplIndex As Integer
+        Dim iGfxElementIndex As Integer
         If myGfxTemplate.GfxElements Is Nothing Then
-            TextTmplIndex = 0
+            iGfxElementIndex = 0
         Else
-            TextTmplIndex = myGfxTemplate.GfxElements.Length
+            iGfxElementIndex = myGfxTemplate.GfxElements.Length
         End If
 
         Dim NewLocPoint As Point = New Point
         NewLocPoint.X = Me.hsb_Pan.Value
         NewLocPoint.Y = 0
 
-        ReDim Preserve myGfxTemplate.GfxElements(TextTmplIndex)
+        ReDim Preserve myGfxTemplate.GfxElements(iGfxElementIndex)
 
-        myGfxTemplate.GfxElements(TextTmplIndex) = New clsGFXElement
-        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjParentSize = Me.pnl_Child.DisplaySize
-        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjRectangle = New Rectangle(0, 0, 256, 256)
-        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjName = sObjName
+        myGfxTemplate.GfxElements(iGfxElementIndex) = New clsGFXElement
+        myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjParentSize = Me.pnl_Child.DisplaySize
+        myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjRectangle = New Rectangle(0, 0, 256, 256)
+        myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjName = sObjName
 
-        myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjLocation = NewLocPoint
+        myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjLocation = NewLocPoint
         If IsItHomeTeam = True Then
-            myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjType = clsGFXElement.ObjTypes.StatCrew_Headshot_Home
+            myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjType = clsGFXElement.ObjTypes.StatCrew_Headshot_Home
         Else
-            myGfxTemplate.GfxElements(TextTmplIndex).GraphicObjType = clsGFXElement.ObjTypes.StatCrew_Headshot_Guest
+            myGfxTemplate.GfxElements(iGfxElementIndex).GraphicObjType = clsGFXElement.ObjTypes.StatCrew_Headshot_Guest
         End If
 
         ListGFXObjs()
