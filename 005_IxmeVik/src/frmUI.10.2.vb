@@ -758,10 +758,10 @@ Partial Public Class frmUI
         If Not sInput = String.Empty Then
             sInput = CleanString4Paths(sInput)
             If Not sInput = String.Empty Then
-                Dim bOK As Boolean = False
+                Dim failed As Boolean = False
                 Try
                     ' The menu item's owner is the context menu, and SourceControl is the tab that
-                    ' was right-clicked. Any failure here sets bOK to True and skips the save.
+                    ' was right-clicked. Any failure here sets failed to True and skips the save.
                     Dim contMenu As ContextMenuStrip = CType(DirectCast(sender, ToolStripMenuItem).Owner, ContextMenuStrip)
                     Dim radbtn As RadioButton = CType(Me.Controls.Find(contMenu.SourceControl.Name, True)(0), RadioButton)
                     radbtn.Text = sInput
@@ -773,9 +773,9 @@ Partial Public Class frmUI
                         radbtn.Font = glob_Font_16_Bold
                     End If
                 Catch ex As Exception
-                    bOK = True
+                    failed = True
                 End Try
-                If Not bOK Then
+                If Not failed Then
                     ' The save call depends on whether the page has a name yet.
                     If glob_ButtonPage.ButtonPageName.Trim = String.Empty Then
                         SaveButtonPage(True, False)
