@@ -327,7 +327,7 @@ Partial Public Class frmTemplate
     ''' window at the origin is added. myGfxTemplate must not be Nothing.
     ''' </summary>
     Private Sub AddLiveWindow()
-        Dim BGExist As Boolean
+        Dim bHasLiveWindow As Boolean
         Dim tmpGFX As clsGFXElement
         Dim NewTmpArray(0) As clsGFXElement
         Dim NewArrayNdx As Integer
@@ -342,14 +342,14 @@ Partial Public Class frmTemplate
             .GraphicObjMediaPath = Application.StartupPath + "\ColorBars_Camera1.png"
             .SupportsLiveVideo = ft_allowLive
         End With
-        BGExist = False
+        bHasLiveWindow = False
 
         If Not IsNothing(myGfxTemplate.GfxElements) AndAlso myGfxTemplate.GfxElements.Length > 0 Then
             For Each tmpGFX In myGfxTemplate.GfxElements
                 If IsNothing(tmpGFX) Then Continue For
-                If tmpGFX.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow And BGExist = False Then
+                If tmpGFX.GraphicObjType = clsGFXElement.ObjTypes.LiveWindow And bHasLiveWindow = False Then
                     NewTmpArray(0) = tmpGFX
-                    BGExist = True
+                    bHasLiveWindow = True
                 ElseIf tmpGFX.GraphicObjType <> clsGFXElement.ObjTypes.LiveWindow Then
                     NewArrayNdx = NewTmpArray.Length
                     ReDim Preserve NewTmpArray(NewArrayNdx)
