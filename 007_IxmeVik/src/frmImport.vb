@@ -845,12 +845,12 @@ Public Class frmImport
         End If
 
         Dim vDST_FileInfo As New FileInfo(MediaDir & FI.Name)
-        Dim lThumbSize As Long = vDST_FileInfo.Length
-        Call Add2_lstStatus("New file size is " & lThumbSize.ToString)
+        Dim VDST_FileSize As Long = vDST_FileInfo.Length
+        Call Add2_lstStatus("New file size is " & VDST_FileSize.ToString)
 
         ' Success is judged by byte length alone. Here a failed data-rate check fails the import
         ' even though the file has already been copied.
-        If lSourceSize = lThumbSize Then
+        If lSourceSize = VDST_FileSize Then
             Call Add2_lstStatus("Copy Success")
             '[x] Make sure video is low enough bandwidth
             '   if not, inform user the files will not display
@@ -880,7 +880,7 @@ Public Class frmImport
             Return False
         End If
 
-        lThumbSize = 0
+        VDST_FileSize = 0
         vDST_FileInfo = Nothing
         vDST_FileInfo = Nothing
 
