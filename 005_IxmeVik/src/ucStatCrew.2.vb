@@ -1608,16 +1608,16 @@ Public Class ucStatCrew
                     End If
 
                     If RVar.VBL_ConvertToCamelCase = True Then
-                        Dim stmpF As String = ""
-                        Dim stmpL As String = ""
-                        glob_ConvertToCamelCase(sVAL, stmpF, stmpL)
-                        ' Isolate_LastNAME takes stmpF and Isolate_FirstNAME takes stmpL. If both
-                        ' are set, stmpL wins.
+                        Dim sLName As String = ""
+                        Dim sFName As String = ""
+                        glob_ConvertToCamelCase(sVAL, sLName, sFName)
+                        ' Isolate_LastNAME takes sLName and Isolate_FirstNAME takes sFName. If both
+                        ' are set, sFName wins.
                         If RVar.Isolate_LastNAME = True Then
-                            sVAL = stmpF
+                            sVAL = sLName
                         End If
                         If RVar.Isolate_FirstNAME = True Then
-                            sVAL = stmpL
+                            sVAL = sFName
                         End If
                     End If
 
