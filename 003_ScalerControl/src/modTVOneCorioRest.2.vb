@@ -629,7 +629,7 @@ Private Function GET_WindowStatus_REST(ByRef JSON_Rsp As String) As Boolean
         'they both contain SSL in the ServiceProtocolType but they are different things
         System.Net.ServicePointManager.Expect100Continue = True
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
         Dim request As System.Net.HttpWebRequest = DirectCast(WebRequest.Create(sURL), HttpWebRequest)
         request.Headers.Add("Authorization", "Basic " & GetEncodeHeader())
         request.PreAuthenticate = True
@@ -671,7 +671,7 @@ Private Function POST_LoadPreset(ByRef JSON_CMDs As List(Of String)) As Boolean
     Try
         System.Net.ServicePointManager.Expect100Continue = True
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
         Dim sendBytes As Byte()
         sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
@@ -709,7 +709,7 @@ Private Function PUT_WindowUpdate2(ByRef JSON_CMDs As List(Of String)) As Boolea
     Try
         System.Net.ServicePointManager.Expect100Continue = True
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
         Dim sendBytes As Byte()
         sendBytes = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
@@ -751,7 +751,7 @@ Private Function PUT_WindowUpdate(ByRef JSON_Rsp As String) As Boolean
         'sometimes tls12 for tls
         'they both contain SSL in the ServiceProtocolType but they are different things
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Ssl3
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
         Dim sendBytes As Byte()
         ' ContentLength is taken from these same bytes, so the body written below must be exactly

@@ -676,7 +676,7 @@ Module modTVOneCorioRest
 
             Net.ServicePointManager.Expect100Continue = True
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
-            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
+            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
 
             Dim request As Net.HttpWebRequest = System.Net.WebRequest.Create(sURL)
             request.Headers.Add("Authorization", "Basic " & GetEncodeHeader)
@@ -734,7 +734,7 @@ Module modTVOneCorioRest
 
             Net.ServicePointManager.Expect100Continue = True
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
-            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
+            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
 
             Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
@@ -787,7 +787,7 @@ Module modTVOneCorioRest
 
             Net.ServicePointManager.Expect100Continue = True
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
-            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
+            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
 
             Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_CMDs(0))
 
@@ -840,7 +840,7 @@ Module modTVOneCorioRest
         Try
 
             Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls
-            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Ssl3
+            Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
 
             Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(JSON_Rsp)
 
