@@ -512,7 +512,7 @@ Public Class clsExternalControlProtocolCommandBuilder
             Dim tmpStr() As Byte = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableDescription.Trim)
             Dim tmpVal() As Byte = System.Text.Encoding.UTF8.GetBytes(clsClip.VariableValue.Trim)
 
-            Dim tmpARR() As Byte = {91, 57}
+            Dim tmpARR() As Byte = {91, 81}
             Dim cur_bound_index As Integer
 
             cur_bound_index = tmpARR.GetUpperBound(0)
