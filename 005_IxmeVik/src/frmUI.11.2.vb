@@ -340,8 +340,7 @@ Partial Public Class frmUI
 	''' <summary>
 	''' Respond to Play Preloaded commands from ExternalCntrl_TCP
 	''' </summary>
-	Private Sub PlayPreloadedMedia_Sub(ByVal cls As ucExternalCntrl_TCP.clsRemoteClipOption) _
-		Handles UcExternalCntrl_TCP1.PlayPreLoadedVideoCommand, UcExternalCntrl_TCP2.PlayPreLoadedVideoCommand
+	Private Sub PlayPreloadedMedia_Sub(ByVal cls As ucExternalCntrl_TCP.clsRemoteClipOption)
 
 		Dim displayIndex As Integer = LegacyRemoteDisplayIndexOrDisplayName(cls.sTargetSurfaceName)
 		If displayIndex >= 0 Then
@@ -636,8 +635,7 @@ Partial Public Class frmUI
 
 	'##' StopAudio Param 0 return value
 	Delegate Sub StopAudio_Delegate()
-	Private Sub StopAudio_Sub() _
-		Handles UcExternalCntrl_TCP1.StopAudioCommand, UcExternalCntrl_TCP2.StopAudioCommand
+	Private Sub StopAudio_Sub()
 		If Uc_Audio1.InvokeRequired Then
 			Dim d As New StopAudio_Delegate(AddressOf StopAudio_Sub)
 			Me.BeginInvoke(d)
