@@ -406,7 +406,7 @@ Partial Public Class clsGFXElement
         End Get
         Set(ByVal value As String)
             Dim bPNGsOKToUse As Boolean
-            bPNGsOKToUse = BuildPNGArray(myPNGDir)
+            bPNGsOKToUse = BuildPNGArray(value)
             If bPNGsOKToUse Then myPNGDir = value
         End Set
     End Property
