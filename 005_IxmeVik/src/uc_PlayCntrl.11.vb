@@ -488,7 +488,7 @@ Partial Public Class uc_PlayCntrl
             End If
         End If
 
-        myDB.ConnectionString = "User id=root;database=launchpad;server=127.0.0.1;password=DB_PASSWORD;Pooling=true;Min Pool Size=1;Max Pool Size=100;Connection Lifetime=300"
+        myDB.ConnectionString = "User id=root;database=launchpad;server=127.0.0.1;password=YOUR_DB_PASSWORD;Pooling=true;Min Pool Size=1;Max Pool Size=100;Connection Lifetime=300"
         If myDB.TestConnection() = False Then
             LOG.AddMSG("uc_PlayCntrl->InitPOP_DB: Connection to DataBase Failed", True)
             Exit Sub 'THIS WILL FORCE ABORT

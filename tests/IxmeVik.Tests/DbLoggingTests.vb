@@ -56,6 +56,22 @@ Public Class DbLoggingTests
         End Using
     End Sub
 
+    ' The other play control logs to the same database with the same account.
+    <Fact>
+    Public Sub ClipThatEnds_OnTheOtherPlayControl_IsRecordedInTheEventTable()
+        Glob("glob_ProgramSettings").POP_DB_EventName = ""
+        Using pc As New uc_PlayCntrl
+            pc.DisplayName = "Main"
+            pc.InitializeDB()
+            Query("DELETE FROM launchpad.default_event")
+
+            Run(pc, "UpdateDB_BGV", "C:\clips\outro.mp4")
+            Thread.Sleep(1200)
+            Run(pc, "UpdateDB_BGV", "")
+            Assert.Single(WrittenRows("SELECT ClipName FROM launchpad.default_event WHERE ClipName = 'outro_mp4'"))
+        End Using
+    End Sub
+
     ' A clip that takes over straight from another is recorded from the moment it took over.
     <Fact>
     Public Sub ClipThatFollowsAnother_IsRecordedFromTheSwitch()
