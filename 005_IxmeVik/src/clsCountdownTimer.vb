@@ -132,9 +132,10 @@ Public Class clsCountdownTimer
         ' it.
         If Not _isStopped Then
             ' After a resume this adds the shortened interval. In the 600 example, 400 + 600 gives
-            ' a full 1000 before the interval returns to StartTime.
+            ' a full 1000 before the interval returns to StartTime. A one-shot timer keeps it, as
+            ' setting Interval would start it again; Start sets it anew.
             _elapsed += _timer.Interval
-            If _timer.Interval <> _startTime Then
+            If _timer.AutoReset AndAlso _timer.Interval <> _startTime Then
                 _timer.Interval = _startTime
             End If
             _intervalStartTime = DateTime.Now  ' Reset for next interval

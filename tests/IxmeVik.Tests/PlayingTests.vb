@@ -474,4 +474,20 @@ Public Class PlayingTests
         End Try
     End Sub
 
+    ' A one-shot countdown, set up as the playlist countdowns are, paused and resumed part way,
+    ' fires once for its start.
+    <Fact>
+    Public Sub OneShotCountdown_PausedAndResumed_FiresOnce()
+        Dim n As Integer = 0
+        Using cd As New clsCountdownTimer With {.AutoReset = False, .StartTime = 300}
+            AddHandler cd.TimeElapsed, Sub(s, e) System.Threading.Interlocked.Increment(n)
+            cd.Start()
+            System.Threading.Thread.Sleep(100)
+            cd.Pause()
+            cd.Resume()
+            System.Threading.Thread.Sleep(1500)
+            Assert.Equal(1, n)
+        End Using
+    End Sub
+
 End Class
