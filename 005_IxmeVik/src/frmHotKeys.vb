@@ -21,6 +21,10 @@ Public Class frmHotKeys
                 LoadButtons_RTD1Events(sSelected_Key)
             ElseIf rbRTD2_Events.Checked Then
                 LoadButtons_RTD2Events(sSelected_Key)
+            ElseIf rbRTD3_Events.Checked Then
+                LoadButtons_RTD3Events(sSelected_Key)
+            ElseIf rbRTD4_Events.Checked Then
+                LoadButtons_RTD4Events(sSelected_Key)
             ElseIf rbScheduled.Checked Then
 
 
@@ -51,6 +55,56 @@ Public Class frmHotKeys
                             ' The "Item[n] SourceFile: name" text is parsed back by
                             ' btnEditSelected_Click to find the button, so every loader must keep
                             ' n in square brackets ahead of any other bracket.
+                            lstCurrentButtons.Items.Add("Item[" & iCounter.ToString & "] SourceFile: " & ButtonFile.Name)
+                        End If
+                    End If
+                End If
+            End If
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Lists buttons whose RTD 4 subscription matches the selected event name.
+    ''' </summary>
+    Private Sub LoadButtons_RTD4Events(s As String)
+        'search buttons subscribed to the specified data event
+        Dim iCounter As Integer
+        Dim ButtonFile As System.IO.FileInfo
+        If glob_ButtonPage Is Nothing Then Exit Sub
+        If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
+        If glob_ButtonPage.MediaButtons.Length <= 0 Then Exit Sub
+        For iCounter = 0 To glob_ButtonPage.MediaButtons.Length - 1
+            If glob_ButtonPage.MediaButtons(iCounter) Is Nothing = False Then
+                If glob_ButtonPage.MediaButtons(iCounter).RTD4_Subscription <> "" Then
+                    If glob_ButtonPage.MediaButtons(iCounter).RTD4_Subscription.Trim.ToUpper = s Then
+                        ButtonFile = New IO.FileInfo(glob_ButtonPage.MediaButtons(iCounter).SRC_Path.Trim)
+                        If ButtonFile Is Nothing = False Then
+                            lstCurrentButtons.Items.Add("Item[" & iCounter.ToString & "] SourceFile: " & ButtonFile.Name)
+                        End If
+                    End If
+                End If
+            End If
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Lists buttons whose RTD 3 subscription matches the selected event name.
+    ''' </summary>
+    Private Sub LoadButtons_RTD3Events(s As String)
+        'search buttons subscribed to the specified data event
+        Dim iCounter As Integer
+        Dim ButtonFile As System.IO.FileInfo
+        If glob_ButtonPage Is Nothing Then Exit Sub
+        If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
+        If glob_ButtonPage.MediaButtons.Length <= 0 Then Exit Sub
+        For iCounter = 0 To glob_ButtonPage.MediaButtons.Length - 1
+            If glob_ButtonPage.MediaButtons(iCounter) Is Nothing = False Then
+                If glob_ButtonPage.MediaButtons(iCounter).RTD3_Subscription <> "" Then
+                    If glob_ButtonPage.MediaButtons(iCounter).RTD3_Subscription.Trim.ToUpper = s Then
+                        ButtonFile = New IO.FileInfo(glob_ButtonPage.MediaButtons(iCounter).SRC_Path.Trim)
+                        If ButtonFile Is Nothing = False Then
                             lstCurrentButtons.Items.Add("Item[" & iCounter.ToString & "] SourceFile: " & ButtonFile.Name)
                         End If
                     End If

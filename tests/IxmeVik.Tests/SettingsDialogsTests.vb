@@ -148,6 +148,24 @@ Public Class SettingsDialogsTests
         Assert.Contains(listed, Function(s) s.StartsWith("Item[23] SourceFile: dlg23_"))
     End Sub
 
+    ' An event of the third data source lists the buttons subscribed to it.
+    <Fact>
+    Public Sub HotKeys_DataSource3Event_ListsTheSubscribedButton()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        Run(Member(ui, "UcExternalData3"), "InitializeTranslator", "", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll"), False, False)
+        ImageButton(24, "NONE").RTD3_Subscription = "Home Score Change"
+        Dim listed As New List(Of String)
+        Answered(Sub() Run(ui, "tsHotKeysViewer_Click", Nothing, EventArgs.Empty), New Dictionary(Of String, Action(Of Form)) From {
+            {"frmHotKeys", Sub(f)
+                               Ctl(Of RadioButton)(f, "rbRTD3_Events").Checked = True
+                               Dim lstKeys As ListBox = Ctl(Of ListBox)(f, "lstAvailableHotKeys")
+                               lstKeys.SelectedIndex = lstKeys.FindStringExact("Home Score Change")
+                               listed.AddRange(Ctl(Of ListBox)(f, "lstCurrentButtons").Items.Cast(Of String))
+                               Ctl(Of Button)(f, "OK_Button").PerformClick()
+                           End Sub}})
+        Assert.Contains(listed, Function(s) s.StartsWith("Item[24] SourceFile: dlg24_"))
+    End Sub
+
     ' The work splash covers the clearing of every button of a new page (and the start of a
     ' linked button's group); it is hidden again when the work is done.
     <Fact>
