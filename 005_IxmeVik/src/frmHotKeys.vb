@@ -273,6 +273,20 @@ Public Class frmHotKeys
                             If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
                                 glob_ButtonPage.MediaButtons(iSelected_Button).RTD2_Subscription = ""
                             End If
+                        ElseIf rbRTD3_Events.Checked Then
+                            Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
+                            Dim result As DialogResult = dia.ShowDialog(Me)
+                            dia.Dispose()
+                            If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
+                                glob_ButtonPage.MediaButtons(iSelected_Button).RTD3_Subscription = ""
+                            End If
+                        ElseIf rbRTD4_Events.Checked Then
+                            Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
+                            Dim result As DialogResult = dia.ShowDialog(Me)
+                            dia.Dispose()
+                            If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
+                                glob_ButtonPage.MediaButtons(iSelected_Button).RTD4_Subscription = ""
+                            End If
                         ElseIf rbScheduled.Checked Then
                             If glob_ButtonPage.MediaButtons(iSelected_Button).ButtonSchedule Is Nothing Then Exit Sub
                             Using dia As New diaMediaButtonSchedule(iSelected_Button, glob_ButtonPage.MediaButtons(iSelected_Button).ButtonSchedule)

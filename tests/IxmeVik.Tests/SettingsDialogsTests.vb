@@ -148,9 +148,10 @@ Public Class SettingsDialogsTests
         Assert.Contains(listed, Function(s) s.StartsWith("Item[23] SourceFile: dlg23_"))
     End Sub
 
-    ' An event of the third data source lists the buttons subscribed to it.
+    ' An event of the third data source lists the buttons subscribed to it; the edit button
+    ' clears a listed button's subscription.
     <Fact>
-    Public Sub HotKeys_DataSource3Event_ListsTheSubscribedButton()
+    Public Sub HotKeys_DataSource3Event_ListsTheSubscribedButtonAndClearsIt()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
         Run(Member(ui, "UcExternalData3"), "InitializeTranslator", "", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScoreboardConsole.dll"), False, False)
         ImageButton(24, "NONE").RTD3_Subscription = "Home Score Change"
@@ -161,9 +162,16 @@ Public Class SettingsDialogsTests
                                Dim lstKeys As ListBox = Ctl(Of ListBox)(f, "lstAvailableHotKeys")
                                lstKeys.SelectedIndex = lstKeys.FindStringExact("Home Score Change")
                                listed.AddRange(Ctl(Of ListBox)(f, "lstCurrentButtons").Items.Cast(Of String))
+                               Ctl(Of ListBox)(f, "lstCurrentButtons").SelectedIndex = 0
+                               Ctl(Of Button)(f, "btnEditSelected").PerformClick()
                                Ctl(Of Button)(f, "OK_Button").PerformClick()
-                           End Sub}})
+                           End Sub},
+            {"diaMsgBox", Sub(f)
+                              f.DialogResult = DialogResult.OK
+                              f.Close()
+                          End Sub}})
         Assert.Contains(listed, Function(s) s.StartsWith("Item[24] SourceFile: dlg24_"))
+        Assert.Equal("", glob_ButtonPage.MediaButtons(24).RTD3_Subscription)
     End Sub
 
     ' The work splash covers the clearing of every button of a new page (and the start of a
