@@ -790,9 +790,8 @@ Public Class ucStatCrew
     End Sub
 
     ''' <summary>
-    ''' Only the first "[" and the first "]" are used, and only the text after "]" is kept as the
-    ''' name. "[1234]Smith,John" gives ID "1234" and name "John Smith". "Smith, John [1234]" leaves
-    ''' an empty name.
+    ''' Only the first "[" and the first "]" are used, and the bracketed ID is cut out of the name.
+    ''' "[1234]Smith,John" and "Smith,John [1234]" give ID "1234" and name "John Smith".
     ''' </summary>
     Private Sub NameHandler_Brackets(ByRef SearchPlayerName As String, Optional ByRef sPlyID As String = "")
         ' ok so we can handle cases where the "Name" of the Player is in fact "Player ID" in the HeadshotDIR
@@ -821,7 +820,7 @@ Public Class ucStatCrew
 
                 ' and then remove BrackETED NUMBER from name
                 Try
-                    SearchPlayerName = SearchPlayerName.Substring((lastBracket + 1), SearchPlayerName.Length - (lastBracket + 1))
+                    SearchPlayerName = SearchPlayerName.Remove(firstBracket, (lastBracket - firstBracket + 1)).Trim
                 Catch ex As Exception
                     SearchPlayerName = String.Empty
                 End Try

@@ -578,7 +578,7 @@ Public Class ucStatCrew
                         sPlyID = ""
                     End Try
                     Try
-                        SearchPlayerName = SearchPlayerName.Substring(idxClse + 1, SearchPlayerName.Length - (idxClse + 1))
+                        SearchPlayerName = SearchPlayerName.Remove(idxOpen, idxClse - idxOpen + 1).Trim
                     Catch ex As Exception
                         SearchPlayerName = ""
                     End Try

@@ -1924,10 +1924,10 @@ FileErr:
     End Sub
 
     ''' <summary>
-    ''' Splits a leading bracketed ID from the name and turns "LAST,FIRST" into "FIRST LAST":
-    ''' "[23]SMITH,JOHN" gives the name "JOHN SMITH" and the ID "23". Anything between the closing
-    ''' bracket and the name stays in the name. The name is unchanged unless a "]" follows the first
-    ''' "[", and the swap happens only with exactly one comma.
+    ''' Splits a bracketed ID from the name and turns "LAST,FIRST" into "FIRST LAST":
+    ''' "[23]SMITH,JOHN" or "SMITH,JOHN [23]" gives the name "JOHN SMITH" and the ID "23". Anything
+    ''' between the closing bracket and the name stays in the name. The name is unchanged unless a
+    ''' "]" follows the first "[", and the swap happens only with exactly one comma.
     ''' </summary>
     Private Sub NameHandler_Brackets(ByRef SearchPlayerName As String, Optional ByRef sPlyID As String = "")
         'convert: [007]:<space>BOND,JAMES => JAMES BOND
@@ -1938,7 +1938,7 @@ FileErr:
             If _iBrktB > _iBrktA Then
 
                 sPlyID = SearchPlayerName.Substring(_iBrktA + 1, _iBrktB - _iBrktA - 1)
-                SearchPlayerName = SearchPlayerName.Substring(_iBrktB + 1, SearchPlayerName.Length - (_iBrktB + 1))
+                SearchPlayerName = SearchPlayerName.Remove(_iBrktA, _iBrktB - _iBrktA + 1).Trim
                 If SearchPlayerName.Contains(",") Then
                     Dim _tkn As String() = SearchPlayerName.Split(",")
                     If Not _tkn Is Nothing AndAlso _tkn.Length = 2 Then

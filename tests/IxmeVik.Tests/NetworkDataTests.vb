@@ -804,6 +804,33 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
+    ' The operator picks a home player written "Last,First [ID]": the headshot filed under the
+    ' player's name is taken.
+    <Fact>
+    Public Sub StatsPlayer_NamedLastFirstWithItsIdAfter_GetsTheHeadshotUnderTheName()
+        Dim ui As frmUI = MainWindowWithHandle()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim sHeads As String = Path.Combine(NewContentDir(), "headshots", "home")
+        Run(ui, "setMediaDir")
+        Directory.CreateDirectory(sHeads)
+        For Each sPic As String In {"Other Player.png", "John Smith.png"}
+            Using bmp As New Bitmap(2, 2)
+                bmp.Save(Path.Combine(sHeads, sPic), Imaging.ImageFormat.Png)
+            End Using
+        Next
+        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(sXml, "<game><player name='Smith,John [23]' pts='12'/></game>")
+        CType(Member(ui, "UcStatCrew1"), ucStatCrew).LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
+        Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player[@name='<HOMEPLAYER>']", .VBLXPathAttribute = "pts", .VBL_isPlayerStat = True}})
+        Try
+            WaitFor(Function() File.Exists(sc.LocalCopyPath) AndAlso Not CBool(Member(sc, "bBGWorkerRunning")), 10)
+            sc.SetSelectedPlayerFromRoster(True, "Smith,John [23]")
+            Assert.Equal("John Smith.png", Path.GetFileName(sc.SelectedPlayer_Home_HeadShotImagePath))
+        Finally
+            StopStats(sc)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub StatsDefinition_ReloadedWithFewerVariables_PagesNoOldResultColumn()
         Dim ui As frmUI = MainWindowWithHandle()
