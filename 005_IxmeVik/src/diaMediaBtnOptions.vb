@@ -8,8 +8,8 @@ Public Class diaMediaBtnOptions
     'An Index of the SelectedButton ID within the selected ButtonPage
     Public iSelectedBtn As Integer = -1
     ''' <summary>
-    ''' This is the button being edited. It is Nothing before MatchToButton and again after OK or
-    ''' Cancel.
+    ''' This is a copy of the button being edited, which OK puts back on the page. It is Nothing
+    ''' before MatchToButton and again after OK or Cancel.
     ''' </summary>
     Dim tmpMdaBtn As clsMediaButton
     ''' <summary>
@@ -314,9 +314,11 @@ Public Class diaMediaBtnOptions
     Private Sub CreateTempButtonFromButtonPage()
 
 
-        ' But we need to edit our selected button
+        ' We edit a copy of our selected button, so Cancel leaves it as it was. OK puts the copy in
+        ' its place on the page (glob_ButtonAvailable in Update_PublicClasses).
 
-        tmpMdaBtn = glob_ButtonPage.MediaButtons(iSelectedBtn)
+        Dim sJSON As String = ""
+        If glob_JSON_SerializeObject(glob_ButtonPage.MediaButtons(iSelectedBtn), sJSON) Then glob_JSON_DeserializeObject(sJSON, tmpMdaBtn)
 
 
     End Sub

@@ -154,7 +154,10 @@ Public Class diaMediaBtnOptions
                         Me.cbox_HotKeyValue.SelectedItem = "NONE"
                     Else
                         Me.myGbx_HotKey.Visible = True
-                        Me.tmpMdaBtn = glob_ButtonPage.MediaButtons(Me.iSelectedBtn)
+                        ' A copy is edited, so Cancel leaves the button as it was. OK puts the copy in
+                        ' its place on the page (glob_ButtonAvailable in Update_PublicClasses).
+                        Dim sJSON As String = ""
+                        If glob_JSON_SerializeObject(glob_ButtonPage.MediaButtons(Me.iSelectedBtn), sJSON) Then glob_JSON_DeserializeObject(sJSON, Me.tmpMdaBtn)
                     End If
                     Me.rbtn_LoopTrue.Checked = Me.tmpMdaBtn.LoopMedia
                     If Me.rbtn_LoopTrue.Checked Then
@@ -274,8 +277,8 @@ Public Class diaMediaBtnOptions
                         Me.cbox_HotKeyValue.Items.Add(Chr(i))
                     Next
 
-                    ' This normalises an empty hot key on the button itself while loading, so the
-                    ' change remains even if the dialog is cancelled.
+                    ' This normalises an empty hot key on tmpMdaBtn while loading; for a page button
+                    ' that is the edited copy.
                     If Me.tmpMdaBtn.HotKeyChar = "" Then Me.tmpMdaBtn.HotKeyChar = "NONE"
 
                     i = -1
@@ -407,8 +410,8 @@ Public Class diaMediaBtnOptions
     End Sub
 
     ''' <summary>
-    ''' The chosen swatch index is written to the button at once, not on OK, so Cancel does not undo
-    ''' it. The label only recolours when the index lies within the swatch array.
+    ''' The chosen swatch index is written to tmpMdaBtn at once; for a page button that is a copy,
+    ''' kept only on OK. The label only recolours when the index lies within the swatch array.
     ''' </summary>
     Private Sub lblSelectedColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblUserSelectedColor.Click
         Using tmpDialog As New diaColorSwatches

@@ -99,6 +99,24 @@ Public Class MediaButtonTests
         Assert.Equal("Q", Page().MediaButtons(12).HotKeyChar)
     End Sub
 
+    ' Factory defaults loaded in the properties dialog and then cancelled leave the button as it was.
+    <Fact>
+    Public Sub Properties_FactoryDefaultsThenCancel_LeaveTheButtonAsItWas()
+        Dim ui As frmUI = ButtonPageTests.UpWindow()
+        ImageButton(9)
+        Page().MediaButtons(9).TransitionDuration = 2
+        Page().MediaButtons(9).ShowOnBackgroundLayer = False
+        SelectButton(ui, 9)
+        ButtonPageTests.Answered(Sub() Run(ui, "tsProperties_Click", Nothing, EventArgs.Empty),
+            Sub(f)
+                CType(Member(f, "btnLoadFactoryDefaultProperties"), Button).PerformClick()
+                CType(Member(f, "Cancel_Button"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal(2.0, CDbl(Page().MediaButtons(9).TransitionDuration))
+        Assert.False(Page().MediaButtons(9).ShowOnBackgroundLayer)
+    End Sub
+
     <Fact>
     Public Sub Properties_OKWithoutChanges_KeepsTheHotKeyN()
         Dim ui As frmUI = ButtonPageTests.UpWindow()
