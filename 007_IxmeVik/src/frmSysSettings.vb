@@ -53,7 +53,7 @@ Public Class frmSysSettings
             'do nothing
         Else
 
-            Dim de As clsEncrypt = New clsEncrypt("YOUR_ENCRYPTION_KEY")
+            Dim de As clsEncrypt = New clsEncrypt("launchpad")
             Dim sDecryptedData As String = ""
 
             Dim PassDecryptError As Boolean = False
@@ -150,7 +150,7 @@ Public Class frmSysSettings
             glob_ProgramSettings.AdminPassword = ""
         Else
 
-            Dim ce As clsEncrypt = New clsEncrypt("YOUR_ENCRYPTION_KEY")
+            Dim ce As clsEncrypt = New clsEncrypt("launchpad")
             Dim sEncryptedPassword As String = ""
 
             Dim PassEncryptError As Boolean = False
