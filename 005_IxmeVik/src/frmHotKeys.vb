@@ -21,10 +21,8 @@ Public Class frmHotKeys
                 LoadButtons_RTD1Events(sSelected_Key)
             ElseIf rbRTD2_Events.Checked Then
                 LoadButtons_RTD2Events(sSelected_Key)
-            ElseIf rbRTD3_Events.Checked Then
-                LoadButtons_RTD3Events(sSelected_Key)
-            ElseIf rbRTD4_Events.Checked Then
-                LoadButtons_RTD4Events(sSelected_Key)
+            ElseIf rbRTD3_Events.Checked Or rbRTD4_Events.Checked Then
+                LoadButtons_RTD34Events(sSelected_Key, rbRTD3_Events.Checked)
             ElseIf rbScheduled.Checked Then
 
 
@@ -65,9 +63,10 @@ Public Class frmHotKeys
     End Sub
 
     ''' <summary>
-    ''' Lists buttons whose RTD 4 subscription matches the selected event name.
+    ''' Lists buttons whose RTD 3 subscription (bRTD3) or RTD 4 subscription matches the selected
+    ''' event name.
     ''' </summary>
-    Private Sub LoadButtons_RTD4Events(s As String)
+    Private Sub LoadButtons_RTD34Events(s As String, bRTD3 As Boolean)
         'search buttons subscribed to the specified data event
         Dim iCounter As Integer
         Dim ButtonFile As System.IO.FileInfo
@@ -76,33 +75,9 @@ Public Class frmHotKeys
         If glob_ButtonPage.MediaButtons.Length <= 0 Then Exit Sub
         For iCounter = 0 To glob_ButtonPage.MediaButtons.Length - 1
             If glob_ButtonPage.MediaButtons(iCounter) Is Nothing = False Then
-                If glob_ButtonPage.MediaButtons(iCounter).RTD4_Subscription <> "" Then
-                    If glob_ButtonPage.MediaButtons(iCounter).RTD4_Subscription.Trim.ToUpper = s Then
-                        ButtonFile = New IO.FileInfo(glob_ButtonPage.MediaButtons(iCounter).SRC_Path.Trim)
-                        If ButtonFile Is Nothing = False Then
-                            lstCurrentButtons.Items.Add("Item[" & iCounter.ToString & "] SourceFile: " & ButtonFile.Name)
-                        End If
-                    End If
-                End If
-            End If
-        Next
-
-    End Sub
-
-    ''' <summary>
-    ''' Lists buttons whose RTD 3 subscription matches the selected event name.
-    ''' </summary>
-    Private Sub LoadButtons_RTD3Events(s As String)
-        'search buttons subscribed to the specified data event
-        Dim iCounter As Integer
-        Dim ButtonFile As System.IO.FileInfo
-        If glob_ButtonPage Is Nothing Then Exit Sub
-        If glob_ButtonPage.MediaButtons Is Nothing Then Exit Sub
-        If glob_ButtonPage.MediaButtons.Length <= 0 Then Exit Sub
-        For iCounter = 0 To glob_ButtonPage.MediaButtons.Length - 1
-            If glob_ButtonPage.MediaButtons(iCounter) Is Nothing = False Then
-                If glob_ButtonPage.MediaButtons(iCounter).RTD3_Subscription <> "" Then
-                    If glob_ButtonPage.MediaButtons(iCounter).RTD3_Subscription.Trim.ToUpper = s Then
+                Dim sSubscription As String = If(bRTD3, glob_ButtonPage.MediaButtons(iCounter).RTD3_Subscription, glob_ButtonPage.MediaButtons(iCounter).RTD4_Subscription)
+                If sSubscription <> "" Then
+                    If sSubscription.Trim.ToUpper = s Then
                         ButtonFile = New IO.FileInfo(glob_ButtonPage.MediaButtons(iCounter).SRC_Path.Trim)
                         If ButtonFile Is Nothing = False Then
                             lstCurrentButtons.Items.Add("Item[" & iCounter.ToString & "] SourceFile: " & ButtonFile.Name)
@@ -273,19 +248,12 @@ Public Class frmHotKeys
                             If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
                                 glob_ButtonPage.MediaButtons(iSelected_Button).RTD2_Subscription = ""
                             End If
-                        ElseIf rbRTD3_Events.Checked Then
+                        ElseIf rbRTD3_Events.Checked Or rbRTD4_Events.Checked Then
                             Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
                             Dim result As DialogResult = dia.ShowDialog(Me)
                             dia.Dispose()
                             If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
-                                glob_ButtonPage.MediaButtons(iSelected_Button).RTD3_Subscription = ""
-                            End If
-                        ElseIf rbRTD4_Events.Checked Then
-                            Dim dia As New diaMsgBox("Clear Data Subscription?", "Confirm", True, True, False, True, False, 1, diaMsgBox.FontSize.Font_16)
-                            Dim result As DialogResult = dia.ShowDialog(Me)
-                            dia.Dispose()
-                            If result = Windows.Forms.DialogResult.OK Or result = Windows.Forms.DialogResult.Yes Then
-                                glob_ButtonPage.MediaButtons(iSelected_Button).RTD4_Subscription = ""
+                                If rbRTD3_Events.Checked Then glob_ButtonPage.MediaButtons(iSelected_Button).RTD3_Subscription = "" Else glob_ButtonPage.MediaButtons(iSelected_Button).RTD4_Subscription = ""
                             End If
                         ElseIf rbScheduled.Checked Then
                             If glob_ButtonPage.MediaButtons(iSelected_Button).ButtonSchedule Is Nothing Then Exit Sub
