@@ -814,9 +814,7 @@ Public Class NetworkDataTests
         Run(ui, "setMediaDir")
         Directory.CreateDirectory(sHeads)
         For Each sPic As String In {"Other Player.png", "John Smith.png"}
-            Using bmp As New Bitmap(2, 2)
-                bmp.Save(Path.Combine(sHeads, sPic), Imaging.ImageFormat.Png)
-            End Using
+            ButtonPageTests.BlankImage(Path.Combine("headshots", "home", sPic))
         Next
         Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
         File.WriteAllText(sXml, "<game><player name='Smith,John [23]' pts='12'/></game>")
