@@ -1507,10 +1507,8 @@ Public Class ucStatCrew
                         If navResults.Count >= 1 And RVar.VBL_isColumnResult = False Then
                             sVAL = navResults.Current.GetAttribute(RVar.VBLXPathAttribute, namespaceMgr.DefaultNamespace)
                         Else
-                            ' A column needs at least two matches. With exactly one match, no
-                            ' column is added, and the list stored for fVBL by an earlier parse
-                            ' stays in place.
-                            If navResults.Count > 1 And RVar.VBL_isColumnResult Then
+                            ' A column replaces its list with the matches, one or none as well.
+                            If RVar.VBL_isColumnResult Then
                                 Dim iC As Integer = 0
                                 Dim sT As String = ""
                                 Dim myItemsList As New List(Of String)
@@ -1533,9 +1531,7 @@ Public Class ucStatCrew
                                 sVAL = sT
                                 ' Add Items to Column
                                 If myItemsList IsNot Nothing Then
-                                    If myItemsList.Count > 0 Then
-                                        AddResultColumn(fVBL, myItemsList)
-                                    End If
+                                    AddResultColumn(fVBL, myItemsList)
                                 End If
                             Else
                                 If navResults.Count = 0 Then
@@ -1549,11 +1545,11 @@ Public Class ucStatCrew
                         If navResults.CurrentPosition > 0 Then
                             ' Several matches on a non-column variable leave sVAL empty, so
                             ' ReplaceNullStringWith applies below.
-                            If navResults.Count = 1 Then
+                            If navResults.Count = 1 And Not RVar.VBL_isColumnResult Then
                                 sVAL = navResults.Current.Value.ToString
                             Else
                                 ' MULTIVALUE:.. 
-                                If navResults.Count > 1 And RVar.VBL_isColumnResult Then
+                                If RVar.VBL_isColumnResult Then
                                     Dim iC As Integer = 0
                                     Dim sT As String = ""
                                     Dim myItemsList As New List(Of String)
@@ -1574,15 +1570,14 @@ Public Class ucStatCrew
 
                                     ' Add Items to Column
                                     If myItemsList IsNot Nothing Then
-                                        If myItemsList.Count > 0 Then
-                                            AddResultColumn(fVBL, myItemsList)
-                                        End If
+                                        AddResultColumn(fVBL, myItemsList)
                                     End If
 
                                 End If
                             End If
                         Else
                             sVAL = ""
+                            If RVar.VBL_isColumnResult Then AddResultColumn(fVBL, New List(Of String))
                         End If
                     End If
 

@@ -1313,7 +1313,7 @@ Public Class ucStatCrew
                     If xpvbl.VBLXPathAttribute.Trim <> "" Then
                         If myNodes.Count >= 1 And xpvbl.VBL_isColumnResult = False Then
                             sResult = myNodes.Current.GetAttribute(xpvbl.VBLXPathAttribute, xmlNamespaceMGR.DefaultNamespace)
-                        ElseIf myNodes.Count > 1 And xpvbl.VBL_isColumnResult = True Then
+                        ElseIf xpvbl.VBL_isColumnResult = True Then
                             Dim iNodeIter As Integer = 0
                             Dim myWorkingString As String = ""
                             Dim myWorkingList As New List(Of String)
@@ -1334,7 +1334,7 @@ Public Class ucStatCrew
                             ' ApplyResultsBlockMove writes them from the list stored by
                             ' AddResultColumn.
                             sResult = myWorkingString
-                            If myWorkingList IsNot Nothing AndAlso myWorkingList.Count > 0 Then
+                            If myWorkingList IsNot Nothing Then
                                 AddResultColumn(iCounter, myWorkingList)
                             End If
                         ElseIf myNodes.Count = 0 AndAlso xpvbl.VBLDefaultValue <> "" Then
@@ -1346,9 +1346,9 @@ Public Class ucStatCrew
                         If myNodes.CurrentPosition > 0 Then
                             ' This is reached only when the path matched at least one node after
                             ' the single MoveNext. A single match gives its text value.
-                            If myNodes.Count = 1 Then
+                            If myNodes.Count = 1 And xpvbl.VBL_isColumnResult = False Then
                                 sResult = myNodes.Current.Value.ToString
-                            ElseIf myNodes.Count > 1 And xpvbl.VBL_isColumnResult = True Then
+                            ElseIf xpvbl.VBL_isColumnResult = True Then
                                 Dim iNodeIter As Integer = 0
                                 Dim myWorkingString As String = ""
                                 Dim myWorkingList As New List(Of String)
@@ -1374,6 +1374,7 @@ Public Class ucStatCrew
                             End If
                         Else
                             sResult = ""
+                            If xpvbl.VBL_isColumnResult = True Then AddResultColumn(iCounter, New List(Of String))
                         End If
                     End If
 

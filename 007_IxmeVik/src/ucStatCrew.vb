@@ -1149,13 +1149,12 @@ Errorhandler:
                         If Not xpVBL.VBLXPathAttribute.Trim = "" Then
 
                             ' In the attribute form, a single value takes the first node's
-                            ' attribute. A column result needs more than one node, so a column
-                            ' matching exactly one node adds no list, and any earlier list for it
-                            ' stays in place. GetAttribute uses the empty default namespace, so
-                            ' only unprefixed attributes are read.
+                            ' attribute. A column result replaces its list with the nodes
+                            ' matched, one or none as well. GetAttribute uses the empty default
+                            ' namespace, so only unprefixed attributes are read.
                             If oNodeIter.Count >= 1 And Not xpVBL.VBL_isColumnResult Then
                                 _tmp = oNodeIter.Current.GetAttribute(xpVBL.VBLXPathAttribute, nsmgr.DefaultNamespace)
-                            ElseIf oNodeIter.Count > 1 And xpVBL.VBL_isColumnResult Then
+                            ElseIf xpVBL.VBL_isColumnResult Then
                                 ' check here for row based multiple results
                                 'Go through results and make a list for this token
                                 Dim _i As Integer = 0
@@ -1180,9 +1179,7 @@ Errorhandler:
                                 _tmp = _value
 
                                 If Not _newlist Is Nothing Then
-                                    If _newlist.Count > 0 Then
-                                        AddResultColumn(iCtr, _newlist)
-                                    End If
+                                    AddResultColumn(iCtr, _newlist)
                                 End If
                             ElseIf oNodeIter.Count = 0 Then
                                 '=========================================
@@ -1198,11 +1195,10 @@ Errorhandler:
                             '============================================================
                             If oNodeIter.CurrentPosition > 0 Then
                                 ' In the text form, a non-column variable matching more than one
-                                ' node falls through both cases and stays empty. A column matching
-                                ' one node adds no list.
-                                If oNodeIter.Count = 1 Then
+                                ' node falls through both cases and stays empty.
+                                If oNodeIter.Count = 1 And Not xpVBL.VBL_isColumnResult Then
                                     _tmp = oNodeIter.Current.Value.ToString
-                                ElseIf oNodeIter.Count > 1 And xpVBL.VBL_isColumnResult Then
+                                ElseIf xpVBL.VBL_isColumnResult Then
                                     ' check here for row based multiple results
                                     'Go through results and make a list for this token
                                     Dim _i As Integer = 0
@@ -1223,14 +1219,13 @@ Errorhandler:
                                         _tmp = "-"
                                     End If
                                     If Not _newlist Is Nothing Then
-                                        If _newlist.Count > 0 Then
-                                            AddResultColumn(iCtr, _newlist)
-                                        End If
+                                        AddResultColumn(iCtr, _newlist)
                                     End If
                                 End If
                             Else
                                 ' no node found, label value is cleared
                                 _tmp = ""
+                                If xpVBL.VBL_isColumnResult Then AddResultColumn(iCtr, New List(Of String))
                             End If
                         End If
                         '-----------------------------------------------------------------------------------------
