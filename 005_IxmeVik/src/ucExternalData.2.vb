@@ -766,6 +766,12 @@ Public Class ucExternalData
         Catch ex As Exception
         End Try
 
+        'And the WebSocket Connection
+        Try
+            WebSocket.CloseClient()
+        Catch ex As Exception
+        End Try
+
         If Not Me.LED_Status Is Nothing Then
             If Me.LED_Status.InvokeRequired Then
                 Dim DG As New SetLED_Delegate(AddressOf Me.SetLED)
