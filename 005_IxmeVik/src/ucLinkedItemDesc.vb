@@ -36,6 +36,7 @@ Public Class ucLinkedItemDesc
             ' button gets None.
             If myTarget = CInt(mybutton.Tag) Then
                 e.Effect = DragDropEffects.Copy
+                i = CInt(mybutton.Tag)
                 If glob_ButtonPage.MediaButtons(i).SRC_Type = clsMediaButton.SRCTypes.Linked Then
                     'linked to video, I can drag/ stop 
                     If e.Data.GetDataPresent(DataFormats.Text) Then

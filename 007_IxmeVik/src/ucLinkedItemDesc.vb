@@ -46,6 +46,7 @@ Public Class ucLinkedItemDesc
 
             If myTarget = Tag Then
                 e.Effect = DragDropEffects.Copy
+                i = Tag
 
                 'determine if linked item
                 With glob_ButtonPage.MediaButtons(i)
