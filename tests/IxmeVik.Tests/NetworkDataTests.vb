@@ -829,30 +829,6 @@ Public Class NetworkDataTests
         End Try
     End Sub
 
-    ' The results table drops to one row, then to none: the column pages what is left, not the old rows.
-    <Fact>
-    Public Sub StatsColumn_DropsToOneRowThenNone_PagesWhatIsLeft()
-        Dim ui As frmUI = MainWindowWithHandle()
-        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Dim sXml As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
-        File.WriteAllText(sXml, "<game><player pts='3'/><player pts='5'/></game>")
-        CType(Member(ui, "UcStatCrew1"), ucStatCrew).LocalCopyName = Guid.NewGuid.ToString("N") & ".xml"
-        Dim sc As ucStatCrew = StartStatsOn(ui, sXml, {New clsXPathDataSRC.clsXPathVBL With {.VBLDesc = "Points", .VBLXPathSRC = "/game/player", .VBLXPathAttribute = "pts", .VBL_isColumnResult = True}})
-        Try
-            WaitFor(Function() Member(sc, "myResultColumns") IsNot Nothing, 10)
-            For Each sRows As String() In {({"<player pts='9'/>", "9"}), ({"", ""})}
-                File.WriteAllText(sXml, "<game>" & sRows(0) & "</game>")
-                WaitFor(Function()
-                            sc.ApplyResultsBlockMove()
-                            Return sc.SnapshotDataFieldValues().SequenceEqual({sRows(1)})
-                        End Function, 10)
-                Assert.Equal({sRows(1)}, sc.SnapshotDataFieldValues())
-            Next
-        Finally
-            StopStats(sc)
-        End Try
-    End Sub
-
     <Fact>
     Public Sub StatsDefinition_ReloadedWithFewerVariables_PagesNoOldResultColumn()
         Dim ui As frmUI = MainWindowWithHandle()
@@ -866,6 +842,15 @@ Public Class NetworkDataTests
             ' The first parse has ended, so the reload's parse is not dropped.
             WaitFor(Function() Member(sc, "myResultColumns") IsNot Nothing AndAlso Not CBool(Member(sc, "bBGWorkerRunning")), 10)
             Assert.NotNull(Member(sc, "myResultColumns"))
+            ' The table drops to one row, then to none: the column pages what is left, not the old rows.
+            For Each sRows As String() In {({"<player pts='9'/>", "9"}), ({"", ""})}
+                File.WriteAllText(sXml, "<game><team side='home' score='14'/>" & sRows(0) & "</game>")
+                WaitFor(Function()
+                            sc.ApplyResultsBlockMove()
+                            Return sc.SnapshotDataFieldValues().SequenceEqual({"14", sRows(1)}) AndAlso Not CBool(Member(sc, "bBGWorkerRunning"))
+                        End Function, 10)
+                Assert.Equal({"14", sRows(1)}, sc.SnapshotDataFieldValues())
+            Next
             ' The operator loads a definition with the home score alone; the block timer pages on.
             StartStatsOn(ui, sXml, {score})
             sc.ApplyResultsBlockMove()
