@@ -1345,7 +1345,7 @@ Public Class ucStatCrew
                         'Attribute is not specified
                         If myNodes.CurrentPosition > 0 Then
                             ' This is reached only when the path matched at least one node after
-                            ' the single MoveNext. A single match gives its text value.
+                            ' the single MoveNext. A single match of a non-column entry gives its text value.
                             If myNodes.Count = 1 And xpvbl.VBL_isColumnResult = False Then
                                 sResult = myNodes.Current.Value.ToString
                             ElseIf xpvbl.VBL_isColumnResult = True Then
